@@ -1,0 +1,9 @@
+Namespace Dordabex
+''' <summary>
+''' Libellés avec ombre, très moche.
+''' </summary>
+Public Class Libelle3D
+    Inherits Libelle
+
+End Class
+End Namespace

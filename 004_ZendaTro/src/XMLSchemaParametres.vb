@@ -1,0 +1,5 @@
+Partial Class XMLSchemaParametres
+End Class
+
+Namespace XMLSchemaParametresTableAdapters
+End Namespace

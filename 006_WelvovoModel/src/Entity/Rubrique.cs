@@ -1,0 +1,53 @@
+/*
+ * One labelled result value attached to a hypothesis result, with a Valeur that notifies bound
+ * views and a stored int Type that mirrors the unmapped TypeRubrique enum.
+ */
+using Welvovo.FontWelvovo;
+using Welvovo.Model.DocumentModels;
+using Newtonsoft.Json;
+using System;
+using System.ComponentModel.DataAnnotations;
+using System.ComponentModel.DataAnnotations.Schema;
+
+namespace Welvovo.Model.Entity
+{
+    public class Rubrique : DomainObject
+    {
+        public int Id { get; set; }
+        public long? IdResultatHypothese { get; set; }
+        public string CodeRubriqueWelvovo { get; set; }
+
+        private string valeur;
+        /// <summary>
+        /// Raises change notification on every set, even when the value is unchanged.
+        /// </summary>
+        public string Valeur
+        {
+            get { return valeur; }
+            set { valeur = value; NotifyPropertyChanged("Valeur"); }
+        }
+
+        public string Libelle { get; set; }
+        public string Commentaire { get; set; }
+
+        [EnumDataType(typeof(ETypeRubrique))]
+        [NotMapped]
+        public ETypeRubrique? TypeRubrique { get; set; }
+        [EnumDataType(typeof(ETypeResultat))]
+        public ETypeResultat? TypeResultat { get; set; }
+
+        /// <summary>
+        /// Converts through short in both directions, so TypeRubrique must be set before this is
+        /// read: a null enum makes .Value throw InvalidOperationException, and assigning null here
+        /// throws the same way.
+        /// </summary>
+        public int? Type
+        {
+            get { return (int)(short)TypeRubrique.Value; }
+            set { TypeRubrique = (ETypeRubrique)(short)value.Value; }
+        }
+
+        [JsonIgnore]
+        public virtual ResultatHypothese IdResultatHypotheseNavigation { get; set; }
+    }
+}

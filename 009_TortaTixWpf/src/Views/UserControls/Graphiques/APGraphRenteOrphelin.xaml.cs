@@ -1,0 +1,24 @@
+/*
+ * Hosts one empty Syncfusion chart filling a grid. The constructor only loads the markup, so
+ * series and data must reach the chart from outside, by name or through its inherited data
+ * context.
+ */
+using TortaTix.Wpf.Helpers;
+using TortaTix.Wpf.ViewModels;
+using Welvovo.Controls.Base.ControlesUtilisateur.Graphiques;
+using Welvovo.Controls.Base.VNextObjets.Graphiques;
+using System.Windows.Controls;
+
+namespace TortaTix.Wpf.Views.UserControls.Graphiques
+{
+    /// <summary>
+    /// Logique d'interaction pour APGraphRenteOrphelin.xaml
+    /// </summary>
+    public partial class APGraphRenteOrphelin : UserControl
+    {
+        public APGraphRenteOrphelin()
+        {
+            InitializeComponent();
+        }
+    }
+}

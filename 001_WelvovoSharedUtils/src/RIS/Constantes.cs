@@ -1,9 +1,9 @@
 /*
- * Defines the enumerations that statement-reading code uses to tag a file's format, the currency
- * of an amount and the pension scheme an entry belongs to. Currency and scheme members carry a
+ * Defines the enumerations that statement-reading code uses to tag a file's format and the
+ * pension scheme an entry belongs to (the currency is Welvovo.Model.Entity.Monnaies). Scheme members carry a
  * Display attribute that pairs a readable description with the label printed on the statement, so
  * code can move between a member and the statement text. Formats are bit flags, so one value can
- * hold several of them, while currencies and schemes are single values. All three are stored as
+ * hold several of them, while schemes are single values. Both are stored as
  * Int16.
  */
 using System;
@@ -53,25 +53,6 @@ namespace Welvovo.Shared.Utils.RIS
         /// Novembre 2022 : nouveau RIS sans le tableau des caisses complémentaires
         /// </summary>
         Ris2023 = 1 << 5
-    }
-
-    public enum Monnaies : Int16
-    {
-        /// <summary>
-        /// Being zero, this is what default(Monnaies) and an uninitialised field hold.
-        /// </summary>
-        [Model.Extensions.Display(Description = "?", LibelleRIS = "")]
-        Inconnue = 0,
-
-        /// <summary>
-        /// FRF and EUR take the implicit values 1 and 2, so reordering them changes the stored
-        /// numbers.
-        /// </summary>
-        [Model.Extensions.Display(Description = "Franc", LibelleRIS = "FRF")]
-        FRF,
-
-        [Model.Extensions.Display(Description = "Euro", LibelleRIS = "€")]
-        EUR
     }
 
     /// <summary>
@@ -155,9 +136,17 @@ namespace Welvovo.Shared.Utils.RIS
         [Model.Extensions.Display(Description = "MSA (Conjoint collaborateur secondaire)", LibelleRIS = "MSA_CC_S")]
         MSA_CC_S = 32,
         /// <summary>
-        /// Like the members from CIPAV to CARCDSF, IRCANTEC has no Display attribute. Its value 33
-        /// is the highest in the enum and fits easily in Int16.
+        /// Like the members from CIPAV to CARCDSF, IRCANTEC has no Display attribute.
         /// </summary>
         IRCANTEC = 33,
+        ETRANGER = 34,
+        AVPF = 35,
+        CHOMAGE = 36,
+        SERVICE = 37,
+        MALADIE = 38,
+        INVALIDITE = 39,
+        RACHAT_TX_DUREE = 40,
+        AF = 41,
+        RACHAT_TX = 42,
     }
 }

@@ -255,7 +255,7 @@ namespace Welvovo.Shared.Utils.RIS
                 {
                     Acronyme = regime == "CARCDSF-CD"
                     ? regime
-                    : regime.GetValueFromLibelleRIS<RegimesDeRetraite>().ToString()
+                    : EnumHelper.GetValueFromLibelleRIS<RegimesDeRetraite>(regime).ToString()
                 };
             }
             return null;
@@ -651,7 +651,7 @@ namespace Welvovo.Shared.Utils.RIS
                 int offset = 0;
                 Regime regime = null;
                 double revenu = 0.0;
-                Monnaies monnaie = Monnaies.Euros;
+                Monnaies monnaie = Monnaies.EUR;
                 DateTime dateDebut = DateTime.MinValue;
                 DateTime dateFin = DateTime.MinValue;
 
@@ -731,6 +731,63 @@ namespace Welvovo.Shared.Utils.RIS
                 Console.WriteLine($"ExtractionRIS.IntegrerLigneDeCarriereRevenusRegimes() : {ex.Message}{Environment.NewLine}{ex.StackTrace}");
                 throw;
             }
+        }
+
+        /// <summary>
+        /// Reads the groups of the alternative that matched, from idxType on: 2 employer, start,
+        /// end, amount, currency, regime, rest; 9 the same without employer; 15 listed employer,
+        /// start, end, rest; 19 start, end, amount, currency, rest; 24 start and end; 26 employer,
+        /// start, end, regime, rest. A row without a regime of its own takes the acronym of the
+        /// previous row, and a row without employer keeps the one passed in. offset receives the
+        /// index of the start-date group, and stays 0 when the dates do not parse.
+        /// </summary>
+        private void RemplirProprietesAnneeDeCarriereParTypeDeLigne(int idxType, Match m, ref int offset, ref DateTime dateDebut, ref DateTime dateFin, ref Regime regime, ref double revenu, ref Monnaies monnaie, ref string employeur)
+        {
+            int idxDate = idxType;
+            string libelleRegime = null;
+            switch (idxType)
+            {
+                case 2:
+                    employeur = m.Groups[2].Value.Trim();
+                    idxDate = 3;
+                    revenu = ConversionHelper.ConvertStringToDouble(m.Groups[5].Value);
+                    monnaie = EnumHelper.GetValueFromLibelleRIS<Monnaies>(m.Groups[6].Value);
+                    libelleRegime = m.Groups[7].Value + m.Groups[8].Value;
+                    break;
+                case 9:
+                    revenu = ConversionHelper.ConvertStringToDouble(m.Groups[11].Value);
+                    monnaie = EnumHelper.GetValueFromLibelleRIS<Monnaies>(m.Groups[12].Value);
+                    libelleRegime = m.Groups[13].Value + m.Groups[14].Value;
+                    break;
+                case 15:
+                    employeur = m.Groups[15].Value.Trim();
+                    idxDate = 16;
+                    libelleRegime = m.Groups[18].Value;
+                    break;
+                case 19:
+                    revenu = ConversionHelper.ConvertStringToDouble(m.Groups[21].Value);
+                    monnaie = EnumHelper.GetValueFromLibelleRIS<Monnaies>(m.Groups[22].Value);
+                    break;
+                case 24:
+                    break;
+                case 26:
+                    employeur = m.Groups[26].Value.Trim();
+                    idxDate = 27;
+                    libelleRegime = m.Groups[29].Value + m.Groups[30].Value;
+                    break;
+                default:
+                    return;
+            }
+
+            dateDebut = ObtenirDate(m.Groups[idxDate].Value, true);
+            dateFin = ObtenirDate(m.Groups[idxDate + 1].Value, false);
+            if (dateDebut == DateTime.MinValue || dateFin == DateTime.MinValue) return;
+            offset = idxDate;
+
+            if (!string.IsNullOrWhiteSpace(libelleRegime))
+                regime = ObtenirRegimeDepuisLibelleNvxRis(libelleRegime, true);
+            else if (_regimePrecedent != null)
+                regime = new Regime() { Acronyme = _regimePrecedent.Acronyme };
         }
 
         /// <summary>

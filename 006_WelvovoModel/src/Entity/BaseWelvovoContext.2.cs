@@ -805,15 +805,15 @@ namespace Welvovo.Model.Entity
             // when the property holds its CLR default at insert time.
             modelBuilder.Entity<ContratSupp>(entity => {
                 entity.Property(e => e.Id).ValueGeneratedOnAdd();
-                entity.Property(e => e.Type).HasDefaultValue(ContratSupp.ETypeContrat.AUCUN).HasConversion(TypeContratSuppConverter);
-                entity.Property(e => e.TypeSortie).HasDefaultValue(ContratSupp.ETypeSortie.AUCUNE).HasConversion(TypeSortieContratSuppConverter);
+                entity.Property(e => e.Type).HasDefaultValue(Welvovo.Model.Entity.ContratSupp.ETypeContrat.AUCUN).HasConversion(TypeContratSuppConverter);
+                entity.Property(e => e.TypeSortie).HasDefaultValue(Welvovo.Model.Entity.ContratSupp.ETypeSortie.AUCUNE).HasConversion(TypeSortieContratSuppConverter);
             });
 
             // Contract results belong to a hypothesis and store their contract type with the same
             // converter and default as ContratSupp.
             modelBuilder.Entity<ContratSuppResultats>(entity => {
                 entity.Property(e => e.Id).ValueGeneratedOnAdd();
-                entity.Property(e => e.Type).HasDefaultValue(ContratSupp.ETypeContrat.AUCUN).HasConversion(TypeContratSuppConverter);
+                entity.Property(e => e.Type).HasDefaultValue(Welvovo.Model.Entity.ContratSupp.ETypeContrat.AUCUN).HasConversion(TypeContratSuppConverter);
                 entity.HasOne(d => d.IdHypotheseNavigation)
                     .WithMany(h => h.ResultatsContratSupp)
                     .HasForeignKey(d => d.IdHypothese)

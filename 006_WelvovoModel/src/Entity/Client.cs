@@ -37,7 +37,7 @@ namespace Welvovo.Model.Entity
             Document = new ObservableCollection<Document>();
 
             //Valeur par défaut
-            Titre = ETitre.MONSIEUR;
+            Titre = ETitre.Mr;
 
             // A new client starts with no children and a single marital status, so these nullable
             // fields are set until the user changes them.

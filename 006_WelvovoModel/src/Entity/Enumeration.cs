@@ -195,7 +195,8 @@ namespace Welvovo.Model.Entity
     {
         Passée = 1,
         Future = 2,
-        Complète = 4
+        Complète = 4,
+        RevenusAnnuels = 8
     }
 
     [Flags]

@@ -6,6 +6,7 @@ using Welvovo.FontWelvovo;
 using Welvovo.Model.DocumentModels;
 using Newtonsoft.Json;
 using System;
+using System.Collections.Generic;
 using System.ComponentModel.DataAnnotations;
 using System.ComponentModel.DataAnnotations.Schema;
 
@@ -49,5 +50,10 @@ namespace Welvovo.Model.Entity
 
         [JsonIgnore]
         public virtual ResultatHypothese IdResultatHypotheseNavigation { get; set; }
+
+        public override List<string> GetPropertyErrors(string propertyName)
+        {
+            return new List<string>();
+        }
     }
 }

@@ -49,5 +49,10 @@ namespace Welvovo.Model.Entity
         }
 
         public virtual ICollection<AdresseClient> AdresseClient { get; set; }
+
+        public override List<string> GetPropertyErrors(string propertyName)
+        {
+            return new List<string>();
+        }
     }
 }

@@ -7,7 +7,7 @@
 using System.ComponentModel.DataAnnotations.Schema;
 using System.Linq;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 
 namespace Welvovo.Model.STATUTREM
 {

@@ -6,7 +6,7 @@
  */
 using System.Collections.Generic;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 
 
 namespace Welvovo.Model.STATUTREM

@@ -466,7 +466,7 @@ namespace TelviVelRaldavia
                                 throw;
                         }
                         break;
-                    case WebExceptionStatus.NameRedordabexnFailure:
+                    case WebExceptionStatus.NameResolutionFailure:
                         throw;
                 }
             }

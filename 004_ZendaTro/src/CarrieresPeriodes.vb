@@ -47,6 +47,10 @@ Public Class CarrieresPeriodes
         NbReel = 2
         Booleen = 3
         DateSeule = 4
+        typeMontant = 5
+        typePourcentage = 6
+        typeTempsTrajet = 7
+        Aucune = -1
     End Enum
 
     ''' <summary>
@@ -1200,8 +1204,8 @@ Public Class CarrieresPeriodes
         maDateTable.Columns.Add("Regime")
         ' Only AnneeDebut, AnneeFin and the point columns are typed; the other columns default to
         ' String.
-        maDateTable.Columns.Add("AnneeDebut", Type.GetType("System.Int32"), "")
-        maDateTable.Columns.Add("AnneeFin", Type.GetType("System.Int32"), "")
+        maDateTable.Columns.Add("AnneeDebut", GetType(Integer), "")
+        maDateTable.Columns.Add("AnneeFin", GetType(Integer), "")
         maDateTable.Columns.Add("TypeOption1")
         maDateTable.Columns.Add("ReponseOption1")
         maDateTable.Columns.Add("TypeOption2")
@@ -1212,12 +1216,12 @@ Public Class CarrieresPeriodes
         ' in the same hashtable.
         maDateTable.Columns.Add("CleCarriere")
 
-        maDateTable.Columns.Add("PointsArrcoTA", Type.GetType("System.Double"), "")
-        maDateTable.Columns.Add("PointsArrcoT2", Type.GetType("System.Double"), "")
-        maDateTable.Columns.Add("PointsAgircTB", Type.GetType("System.Double"), "")
-        maDateTable.Columns.Add("PointsAgircTC", Type.GetType("System.Double"), "")
-        maDateTable.Columns.Add("TotalPointsArrco", Type.GetType("System.Double"), "")
-        maDateTable.Columns.Add("TotalPointsAgirc", Type.GetType("System.Double"), "")
+        maDateTable.Columns.Add("PointsArrcoTA", GetType(Double), "")
+        maDateTable.Columns.Add("PointsArrcoT2", GetType(Double), "")
+        maDateTable.Columns.Add("PointsAgircTB", GetType(Double), "")
+        maDateTable.Columns.Add("PointsAgircTC", GetType(Double), "")
+        maDateTable.Columns.Add("TotalPointsArrco", GetType(Double), "")
+        maDateTable.Columns.Add("TotalPointsAgirc", GetType(Double), "")
 
         maDateTable.Columns.Add("NumEtude")
 

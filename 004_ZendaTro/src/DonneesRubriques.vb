@@ -26,6 +26,8 @@ Public Class DonneesRubriques
         valeurListe = 6
         Vide = 7
         DonneeOuRubrique = 9
+        CaseACocher = 10
+        Input = 11
     End Enum
 
     ''' <summary>
@@ -549,7 +551,7 @@ Public Class DonneesRubriques
     ''' </summary>
     Public Function estUtilisee() As Boolean
 
-        Dim lstretour As ArrayList
+        Dim lstretour As List(Of ObjetGraphique)
         'L'objet graphique
         If Me.isvisio AndAlso Scenario.ListeScenario(Me.codeRubrique, Scenario.eTypeScenario.SolFormule).Count > 0 Then
             ' A visio rubrique that still owns a SolFormule scenario is reported as used;

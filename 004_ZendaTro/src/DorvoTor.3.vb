@@ -356,7 +356,7 @@ Partial Public Class DorvoTor
         Try
 
             If nbLicencesAAffecter > 0 AndAlso ObjParametresClient.Logiciel19 <> nbLicencesAAffecter Then
-                For Each Utilisateur As Utilisateur In Entites.Utilisateur.ListeUtilisateur(Nothing, Nothing, Nothing, Nothing, False, Nothing, Nothing, Nothing)
+                For Each Utilisateur As Utilisateur In ZendaTro.Utilisateur.ListeUtilisateur(Nothing, Nothing, Nothing, Nothing, False, Nothing, Nothing, Nothing)
                     If nbLicencesAAffecter <= 0 Then
                         Exit For
                     End If

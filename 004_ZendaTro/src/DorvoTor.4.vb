@@ -1041,7 +1041,7 @@ Partial Public Class DorvoTor
                 ' the file has no row, Rows(0) throws and the method ends through the outer Catch.
                 Dim objSchema As New XMLSchemaParametres
 
-                objSchema.ReadXml(PathParametres & "parametres.xml")
+                objSchema.ReadXml(PathParametres & "Parametres.xml")
 
                 Dim srtAdresseProxyOnyx As String
                 Dim iPortProxyOnyx As Integer = 0
@@ -1092,7 +1092,7 @@ Partial Public Class DorvoTor
                     ' The shared ObjFichierConfig is replaced by a new FichierConfigWelvovo
                     ' built on the same parametres.xml path. Code that runs after this step uses
                     ' the new instance.
-                    ObjFichierConfig = New FichierConfigWelvovo(PathParametres & "parametres.xml")
+                    ObjFichierConfig = New FichierConfigWelvovo(PathParametres & "Parametres.xml")
                 End If
 
                 MiseAJourVersionBase("6.3")

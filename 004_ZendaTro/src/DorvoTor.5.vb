@@ -123,6 +123,7 @@ Partial Public Class DorvoTor
         Administrateur = 1
         Collaborateur = 2
         Superviseur = 3
+        Observateur = 4
         Inconnu = 0
     End Enum
 

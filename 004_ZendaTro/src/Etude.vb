@@ -216,12 +216,16 @@ Public Class Etude
 
 
     ''' <summary>
-    ''' Stored in et_typeEtude as its integer value. No member equals 0, which SelectEtude treats as
-    ''' the "no type filter" value.
+    ''' Stored in et_typeEtude as its integer value. Tous (0) is the value SelectEtude treats as
+    ''' "no type filter".
     ''' </summary>
     Public Enum eTypeEtude
         XPEO = 1
         DORDABEX = 2
+        GC = 3
+        EtudeTypique = 4
+        Origine = 5
+        Tous = 0
     End Enum
     Public Property typeEtude As eTypeEtude
         Get
@@ -240,12 +244,12 @@ Public Class Etude
                    ByVal dateEtude As Date,
                    ByVal commentaire As String,
                    ByVal utilisateur As String,
-                   ByVal fichierRapport As String,
-                   ByVal enCours As Boolean,
-                   ByVal demarree As Boolean,
-                   ByVal numeroTranche As Integer,
-                   ByVal numeroSousTranche As Integer,
-                   ByVal codeSousTranche As String,
+                   Optional ByVal fichierRapport As String = "",
+                   Optional ByVal enCours As Boolean = False,
+                   Optional ByVal demarree As Boolean = False,
+                   Optional ByVal numeroTranche As Integer = 0,
+                   Optional ByVal numeroSousTranche As Integer = 0,
+                   Optional ByVal codeSousTranche As String = "",
                    Optional ByVal bdd As GestionBD = Nothing,
                    Optional ByVal montypeetude As eTypeEtude = eTypeEtude.XPEO,
                    Optional ByVal libelle As String = "")
@@ -643,7 +647,7 @@ Public Class Etude
 
     End Function
 
-    Public Shared Function ObtenirNumeroDerniereEtudeDordabex(codeClient As String, bdd As GestionBD) As Integer?
+    Public Shared Function ObtenirNumeroDerniereEtudeDordabex(codeClient As String, Optional bdd As GestionBD = Nothing) As Integer?
         ' Returns the highest number among the client's DORDABEX studies, or Nothing when there is
         ' none or the query throws. A Nothing bdd falls back to the shared client connection.
         Dim Requete As String

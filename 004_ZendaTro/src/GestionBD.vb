@@ -437,7 +437,7 @@ Public Class GestionBD
     ''' Factory: picks the concrete class from the configured driver, fills objGestionBDAConnecter
     ''' with it, then opens the connection. It returns True only when OuvreBDD succeeds.
     ''' </summary>
-    Public Shared Function ConnexionBD(ByVal fichierDeConfig As FichierConfig, ByRef objGestionBDAConnecter As GestionBD) As Boolean
+    Public Shared Function ConnexionBD(ByVal fichierDeConfig As FichierConfigWelvovo, ByRef objGestionBDAConnecter As GestionBD) As Boolean
 
         Select Case fichierDeConfig.BDPilote
             Case VariablesConstantesOnyx.etypeBaseDonnees.SQLSERVER

@@ -857,7 +857,7 @@ Partial Public Class GestionEditionsWord
 		End Try
 	End Function
 
-	Public Sub ProtegerDocument(ByVal pwd As Object)
+	Public Sub ProtegerDocument(Optional ByVal pwd As Object = Nothing)
 		Try
 			' Allows editing of form fields only. NoReset True keeps the values already typed into
 			' the fields, and pwd is passed to Word unchanged.
@@ -867,7 +867,7 @@ Partial Public Class GestionEditionsWord
 		End Try
 	End Sub
 
-	Public Sub DeProtegerDocument(ByVal pwd As Object)
+	Public Sub DeProtegerDocument(Optional ByVal pwd As Object = Nothing)
 		Try
 			_objDoc.Unprotect(pwd)
 		Catch ex As Exception

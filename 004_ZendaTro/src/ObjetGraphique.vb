@@ -480,9 +480,9 @@ Public Class ObjetGraphique
     ''' Point is a structure, so each read returns a new copy. Changing it does not move the
     ''' element: use setPosition or x and y.
     ''' </summary>
-    Public ReadOnly Property location() As Point
+    Public ReadOnly Property location() As System.Drawing.Point
         Get
-            Return New Point(_x, _y)
+            Return New System.Drawing.Point(_x, _y)
         End Get
     End Property
 

@@ -107,7 +107,7 @@ Public Class Point
         If bdd IsNot Nothing Then
             _bdd = bdd
         Else
-            _bdd = Welvovo.DorvoTor.ObjGestionBDClient
+            _bdd = DorvoTor.ObjGestionBDClient
         End If
     End Sub
 
@@ -137,7 +137,7 @@ Public Class Point
         If Bdd IsNot Nothing Then
             objGestionBD = Bdd
         Else
-            objGestionBD = Welvovo.DorvoTor.ObjGestionBDClient
+            objGestionBD = DorvoTor.ObjGestionBDClient
         End If
 
         Try
@@ -192,7 +192,7 @@ Public Class Point
         If Bdd IsNot Nothing Then
             objGestionBD = Bdd
         Else
-            objGestionBD = Welvovo.DorvoTor.ObjGestionBDClient
+            objGestionBD = DorvoTor.ObjGestionBDClient
         End If
 
         ' Only pt_x and pt_y are changed; the four key fields pick the row, so changing a key on
@@ -231,7 +231,7 @@ Public Class Point
         If Bdd IsNot Nothing Then
             objGestionBD = Bdd
         Else
-            objGestionBD = Welvovo.DorvoTor.ObjGestionBDClient
+            objGestionBD = DorvoTor.ObjGestionBDClient
         End If
 
         ' Uses the same four-column key as Update: code client, study, curve and point number.
@@ -267,7 +267,7 @@ Public Class Point
         If bdd IsNot Nothing Then
             objGestionBD = bdd
         Else
-            objGestionBD = Welvovo.DorvoTor.ObjGestionBDClient
+            objGestionBD = DorvoTor.ObjGestionBDClient
         End If
 
         strSQL &= "SELECT *"

@@ -15,6 +15,11 @@ Public Class Question
         Calcul = 8
         Pourcentage = 9
         CaseACocher = 10
+        CHOIXMULTI_NUM = 11
+        CHOIXMULTI_TEXTE = 12
+        LIGNE_CREUSABLE = 13
+        ListeCodePostal = 14
+        ListeVille = 15
         Aucune = -1
     End Enum
 #Region "Variables membres"

@@ -1012,7 +1012,7 @@ Public Class ReleveCarriere
     ''' <param name="bdd">Represente la base de données</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function ObtenirAnneeMinOuMaxReleve(Max As Boolean, codeClient As String, codeRegime As String, numeroEtude As Integer, bdd As GestionBD) As Integer
+    Public Shared Function ObtenirAnneeMinOuMaxReleve(Max As Boolean, codeClient As String, codeRegime As String, numeroEtude As Integer, Optional bdd As GestionBD = Nothing) As Integer
         Dim sbReq As New StringBuilder
         Dim obj As Object = Nothing
 

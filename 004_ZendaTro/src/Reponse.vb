@@ -13,8 +13,8 @@ Public Class Reponse
     ''' as given. When no connection is passed, the instance falls back to ObjGestionBDClient.
     ''' </summary>
     Public Sub New(ByVal codeQuestion As String, ByVal codeClient As String, ByVal numeroEtude As Integer, _
-                   ByVal libelle As String, ByVal commentaire As String, ByVal dateCreation As Date, ByVal utilisateurCreation As String, _
-                   ByVal imprimeCommentaire As Boolean, Optional ByVal bdd As GestionBD = Nothing)
+                   ByVal libelle As String, ByVal commentaire As String, ByVal dateCreation As Date, Optional ByVal utilisateurCreation As String = "", _
+                   Optional ByVal imprimeCommentaire As Boolean = False, Optional ByVal bdd As GestionBD = Nothing)
         MyBase.New()
         _codeQuestion = codeQuestion
         _codeClient = codeClient

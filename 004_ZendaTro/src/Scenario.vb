@@ -695,6 +695,11 @@ Public Class Scenario
         SolEcranPreliminaire = 7
         SolEcranRapports = 8
         SolEcranOnglets = 9
+        OBJET = 10
+        IMPORT_DONNEES = 11
+        PAGECLIENT = 12
+        WIDGET = 13
+        eScenarioPrevisionnel = 14
     End Enum
 
     Public Enum eTypePicto

@@ -886,7 +886,7 @@ Public Class Telechargement
                         If IsNumeric(MyArray(32)) Then ObjParametresClient.Logiciel19 = CInt(MyArray(32))
                         If IsNumeric(MyArray(33)) Then ObjParametresClient.Logiciel20 = CInt(MyArray(33))
 
-                        If ObjParametresClient.TypeInstallXpeo = ParametresClient.eTypeInstallXpeo.Aucun Then
+                        If ObjParametresClient.TypeInstallXpeo = ParametresClient.eTypeInstallXpeo.Inconnu Then
                             If UCase(MyArray(34)) = "VRAI" Then
                                 ObjParametresClient.TypeInstallXpeo = ParametresClient.eTypeInstallXpeo.Reseau
                                 ObjParametresClient.TypeInstallDordabex = ParametresClient.eTypeInstallDordabex.Reseau

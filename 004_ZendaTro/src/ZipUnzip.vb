@@ -196,7 +196,7 @@ Public Class ZipUnzip
 	''' <remarks></remarks>
 	Public Shared Function ZipDirectory(ByVal folderSource As String, ByVal zipFile As String,
 										ByVal pbar As System.Windows.Forms.ProgressBar, ByVal password As String,
-										ByVal pdHandler As ICSharpCode.SharpZipLib.Core.ProcessDirectoryHandler,
+										ByVal pdHandler As EventHandler(Of ICSharpCode.SharpZipLib.Core.DirectoryEventArgs),
 										ByVal pfHandler As ICSharpCode.SharpZipLib.Core.ProcessFileHandler) As Boolean
 		Try
 			Dim fileCounts As Integer = 0
@@ -209,7 +209,7 @@ Public Class ZipUnzip
 			Dim fastZipEvents As New ICSharpCode.SharpZipLib.Zip.FastZipEvents
 
 			' The handlers are assigned as given and may be Nothing.
-			fastZipEvents.ProcessDirectory = pdHandler
+			AddHandler fastZipEvents.ProcessDirectory, pdHandler
 			fastZipEvents.ProcessFile = pfHandler
 
 			Dim fz As New ICSharpCode.SharpZipLib.Zip.FastZip(fastZipEvents)
@@ -240,7 +240,7 @@ Public Class ZipUnzip
 	''' <param name="pfHandler">Event a traiter. Optionnel. Nothing sinon</param>
 	''' <returns>True si le dézippage s'est bien déroulé, False sinon</returns>
 	''' <remarks></remarks>
-	Public Shared Function UnZipDirectory(ByVal folderDestination As String, ByVal zipFile As String, ByVal pbar As System.Windows.Forms.ProgressBar, ByVal password As String, ByVal pdHandler As ICSharpCode.SharpZipLib.Core.ProcessDirectoryHandler, ByVal pfHandler As ICSharpCode.SharpZipLib.Core.ProcessFileHandler) As Boolean
+	Public Shared Function UnZipDirectory(ByVal folderDestination As String, ByVal zipFile As String, ByVal pbar As System.Windows.Forms.ProgressBar, ByVal password As String, ByVal pdHandler As EventHandler(Of ICSharpCode.SharpZipLib.Core.DirectoryEventArgs), ByVal pfHandler As ICSharpCode.SharpZipLib.Core.ProcessFileHandler) As Boolean
 		Try
 
 			' The archive is read once just to count its entries, directory entries included. If
@@ -250,7 +250,7 @@ Public Class ZipUnzip
 			InitialiserProgressBar(pbar, cntInside)
 
 			Dim fastZipEvents As New ICSharpCode.SharpZipLib.Zip.FastZipEvents
-			fastZipEvents.ProcessDirectory = pdHandler
+			AddHandler fastZipEvents.ProcessDirectory, pdHandler
 			fastZipEvents.ProcessFile = pfHandler
 
 			' Specify the callback

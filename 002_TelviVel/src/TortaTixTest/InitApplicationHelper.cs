@@ -14,7 +14,7 @@ namespace TortaTixTest
         public static void InitApplication()
         {
             DorvoTor.ObjFichierConfig = new FichierConfigWelvovo(string.Empty);
-            DorvoTor.ObjFichierConfig.BDPilote = VariablesConstantesOnyx.etypeBaseDonnees.eMySQL;
+            DorvoTor.ObjFichierConfig.BDPilote = VariablesConstantesOnyx.etypeBaseDonnees.MYSQL;
 
             var doc = new XmlDocument();
             doc.Load(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) + @"\Settings.xml");

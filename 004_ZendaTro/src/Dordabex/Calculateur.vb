@@ -42,6 +42,8 @@ Public MustInherit Class Calculateur
         Rubrique = 1
         Calcul = 2
         Scenario = 3
+        Prejudice_Financier = 4
+        Calcul_Fiscaux = 5
     End Enum
     ''' <summary>
     ''' State kept in each item's etat and returned by CalculRubrique. Vide means not computed since

@@ -71,7 +71,7 @@ Namespace Dordabex
 
                 Select Case TypeCalcul
                     Case ZendaTro.Dordabex.Calculateur.eTypeCalcul.Calcul
-                        Dim listeClients As ArrayList = ZendaTro.Dordabex.Client.ListeClient(codeClient, Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
+                        Dim listeClients As ArrayList = ZendaTro.Client.ListeClient(codeClient, Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
                         ' Only the first client returned for the code is used; an empty list
                         ' cancels the calculation and returns False at once, without showing the
                         ' finished message.
@@ -91,7 +91,7 @@ Namespace Dordabex
 
                     Case ZendaTro.Dordabex.Calculateur.eTypeCalcul.Rubrique
 
-                        Dim listeClients As ArrayList = ZendaTro.Dordabex.Client.ListeClient(codeClient, Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
+                        Dim listeClients As ArrayList = ZendaTro.Client.ListeClient(codeClient, Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
                         If listeClients.Count > 0 AndAlso listeClients(0) IsNot Nothing AndAlso IsNumeric(numeroEtude) Then
                             Dim MonClient As Client = CType(listeClients(0), Client)
 

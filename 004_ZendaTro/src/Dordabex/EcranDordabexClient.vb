@@ -155,9 +155,8 @@ Public Class EcranDordabexClient
                                         cel.hauteur = 20
                                     Case Else
                                         cel.Type = "QuestionValeur"
-                                        ' The two enums are compared by underlying value, and Jour
-                                        ' values keep the wider default width and position.
-                                        If Not quest.TypeReponse = QuestionsChiffrees.eTypeReponse.Jour Then
+                                        ' Jour values keep the wider default width and position.
+                                        If Not quest.TypeReponse = Question.eTypeReponse.Jour Then
                                             cel.longueur = lstLongueur(cellule.NoColonne) - 60
                                             cel.x -= 30
                                         End If
@@ -243,7 +242,7 @@ Public Class EcranDordabexClient
                                     qReg.hauteur = 20
                                 Case Else
                                     qReg.Type = "QuestionValeur"
-                                    If Not reg.QuestionRegLiquide.TypeReponse = QuestionsChiffrees.eTypeReponse.Jour Then
+                                    If Not reg.QuestionRegLiquide.TypeReponse = Question.eTypeReponse.Jour Then
                                         qReg.longueur = 85
                                     End If
                             End Select
@@ -276,7 +275,7 @@ Public Class EcranDordabexClient
                                     qRegCmpl.hauteur = 20
                                 Case Else
                                     qRegCmpl.Type = "QuestionValeur"
-                                    If Not reg.QuestionRegComplLiquide1.TypeReponse = QuestionsChiffrees.eTypeReponse.Jour Then
+                                    If Not reg.QuestionRegComplLiquide1.TypeReponse = Question.eTypeReponse.Jour Then
                                         qRegCmpl.longueur = 85
                                     End If
                             End Select
@@ -338,7 +337,7 @@ Public Class EcranDordabexClient
                                     qRegCmpl2.hauteur = 20
                                 Case Else
                                     qRegCmpl2.Type = "QuestionValeur"
-                                    If Not reg.QuestionRegComplLiquide2.TypeReponse = QuestionsChiffrees.eTypeReponse.Jour Then
+                                    If Not reg.QuestionRegComplLiquide2.TypeReponse = Question.eTypeReponse.Jour Then
                                         qRegCmpl2.longueur = 85
                                     End If
                             End Select
@@ -390,7 +389,7 @@ Public Class EcranDordabexClient
                                     qRegAut.hauteur = 20
                                 Case Else
                                     qRegAut.Type = "QuestionValeur"
-                                    If Not reg.QuestionMemeEmployeur.TypeReponse = QuestionsChiffrees.eTypeReponse.Jour Then
+                                    If Not reg.QuestionMemeEmployeur.TypeReponse = Question.eTypeReponse.Jour Then
                                         qRegAut.longueur = 85
                                     End If
                             End Select
@@ -446,7 +445,7 @@ Public Class EcranDordabexClient
                                     qRegAut.hauteur = 20
                                 Case Else
                                     qRegAut.Type = "QuestionValeur"
-                                    If Not reg.QuestionAutreEmployeur.TypeReponse = QuestionsChiffrees.eTypeReponse.Jour Then
+                                    If Not reg.QuestionAutreEmployeur.TypeReponse = Question.eTypeReponse.Jour Then
                                         qRegAut.longueur = 85
                                     End If
                             End Select

@@ -71,6 +71,7 @@ Public Module Fonctions
     ''' <param name="codeClient"></param>
     ''' <param name="numeroEtude"></param>
     ''' <param name="creerReponseSiInexistante"></param>
+    <System.Runtime.CompilerServices.Extension()>
     Public Sub AffecterValeurAUneReponse(calculateur As Calculateur, codeQuestion As Integer, valeurAAffecter As String, temporairement As Boolean, codeClient As String, numeroEtude As Integer, creerReponseSiInexistante As Boolean)
         ' Same routing as AjouteEntierAUneReponse: the permanent case writes ReponsesAuxQuestions
         ' first, then the temporary copy.
@@ -352,7 +353,7 @@ Public Module FonctionsRetraite
     ''' <param name="monCalculateur">Calculateur devant être utilisé pour obtenir l'information</param>
     ''' <param name="reinit">Indiquer si le calculateur doit être réinitialisée</param>
     ''' <returns></returns>
-    Public Function EstTropJeune(monCalculateur As Calculateur, reinit As Boolean) As Boolean
+    Public Function EstTropJeune(monCalculateur As Calculateur, Optional reinit As Boolean = False) As Boolean
         ' With reinit the calculator is prepared with -2 before the two rubriques are computed.
         If reinit Then
             monCalculateur.preparerCalculateur(-2)

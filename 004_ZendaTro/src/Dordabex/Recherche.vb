@@ -157,13 +157,13 @@ Public Class Recherche
                         Dim leref As String = String.Empty, lavar As String = String.Empty
                         ' DecryptReference splits the stored header reference into leref and
                         ' lavar; only leref is used below.
-                        RechercheEntete.DecryptReference(leentete("RE_ref" & f.ToString), leref, lavar)
+                        Dordabex.RechercheEntete.DecryptReference(leentete("RE_ref" & f.ToString), leref, lavar)
                         Select Case letype
                             Case DonneesRubriques.eTypeChoix.Donnee
                                 Dim uneDonnee As DonneesReferences = _soncalculateur.renvoiDonnee(Trim(leref))
                                 If uneDonnee IsNot Nothing Then
                                     Select Case uneDonnee.nature
-                                        Case DonneesReferences.eNatureDonnee.Flottant, DonneesReferences.eNatureDonnee.Numerique, DonneesReferences.eNatureDonnee.Monetaire, DonneesReferences.eNatureDonnee.Pourcentage
+                                        Case DonneesReferences.eNatureDonnee.[float], DonneesReferences.eNatureDonnee.Entier, DonneesReferences.eNatureDonnee.Euros, DonneesReferences.eNatureDonnee.Pourcentage
                                             estunstring = False
                                         Case Else
                                             estunstring = True
@@ -184,7 +184,7 @@ Public Class Recherche
                             Case DonneesRubriques.eTypeChoix.Rubrique
                                 If _soncalculateur.renvoiRubrique(leref) IsNot Nothing Then
                                     Select Case _soncalculateur.renvoiRubrique(leref).typeresultat
-                                        Case DonneesReferences.eNatureDonnee.Flottant, DonneesReferences.eNatureDonnee.Numerique, DonneesReferences.eNatureDonnee.Monetaire, DonneesReferences.eNatureDonnee.Pourcentage
+                                        Case DonneesReferences.eNatureDonnee.[float], DonneesReferences.eNatureDonnee.Entier, DonneesReferences.eNatureDonnee.Euros, DonneesReferences.eNatureDonnee.Pourcentage
                                             estunstring = False
                                         Case Else
                                             estunstring = True
@@ -476,7 +476,7 @@ Public Class Recherche
                     ' rechercheValeur logs before returning Nothing.
                     Dim uneDonnee As DonneesReferences = _soncalculateur.renvoiDonnee(Trim(ref))
                     Select Case uneDonnee.nature
-                        Case DonneesReferences.eNatureDonnee.Flottant, DonneesReferences.eNatureDonnee.Numerique, DonneesReferences.eNatureDonnee.Monetaire, DonneesReferences.eNatureDonnee.Pourcentage
+                        Case DonneesReferences.eNatureDonnee.[float], DonneesReferences.eNatureDonnee.Entier, DonneesReferences.eNatureDonnee.Euros, DonneesReferences.eNatureDonnee.Pourcentage
                             estunstring = False
                         Case Else
                             estunstring = True
@@ -498,7 +498,7 @@ Public Class Recherche
                     End Select
                 Case DonneesRubriques.eTypeChoix.Rubrique
                     Select Case _soncalculateur.renvoiRubrique(ref).typeresultat
-                        Case DonneesReferences.eNatureDonnee.Flottant, DonneesReferences.eNatureDonnee.Numerique, DonneesReferences.eNatureDonnee.Monetaire, DonneesReferences.eNatureDonnee.Pourcentage
+                        Case DonneesReferences.eNatureDonnee.[float], DonneesReferences.eNatureDonnee.Entier, DonneesReferences.eNatureDonnee.Euros, DonneesReferences.eNatureDonnee.Pourcentage
                             estunstring = False
                         Case Else
                             estunstring = True

@@ -12,7 +12,6 @@ using System.Windows;
 using GalaSoft.MvvmLight.Messaging;
 using Microsoft.Win32;
 using ZendaTro;
-using TelviVel.Common;
 using TelviVel.ViewModels;
 using TelviVel.Views;
 using Microsoft.ApplicationInsights.DataContracts;

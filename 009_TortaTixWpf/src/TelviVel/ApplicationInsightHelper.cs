@@ -154,7 +154,7 @@ namespace TelviVel
             _telemetryClient.Context.Device.OemName = _manufacturer;
             _telemetryClient.Context.Device.Model = _model;
             _telemetryClient.Context.Device.OperatingSystem = _osName;
-            _telemetryClient.Context.Device.ScreenRedordabexn = _screenRedordabexn;
+            _telemetryClient.Context.Device.ScreenResolution = _screenRedordabexn;
         }
 
         #endregion

@@ -19,12 +19,15 @@ using ZendaTro.Welvovo.Core;
 using TelviVelRaldavia;
 using TelviVelRaldavia.Model;
 using TelviVel.ServiceWelvovoClients;
+using TortaTix.Wpf.ServiceWelvovoClients;
+using Version = System.Version;
 using TelviVel.sitewelvovo;
 using Microsoft.VisualBasic;
 using System.Windows.Forms;
 using System.Collections;
 using System.IO;
 using System.Net;
+using TortaTix.Wpf.Model;
 
 namespace TelviVel.Services
 {
@@ -323,7 +326,7 @@ namespace TelviVel.Services
 
             // This call sits outside the try, so a failure while reaching the CRM propagates to
             // the caller instead of producing "NOTOK".
-            Client clientRaldavia = await serviceClientsTorverenRaldavia.RemplirClientAsync(DorvoTor.ObjParametresClient.CodeClient);
+            TelviVelRaldavia.Model.Client clientRaldavia = await serviceClientsTorverenRaldavia.RemplirClientAsync(DorvoTor.ObjParametresClient.CodeClient);
 
             try
             {
@@ -353,9 +356,9 @@ namespace TelviVel.Services
                         // any other value maps to AUTRE. A null TypeClient throws and ends in the
                         // catch with "NOTOK".
                         if (clientRaldavia.TypeClient.ToUpper() == "ASSURANCE")
-                            DorvoTor.ObjParametresClient.Type = ParametresClient.eTypeClient.ASSURANCE;
+                            DorvoTor.ObjParametresClient.Type = ParametresClient.eTypeClient.Assureur;
                         else
-                            DorvoTor.ObjParametresClient.Type = ParametresClient.eTypeClient.AUTRE;
+                            DorvoTor.ObjParametresClient.Type = ParametresClient.eTypeClient.Expert;
 
                         DorvoTor.ObjParametresClient.NombreUtilisateurs = clientRaldavia.NombreUtilisateurs;
                         DorvoTor.ObjParametresClient.DateExpirationLicence = clientRaldavia.DateExpirationLicence;
@@ -518,7 +521,7 @@ namespace TelviVel.Services
                         else
                         {
                             // on récupère l'idClientRaldavia à partir du code Client
-                            Client clientRaldavia = await serviceClientsTorverenRaldavia.RemplirClientAsync(DorvoTor.ObjParametresClient.CodeClient);
+                            TelviVelRaldavia.Model.Client clientRaldavia = await serviceClientsTorverenRaldavia.RemplirClientAsync(DorvoTor.ObjParametresClient.CodeClient);
                             DorvoTor.ObjParametresClient.IdClientRaldavia = clientRaldavia.Id;
                             DorvoTor.ObjParametresClient.UpdateParametresClient(false);
                             infosInstall.in_idClientRaldavia = DorvoTor.ObjParametresClient.IdClientRaldavia;

@@ -12,7 +12,6 @@ using System.IO;
 using System.Windows.Controls;
 using System.Windows.Forms;
 using TelviVel.Model;
-using TelviVel.Properties;
 using TelviVel.Services;
 using TelviVel.Views;
 using GalaSoft.MvvmLight;
@@ -365,7 +364,7 @@ namespace TelviVel.ViewModels
                                     // Interprets the fixed licence string with error messages
                                     // turned off.
                                     if (DorvoTor.InterpreteNumLicenceClient("9FFFFFFFLZzzzzzzzzzzzzzzzzzzzzzzzzzzzzONYX",
-                                                                                       bAffMessageErreur: false))
+                                                                                       false))
                                     {
                                     }
                                 }
@@ -381,7 +380,7 @@ namespace TelviVel.ViewModels
                                     {
                                         // Dashes are removed before interpretation, so
                                         // "AB12-CD34-WXYZ" becomes "AB12CD34WXYZ".
-                                        DorvoTor.InterpreteNumLicenceClient(NumLicences.Replace("-", String.Empty).Trim(), bAffMessageErreur: false);
+                                        DorvoTor.InterpreteNumLicenceClient(NumLicences.Replace("-", String.Empty).Trim(), false);
                                     }                                    
                                 }
                             }

@@ -14,7 +14,6 @@ using System.Text;
 using System.Windows.Controls;
 using System.Windows.Forms;
 using TelviVel.Model;
-using TelviVel.Properties;
 using TelviVel.Services;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;

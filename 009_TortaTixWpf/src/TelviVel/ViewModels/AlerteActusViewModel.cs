@@ -21,7 +21,6 @@ using System.Net;
 using System.Windows;
 using System.Windows.Input;
 using System.IO;
-using StringConverter = Welvovo.Windows8AppUtils.StringConverter;
 using ZendaTro;
 using DataTable = System.Data.DataTable;
 using TelviVel;

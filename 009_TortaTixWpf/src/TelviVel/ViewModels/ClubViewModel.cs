@@ -178,7 +178,7 @@ namespace TelviVel.ViewModels
             var ClubItem = ClubCollection.Where(obj => obj.Id == idItem).FirstOrDefault();
             // Link-type items, and any item whose link has the exact extension .pdf, are shown as
             // links.
-            if (ClubItem.Type == TypeClubItem.Link || Path.GetExtension(ClubItem.Link) == ".pdf")
+            if (ClubItem.Type == ClubItem.eClubType.LINK || Path.GetExtension(ClubItem.Link) == ".pdf")
             {
                 IsItemLink = true;
             }

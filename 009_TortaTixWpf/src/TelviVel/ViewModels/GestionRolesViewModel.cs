@@ -76,7 +76,7 @@ namespace TelviVel.ViewModels
         /// <summary>
         /// The observer-role profile is the default selection, and Init and Annuler reset to it.
         /// </summary>
-        private ZendaTro.Profil _aProfilSelected = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.eRole.ROLE_OBSERVATEUR);
+        private ZendaTro.Profil _aProfilSelected = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.eRole.Observateur);
 
         private ApplicationInsightHelper applicationInsightHelper = null;
         private IDataService aDataService = null;
@@ -107,7 +107,7 @@ namespace TelviVel.ViewModels
         public void Init()
         {
             FillProfilList();
-            aProfilSelected = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.eRole.ROLE_OBSERVATEUR);
+            aProfilSelected = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.eRole.Observateur);
             bokAppliquer = false;
             bokAnnuler = false;
             BokChkEnabled = false;
@@ -118,7 +118,7 @@ namespace TelviVel.ViewModels
             // The existing list is cleared and refilled in place, so the private setter and its
             // aProfilList notification are bypassed.
             aProfilList.Clear();
-            List<ZendaTro.Profil> aListProfil = ZendaTro.Profil.ListeProfils(ZendaTro.DorvoTor.eRole.ROLE_NULL, false, null, null, null);
+            var aListProfil = ZendaTro.Profil.ListeProfils(ZendaTro.DorvoTor.eRole.Inconnu, false, null, null, null);
             foreach (ZendaTro.Profil aProfil in aListProfil)
             {
                 aProfilList.Add(aProfil);
@@ -134,7 +134,7 @@ namespace TelviVel.ViewModels
         {
             if (System.Windows.MessageBox.Show("Voulez-vous vraiment annuler vos modification ?", "Espace Welvovo", System.Windows.MessageBoxButton.YesNo, System.Windows.MessageBoxImage.Question) == System.Windows.MessageBoxResult.Yes)
             {
-                aProfilSelected = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.eRole.ROLE_OBSERVATEUR);
+                aProfilSelected = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.eRole.Observateur);
             }
             // This runs on either answer, so choosing No still leaves edit mode and reloads the
             // list.

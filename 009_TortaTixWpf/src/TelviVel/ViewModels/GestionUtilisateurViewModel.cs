@@ -7,7 +7,6 @@ using GalaSoft.MvvmLight.Ioc;
 using Microsoft.ApplicationInsights.Extensibility;
 using ZendaTro;
 using ZendaTro.Welvovo.Core;
-using Syncfusion.Windows.Shared;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -346,7 +345,7 @@ namespace TelviVel.ViewModels
         ObservableCollection<Utilisateur> _theUsersList = new ObservableCollection<Utilisateur>();
         Utilisateur _aUser = new Utilisateur();
         List<string> _rolesLst = new List<string>() { "Administrateur", "Collaborateur", "Superviseur" };
-        eRole _selectedRole = eRole.UTILISATEUR;
+        eRole _selectedRole = eRole.Collaborateur;
         Color _cbLabelForeground = System.Drawing.SystemColors.ControlDark;
         string _manageLicenceBtText = CONSULTER_OUTIL_LABEL;
 
@@ -622,7 +621,7 @@ namespace TelviVel.ViewModels
             InitControls();
             aUserSelected = null;
             aUser = new Utilisateur();
-            aUser.RoleParDefaut = eRole.UTILISATEUR;
+            aUser.RoleParDefaut = eRole.Collaborateur;
             MessengerInstance.Send(string.Empty, "fillPasswordBox");
             ModeCreation = true;
             IsBtAnnulerEnabled = true;
@@ -752,7 +751,7 @@ namespace TelviVel.ViewModels
             if (String.IsNullOrEmpty(aUser.Login) && bok)
             {
                 MessengerInstance.Send("Vous devez renseigner un login à l'utilisateur !", "showMsg");
-                MessengerInstance.Send("Login", "GiveLogin");
+                MessengerInstance.Send("Login", "GiveFocus");
                 bok = false;
             }
             else if (aUser.Login.ToUpper() != "ONYX" && aUser.Login.ToUpper() != DorvoTor.ObjParametresClient.CodeClient.Trim().ToUpper())
@@ -810,7 +809,7 @@ namespace TelviVel.ViewModels
         private bool EnregistrerUtilisateur()
         {
             bool bOk = false;
-            if (aUser.RoleParDefaut == eRole.ADMIN)
+            if (aUser.RoleParDefaut == eRole.Administrateur)
             {
                 aUser.Admin = true;
             }

@@ -19,6 +19,7 @@ using System.ServiceModel;
 using System.Reflection;
 using ZendaTro.Welvovo.Core;
 using Version = System.Version;
+using TortaTix.Wpf.Model;
 
 namespace TelviVel.ViewModels
 {
@@ -301,10 +302,10 @@ namespace TelviVel.ViewModels
                         }
                         else
                         {
-                            LDAPUser = new Utilisateur(UtilisateurCourant.unUtilisateur.Login, unUtilisateurLDAP.Nom, unUtilisateurLDAP.Prenom, UtilisateurCourant.unUtilisateur.Mdp, string.Empty, string.Empty, string.Empty, DateTime.Now, string.Empty, DateTime.Now, string.Empty, false, string.Empty, null, false, string.Empty, string.Empty, string.Empty, DorvoTor.eRole.Utilisateur, Utilisateur.eTypeConnexion.LDAP);
+                            LDAPUser = new Utilisateur(UtilisateurCourant.unUtilisateur.Login, unUtilisateurLDAP.Nom, unUtilisateurLDAP.Prenom, UtilisateurCourant.unUtilisateur.Mdp, string.Empty, string.Empty, string.Empty, DateTime.Now, string.Empty, DateTime.Now, string.Empty, false, string.Empty, null, false, string.Empty, string.Empty, string.Empty, DorvoTor.eRole.Collaborateur, Utilisateur.eTypeConnexion.LDAP);
                         }
 
-                        ArrayList tabProfils = Profil.ListeProfils(DorvoTor.eRole.Tous, false);
+                        ArrayList tabProfils = Profil.ListeProfils(DorvoTor.eRole.Inconnu, false);
 
                         //déclaration variables profils
                         Profil LDAPAdmin = null;
@@ -312,7 +313,7 @@ namespace TelviVel.ViewModels
                         Profil LDAPUser2 = null;
 
                         //attribution rôle par défaut
-                        LDAPUser.RoleParDefaut = DorvoTor.eRole.Aucun;
+                        LDAPUser.RoleParDefaut = DorvoTor.eRole.Inconnu;
 
                         foreach (Profil unProfil in tabProfils)
                         {
@@ -325,19 +326,19 @@ namespace TelviVel.ViewModels
                                 }
                             }
 
-                            if ((unProfil.Annulation == false) & (unProfil.Role == DorvoTor.eRole.Contributeur))
+                            if ((unProfil.Annulation == false) & (unProfil.Role == DorvoTor.eRole.Superviseur))
                             {
                                 LDAPContributeur = unProfil;
-                                if (unUtilisateurLDAP.Groupes.Contains(LDAPContributeur.GroupeLDAP) & (LDAPUser.RoleParDefaut == DorvoTor.eRole.Aucun))
+                                if (unUtilisateurLDAP.Groupes.Contains(LDAPContributeur.GroupeLDAP) & (LDAPUser.RoleParDefaut == DorvoTor.eRole.Inconnu))
                                 {
                                     LDAPUser.RoleParDefaut = LDAPContributeur.Role;
                                 }
                             }
 
-                            if ((unProfil.Annulation == false) & (unProfil.Role == DorvoTor.eRole.Utilisateur))
+                            if ((unProfil.Annulation == false) & (unProfil.Role == DorvoTor.eRole.Collaborateur))
                             {
                                 LDAPUser2 = unProfil;
-                                if (unUtilisateurLDAP.Groupes.Contains(LDAPUser2.GroupeLDAP) & (LDAPUser.RoleParDefaut == DorvoTor.eRole.Aucun))
+                                if (unUtilisateurLDAP.Groupes.Contains(LDAPUser2.GroupeLDAP) & (LDAPUser.RoleParDefaut == DorvoTor.eRole.Inconnu))
                                 {
                                     LDAPUser.RoleParDefaut = LDAPUser2.Role;
                                 }
@@ -377,7 +378,7 @@ namespace TelviVel.ViewModels
                         {
                             if (!majExpiree)
                             {
-                                if (((Utilisateur)(listeUtilisateur[0])).RoleParDefaut != DorvoTor.eRole.Aucun)
+                                if (((Utilisateur)(listeUtilisateur[0])).RoleParDefaut != DorvoTor.eRole.Inconnu)
                                 {
                                     IsAuthenticated = true;
                                     UtilisateurCourant.unUtilisateur = (Utilisateur)listeUtilisateur[0];
@@ -425,7 +426,7 @@ namespace TelviVel.ViewModels
                     {
                         AdministrateurSansAccesOutils = true;
                         IsAuthenticated = true;
-                        UtilisateurCourant.unUtilisateur = new Utilisateur("EDITEUR", "Administrateur EDITEUR", String.Empty, "<mot_de_passe_maintenance>", String.Empty, String.Empty, String.Empty, System.DateTime.Now, "Admin", System.DateTime.Now, "Admin", false, String.Empty, null, true, String.Empty, String.Empty, String.Empty, DorvoTor.eRole.Administrateur, Utilisateur.eTypeConnexion.FICHE_OPERATEUR);
+                        UtilisateurCourant.unUtilisateur = new Utilisateur("EDITEUR", "Administrateur EDITEUR", String.Empty, "<mot_de_passe_maintenance>", String.Empty, String.Empty, String.Empty, System.DateTime.Now, "Admin", System.DateTime.Now, "Admin", false, String.Empty, null, true, String.Empty, String.Empty, String.Empty, DorvoTor.eRole.Administrateur, Utilisateur.eTypeConnexion.Espace);
                         UtilisateurCourant.IsAdmin = true;
                         UtilisateurCourant.unUtilisateur.Onyx = true;
                     }
@@ -434,7 +435,7 @@ namespace TelviVel.ViewModels
                     {
                         AdministrateurSansAccesOutils = true;
                         IsAuthenticated = true;
-                        UtilisateurCourant.unUtilisateur = new Utilisateur("Admin", "Administrateur WELVOVO", String.Empty, "<mot_de_passe_admin>", String.Empty, String.Empty, String.Empty, System.DateTime.Now, "Admin", System.DateTime.Now, "Admin", false, String.Empty, null, true, String.Empty, String.Empty, String.Empty, DorvoTor.eRole.Administrateur, Utilisateur.eTypeConnexion.FICHE_OPERATEUR);
+                        UtilisateurCourant.unUtilisateur = new Utilisateur("Admin", "Administrateur WELVOVO", String.Empty, "<mot_de_passe_admin>", String.Empty, String.Empty, String.Empty, System.DateTime.Now, "Admin", System.DateTime.Now, "Admin", false, String.Empty, null, true, String.Empty, String.Empty, String.Empty, DorvoTor.eRole.Administrateur, Utilisateur.eTypeConnexion.Espace);
                         UtilisateurCourant.IsAdmin = true;
                         UtilisateurCourant.unUtilisateur.Onyx = true;
                     }
@@ -443,7 +444,7 @@ namespace TelviVel.ViewModels
                     {
                         AdministrateurSansAccesOutils = true;
                         IsAuthenticated = true;
-                        UtilisateurCourant.unUtilisateur = new Utilisateur(DorvoTor.ObjParametresClient.CodeClient, "Administrateur" + DorvoTor.ObjParametresClient.Nom, String.Empty, DorvoTor.ObjParametresClient.Mdp, String.Empty, String.Empty, String.Empty, System.DateTime.Now, "Admin", System.DateTime.Now, "Admin", false, String.Empty, null, true, String.Empty, String.Empty, String.Empty, DorvoTor.eRole.Administrateur, Utilisateur.eTypeConnexion.FICHE_OPERATEUR);
+                        UtilisateurCourant.unUtilisateur = new Utilisateur(DorvoTor.ObjParametresClient.CodeClient, "Administrateur" + DorvoTor.ObjParametresClient.Nom, String.Empty, DorvoTor.ObjParametresClient.Mdp, String.Empty, String.Empty, String.Empty, System.DateTime.Now, "Admin", System.DateTime.Now, "Admin", false, String.Empty, null, true, String.Empty, String.Empty, String.Empty, DorvoTor.eRole.Administrateur, Utilisateur.eTypeConnexion.Espace);
                         UtilisateurCourant.IsAdmin = true;
                     }
                     else

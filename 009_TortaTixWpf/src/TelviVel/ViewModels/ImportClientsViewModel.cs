@@ -322,7 +322,7 @@ namespace TelviVel.ViewModels
                     eversion = ZendaTro.DorvoTor.VersionMsExcel();
                     // Only these three installed Excel versions pass. Any other value shows the
                     // message and returns, and finally still runs with the connection left null.
-                    if (eversion == DorvoTor.eVersionMsOffice.Excel12_2007 || eversion == DorvoTor.eVersionMsOffice.Excel14_2010 || eversion == DorvoTor.eVersionMsOffice.Excel15_2013)
+                    if (eversion == DorvoTor.eVersionMsOffice.v2007 || eversion == DorvoTor.eVersionMsOffice.v2010 || eversion == DorvoTor.eVersionMsOffice.vSup)
                     {
 
                         // HDR=Yes uses the sheet's first row as column names and leaves it out of

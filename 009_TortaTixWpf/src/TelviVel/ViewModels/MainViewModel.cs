@@ -26,11 +26,9 @@ using System.Xml;
 using System.Linq;
 using ZendaTro.Welvovo.Core;
 using System.ServiceModel;
-using TelviVel.Core;
 using Microsoft.ApplicationInsights.DataContracts;
 using Microsoft.ApplicationInsights;
 using Microsoft.ApplicationInsights.Extensibility;
-using TelviVel.Common;
 using TelviVel.Views;
 using System.Collections.Generic;
 using System.Configuration;
@@ -598,7 +596,7 @@ namespace TelviVel.ViewModels
 
                     // The Access branch first resolves the configured BDServeur path, then
                     // connects; any other driver value goes straight to the SQL Server connection.
-                    if (DorvoTor.ObjFichierConfig.BDPilote == VariablesConstantesOnyx.etypeBaseDonnees.eBDAccess)
+                    if (DorvoTor.ObjFichierConfig.BDPilote == VariablesConstantesOnyx.etypeBaseDonnees.ACCESS)
                     {
                         //Vérification du Path de la DB du fichier Config
                         DorvoTor.ObjFichierConfig.BDServeur = DorvoTor.RenvoiCheminBase(DorvoTor.ObjFichierConfig.BDServeur);
@@ -1167,21 +1165,21 @@ namespace TelviVel.ViewModels
 
                 switch (logiciel)
                 {
-                    case DorvoTor.eApplicationTorveren.DORDABEX110:
+                    case DorvoTor.eApplicationTorveren.Sim1:
                         strEventName = "STATUT DU DIRIGEANT";
                         bCheckFmkWork = true;
                         break;
-                    case DorvoTor.eApplicationTorveren.DORDABEX111:
+                    case DorvoTor.eApplicationTorveren.Sim2:
                         strEventName = "STRATEGIE RETRAITE";
                         bCheckFmkWork = true; 
                         break;
-                    case DorvoTor.eApplicationTorveren.DORDABEX112:
+                    case DorvoTor.eApplicationTorveren.Sim3:
                         strEventName = "STRATEGIE REMUNERATION";
                         bCheckFmkWork = true;
                         break;
-                    case DorvoTor.eApplicationTorveren.DORDABEX113:
+                    case DorvoTor.eApplicationTorveren.Sim4:
                         strEventName = "STATUT CONJOINT";
-                        // DORDABEX113 and DORDABEX116 only need the framework check when their
+                        // Sim4 and Sim7 only need the framework check when their
                         // config flag (Dordabex4 or Dordabex7) equals "OUI" in any case; otherwise
                         // they start directly.
                         if (DorvoTor.ObjFichierConfig.Dordabex4.ToUpper() == "OUI")
@@ -1189,22 +1187,22 @@ namespace TelviVel.ViewModels
                             bCheckFmkWork = true;
                         }
                         break;
-                    case DorvoTor.eApplicationTorveren.DORDABEX114:
+                    case DorvoTor.eApplicationTorveren.Sim5:
                         strEventName = "EPARGNE RETRAITE ENTREPRISE";
                         bCheckFmkWork = true;
                         break;
-                    case DorvoTor.eApplicationTorveren.DORDABEX115:
+                    case DorvoTor.eApplicationTorveren.Sim6:
                         strEventName = "BONUS";
                         bCheckFmkWork = true;
                         break;
-                    case DorvoTor.eApplicationTorveren.DORDABEX116:
+                    case DorvoTor.eApplicationTorveren.Sim7:
                         strEventName = "RETRAITE EXPRESS";
                         if (DorvoTor.ObjFichierConfig.Dordabex7.ToUpper() == "OUI")
                         {
                             bCheckFmkWork = true;
                         }
                         break;
-                    case DorvoTor.eApplicationTorveren.DORDABEX117:
+                    case DorvoTor.eApplicationTorveren.Sim8:
                         strEventName = "AUDIT PREVOYANCE";
                         bCheckFmkWork = true;
                         break;

@@ -17,7 +17,6 @@ using ZendaTro;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
-using TelviVel.Common;
 using System.Windows;
 
 namespace TelviVel.ViewModels

@@ -7,7 +7,6 @@
  * run the backup on a background task, while the admin page's close button and menu are disabled.
  * The password passes between the view and this class through messenger tokens.
  */
-using TelviVel.Common;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.CommandWpf;
 using GalaSoft.MvvmLight.Messaging;
@@ -425,6 +424,7 @@ namespace TelviVel.ViewModels
         {
             // The database is closed before Restaurer runs.
             DorvoTor.ObjGestionBDClient.FermeBDD();
+            Messenger.Default.Send<string>(string.Empty, "getPasswordBoxRestauration");
 
             // An empty message means success and leads to the restart; any other text is shown as
             // a warning.

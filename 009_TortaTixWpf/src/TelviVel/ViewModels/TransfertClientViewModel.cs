@@ -7,12 +7,10 @@
  * RemarquesList and reports the outcome in a message box. Init fills the user list the view picks
  * from.
  */
-using TelviVel.Properties;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.CommandWpf;
 using ZendaTro;
 using ZendaTro.Welvovo.Core;
-using ZendaTro.PGI;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -200,7 +198,7 @@ namespace TelviVel.ViewModels
 
             // Asks the view, through this messenger token, to show the wait cursor; the finally
             // block sends a null cursor with the same token to restore it.
-            MessengerInstance.Send(Cursors.Wait, "changeCursorTansfert");
+            MessengerInstance.Send(Cursors.Wait, "changeCursorTransfert");
 
             // Drops remarks from an earlier run, so the visibility check at the end reflects only
             // this run.
@@ -276,7 +274,7 @@ namespace TelviVel.ViewModels
                 {
                     IsRemarquesLstVisible = false;
                 }
-                MessengerInstance.Send(null as Cursor, "changeCursorTansfert");
+                MessengerInstance.Send(null as Cursor, "changeCursorTransfert");
             }
         }
 
@@ -296,7 +294,7 @@ namespace TelviVel.ViewModels
                 DsTiers.Clear();
                 //On ajoute le nouveau collaborateur à la liste, afin d'avoir tous les tiers qu'il génère
                 //Dont le collaborateur d'origine
-                DsTiers = Client.SelectClient(null, Client.eChampsRecherche.aucun, null, null, null, null, false, new DateTime(), new DateTime(), null, null, null, new DateTime(), new DateTime(), null, collabos);
+                DsTiers = Client.SelectClient(null, Client.eChampsRecherche.Aucun, null, null, null, null, false, new DateTime(), new DateTime(), null, null, null, new DateTime(), new DateTime(), null, collabos);
                 DsTiers.AcceptChanges();
                 DTable = DsTiers.Tables[0];
                 DTable.AcceptChanges();

@@ -26,7 +26,7 @@ namespace TelviVel.ViewModels.Tests
             DataService dataService = new DataService();
 
             DataSet dsClients = null;
-            Client.eChampsRecherche champRechercheAucun = Client.eChampsRecherche.eTypeMembre - 1;
+            Client.eChampsRecherche champRechercheAucun = Client.eChampsRecherche.Aucun;
             dsClients = Client.SelectClient(null, champRechercheAucun, null, null);
 
             AdminPageViewModel view = new AdminPageViewModel(dataService);

@@ -1,7 +1,6 @@
 /*
  * Checks only that building the main view model on a new data service gives a non-null object.
  */
-using TelviVel.Interfaces;
 using TelviVel.Services;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using ZendaTro;

@@ -2,11 +2,9 @@ Imports ZendaTro
 #Region "Microsoft.Office.Core"
 Namespace Global.Microsoft.Office.Core
 ''' <summary>
-''' Marks a local enum that the runtime treats as the same type as the Office type with this scope
-''' GUID and full name, so values pass between this program and code typed against the Office
-''' assemblies. The name and the member values must match exactly.
+''' Office enum of the point a shape is scaled from. The name and the member values must match
+''' Office's exactly.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifierAttribute("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoScaleFrom")> _
 Public Enum MsoScaleFrom
 
     ''' <summary>
@@ -20,10 +18,8 @@ Public Enum MsoScaleFrom
 End Enum
 
 ''' <summary>
-''' All the Core enums here share one scope GUID, so equivalence is resolved by full name within
-''' that scope.
+''' Preset styles of a shape or a line.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifierAttribute("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoShapeStyleIndex")> _
 Public Enum MsoShapeStyleIndex
 
     ''' <summary>
@@ -108,7 +104,6 @@ End Enum
 ''' <summary>
 ''' No member has the value 0, so a zero read from COM converts to an unnamed enum value.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifierAttribute("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoTextOrientation")> _
 Public Enum MsoTextOrientation
 
     msoTextOrientationMixed = -2
@@ -124,7 +119,6 @@ End Enum
 ''' <summary>
 ''' A three-valued Office Boolean with two distinct true values and two special negative values.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifierAttribute("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoTriState")> _
 Public Enum MsoTriState
 
     ''' <summary>
@@ -145,7 +139,6 @@ End Enum
 ''' <summary>
 ''' Values run from 0 to 5 in declaration order, so each name's number equals its position.
 ''' </summary>
-<System.Runtime.InteropServices.TypeIdentifierAttribute("2df8d04c-5bfa-101b-bde5-00aa0044de52", "Microsoft.Office.Core.MsoZOrderCmd")> _
 Public Enum MsoZOrderCmd
 
     msoBringToFront = 0
@@ -168,8 +161,8 @@ Namespace Global.Microsoft.Office.Interop.Excel
 <System.Runtime.InteropServices.ComImport()> _
 <System.Runtime.InteropServices.Guid("00020846-0000-0000-C000-000000000046")> _
 <System.Runtime.InteropServices.InterfaceType(2S)> _
-<System.Runtime.InteropServices.TypeIdentifierAttribute()> _
 Public Interface Range
+    Inherits IEnumerable
 
     ''' <summary>
     ''' DispId 0 makes this the COM default member, and Default lets VB write rng(row, col). Both
@@ -190,6 +183,16 @@ Public Interface Range
     ''' </summary>
     <System.Runtime.InteropServices.DispIdAttribute(138)> _
     ReadOnly Property Text() As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> Object
+    ''' <summary>
+    ''' Members the callers use beyond those above; For Each walks the cells.
+    ''' </summary>
+    Property Value() As Object
+    ReadOnly Property Cells() As Range
+    ReadOnly Property Count() As Integer
+    Property Locked() As Object
+    Property FormulaHidden() As Object
+    Function [Select]() As Object
+    Function Copy(Optional ByVal Destination As Object = Nothing) As Object
 End Interface
 
 ''' <summary>
@@ -199,7 +202,6 @@ End Interface
 <System.Runtime.InteropServices.ComImport()> _
 <System.Reflection.DefaultMemberAttribute("_Default")> _
 <System.Runtime.InteropServices.Guid("000208D5-0000-0000-C000-000000000046")> _
-<System.Runtime.InteropServices.TypeIdentifierAttribute()> _
 Public Interface _Application
 
     ''' <summary>
@@ -233,7 +235,6 @@ End Interface
 ''' </summary>
 <System.Runtime.InteropServices.ComImport()> _
 <System.Runtime.InteropServices.Guid("000208DB-0000-0000-C000-000000000046")> _
-<System.Runtime.InteropServices.TypeIdentifierAttribute()> _
 Public Interface Workbooks
     Inherits IEnumerable
 
@@ -251,6 +252,12 @@ Public Interface Workbooks
     <System.Runtime.InteropServices.DispIdAttribute(1923)> _
     <System.Runtime.InteropServices.LCIDConversionAttribute(15)> _
     Function Open(<System.Runtime.InteropServices.In(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)> ByVal Filename As String, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal UpdateLinks As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal [ReadOnly] As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Format As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Password As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal WriteResPassword As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal IgnoreReadOnlyRecommended As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Origin As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Delimiter As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Editable As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Notify As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Converter As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal AddToMru As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal Local As Object, <System.Runtime.InteropServices.In(), System.Runtime.InteropServices.Optional(), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.[Struct])> ByVal CorruptLoad As Object) As <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Interface)> Workbook
+    ''' <summary>
+    ''' Members the callers use beyond those above.
+    ''' </summary>
+    Function Add(Optional ByVal Template As Object = Nothing) As Workbook
+    Sub Close()
+    ReadOnly Property Count() As Integer
 End Interface
 
 
@@ -260,7 +267,6 @@ End Interface
 <System.Runtime.InteropServices.ComImport()> _
 <System.Runtime.InteropServices.Guid("000208CF-0000-0000-C000-000000000046")> _
 <System.Runtime.InteropServices.InterfaceType(2S)> _
-<System.Runtime.InteropServices.TypeIdentifierAttribute()> _
 Public Interface ChartObject
     ''' <summary>
     ''' The result is a VARIANT, returned as Object.
@@ -274,7 +280,6 @@ End Interface
 ''' </summary>
 <System.Runtime.InteropServices.ComImport()> _
 <System.Runtime.InteropServices.Guid("000208D7-0000-0000-C000-000000000046")> _
-<System.Runtime.InteropServices.TypeIdentifierAttribute()> _
 Public Interface Sheets
     Inherits IEnumerable
 

@@ -82,13 +82,13 @@ namespace TelviVel.Views.UserControls
                         break;
                     case 4:             // Sauvegarde des données
                         InitUc();
-                        ViewModelLocator.SauvegardeDonneesVM.Init(isSauvegarde: true);
+                        ViewModelLocator.SauvegardeDonneesVM.Init(isSauvegardeDonneesUc: true);
                         titreUC = "Sauvegarde Données";
                         ucSauvegardeDonnees.Visibility = Visibility.Visible;
                         break;
                     case 5:             // Restauration des données à partir d'une archive
                         InitUc();
-                        ViewModelLocator.SauvegardeDonneesVM.Init(isSauvegarde: false);
+                        ViewModelLocator.SauvegardeDonneesVM.Init(isSauvegardeDonneesUc: false);
                         titreUC = "Restoration Données";
                         ucRestaurationDonnees.Visibility = Visibility.Visible;
                         break;

@@ -4,7 +4,6 @@
  * one shows a warning dialog. HideScriptErrors silences a WebBrowser's script error dialogs
  * through its ActiveX control.
  */
-using Welvovo.UtilWindows8;
 using GalaSoft.MvvmLight.Messaging;
 using System.Runtime.InteropServices;
 using System.Windows;

@@ -6,6 +6,7 @@ using TelviVel.ViewModels;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Messaging;
 using ZendaTro;
+using ZendaTro.Communs;
 using System.Windows;
 using System.Windows.Controls;
 

@@ -29,7 +29,7 @@ namespace TelviVel.Views.UserControls
             InitializeComponent();
             this.gestionUtilVM = this.DataContext as GestionUtilisateurViewModel;
             Messenger.Default.Register<string>(this, "showMsg", ShowMsg);
-            Messenger.Default.Register<string>(this, "giveFocus", GiveFocus);
+            Messenger.Default.Register<string>(this, "GiveFocus", GiveFocus);
             Messenger.Default.Register<string>(this, "fillPasswordBox", FillPasswordBox);
             Messenger.Default.Register<string>(this, "getPasswordBox", GetPasswordBox);
             

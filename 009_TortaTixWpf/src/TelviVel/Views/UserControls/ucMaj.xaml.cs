@@ -9,6 +9,7 @@ using System.Windows.Controls;
 using System.Windows.Data;
 using System.Collections.ObjectModel;
 using TelviVel.Model;
+using TortaTix.Wpf.Model;
 
 namespace TelviVel.Views.UserControls
 {

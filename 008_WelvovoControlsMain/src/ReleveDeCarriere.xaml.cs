@@ -20,7 +20,6 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using Welvovo.Controls.Main.Providers;
 using Syncfusion.Data;
 using Syncfusion.UI.Xaml.Grid;
 using Syncfusion.UI.Xaml.Grid.Helpers;
@@ -28,8 +27,6 @@ using Syncfusion.UI.Xaml.ScrollAxis;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Messaging;
 using Tuple = System.Tuple;
-using Welvovo.Controls.Main.Styles;
-using Welvovo.Model.Entity.Retraite.Preparation;
 
 namespace Welvovo.Controls.Main
 {

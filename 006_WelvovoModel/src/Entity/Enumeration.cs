@@ -47,7 +47,9 @@ namespace Welvovo.Model.Entity
         [Display(Description = "Divorcé(e)")]
         Divorcé = 4,
         [Display(Description = "Veuf(ve)")]
-        Veuf = 5
+        Veuf = 5,
+        Concubin = 6,
+        VIE_MARITALE_OU_MARIE_OU_PACSE = 7,
     }
 
     public enum ELogiciel
@@ -164,6 +166,17 @@ namespace Welvovo.Model.Entity
         TypeExcel = 4,
         TypeCsv = 5,
         TypeHtmlComp = 6,
+        DocumentAdministratif = 7,
+        DossierRetraite = 8,
+        HTMLSR = 9,
+        Idr = 10,
+        Note = 11,
+        Releve = 12,
+        Ris = 13,
+        Sierra = 14,
+        WordAvecLogo = 15,
+        ZOOMRIS = 16,
+        Rapport = 17,
     };
 
     /// <summary>
@@ -184,8 +197,8 @@ namespace Welvovo.Model.Entity
         ChoixLibre = 4,
 
         [Display(Description = "Iso coût")]
-        IsoCout = 8
-
+        IsoCout = 8,
+        RienSaufSalaireActuel = 16,
     }
 
     /// <summary>
@@ -196,7 +209,19 @@ namespace Welvovo.Model.Entity
         Passée = 1,
         Future = 2,
         Complète = 4,
-        RevenusAnnuels = 8
+        RevenusAnnuels = 8,
+        ESTIMEE = 16,
+        HYPOTHESEFUTURE = 32,
+        Hypothese = 64,
+        MIXTE = 128,
+        Periodes = 256,
+        REEL = 512,
+        Rdc = 1024,
+        Regime = 2048,
+        SIMULEE = 4096,
+        Simple = 8192,
+        Simulation = 16384,
+        PeriodeEtatCivil = -32768,
     }
 
     [Flags]
@@ -211,7 +236,13 @@ namespace Welvovo.Model.Entity
         /// Equivalents is set only in All.
         /// </summary>
         Acquis = Cotisés + Assimilés,
-        All = Cotisés + Assimilés + Equivalents
+        All = Cotisés + Assimilés + Equivalents,
+        RECLAMABLE = 8,
+        REGIME_DE_BASE = 16,
+        TrimestreAssurance = 32,
+        TrimestreRetraite = 64,
+        TrimestreValide = 128,
+        TypeTRG = 256,
     }
 
     [Flags]
@@ -254,13 +285,53 @@ namespace Welvovo.Model.Entity
         /// All is 31 with every bit set, equal to TousSaufDivers | Divers.
         /// </summary>
         [Display(Description = "Tous")]
-        All = Divers + Reg_Aligné + Reg_PL + Reg_MSA + Reg_Autres
+        All = Divers + Reg_Aligné + Reg_PL + Reg_MSA + Reg_Autres,
+        ARRCO = 32,
+        ARRCO_AGIRC = 64,
+        ARRCO_AGIRC_CHOMAGE_MALADIE_GDE = 96,
+        AutreSituation_doublon = 128,
+        Autres = 160,
+        CNAV = 192,
+        Classique = 224,
+        Fonctionnaires = 256,
+        FonctionnairesTitulaire = 288,
+        GARDE_ENFANTS = 320,
+        GPMAR = 352,
+        Independants = 384,
+        MSA_REGIMES = 416,
+        RFP = 448,
+        RG = 480,
+        Regime_de_Base = 512,
+        RegimesDesSalaries = 544,
+        RegimesGeneraux = 576,
+        SALARIES = 608,
+        SA_MSA = 640,
+        SSI = 672,
+        SSI_AGRICOLE = 704,
+        SSI_TNS = 736,
+        SSI_TNS_MICRO = 768,
+        SSPL = 800,
+        SS_out_Prive = 832,
+        SYNTHESE = 864,
+        Salaries_du_prive = 896,
+        Salaries_non_contractuels = 928,
+        Securite_Sociale = 960,
+        RegimeComplementaire = 992,
+        Independent = 1024,
+        RegimeDeBase = 1056,
+        ACRO = 1088,
+        RegimeVieillesseNonContributif = 1120,
+        RegimeDeBaseOuChomage = 1152,
     }
 
     public enum ETypeRubrique : short
     {
         Principale = 1,
-        Annexe = 2
+        Annexe = 2,
+        Calculee = 3,
+        Saisie = 4,
+        Booleen = 5,
+        Utilisateur = 6,
     }
 
     /// <summary>
@@ -283,6 +354,24 @@ namespace Welvovo.Model.Entity
         CotisationSocialComparee,
         CotisationSocialCompareeOptimisee,
         CoutEntreprise,
+        Apec = 14,
+        ChargeSociales = 15,
+        CotisationRetraite = 16,
+        Cotisations = 17,
+        DroitReversionRetraiteComplémentaire = 18,
+        PRETAXML = 19,
+        Prevoyance = 20,
+        RegimeSpecialCarriere = 21,
+        RemunerationBrute = 22,
+        RetraiteComplementaireBrut = 23,
+        RetraiteComplementaireNet = 24,
+        SituationActivitePrevoyance = 25,
+        SituationActuelle = 26,
+        SituationActuelleRetraiteComplementaire = 27,
+        SituationCarriere = 28,
+        SituationFamillePrevoyance = 29,
+        TableauRevenuDisponibleM0 = 30,
+        TableauRevenuDisponibleM1 = 31,
     }
 
     public enum TypeLigneTableau : int
@@ -300,6 +389,31 @@ namespace Welvovo.Model.Entity
         LigneEntreTableau = 10,
         FormeJuridiqueEtFiscal = 11, 
         AvantEntete = 12,
+        ChiffreSousLigneAvecFondColor = 13,
+        DoubleLigneVide = 14,
+        EnTeteAvecFondColor = 15,
+        EnTeteBoldCouvertureAuditAssuranceCollective = 16,
+        EnTeteGestionFamille = 17,
+        EnTeteSansFondColor = 18,
+        FormeJuridique = 19,
+        LigneChamp = 20,
+        LigneColonneDernierAvecFondColor = 21,
+        LigneFleche = 22,
+        LigneResultat = 23,
+        LigneSansFondColor = 24,
+        LigneSousTotal = 25,
+        LigneTitre = 26,
+        LigneTitreColoration = 27,
+        LigneTitreColoreeLarge = 28,
+        LigneTitreNiveauMoins = 29,
+        LigneTitreNiveauMoins2 = 30,
+        LigneTitreNiveauMoins3 = 31,
+        LigneVide = 32,
+        SeparateurTotaux = 33,
+        SousTitreAvecChiffre = 34,
+        SousTitreAvecFondColor = 35,
+        SoustitreCentreGras = 36,
+        TitreCentreeObservation = 37,
     }
 
     public enum ETypeResultat : int
@@ -317,13 +431,43 @@ namespace Welvovo.Model.Entity
         /// FinImpossible at 9.
         /// </summary>
         Tronc = 11,
-        FinImpossible = 9
+        FinImpossible = 9,
+        CaseACocher = 12,
+        Commentaire = 13,
+        ImpactEnEuro = 14,
+        ImpactEnTaux = 15,
+        ListeAValeur = 16,
+        MontantMensuelEuros = 17,
+        NombreRounded = 18,
+        Quantite = 19,
+        Ref = 20,
+        HYPOTHESE = 21,
+        TexteLibre = 22,
+        NumeriqueEntier = 23,
     }
 
     public enum ETypeReponse : int
     {
         Etude = 1,
-        Hypothese = 2
+        Hypothese = 2,
+        AvecCouple = 3,
+        Booleen = 4,
+        CHARGEMENT_HYPO = 5,
+        CSPNRAC_NON = 6,
+        Client = 7,
+        DateClient = 8,
+        ERP_NO = 9,
+        Financiere = 10,
+        Liste = 11,
+        Modifiee = 12,
+        MontantReponseSansReferentielValeurReel = 13,
+        NE_SAIS_PAS = 14,
+        Problematique = 15,
+        QuestionPourSimulation = 16,
+        RAC_NO = 17,
+        REGIME_BASE_PRIVE = 18,
+        Reponses = 19,
+        test = 22,
     }
 
     public enum EMission : short
@@ -353,7 +497,45 @@ namespace Welvovo.Model.Entity
         /// separate value, 9.
         /// </summary>
         Indetermine = 0,
-        None= 9
+        None= 9,
+        ActesPremier = 10,
+        AnalyseDePatrimoine = 11,
+        Audit = 12,
+        AuditAssuranceCollective = 13,
+        AutoEntrepreneur = 14,
+        AvisPassage = 15,
+        Certification = 16,
+        ChiffrageRemuneration = 17,
+        CreationEntreprise = 18,
+        DonneesPatrimoniales = 19,
+        DroitsConjugauxConcubins = 20,
+        ExpatriationEtFiscaliteInternationale = 21,
+        FinDroitAP = 22,
+        InformationStatut = 23,
+        MSAExoExt = 24,
+        Mutualisation = 25,
+        PlatefomeExpert = 26,
+        PriseDeRetraiteAnticipee = 27,
+        RapportOptimisation = 28,
+        RetraiteIndividuelleOuCollective = 29,
+        RetraiteMadelin = 30,
+        SeminaireRem = 31,
+        Supports = 32,
+        TempsDeTravail = 33,
+        FORMALITE_SANTE = 34,
+        FORMALITE_ADMINISTRATIVE = 35,
+        PATRIMOINE = 36,
+        INVESTISSEMENT = 37,
+        PREVISION = 38,
+        SuperRem = 39,
+        ArgusCosociétaire = 40,
+        KitRéunion = 41,
+        SurfeurDeLaRetraite = 42,
+        RisTA = 43,
+        EtudesCS = 44,
+        Etudes = 45,
+        CrossCheck = 46,
+        AS = 47,
     }
 
     public enum EType : short

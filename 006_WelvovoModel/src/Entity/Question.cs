@@ -44,7 +44,21 @@ namespace Welvovo.Model.Entity
             CaseACocher = 9,
             Tile = 10,
             Switch = 11,
-            ListOption = 12
+            ListOption = 12,
+            Booleen = 13,
+            BooleenBulle = 14,
+            CHOIXMULTIPLE = 15,
+            ICOPIER = 16,
+            Laconique = 17,
+            ListeJuridique = 18,
+            Numerique = 19,
+            Radio = 20,
+            TexteMemo = 21,
+            SaisieNombre = 22,
+            SaisieNombreEntier = 23,
+            SaisieNombreDecimal = 24,
+            TypeDateMontant = 25,
+            TypeDateTaux = 26,
         }
 
         public long Code { get; set; }

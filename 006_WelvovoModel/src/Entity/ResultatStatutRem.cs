@@ -14,12 +14,18 @@ namespace Welvovo.Model.Entity
             ACTUELLE,
             OPTIMISEE,
             COMPAREE,
-            COMPAREEOPTIMISEE
+            COMPAREEOPTIMISEE,
+            CaseNonCoché = 4,
+            OptimisationPriorite = 5,
+            Proposee = 6,
+            Salarie = 7,
+            Undefined = 8,
         }
 
         public enum ETYPE_REMUNERATION
         {
-            ACTUEL, MINIMUM, MAXIMUM, OPTIMUM
+            ACTUEL, MINIMUM, MAXIMUM, OPTIMUM,
+            POINT_REVENU_DISPONIBLE_OPTIMUM = 4,
         }
         public ETypesSituation TypeSituation { get; set; }
         /// <summary>

@@ -24,6 +24,12 @@ namespace Welvovo.Model.Entity
             Admin,
             User,
             AdminCodeClient,
+            COMMERCIAL = 4,
+            CONCEPTEUR = 5,
+            MAINTENANCE = 6,
+            NonDefini = 7,
+            OEM = 8,
+            Visiteur = 9,
         }
 
         /// <summary>

@@ -17,5 +17,6 @@ namespace Welvovo.Model.STATUTREM
 
         [Description("TNS")]
         TNS = 2,
+        MANDATAIRE = 3,
     }
 }

@@ -19,7 +19,6 @@ using System.Collections.ObjectModel;
 using Syncfusion.Data;
 using Syncfusion.UI.Xaml.Grid.Helpers;
 using Syncfusion.Data.Extensions;
-using Syncfusion.UI.Xaml.Grid.Utility;
 namespace Welvovo.Controls.Base.Behaviors
 {
     public class DataGridColumnMergeBehavior : Behavior<SfDataGrid>

@@ -155,7 +155,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         /// headers.
         /// </summary>
         public static readonly DependencyProperty KindOfListProperty =
-            DependencyProperty.Register(nameof(KindOfList), typeof(KindOfGroupBy), typeof(TorverenListView), new PropertyMetadata(KindOfGroupBy.GroupByLevel1));
+            DependencyProperty.Register(nameof(KindOfList), typeof(KindOfGroupBy), typeof(TorverenListView), new PropertyMetadata(KindOfGroupBy.Liste));
 
         #endregion
 
@@ -837,7 +837,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         {
             switch (customListView.KindOfList)
             {
-                case KindOfGroupBy.GroupByLevel2:
+                case KindOfGroupBy.ListeGroupeHierarchique:
                     var listGroupItem = GetListGroupItems(customListView.KindOfList, headerItem, contentItems, attachedObject);
 
                     // A new parent starts when none exists yet or its label does not contain this
@@ -856,7 +856,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
                     // kept from the previous call.
                     HierarchicalListGroupItems.ListGroupItems.Add(listGroupItem);
                     break;
-                case KindOfGroupBy.GroupByLevel1:
+                case KindOfGroupBy.Liste:
                     // Groups with no rows are skipped, so an empty month or client adds nothing in
                     // this mode.
                     if (contentItems.Any())
@@ -874,7 +874,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
                             ((ListGenericItems)listGroupByItems[0]).ContentItems.AddRange(contentItems);
                     }
                     break;
-                case KindOfGroupBy.GroupByLabel:
+                case KindOfGroupBy.ListeGroupe:
                     var listGroupItem2 = GetListGroupItems(customListView.KindOfList, headerItem, contentItems, attachedObject);
                     // One entry per call, each with its own header and attached object, in the
                     // order the fillers produce them.

@@ -10,7 +10,6 @@
  */
 using DevExpress.Xpf.Core;
 using Welvovo.Controls.Base.Helpers;
-using Welvovo.Controls.Base.ModelSpecifique;
 using Welvovo.Model.Entity;
 using System;
 using System.Collections.Generic;

@@ -53,7 +53,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         public static readonly DependencyProperty GroupNameProperty = DependencyProperty.Register(
             GroupNamePropertyName,
             typeof(string),
-            typeof(Tuile),
+            typeof(TuileGraph),
             new UIPropertyMetadata(string.Empty));
 
         public string GroupName
@@ -93,7 +93,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         public static readonly DependencyProperty FlowBreakProperty = DependencyProperty.Register(
             FlowBreakPropertyName,
             typeof(bool),
-            typeof(Tuile),
+            typeof(TuileGraph),
             new UIPropertyMetadata(false));
 
         public bool FlowBreak

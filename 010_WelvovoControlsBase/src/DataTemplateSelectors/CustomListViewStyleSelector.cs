@@ -24,11 +24,11 @@ namespace Welvovo.Controls.Base.DataTemplateSelectors
         {
             switch (((IListGeneric)item).KindOfList)
             {
-                case KindOfGroupBy.GroupHierarchic:
+                case KindOfGroupBy.ListeGroupeHierarchique:
                     return ListeGroupeHierarchiqueStyle;
-                case KindOfGroupBy.OnlyDetail:
+                case KindOfGroupBy.Liste:
                     return ListeStyle;
-                case KindOfGroupBy.OnlyGroup:
+                case KindOfGroupBy.ListeGroupe:
                     return ListeGroupeStyle;
                 default:
                     return ListeStyle;

@@ -19,7 +19,7 @@ namespace Welvovo.Controls.Base.Extensions
                 case EMission.FORMALITE_ADMINISTRATIVE:
                     return FontWelvovoIconEnum.MISSION;
                 case EMission.PATRIMOINE:
-                case EMission.RETRAITE:
+                case EMission.SR:
                 case EMission.INVESTISSEMENT:
                 case EMission.PREVISION:
                 default:

@@ -17,7 +17,6 @@ using System.Windows.Input;
 using System.Windows.Navigation;
 using System.Windows.Resources;
 using Welvovo.Controls.VNext.ControlesUtilisateur.Models;
-using Welvovo.Controls.VNext.DataTemplateSelectors.Models;
 using Welvovo.Controls.VNext.Helpers;
 using ListViewItem = Welvovo.Controls.VNext.ControlesUtilisateur.Models.ListViewItem;
 

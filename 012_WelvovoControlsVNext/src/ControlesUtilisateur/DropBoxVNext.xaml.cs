@@ -17,7 +17,6 @@ using System.Windows.Controls;
 using System.Collections.Generic;
 
 using Welvovo.Model;
-using Welvovo.Controles;
 using System.Windows.Controls.Primitives;
 
 namespace Welvovo.Controls.VNext.ControlesUtilisateur

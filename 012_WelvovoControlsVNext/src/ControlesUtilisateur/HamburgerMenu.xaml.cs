@@ -4,7 +4,7 @@
  * Tag or the CurrentPageName the host sets. Text and icon buttons for the four pages are gathered
  * into one list at construction, and ColorSelectedBtn restyles that whole list so that only
  * buttons with the matching Tag look selected. A selected mission and a page highlight exclude
- * each other: picking a page resets MissionSelectionnee to Undefined, and choosing a mission
+ * each other: picking a page resets MissionSelectionnee to Indetermine, and choosing a mission
  * clears the page highlight. The layout folds to the icon column or unfolds to the label column,
  * based on a width read once at construction or on the fold and unfold buttons.
  */
@@ -699,10 +699,10 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
             // SetCurrentValue changes the value without replacing a binding the host may have on
             // MissionSelectionnee, which SetValue would do. For example, a click on "Clients" sets
-            // Undefined, the change callback raises IsAnyMissionSelected as false, and no page
+            // Indetermine, the change callback raises IsAnyMissionSelected as false, and no page
             // highlight is cleared.
             if (tag != "Missions")
-                SetCurrentValue(MissionSelectionneeProperty, EMission.Undefined);
+                SetCurrentValue(MissionSelectionneeProperty, EMission.Indetermine);
             // The highlight follows the tag whether or not a command ran.
             ColorSelectedBtn(tag);
         }
@@ -785,13 +785,13 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
         /// <summary>
         /// This value has no storage of its own and is computed each time. It is true only for
-        /// these four missions; Undefined and every other value give false.
+        /// these four missions; Indetermine and every other value give false.
         /// </summary>
         public bool IsAnyMissionSelected
         {
             get
             {
-                return MissionSelectionnee == EMission.AuditPrevoyance ||
+                return MissionSelectionnee == EMission.AP ||
                        MissionSelectionnee == EMission.SuperRem ||
                        MissionSelectionnee == EMission.ArgusCosociétaire ||
                        MissionSelectionnee == EMission.KitRéunion;
@@ -816,7 +816,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
             {
                 // Because IsAnyMissionSelected has no setter, this is its only change
                 // notification, and it is raised on every mission change, including a change back
-                // to Undefined.
+                // to Indetermine.
                 hamburger.OnPropertyChanged(nameof(IsAnyMissionSelected));
                 //desélectionne les autres boutons si un truc a été selectionné dans les missions
                 if (hamburger.IsAnyMissionSelected)

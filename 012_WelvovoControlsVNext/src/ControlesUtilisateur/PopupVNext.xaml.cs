@@ -24,7 +24,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
     public partial class PopupVNext : Window, INotifyPropertyChanged
     {
         #region Constructeurs
-        public PopupVNext(bool isOngletsVisibles = true, EMission mission = EMission.NonDefini)
+        public PopupVNext(bool isOngletsVisibles = true, EMission mission = EMission.Indetermine)
         {
             InitializeComponent();
 

@@ -8,7 +8,6 @@ using System.Windows;
 using System.Windows.Controls;
 
 using Welvovo.FontWelvovo;
-using Welvovo.Model.Tools;
 
 namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
 {

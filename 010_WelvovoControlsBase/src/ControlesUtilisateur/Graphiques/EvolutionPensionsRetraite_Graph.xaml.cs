@@ -18,7 +18,6 @@ using System.Windows.Documents;
 using System.Windows.Media;
 using System.Windows.Interop;
 
-using DevExpress.Xpf.Printing;
 using DevExpress.Xpf.Charts;
 using DevExpress.XtraPrinting;
 using System.Windows.Media.Effects;

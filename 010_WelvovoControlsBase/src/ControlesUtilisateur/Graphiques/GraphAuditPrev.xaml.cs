@@ -9,7 +9,6 @@
 using System;
 using System.Windows;
 using System.Windows.Controls;
-using Welvovo.Model.Search;
 using Syncfusion.UI.Xaml.Charts;
 
 namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques

@@ -5,7 +5,6 @@
  * into Result and raises a static event. On Loaded, a choice preselected in markup becomes the
  * first Result, unless a bound value has already arrived.
  */
-using Welvovo.Controls.Base.Utilitys.Commandes;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using System;
 using System.Collections;

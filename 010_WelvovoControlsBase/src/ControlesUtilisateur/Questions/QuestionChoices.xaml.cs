@@ -7,7 +7,6 @@
  * Loaded so that a selection can be shown as checked. The last button the user checked is
  * remembered so that an emptied Result can uncheck it.
  */
-using Welvovo.Controls.Base.Utilitys.Commandes;
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -7,9 +7,6 @@
  * they appear.
  */
 using Welvovo.FontWelvovo;
-using Welvovo.Ressources;
-using Welvovo.Ressources.Statics;
-using Welvovo.Ressources.Validation;
 using Syncfusion.Data.Extensions;
 using System;
 using System.Collections;

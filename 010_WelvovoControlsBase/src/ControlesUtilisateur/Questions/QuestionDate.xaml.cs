@@ -8,7 +8,6 @@ using Welvovo.Controls.Base.ControlesUtilisateur;
 using System;
 using System.Windows;
 using System.Windows.Controls;
-using Welvovo.Controls.Base.Utilitys.Commandes;
 
 namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 {

@@ -2,7 +2,6 @@
  * Declares a question group with a styled header. Child elements written in markup go into the
  * Questions list inherited from QuestionGroupAbstract, which is the content property.
  */
-using Welvovo.Controls.Base.Utilitys.Commandes;
 using System.Windows;
 
 namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions

@@ -23,7 +23,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
         public static readonly DependencyProperty HorizontalAlignmentContentProperty =
             DependencyProperty.Register(HorizontalAlignmentContentPropertyName,
                                         typeof(HorizontalAlignment),
-                                        typeof(QuestionGroupBloc),
+                                        typeof(QuestionGroupTypeOptimiseur),
                                         new UIPropertyMetadata(HorizontalAlignment.Left));
 
         public HorizontalAlignment HorizontalAlignmentContent
@@ -44,7 +44,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
         public static readonly DependencyProperty GroupBlocIconProperty =
             DependencyProperty.Register(GroupBlocIconPropertyName,
                                         typeof(FontWelvovoIconEnum),
-                                        typeof(QuestionGroupBloc),
+                                        typeof(QuestionGroupTypeOptimiseur),
                                         new UIPropertyMetadata());
 
         public FontWelvovoIconEnum GroupBlocIcon
@@ -64,7 +64,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
         public static readonly DependencyProperty GroupNameForegroundProperty =
             DependencyProperty.Register(GroupNameForegroundPropertyName,
                                         typeof(System.Windows.Media.Brush),
-                                        typeof(QuestionGroupBloc),
+                                        typeof(QuestionGroupTypeOptimiseur),
                                         new UIPropertyMetadata(System.Windows.Media.Brushes.White));
 
         public System.Windows.Media.Brush GroupNameForeground

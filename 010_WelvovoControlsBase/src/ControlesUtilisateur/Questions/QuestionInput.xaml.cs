@@ -8,7 +8,7 @@
 using System;
 using System.Windows;
 using System.Windows.Input;
-using Welvovo.Model.Entity.Question;
+using static Welvovo.Model.Entity.Question;
 using Syncfusion.Windows.Controls.Input;
 
 namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions

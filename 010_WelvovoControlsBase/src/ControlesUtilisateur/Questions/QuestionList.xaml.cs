@@ -12,7 +12,7 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Markup;
-using Welvovo.Model.Entity.Question;
+using static Welvovo.Model.Entity.Question;
 
 namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 {

@@ -2,7 +2,7 @@
  * Data for one checkbox-list entry; items start unchecked and disabled, and later changes raise no
  * notifications.
  */
-using Microsoft.Toolkit.Mvvm.ComponentModel;
+using CommunityToolkit.Mvvm.ComponentModel;
 
 namespace Welvovo.Controls.VNext.ControlesUtilisateur.Models
 {

@@ -3,7 +3,7 @@
  * ForegroundLibelle and Background go through SetProperty, which stores the value and notifies
  * bindings only when it differs from the current one, so only the colors update live.
  */
-using Microsoft.Toolkit.Mvvm.ComponentModel;
+using CommunityToolkit.Mvvm.ComponentModel;
 using System.Windows.Media;
 
 namespace Welvovo.Controls.VNext.ControlesUtilisateur.Models

@@ -11,7 +11,7 @@ using System.Windows.Controls;
 using System.Windows.Markup;
 using Welvovo.Controls.Base.ControlesUtilisateur;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using Welvovo.Model.STATUTREM;
 
 namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
@@ -75,12 +75,12 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         public const string StatutSocialPropertyName = "StatutSocial";
 
         /// <summary>
-        /// Starts at StatutSocial.None until a caller assigns a status.
+        /// Starts at StatutSocial.AUCUN until a caller assigns a status.
         /// </summary>
         public static readonly DependencyProperty StatutSocialProperty = DependencyProperty.Register(StatutSocialPropertyName,
                                                                                                  typeof(StatutSocial),
                                                                                                  typeof(StepItem),
-                                                                                                 new UIPropertyMetadata(StatutSocial.None));
+                                                                                                 new UIPropertyMetadata(StatutSocial.AUCUN));
 
         public StatutSocial StatutSocial
         {

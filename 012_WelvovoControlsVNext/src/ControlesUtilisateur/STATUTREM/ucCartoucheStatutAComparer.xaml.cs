@@ -7,7 +7,7 @@
  * changes.
  */
 using Welvovo.Model.STATUTREM;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM;
 using System.Windows;
 using System.Windows.Controls;
@@ -42,9 +42,9 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         /// </summary>
         public static readonly DependencyProperty SituationProperty = DependencyProperty.Register(SituationPropertyName, typeof(Situation), typeof(ucCartoucheStatutAComparer), new UIPropertyMetadata(null, SetStatutSocial));
         /// <summary>
-        /// Stays Inconnu until a non-null Situation arrives or a value is set directly.
+        /// Stays AUCUN until a non-null Situation arrives or a value is set directly.
         /// </summary>
-        public static readonly DependencyProperty StatutDirigeantProperty = DependencyProperty.Register(StatutDirigeantPropertyName, typeof(StatutSocial), typeof(ucCartoucheStatutAComparer), new UIPropertyMetadata(StatutSocial.Inconnu));
+        public static readonly DependencyProperty StatutDirigeantProperty = DependencyProperty.Register(StatutDirigeantPropertyName, typeof(StatutSocial), typeof(ucCartoucheStatutAComparer), new UIPropertyMetadata(StatutSocial.AUCUN));
         public static readonly DependencyProperty IsValidProperty = DependencyProperty.Register(IsValidPropertyName, typeof(bool), typeof(ucCartoucheStatutAComparer), new UIPropertyMetadata(false));
         public static readonly DependencyProperty CocheVisibilityProperty = DependencyProperty.Register(CocheVisibilityPropertyName, typeof(bool), typeof(ucCartoucheStatutAComparer), new UIPropertyMetadata(false));
 
@@ -92,7 +92,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         {
             ucCartoucheStatutAComparer MyControl = (ucCartoucheStatutAComparer)d;
             // Setting Situation back to null leaves StatutDirigeant at its last value instead of
-            // resetting it to Inconnu.
+            // resetting it to AUCUN.
             if (e.NewValue != null)
             {
                 MyControl.StatutDirigeant = MyControl.Situation.StatutSocialChoisi;

@@ -8,7 +8,6 @@
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using Welvovo.Controls.Base.Commands;
 using Welvovo.Model;
 using Welvovo.Model.Entity;
 using Welvovo.Model.STATUTREM;

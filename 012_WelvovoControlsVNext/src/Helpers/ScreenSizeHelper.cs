@@ -1,0 +1,15 @@
+/*
+ * Returns the primary screen width in device-independent units.
+ */
+using System.Windows;
+
+namespace Welvovo.Controls.VNext.Helpers
+{
+    public static class ScreenSizeHelper
+    {
+        public static double GetWidth()
+        {
+            return SystemParameters.PrimaryScreenWidth;
+        }
+    }
+}

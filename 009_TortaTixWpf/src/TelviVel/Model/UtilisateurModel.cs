@@ -7,7 +7,7 @@ namespace TelviVel.Model
     /// </summary>
     public class UtilisateurModel
     {
-        public Utilisateur unUtilisateur { get; set; }
+        public Utilisateur unUtilisateur { get; set; } = new Utilisateur();
         public bool IsAdmin { get; set; }
         public Profil theProfil { get; set; }
     }

@@ -115,14 +115,13 @@ namespace TelviVel.ViewModels
 
         private void FillProfilList()
         {
-            // The existing list is cleared and refilled in place, so the private setter and its
-            // aProfilList notification are bypassed.
-            aProfilList.Clear();
+            var liste = new List<ZendaTro.Profil>();
             var aListProfil = ZendaTro.Profil.ListeProfils(ZendaTro.DorvoTor.eRole.Inconnu, false, null, null, null);
             foreach (ZendaTro.Profil aProfil in aListProfil)
             {
-                aProfilList.Add(aProfil);
+                liste.Add(aProfil);
             }
+            aProfilList = liste;
         }
 
         private bool canAnnuler()

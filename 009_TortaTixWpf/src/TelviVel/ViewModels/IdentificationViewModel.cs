@@ -468,6 +468,7 @@ namespace TelviVel.ViewModels
                     }
                     else
                     {
+                        DorvoTor.UtilisateurCourant = UtilisateurCourant.unUtilisateur;
                         // Contrôle des actualités welvovo
                         ViewModelLocator.MainVM.CheckNewActuNotification();
 

@@ -6,11 +6,11 @@ namespace TelviVel.ViewModels
 {
     /// <summary>
     /// Crée les view models (un par écran, partagé) et le service de données qu'ils reçoivent.
-    /// Déclaré en ressource "Locator" dans App.xaml : l'instance est créée au chargement de l'application.
+    /// Les vues lisent ses propriétés statiques (x:Static) : l'enregistrement se fait au premier accès.
     /// </summary>
     public class ViewModelLocator
     {
-        public ViewModelLocator()
+        static ViewModelLocator()
         {
             ServiceLocator.SetLocatorProvider(() => SimpleIoc.Default);
 

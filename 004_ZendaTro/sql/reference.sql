@@ -373,16 +373,16 @@ GO
 
 -- The screen's controls: four questions of different answer types.
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_codeQuestion, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('ECR5', '10', '101', 'Revenu annuel', 'Question', 0, 0, 20, 20, 20, 300)
+VALUES ('ECR5', '10', '101', 'Revenu annuel', 'QuestionValeur', 0, 0, 20, 20, 20, 300)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_codeQuestion, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('ECR5', '11', '102', 'Âge', 'Question', 0, 0, 20, 50, 20, 300)
+VALUES ('ECR5', '11', '102', 'Âge', 'QuestionValeur', 0, 0, 20, 50, 20, 300)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_codeQuestion, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
 VALUES ('ECR5', '12', '103', 'Situation familiale', 'QuestionListe', 0, 0, 20, 80, 20, 300)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_codeQuestion, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('ECR5', '13', '104', 'Épargne annuelle', 'Question', 0, 0, 20, 110, 20, 300)
+VALUES ('ECR5', '13', '104', 'Épargne annuelle', 'QuestionValeur', 0, 0, 20, 110, 20, 300)
 GO
 INSERT INTO ObjGraphiquesReponseListes (orl_codeObjGraphique, orl_codeScenario, orl_codeListe, orl_codeReponseListe) VALUES ('12', 'ECR5', 1, 1)
 GO
@@ -447,13 +447,13 @@ GO
 INSERT INTO DonneesRubriqueListe (drl_codedruenfant, drl_codedruparent, drl_codeFormule, drl_ordre) VALUES (1005, 1004, 1002, 1)
 GO
 
--- The input table of mode 4: two rows (the two amounts), one column of values.
+-- The input table of mode 4: two rows (the two amounts), one column of values; sizes are percentages of the table's size.
 INSERT INTO SaisieTableau (sat_identifiant, sat_libelle, sat_NbLignes, sat_NbColonnes, sat_LargeurLignesEntete, sat_HauteurColonnesEntete)
-VALUES (1, 'Revenus et épargne', 2, 1, 150, 25)
+VALUES (1, 'Revenus et épargne', 2, 1, 40, 10)
 GO
 INSERT INTO SaisieCellule (sac_IDTableau, sac_NoLigne, sac_NoColonne, sac_TitreX, sac_Titrey, sac_TitreXVisible, sac_TitreYVisible, sac_TailleX, sac_TailleY, sac_Type, sac_IDDonnee, sac_IDQuestion, sac_AfficheLibelle, sac_AfficheAide, sac_estGroupe)
-VALUES (1, 1, 1, 'Montant', 'Revenu annuel', 1, 1, 100, 25, 1, NULL, '101', 0, 0, 0)
+VALUES (1, 1, 1, 'Revenu annuel', 'Montant', 1, 1, 30, 10, 1, NULL, '101', 0, 0, 0)
 GO
 INSERT INTO SaisieCellule (sac_IDTableau, sac_NoLigne, sac_NoColonne, sac_TitreX, sac_Titrey, sac_TitreXVisible, sac_TitreYVisible, sac_TailleX, sac_TailleY, sac_Type, sac_IDDonnee, sac_IDQuestion, sac_AfficheLibelle, sac_AfficheAide, sac_estGroupe)
-VALUES (1, 2, 1, 'Montant', 'Épargne annuelle', 1, 1, 100, 25, 1, NULL, '104', 0, 0, 0)
+VALUES (1, 2, 1, 'Épargne annuelle', 'Montant', 1, 1, 30, 10, 1, NULL, '104', 0, 0, 0)
 GO

@@ -523,7 +523,7 @@ Public Class Editions
                         ' A code missing from the Hashtable yields Nothing, and CBool(Nothing) is
                         ' False, so it is skipped.
                         If ( _
-                            CBool(ListeTableauxAImprimer(FicheTableau.Code)) AndAlso FicheTableau.Type = Fiche.eTypeFiche.Tableau AndAlso _
+                            CBool(ListeTableauxAImprimer(FicheTableau.Code)) AndAlso FicheTableau.Type = Fiche.eTypeFiche.TableauDordabex AndAlso _
                             FenetrePrincipale.UcRapports1.affiche(FicheTableau) _
                             ) Then
                             nbtmis += 1
@@ -566,7 +566,7 @@ Public Class Editions
                     ' In the per-code layout ListeTableauxAImprimer is not consulted, and nbtmis
                     ' stays 0, so annex 2 is removed further down.
                     For Each FicheTableau As Fiche In listeDesTableaux
-                        If FicheTableau.Type = Fiche.eTypeFiche.Tableau AndAlso _
+                        If FicheTableau.Type = Fiche.eTypeFiche.TableauDordabex AndAlso _
                             FenetrePrincipale.UcRapports1.affiche(FicheTableau) Then
                             TpsDoc81 = DateTime.Now
                             fichierdot = Editions.GenereTableau(FicheTableau, EModeSortiteFichier.Fichier, "", "", _alColonnesAAfficher)
@@ -635,11 +635,9 @@ Public Class Editions
                         If Regimes.DonneeAffichageReleveCarriere IsNot Nothing AndAlso Regimes.DonneeAffichageReleveCarriere.valeurNumerique = 1 Then
 
 
-                            ' Looks up calculated statements for this client, regime and study;
-                            ' the -1 and Nothing arguments leave the other criteria open.
+                            ' Looks up calculated statements for this client, regime and study.
                             Dim relevesExistent As DataSet = ReleveCarriere.SelectRelevesCarrieres(ClientEnCours.Code, Regimes.Code, _
-                                         anneeref:=-1, CleRetraiteCompl:=-1, RefCaisseIJ:=-1, aNumPeriodeDebut:=-1, aNumPeriodeFin:=-1, _
-                                         unC:=Nothing, idreleve:=-1, numero_etude:=EtudeCourante.Numero, typeReleve:=ReleveCarriere.eTypeCarriere.calcule)
+                                         numEtude:=EtudeCourante.Numero, monTypeCarriere:=ReleveCarriere.eTypeCarriere.CarriereFuture)
 
                             ' An image is inserted only when stored statements exist, a bitmap was
                             ' captured for the regime, and the caller's list holds a numeric true
@@ -704,7 +702,7 @@ Public Class Editions
                         ' A sub-report is inserted when it is an Annexe, is displayed, has a
                         ' bookmark named after its code, and is selected in
                         ' ListeTableauxAImprimer.
-                        If sousRapport.Type = Fiche.eTypeFiche.Annexe AndAlso FenetrePrincipale.UcRapports1.affiche(sousRapport) AndAlso _
+                        If sousRapport.Type = Fiche.eTypeFiche.SousRapportDordabex AndAlso FenetrePrincipale.UcRapports1.affiche(sousRapport) AndAlso _
                             Docword.Bookmarks(sousRapport.Code) IsNot Nothing AndAlso CBool(ListeTableauxAImprimer(sousRapport.Code)) Then
                             ' When Contenu is Nothing, the fiche is only reloaded into the loop
                             ' variable and nothing is inserted for it in this pass. Content goes
@@ -1917,11 +1915,11 @@ Public Class Editions
                         ' Unanswered text, postal code, list and city questions give an empty
                         ' value; any other type gives "0".
                         Select Case laQuestion.TypeReponse
-                            Case Question.eTypeReponse.ChampAlpha
+                            Case Question.eTypeReponse.Texte
                                 Libelle = String.Empty
                             Case Question.eTypeReponse.ListeCodePostal
                                 Libelle = String.Empty
-                            Case Question.eTypeReponse.ListeDefilante
+                            Case Question.eTypeReponse.Liste
                                 Libelle = String.Empty ' ça peut être une formule toute en chaîne de caractères....( c'est à dire en dur ) CodeReponse
                             Case Question.eTypeReponse.ListeVille
                                 Libelle = String.Empty ' Code ville, Nom ville
@@ -2027,8 +2025,8 @@ Public Class Editions
                 If monCalculateur.ReponsesAuxQuestions.ContainsKey(CInt(pat)) Then
                     val = CType(monCalculateur.ReponsesAuxQuestions(CInt(pat)), Reponse).Libelle
                 Else
-                    If questionCourante.TypeReponse = Question.eTypeReponse.ChampAlpha OrElse questionCourante.TypeReponse = Question.eTypeReponse.ListeCodePostal OrElse _
-                    questionCourante.TypeReponse = Question.eTypeReponse.ListeDefilante OrElse questionCourante.TypeReponse = Question.eTypeReponse.ListeVille Then ' "Alphanumérique" et autres...
+                    If questionCourante.TypeReponse = Question.eTypeReponse.Texte OrElse questionCourante.TypeReponse = Question.eTypeReponse.ListeCodePostal OrElse _
+                    questionCourante.TypeReponse = Question.eTypeReponse.Liste OrElse questionCourante.TypeReponse = Question.eTypeReponse.ListeVille Then ' "Alphanumérique" et autres...
                         val = String.Empty
                     Else
                         val = "0"
@@ -2292,7 +2290,7 @@ Public Class Editions
             ' Suppression des restrictions (suivant le type du projet)
             If rapport.EndsWith(".docx") OrElse rapport.EndsWith(".doc") Then
                 ' The role and right test applies only to the file step.
-                If (DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Manager OrElse DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Administrateur) AndAlso DorvoTor.ProfilCourant.DroitModifRapports Then
+                If (DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Superviseur OrElse DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Administrateur) AndAlso DorvoTor.ProfilCourant.DroitModifRapports Then
                     Dim gewe As New GestionEditionsWord()
                     ' The Word file is reopened in place and saved back to the same path.
                     If gewe.CreerDocument(DorvoTor.PathUserData & "Rapports\" & rapport, Nothing) Then
@@ -2305,7 +2303,7 @@ Public Class Editions
             ElseIf rapport.EndsWith(".pptx") OrElse rapport.EndsWith(".ppt") OrElse rapport.EndsWith(".pptm") OrElse rapport.EndsWith(".ppsm") Then
                 ' EndsWith is case-sensitive here, so "X.PPTX" or "X.DOCX" falls to the
                 ' unknown-type log instead.
-                If (DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Manager OrElse DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Administrateur) AndAlso DorvoTor.ProfilCourant.DroitModifRapports Then
+                If (DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Superviseur OrElse DorvoTor.ProfilCourant.Role = DorvoTor.eRole.Administrateur) AndAlso DorvoTor.ProfilCourant.DroitModifRapports Then
                     Dim gowpt As New GestionEditionPowerPoint()
                     If gowpt.OuvrirModele(DorvoTor.PathUserData & "Rapports\" & rapport) Then
                         gowpt.SupprimerImageFiligrane()
@@ -2456,7 +2454,7 @@ Public Class Editions
         Dim Fichier As String = Nothing, lienMonFichier As String = [String].Empty, texteMonLien As String = [String].Empty
         Dim listefiche As ArrayList = Nothing, monUcTableau As Fiche
         Dim tailleMonLien As Integer = 0
-        If unefiche IsNot Nothing AndAlso unefiche.Type = Fiche.eTypeFiche.Tableau Then
+        If unefiche IsNot Nothing AndAlso unefiche.Type = Fiche.eTypeFiche.TableauDordabex Then
 
             ' The same list is passed down the recursion. Each code is added before its links are
             ' followed, so a cycle such as A to B to A stops at the second A.

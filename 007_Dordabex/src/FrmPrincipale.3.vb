@@ -1,11 +1,9 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.Welvovo
 Imports ZendaTro.Welvovo.Utils
 Imports Dordabex.Communs
-Imports Dordabex.Diagnostic
-Imports Dordabex.Utilitaires
 Imports ZendaTro.Dordabex
-Imports Dordabex.SynthesePrevo
 Imports Infragistics.Win.UltraWinTree
 Imports System.Windows.Forms.TreeListView
 Imports Infragistics.Win
@@ -149,7 +147,7 @@ Partial Public Class frmPrincipale
                     ' current tool. If that object is not a Scenario, or not an EcranDordabexClient
                     ' for the next line, the exception is caught and logged, and the menu is left
                     ' half-built.
-                    If objet.Type = "Ecran" AndAlso objet.CodeSousScenario = Communs.CodeOutilEnCours AndAlso CType(objet, Scenario).TypeScenario = Scenario.eTypeScenario.QuestionnairePreliminaire Then
+                    If objet.Type = "Ecran" AndAlso objet.CodeSousScenario = Communs.CodeOutilEnCours AndAlso CType(objet, Scenario).TypeScenario = Scenario.eTypeScenario.SolEcranPreliminaire Then
                         lblQuestionPreliminaire.Tag = "ECR" & "_" & CType(objet, EcranDordabexClient).CodeScenario & "-" & "Dossier > Données Complémentaires" & "-4"
                         Exit For
                     End If
@@ -375,14 +373,14 @@ Partial Public Class frmPrincipale
             AjoutMenu(y, libelleDonnnees, "lblDonneesPermanentes-Données Permanentes", numeroMenu + 1, 2, False)
             'détermine la hauteur du panneau et remplit le panneau
             y = y + 20
-            If Not CreerListeEcran(y, codeScenario, Scenario.eTypeScenario.DonneesPermanentes, aVisiter, makerEcransChargees) Then
+            If Not CreerListeEcran(y, codeScenario, Scenario.eTypeScenario.SolEcranPermanent, aVisiter, makerEcransChargees) Then
                 SupprimerMenuPrecedent(y)
             End If
 
             AjoutMenu(y, libelleAnnuelles, "lblDonneesAnnuelles-Données Annuelles", numeroMenu + 1, 2, False)
             'détermine la hauteur du panneau et remplit le panneau
             y = y + 20
-            If Not CreerListeEcran(y, codeScenario, Scenario.eTypeScenario.DonneesAnnuelles, aVisiter, makerEcransChargees) Then
+            If Not CreerListeEcran(y, codeScenario, Scenario.eTypeScenario.SolEcranAnnuel, aVisiter, makerEcransChargees) Then
                 SupprimerMenuPrecedent(y)
             End If
 
@@ -399,7 +397,7 @@ Partial Public Class frmPrincipale
             ' when the calculator reports the client as too old or too young.
             If (Lecteur.retourneObjet(EtudeSelectionnee).NoteInterne.ToUpper = "DIAGNOSTIC RETRAITE") OrElse (Lecteur.retourneObjet(EtudeSelectionnee).NoteInterne.ToUpper = "RETRAITE EXPRESS") Then
 
-                If Not (monCalculateur.EstOuSeraVieux() OrElse monCalculateur.EstTropJeune(False)) Then
+                If Not (ZendaTro.Dordabex.FonctionsRetraite.EstOuSeraVieux(monCalculateur) OrElse ZendaTro.Dordabex.FonctionsRetraite.EstTropJeune(monCalculateur, False)) Then
                     AjoutMenu(y, "- Synthèse des pensions", "lblSynthesePensionsRetraites-Synthèse des pensions", numeroMenu + 1, 2, True)
                     y = y + 20
                 End If
@@ -474,7 +472,7 @@ Partial Public Class frmPrincipale
                     For Each etud In monLogiciel
                         ' Only the first matching editions scenario adds an entry. y still
                         ' advances by 20 when none is found, which leaves an empty row.
-                        If etud.Type = "Editions" AndAlso etud.NoteInterne = "EDITIONS" AndAlso CType(etud, Scenario).TypeScenario = Scenario.eTypeScenario.edit AndAlso etud.CodeSousScenario = codeScenario Then
+                        If etud.Type = "Editions" AndAlso etud.NoteInterne = "EDITIONS" AndAlso CType(etud, Scenario).TypeScenario = Scenario.eTypeScenario.SolEcranRapports AndAlso etud.CodeSousScenario = codeScenario Then
 
                             AjoutMenu(y, libelleResultat, "RES_" & CType(etud, EcranDordabexClient).CodeScenario & "-Résultats de la Simulation", numeroMenu + 1, 2, True)
                             Exit For

@@ -1,12 +1,10 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
-Imports Dordabex.Welvovo.Core.Reporting
-Imports Dordabex.Outils.Onglets
 Imports System.Data.SqlClient
 Imports System.Windows.Forms.Integration
 Imports Welvovo.Shared.Utils.RIS
-Imports Dordabex.Outils
 
 Partial Public Class frmPrincipale
     Inherits System.Windows.Forms.Form

@@ -1,4 +1,5 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.Dordabex
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
@@ -420,7 +421,7 @@ Public Class LecteurScenario
                         ' TypeReponse is read before anything else.
                         Case "QuestionValeur"
 
-                            If ObjQ.TypeReponse = Question.eTypeReponse.DateValeur Then
+                            If ObjQ.TypeReponse = Question.eTypeReponse.Jour Then
 
                                 Dim laDate As New ucTextBoxDate
                                 laDate.Size = New System.Drawing.Size(objetg.longueur + 42, laDate.Height)
@@ -1597,7 +1598,7 @@ Public Class LecteurScenario
                                     For Each ongletCourantC As Control In CType(ongletCourantCtrl, Dordabex.ucQuestions).Controls
 
                                         If ongletCourantC.ToString() = "Dordabex.ucCarrierePeriodes" _
-                                            AndAlso CType(ongletCourantC, Dordabex.ucCarrierePeriodes).TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.PASSE _
+                                            AndAlso CType(ongletCourantC, Dordabex.ucCarrierePeriodes).TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.Passée _
                                             AndAlso CType(ongletCourantC, Dordabex.ucCarrierePeriodes).ListeElements.Count = 1 Then
 
                                             ' Traitement validation des revenus si dernière carrière passée saisie
@@ -1636,7 +1637,7 @@ Public Class LecteurScenario
                                 For Each ongletCourantC As Control In CType(ongletCourantCtrl, Dordabex.ucQuestions).Controls
 
                                     If ongletCourantC.ToString() = "Dordabex.ucCarrierePeriodes" _
-                                        AndAlso CType(ongletCourantC, Dordabex.ucCarrierePeriodes).TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.PASSE _
+                                        AndAlso CType(ongletCourantC, Dordabex.ucCarrierePeriodes).TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.Passée _
                                         AndAlso CType(ongletCourantC, Dordabex.ucCarrierePeriodes).ListeElements.Count = 1 Then
 
                                         ' Traitement validation des revenus si dernière carrière passée saisie
@@ -1934,14 +1935,14 @@ Public Class LecteurScenario
                         ' scenario, both loaded by their codes. Screens become an
                         ' EcranDordabexClient loaded by CodeFiches, with its controls. An empty
                         ' result makes (0) throw, and the load returns False.
-                        monLogiciel.Item(exc) = ZendaTro.Scenario.ListeScenario(monLogiciel.Item(exc).CodeFiches, ZendaTro.Scenario.eTypeScenario.ONGLETS)(0)
+                        monLogiciel.Item(exc) = ZendaTro.Scenario.ListeScenario(monLogiciel.Item(exc).CodeFiches, ZendaTro.Scenario.eTypeScenario.SolEcranOnglets)(0)
 
                     Case "Logiciel"
 
                         monLogiciel.Item(exc) = ZendaTro.Scenario.ListeScenario(monLogiciel.Item(exc).CodeScenario, ZendaTro.Scenario.eTypeScenario.OBJET)(0)
 
                     Case "Ecran"
-                        monLogiciel.Item(exc) = ZendaTro.Dordabex.EcranDordabexClient.ListeEcran(CodeFiches:=monLogiciel.Item(exc).CodeFiches)(0)
+                        monLogiciel.Item(exc) = ZendaTro.Dordabex.EcranDordabexClient.ListeEcran(code:=monLogiciel.Item(exc).CodeFiches)(0)
                         CType(monLogiciel.Item(exc), ZendaTro.Dordabex.EcranDordabexClient).chargecontroles()
 
                     Case "Editions"
@@ -1952,7 +1953,7 @@ Public Class LecteurScenario
 
                         'Type Editions
                         If monLogiciel.Item(exc).NoteInterne = "EDITIONS" Then
-                            monLogiciel.Item(exc) = ZendaTro.Dordabex.EcranDordabexClient.ListeEcran(CodeFiches:=monLogiciel.Item(exc).CodeFiches)(0)
+                            monLogiciel.Item(exc) = ZendaTro.Dordabex.EcranDordabexClient.ListeEcran(code:=monLogiciel.Item(exc).CodeFiches)(0)
                             CType(monLogiciel.Item(exc), ZendaTro.Dordabex.EcranDordabexClient).chargecontroles()
                         End If
 
@@ -1972,7 +1973,7 @@ Public Class LecteurScenario
 
                             For Each c As ZendaTro.Dordabex.EcranDordabexClient In OngletTrans.ListeEcrans
 
-                                c = ZendaTro.Dordabex.EcranDordabexClient.ListeEcran(CodeFiches:=c.CodeScenario)(0)
+                                c = ZendaTro.Dordabex.EcranDordabexClient.ListeEcran(code:=c.CodeScenario)(0)
 
                                 c.chargecontroles()
                                 monLogiciel.Add(c)
@@ -2226,7 +2227,7 @@ Public Class LecteurScenario
                                         monCalculateur.htCarrieres.Remove(cote)
 
                                     ElseIf CType(monCalculateur.htCarrieres.Item(cote), CarrieresPeriodes).DateDebut.Year >= Now.Year _
-                                        AndAlso carrierePeriodes.TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.PASSE Then
+                                        AndAlso carrierePeriodes.TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.Passée Then
                                         monCalculateur.htCarrieres.Remove(cote)
                                     End If
 
@@ -2262,7 +2263,7 @@ Public Class LecteurScenario
                                         monCalculateur.htCarrieres.Remove(cote)
 
                                     ElseIf CType(monCalculateur.htCarrieres.Item(cote), CarrieresPeriodes).DateDebut.Year >= Now.Year _
-                                        AndAlso carrierePeriodes.TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.PASSE Then
+                                        AndAlso carrierePeriodes.TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.Passée Then
                                         monCalculateur.htCarrieres.Remove(cote)
                                     End If
 
@@ -2782,166 +2783,166 @@ Public Class LecteurScenario
         ' Each icon type maps to one resource image, and several types share the same image. Any
         ' type not listed gets the generic report picture.
         Select Case Type
-            Case Fiche.eTypeIcone.PERSO_BTN_8_CALC
+            Case Fiche.eTypeIcone.bt_edition_blanc_jaune
                 Return My.Resources.bt_edition_blanc_jaune
-            Case Fiche.eTypeIcone.PERSO_BTN_9_CALC
+            Case Fiche.eTypeIcone.bt_edition_blanc_orange
                 Return My.Resources.bt_edition_blanc_orange
-            Case Fiche.eTypeIcone.PERSO_BTN_8_COURRIER
+            Case Fiche.eTypeIcone.bt_edition_blanc_vert
                 Return My.Resources.bt_edition_blanc_vert
-            Case Fiche.eTypeIcone.PERSO_BTN_9_COURRIER
+            Case Fiche.eTypeIcone.bt_edition_gris
                 Return My.Resources.bt_edition_gris
-            Case Fiche.eTypeIcone.PERSO_BTN_7_TABLEAU_JAUNE
+            Case Fiche.eTypeIcone.bt_edition_jaune
                 Return My.Resources.bt_edition_jaune
-            Case Fiche.eTypeIcone.PERSO_BTN_7_TABLEAU_ORANGE
+            Case Fiche.eTypeIcone.bt_edition_orange
                 Return My.Resources.bt_edition_orange_
-            Case Fiche.eTypeIcone.PERSO_BTN_7_TABLEAU_VERT_CLAIR
+            Case Fiche.eTypeIcone.bt_edition_vert_clair
                 Return My.Resources.bt_edition_vert_clair
-            Case Fiche.eTypeIcone.PERSO_BTN_7_TABLEAU_VERT_FONCE
+            Case Fiche.eTypeIcone.bt_edition_vert_fonce
                 Return My.Resources.bt_edition_vert_fonce
-            Case Fiche.eTypeIcone.ARCHITECTE
+            Case Fiche.eTypeIcone.bt_editions_archi
                 Return My.Resources.bt_editions_archi
-            Case Fiche.eTypeIcone.ARTISAN
+            Case Fiche.eTypeIcone.bt_editions_artisan
                 Return My.Resources.bt_editions_artisan
-            Case Fiche.eTypeIcone.ASSURANCE
+            Case Fiche.eTypeIcone.bt_editions_assurance
                 Return My.Resources.bt_editions_assurance
-            Case Fiche.eTypeIcone.AUXILIAIRE_DE_PUERICULTURE
+            Case Fiche.eTypeIcone.bt_editions_aux
                 Return My.Resources.bt_editions_aux
-            Case Fiche.eTypeIcone.AVOCAT
+            Case Fiche.eTypeIcone.bt_editions_avocat
                 Return My.Resources.bt_editions_avocat
-            Case Fiche.eTypeIcone.BEBE
+            Case Fiche.eTypeIcone.bt_editions_bebe
                 Return My.Resources.bt_editions_bebe
-            Case Fiche.eTypeIcone.BONUS_JAUNE
+            Case Fiche.eTypeIcone.bt_editions_bonus_jaune
                 Return My.Resources.bt_editions_bonus_jaune
-            Case Fiche.eTypeIcone.BONUS_ORANGE
+            Case Fiche.eTypeIcone.bt_editions_bonus_orange
                 Return My.Resources.bt_editions_bonus_orange
-            Case Fiche.eTypeIcone.BONUS_VERT_CLAIR
+            Case Fiche.eTypeIcone.bt_editions_bonus_vert_clair
                 Return My.Resources.bt_editions_bonus_vert_clair
-            Case Fiche.eTypeIcone.BONUS_VERT_FONCE
+            Case Fiche.eTypeIcone.bt_editions_bonus_vert_fonce
                 Return My.Resources.bt_editions_bonus_vert_fonce
-            Case Fiche.eTypeIcone.CALC
+            Case Fiche.eTypeIcone.bt_editions_calc
                 Return My.Resources.bt_editions_calc
-            Case Fiche.eTypeIcone.COURRIER_2
+            Case Fiche.eTypeIcone.bt_editions_courrier_2
                 Return My.Resources.bt_editions_courrier_2
-            Case Fiche.eTypeIcone.DIRIGEANT
+            Case Fiche.eTypeIcone.bt_editions_dirigeant
                 Return My.Resources.bt_editions_dirigeant
-            Case Fiche.eTypeIcone.EUROS
+            Case Fiche.eTypeIcone.bt_editions_euros
                 Return My.Resources.bt_editions_euros
-            Case Fiche.eTypeIcone.IS
+            Case Fiche.eTypeIcone.bt_editions_is
                 Return My.Resources.bt_editions_IS
-            Case Fiche.eTypeIcone.MEDECIN
+            Case Fiche.eTypeIcone.bt_editions_medecin
                 Return My.Resources.bt_editions_medecin
-            Case Fiche.eTypeIcone.NOTAIRE
+            Case Fiche.eTypeIcone.bt_editions_notaire
                 Return My.Resources.bt_editions_notaire
-            Case Fiche.eTypeIcone.NOTE
+            Case Fiche.eTypeIcone.bt_editions_note
                 Return My.Resources.bt_editions_note
-            Case Fiche.eTypeIcone.NOTE_2
+            Case Fiche.eTypeIcone.bt_editions_note_2
                 Return My.Resources.bt_editions_note_2
-            Case Fiche.eTypeIcone.OFFICE_EXCEL
+            Case Fiche.eTypeIcone.bt_editions_office_excel
                 Return My.Resources.bt_editions_office_excel
-            Case Fiche.eTypeIcone.OFFICE_PDF
+            Case Fiche.eTypeIcone.bt_editions_office_pdf
                 Return My.Resources.bt_editions_office_pdf
-            Case Fiche.eTypeIcone.OFFICE_POWERPOINT
+            Case Fiche.eTypeIcone.bt_editions_office_powerpoint
                 Return My.Resources.bt_editions_office_powerpoint
-            Case Fiche.eTypeIcone.OFFICE_WORD
+            Case Fiche.eTypeIcone.bt_editions_office_word
                 Return My.Resources.bt_editions_office_word
-            Case Fiche.eTypeIcone.OFFICIER
+            Case Fiche.eTypeIcone.bt_editions_officier
                 Return My.Resources.bt_editions_officier
-            Case Fiche.eTypeIcone.PHARMA
+            Case Fiche.eTypeIcone.bt_editions_pharma
                 Return My.Resources.bt_editions_pharma
-            Case Fiche.eTypeIcone.POURCENTAGE
+            Case Fiche.eTypeIcone.bt_editions_pourcentage
                 Return My.Resources.bt_editions_pourcentage
-            Case Fiche.eTypeIcone.RAP
+            Case Fiche.eTypeIcone.bt_editions_rap
                 Return My.Resources.bt_editions_rap
-            Case Fiche.eTypeIcone.REGIMES
+            Case Fiche.eTypeIcone.bt_editions_regimes
                 Return My.Resources.bt_editions_regimes
-            Case Fiche.eTypeIcone.REVERSION
+            Case Fiche.eTypeIcone.bt_editions_reversion
                 Return My.Resources.bt_editions_reversion
-            Case Fiche.eTypeIcone.SAISIE
+            Case Fiche.eTypeIcone.bt_editions_saisie
                 Return My.Resources.bt_editions_saisie
-            Case Fiche.eTypeIcone.SOMME
+            Case Fiche.eTypeIcone.bt_editions_somme
                 Return My.Resources.bt_editions_somme
-            Case Fiche.eTypeIcone.SOUS
+            Case Fiche.eTypeIcone.bt_editions_sous
                 Return My.Resources.bt_editions_sous
-            Case Fiche.eTypeIcone.TABLEAU_JAUNE
+            Case Fiche.eTypeIcone.bt_editions_tableau_jaune
                 Return My.Resources.bt_editions_tableau_jaune
-            Case Fiche.eTypeIcone.TABLEAU_ORANGE
+            Case Fiche.eTypeIcone.bt_editions_tableau_orange
                 Return My.Resources.bt_editions_tableau_orange
-            Case Fiche.eTypeIcone.TABLEAU_VERT_CLAIR
+            Case Fiche.eTypeIcone.bt_editions_tableau_vert_clair
                 Return My.Resources.bt_editions_tableau_vert_clair
-            Case Fiche.eTypeIcone.TABLEAU_VERT_FONCE
+            Case Fiche.eTypeIcone.bt_editions_tableau_vert_fonce
                 Return My.Resources.bt_editions_tableau_vert_fonce
-            Case Fiche.eTypeIcone.TAUX
+            Case Fiche.eTypeIcone.bt_editions_taux
                 Return My.Resources.bt_editions_taux
-            Case Fiche.eTypeIcone.VETO
+            Case Fiche.eTypeIcone.bt_editions_veto
                 Return My.Resources.bt_editions_veto
-            Case Fiche.eTypeIcone.CALC_EDITION
+            Case Fiche.eTypeIcone.bt_editions_calc
                 Return My.Resources.bt_editions_calc
-            Case Fiche.eTypeIcone.EXCEL_TABLEAU
+            Case Fiche.eTypeIcone.bt_editions_office_excel
                 Return My.Resources.bt_editions_office_excel
-            Case Fiche.eTypeIcone.EXCEL_FICHE
+            Case Fiche.eTypeIcone.bt_editions_office_excel
                 Return My.Resources.bt_editions_office_excel
-            Case Fiche.eTypeIcone.POWERPOINT_TABLEAU
+            Case Fiche.eTypeIcone.bt_editions_office_powerpoint
                 Return My.Resources.bt_editions_office_powerpoint
-            Case Fiche.eTypeIcone.POWERPOINT_FICHE
+            Case Fiche.eTypeIcone.bt_editions_office_powerpoint
                 Return My.Resources.bt_editions_office_powerpoint
-            Case Fiche.eTypeIcone.TABLEAU_PREVISUALISATION
+            Case Fiche.eTypeIcone.bt_editions_tableau_orange
                 Return My.Resources.bt_editions_tableau_orange
-            Case Fiche.eTypeIcone.TABLEAU_EDITION
+            Case Fiche.eTypeIcone.bt_editions_tableau_orange
                 Return My.Resources.bt_editions_tableau_orange
-            Case Fiche.eTypeIcone.WORD_FICHE
+            Case Fiche.eTypeIcone.bt_editions_office_word
                 Return My.Resources.bt_editions_office_word
-            Case Fiche.eTypeIcone.WORD_TABLEAU
+            Case Fiche.eTypeIcone.bt_editions_office_word
                 Return My.Resources.bt_editions_office_word
-            Case Fiche.eTypeIcone.ECRAN_ACCUEIL
+            Case Fiche.eTypeIcone.picto_AccueilRond
                 Return My.Resources.bt_accueil
-            Case Fiche.eTypeIcone.PERSO_BTN_8_ACCUEIL
+            Case Fiche.eTypeIcone.picto_AccueilRond
                 Return My.Resources.picto_accueil
-            Case Fiche.eTypeIcone.PERSO_BTN_6_ARCO
+            Case Fiche.eTypeIcone.bt_editions_arco
                 Return My.Resources.picto_arco
-            Case Fiche.eTypeIcone.PERSO_BTN_8_CALC_BASINT
+            Case Fiche.eTypeIcone.bt_editions_calc_gris
                 Return My.Resources.picto_calc_gris
-            Case Fiche.eTypeIcone.PERSO_BTN_9_CALC_BASINT
+            Case Fiche.eTypeIcone.bt_editions_calc_orange
                 Return My.Resources.picto_calc_orange
-            Case Fiche.eTypeIcone.PERSO_BTN_8_CALC_BASINT_VERT_CLAIR
+            Case Fiche.eTypeIcone.bt_editions_calc_vert
                 Return My.Resources.picto_calc_vert_clair
-            Case Fiche.eTypeIcone.PERSO_BTN_8_CALC_BASINT_VERT_FONCE
+            Case Fiche.eTypeIcone.bt_editions_calc_vert_fonce
                 Return My.Resources.picto_calc_vert_fonce
-            Case Fiche.eTypeIcone.PERSO_BTN_9_COURRIER_BASINT
+            Case Fiche.eTypeIcone.bt_editions_courrier
                 Return My.Resources.picto_courrier
-            Case Fiche.eTypeIcone.PERSO_BTN_8_GRILLE
+            Case Fiche.eTypeIcone.bt_editions_grille
                 Return My.Resources.picto_grille
-            Case Fiche.eTypeIcone.PERSO_BTN_6_IR
+            Case Fiche.eTypeIcone.bt_editions_ir
                 Return My.Resources.picto_ir
-            Case Fiche.eTypeIcone.PERSO_BTN_6_LETTRE
+            Case Fiche.eTypeIcone.bt_editions_lettre
                 Return My.Resources.picto_lettre
-            Case Fiche.eTypeIcone.PERSO_BTN_6_NET
+            Case Fiche.eTypeIcone.bt_editions_net
                 Return My.Resources.picto_net
-            Case Fiche.eTypeIcone.PERSO_BTN_7_NOTE_ETUDE
+            Case Fiche.eTypeIcone.bt_editions_note_etude
                 Return My.Resources.picto_note_etude
-            Case Fiche.eTypeIcone.PERSO_BTN_9_OEIL
+            Case Fiche.eTypeIcone.bt_editions_oeil
                 Return My.Resources.picto_oeil
-            Case Fiche.eTypeIcone.PERSO_BTN_8_PERSO_6
+            Case Fiche.eTypeIcone.bt_editions_perso_vert_orange
                 Return My.Resources.picto_perso_6
-            Case Fiche.eTypeIcone.PERSO_BTN_8_PERSO_GRIS
+            Case Fiche.eTypeIcone.bt_editions_perso_gris
                 Return My.Resources.picto_perso_gris
-            Case Fiche.eTypeIcone.PERSO_BTN_8_PERSO_JAUNE
+            Case Fiche.eTypeIcone.bt_editions_perso_jaune
                 Return My.Resources.picto_perso_jne
-            Case Fiche.eTypeIcone.PERSO_BTN_8_PERSO_ORANGE
+            Case Fiche.eTypeIcone.bt_editions_perso_orange
                 Return My.Resources.picto_perso_orange
-            Case Fiche.eTypeIcone.PERSO_BTN_8_PERSO_VERT
+            Case Fiche.eTypeIcone.bt_editions_perso_vert_clair
                 Return My.Resources.picto_perso_vert
-            Case Fiche.eTypeIcone.PERSO_BTN_8_PERSO_VERT_FONCE
+            Case Fiche.eTypeIcone.bt_editions_perso_vert_fonce
                 Return My.Resources.picto_perso_vert_fonce
-            Case Fiche.eTypeIcone.PERSO_BTN_8_PS
+            Case Fiche.eTypeIcone.bt_editions_PS
                 Return My.Resources.picto_ps
-            Case Fiche.eTypeIcone.PERSO_BTN_5_RAP
+            Case Fiche.eTypeIcone.bt_editions_rap
                 Return My.Resources.picto_rap
-            Case Fiche.eTypeIcone.PERSO_BTN_8_RAP
+            Case Fiche.eTypeIcone.bt_editions_rap
                 Return My.Resources.picto_rap
-            Case Fiche.eTypeIcone.PERSO_BTN_8_RETRAITE
+            Case Fiche.eTypeIcone.bt_editions_retraite
                 Return My.Resources.picto_retraite
 
-            Case Fiche.eTypeIcone.PERSO_BTN_8_CALC_2
+            Case Fiche.eTypeIcone.bt_editions_calc_jaune
                 Return My.Resources.picto_calc_jaune
             Case Else
                 Return My.Resources.picto_genrerrapport

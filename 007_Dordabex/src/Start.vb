@@ -171,7 +171,7 @@ Public Class Start
             Dim listeClients As ArrayList = Nothing
             Dim clientTrouve As Client = Nothing
             For num As Integer = 1 To 8
-                listeClients = Client.ListeClient(num.ToString, Client.eChampsRecherche.Finder, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
+                listeClients = Client.ListeClient(num.ToString, Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
                 If Not listeClients Is Nothing AndAlso listeClients.Count > 0 Then
                     clientTrouve = listeClients(0)
                     If clientTrouve.UtilisateurModification = "demo" Then
@@ -183,7 +183,7 @@ Public Class Start
 
             Next
             'outil en cours
-            Dim listeDordabexs As ArrayList = Client.ListeClient(Communs.Communs.CodeOutilEnCours.Substring(7), Client.eChampsRecherche.Finder, Nothing, Nothing, Nothing, Nothing, True, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
+            Dim listeDordabexs As ArrayList = Client.ListeClient(Communs.Communs.CodeOutilEnCours.Substring(7), Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, True, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
 
             Dim dordabexTrouve As Client = Nothing
             If Not listeDordabexs Is Nothing AndAlso listeDordabexs.Count > 0 Then

@@ -1,9 +1,10 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.Dordabex
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
 Imports Welvovo.Shared.Utils.RIS
-Imports Welvovo.Model.Entity
+Imports AnneeCarriere = Welvovo.Model.Entity.AnneeCarriere
 
 
 ''' <summary>
@@ -866,10 +867,10 @@ Public Class UcCarrieresReleves
                         ' this year.
                         Dim estCadre As Boolean = DGTableau.Rows(indexLigne).Cells("StatutCadre").Value
 
-                        Dim pointsTA As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.eArrcoTA)
-                        Dim pointsT2 As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.eArrcoT2)
-                        Dim pointsTB As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.eAgircTB)
-                        Dim pointsTC As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.eAgircTC)
+                        Dim pointsTA As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.ArrcoTA)
+                        Dim pointsT2 As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.ArrcoT2)
+                        Dim pointsTB As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.AgircTB)
+                        Dim pointsTC As Double = CalculerPointsArrcoAgirc(anneeReleve, salaireAnnuel, estCadre, DorvoTor.eTypePointArrcoAgirc.AgircTC)
 
                         DGTableau.Rows(indexLigne).Cells("PointsArrcoTA").Value = pointsTA
                         DGTableau.Rows(indexLigne).Cells("PointsArrcoT2").Value = pointsT2
@@ -924,13 +925,13 @@ Public Class UcCarrieresReleves
             monCalculateur.forcerrecalcul = True
 
             Select Case typePoint
-                Case DorvoTor.eTypePointArrcoAgirc.eArrcoTA
+                Case DorvoTor.eTypePointArrcoAgirc.ArrcoTA
                     monCalculateur.CalculRubrique(385963, resultatCalcul, 385963)
-                Case DorvoTor.eTypePointArrcoAgirc.eArrcoT2
+                Case DorvoTor.eTypePointArrcoAgirc.ArrcoT2
                     monCalculateur.CalculRubrique(385976, resultatCalcul, 385976)
-                Case DorvoTor.eTypePointArrcoAgirc.eAgircTB
+                Case DorvoTor.eTypePointArrcoAgirc.AgircTB
                     monCalculateur.CalculRubrique(386008, resultatCalcul, 386008)
-                Case DorvoTor.eTypePointArrcoAgirc.eAgircTC
+                Case DorvoTor.eTypePointArrcoAgirc.AgircTC
                     monCalculateur.CalculRubrique(386344, resultatCalcul, 386344)
                 Case Else
                     Return 0

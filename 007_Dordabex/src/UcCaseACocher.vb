@@ -137,7 +137,7 @@ Public Class UcCaseACocher : Inherits Windows.Forms.UserControl
             ' Defaults are pushed when the box is disabled, or when the default takes priority and
             ' ReinitValeur is True. With no ReponseParDefaut, the current answer is kept.
             If Not sonobjet.ReponseParDefaut Is Nothing Then
-                If CType(sonobjet, ZendaTro.ObjetGraphique).TypeReponseDefaut = ZendaTro.ObjetGraphique.eTypeReponseDefaut.DefautRubrique Then
+                If CType(sonobjet, ZendaTro.ObjetGraphique).TypeReponseDefaut = ZendaTro.ObjetGraphique.eTypeReponseDefaut.Rubrique Then
 
                     Dim valeurretournee As String = String.Empty
 

@@ -193,9 +193,9 @@ Public Class UcSaisieCellule
         ' IDQuestion afterwards does not rebuild the content. For Reponse, and for any type other
         ' than ValeurResultatDonnee, the panel is left empty.
         Select Case TypeCellule
-            Case DonneesRubriques.eTypeChoix.Reponse
+            Case DonneesRubriques.eTypeChoix.Question
                 'rien pour le moment 
-            Case DonneesRubriques.eTypeChoix.ValeurResultatDonnee
+            Case DonneesRubriques.eTypeChoix.DonneeOuRubrique
                 'réponsequelconque
                 Dim ucReponse As New ucLabel
                 ' AutoSize is off so the fixed Size set below holds whatever the length of the

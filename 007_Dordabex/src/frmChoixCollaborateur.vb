@@ -52,8 +52,8 @@ Public Class frmChoixCollaborateur
         ' The designer leaves rdbAdmin checked, so setting it checked again raises no
         ' CheckedChanged; the role is therefore assigned explicitly here, and the non-admin branch
         ' sets it directly as well.
-        If _roleUtilisateurCourant = DorvoTor.eRole.ROLE_ADMIN Then
-            _roleChoisi = DorvoTor.eRole.ROLE_ADMIN
+        If _roleUtilisateurCourant = DorvoTor.eRole.Administrateur Then
+            _roleChoisi = DorvoTor.eRole.Administrateur
             rdbAdmin.Checked = True
         Else
             ' Non-admin operators keep only the collaborator choice; checking rdbCollabo unchecks
@@ -61,7 +61,7 @@ Public Class frmChoixCollaborateur
             rdbAdmin.Enabled = False
             rdbValideur.Enabled = False
 
-            _roleChoisi = DorvoTor.eRole.ROLE_COLLABORATEUR
+            _roleChoisi = DorvoTor.eRole.Collaborateur
             rdbCollabo.Checked = True
         End If
 
@@ -213,7 +213,7 @@ Public Class frmChoixCollaborateur
     Private Sub rdbAdmin_CheckedChanged(sender As Object, e As EventArgs) Handles rdbAdmin.CheckedChanged
 
         If DirectCast(sender, RadioButton).Checked = True Then
-            _roleChoisi = DorvoTor.eRole.ROLE_ADMIN
+            _roleChoisi = DorvoTor.eRole.Administrateur
         End If
 
     End Sub
@@ -221,7 +221,7 @@ Public Class frmChoixCollaborateur
     Private Sub rdbValideur_CheckedChanged(sender As Object, e As EventArgs) Handles rdbValideur.CheckedChanged
 
         If DirectCast(sender, RadioButton).Checked = True Then
-            _roleChoisi = DorvoTor.eRole.ROLE_SUPERVISEUR
+            _roleChoisi = DorvoTor.eRole.Superviseur
         End If
 
     End Sub
@@ -229,7 +229,7 @@ Public Class frmChoixCollaborateur
     Private Sub rdbCollabo_CheckedChanged(sender As Object, e As EventArgs) Handles rdbCollabo.CheckedChanged
 
         If DirectCast(sender, RadioButton).Checked = True Then
-            _roleChoisi = DorvoTor.eRole.ROLE_COLLABORATEUR
+            _roleChoisi = DorvoTor.eRole.Collaborateur
         End If
 
     End Sub

@@ -2,7 +2,6 @@ Imports DevExpress.XtraCharts
 Imports ZendaTro
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
-Imports Dordabex.FeuillesVolantes
 Imports System.ComponentModel
 Imports System.Threading
 
@@ -167,7 +166,7 @@ Partial Public Class frmPrincipale
                 End If
                 pnlMenu.Enabled = False
                 EcranEnCours = Ecran
-                Lecteur.r(Ecran, UcQuestions1, False)
+                Lecteur.LireScenario(Ecran, UcQuestions1, False)
                 ChargeFenetre(eFenetre.Question)
                 Exit Sub
             End If

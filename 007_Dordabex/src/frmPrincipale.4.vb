@@ -76,7 +76,7 @@ Partial Public Class frmPrincipale
                                                 ' Données Permanentes > Charges".
                                                 menu = AjoutMenu(y, CType(objMenu, EcranDordabexClient).LibelleCourt, "ECR_" & CType(objMenu, EcranDordabexClient).CodeScenario & "- Données Permanentes > " & CType(objMenu, EcranDordabexClient).Texte, iEcran, 3, True)
                                                 EcranDuChapitreChef = True
-                                            Case Scenario.eTypeScenario.eScenarioAnnuel
+                                            Case Scenario.eTypeScenario.SolEcranAnnuel
                                                 menu = AjoutMenu(y, CType(objMenu, EcranDordabexClient).LibelleCourt, "ECR_" & CType(objMenu, EcranDordabexClient).CodeScenario & "- Données Annuelles > " & CType(objMenu, EcranDordabexClient).Texte, iEcran, 3, True)
                                                 EcranDuChapitreChef = True
                                             ' No label is built for other types. menu stays

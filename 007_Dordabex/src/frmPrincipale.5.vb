@@ -261,7 +261,7 @@ accespave:
                     ' The questions of the screen are built into the shared questions control,
                     ' which is hidden while it is filled. ChargeFenetre then shows the question
                     ' window.
-                    Communs.Lecteur.r(sNomEcran, UcQuestions1, clientModifie)
+                    Communs.Lecteur.LireScenario(sNomEcran, UcQuestions1, clientModifie)
                     ChargeFenetre(eFenetre.Question)
                 ' Reports require a finished calculation. If VerifierEtAvertirCalculOk fails, the
                 ' click stops after the title and pointer have already changed.
@@ -274,7 +274,7 @@ accespave:
                         EditionsAtteintes(EtudeCourante.Numero) = True
                         If Communs.EtudeFlashCourante = "AUDIT_PREVOYANCE" Then ucSyntheseGraphAP1.MemoriserDonneesAuditPrevoyance()
                         sNomEcran = clef.Replace("RES_", "")
-                        Communs.Lecteur.r(sNomEcran, UcRapports1.panelRapports, False)
+                        Communs.Lecteur.LireScenario(sNomEcran, UcRapports1.panelRapports, False)
                         ChargeFenetre(eFenetre.Rapports)
                     Else
                         Exit Sub
@@ -352,7 +352,7 @@ accespave:
                             ' The questions control of the tab gets a fixed size before its screen
                             ' is loaded into it.
                             DirectCast(nouveaucomposant.maListeUcQuestions(maposition), ucQuestions).Size = New System.Drawing.Size(768, 547)
-                            Communs.Lecteur.r(EcranOnglet.CodeScenario, DirectCast(nouveaucomposant.maListeUcQuestions(maposition), ucQuestions))
+                            Communs.Lecteur.LireScenario(EcranOnglet.CodeScenario, DirectCast(nouveaucomposant.maListeUcQuestions(maposition), ucQuestions))
 
                             nouveaucomposant.maListeEcrans.Add(EcranOnglet)
                             maposition = maposition + 1
@@ -494,11 +494,11 @@ accespave:
                                 'Pour la fusion : maj de la date de naissance si les points ont ete recalcules
                                 GereDateNaissance()
                                 'Maj de la date de depart volontaire si le point de sortie des parents a ete modifie pour la fusion
-                                LecteurScenario.GereDateDepart()
+                                LecteurScenario.GereDateDepart(True)
 
                                 ' si l'utilisateur a changé de date de départ et que les questions sur la date de départ taux plein ont été cochées
                                 ' il faut vérifier que certaines réponses sont vides
-                                LecteurScenario.GererDateTauxPlein()
+                                LecteurScenario.GererDateTauxPlein(True)
 
                                 If clef = "lblChoixScenario" Then
                                     ' The number of pension years is recomputed only when the
@@ -525,7 +525,7 @@ accespave:
                                 '#3216 : pas de droit de réaliser une simulation si le client est archive auquel cas même l'utilisateur n'a pas d'accès en modif ou en suppression des projets.
 
                                 ' si le client n'est pas pris en charge
-                                If DorvoTor.UtilisateurCourant.EnCharge(ClientEnCours.Code) = DorvoTor.eRole.Aucun OrElse
+                                If DorvoTor.UtilisateurCourant.EnCharge(ClientEnCours.Code) = DorvoTor.eRole.Inconnu OrElse
                                     (Not DorvoTor.ProfilCourant.DroitModifRapports AndAlso
                                     Not DorvoTor.ProfilCourant.DroitSupprRapports AndAlso
                                     Not DorvoTor.ProfilCourant.DroitModifProjets AndAlso
@@ -554,13 +554,13 @@ accespave:
                                         'Problème d'initialisation dans le cas suppressionEtude - création :
                                         'il suffit de réinitialiser l'étude en cours
                                         EtudeDemarree = False
-                                        InitMenu()
+                                        InitMenu(True)
                                         MenuClick_ChoixSimulation(clef, False, retourEnArriere)
                                     End If
                                 Else 'étude non démarrée ou fonction Fusion
                                     ' A study that has not started, or a fusion study, is saved
                                     ' first if one is current.
-                                    If Not (EtudeCourante Is Nothing) Then Communs.Lecteur.sauveEtudeEncours()
+                                    If Not (EtudeCourante Is Nothing) Then Communs.Lecteur.sauveEtudeEncours(False)
                                     MenuClick_ChoixSimulation(clef, True, retourEnArriere)
                                 End If
                             Else
@@ -581,7 +581,7 @@ accespave:
                             ' calculated from here. The menu is reset and the click is resent to
                             ' the scenario choice.
                             If Communs.Lecteur.RetourneEtude(EtudeSelectionnee).NoteInterne.ToUpper = "RELEVES" OrElse Communs.Lecteur.RetourneEtude(EtudeSelectionnee).NoteInterne.ToUpper = "FUSION" Then
-                                InitMenu()
+                                InitMenu(True)
                                 _pointeurEcrans = 0
                                 Menu_Click(lblChoixScenario, e)
                                 Exit Sub
@@ -629,17 +629,17 @@ accespave:
                                     If MessageBoxONYX("Une simulation est en cours. Voulez-vous continuer ?" & vbCr & "(Les données seront sauvegardées)",
                                                 "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                                         EtudeDemarree = False
-                                        InitMenu()
+                                        InitMenu(True)
                                         _pointeurEcrans = 0
                                         Menu_Click(lblChoixScenario, e)
                                     End If
                                 Else
-                                    InitMenu()
+                                    InitMenu(True)
                                     _pointeurEcrans = 0
                                     Menu_Click(lblChoixScenario, e)
                                 End If
                             Else
-                                InitMenu()
+                                InitMenu(True)
                                 _pointeurEcrans = 0
                                 Menu_Click(lblChoixScenario, e)
                             End If

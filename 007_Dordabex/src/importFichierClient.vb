@@ -640,7 +640,7 @@ Public Class importFichierClient
             Application.DoEvents()
             ' A client counts as a duplicate when name, first name and postal code match; a row
             ' that differs only by address is still the same client.
-            Dim dsClient As DataSet = Client.SelectClient(Nothing, Client.eChampsRecherche.Vide, monClient.Nom, monClient.Prenom, Nothing, monClient.CodePostal, False)
+            Dim dsClient As DataSet = Client.SelectClient(Nothing, Client.eChampsRecherche.Aucun, monClient.Nom, monClient.Prenom, Nothing, monClient.CodePostal, False)
             If dsClient.Tables(0).Rows.Count > 0 Then
                 ' Le client existe déja
                 _info.Text += vbCrLf & "  Le client existe déja (" & monClient.Nom & " - " & monClient.Prenom & " - " & monClient.CodePostal & ")"
@@ -754,7 +754,7 @@ Public Class importFichierClient
                         ' cell text.
                         Select Case maquestion.TypeReponse
                             ' Si la question appelle une réponse binaire (Booléenne), il faut la convertir en Oui ou Non
-                            Case Question.eTypeReponse.Booleen
+                            Case Question.eTypeReponse.Oui_Non
                                 ' Only the text FAUX gives Non; any other text, an empty cell
                                 ' included, gives Oui.
                                 Select Case maNouvelleReponse.Libelle
@@ -1034,7 +1034,7 @@ Public Class importFichierClient
                     If Not String.IsNullOrEmpty(pCheminFichierExcel) Then
                         ' ACE 12.0 is used for Excel 2007 and later, Jet 4.0 otherwise.
                         Select Case VersionMsExcel()
-                            Case eVersionMsOffice.EXCEL_2007
+                            Case eVersionMsOffice.v2007
                                 '' Lecture à partir d'Excel 2007
                                 cnx = New OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & pCheminFichierExcel & ";Extended Properties=""Excel 12.0;ReadOnly=true;HDR=" & HDR & ";IMEX=1"";")
                             Case Else

@@ -49,7 +49,7 @@ Partial Public Class ucCalcul
     ''' Runs both when visibility changes and when the control gets focus, so the validation check
     ''' repeats each time the user comes back to this screen.
     ''' </summary>
-    Private Sub visiblechanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged, Me.GotFocus
+    Private Sub ucCalcul_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged, Me.GotFocus
         Try
             If Me.Visible Then
                 ' Resets the progress animation's starting image only while it is stopped, so a

@@ -497,7 +497,7 @@ Partial Public Class ucCalcul
             graph.PaletteCouleurs.Add("#FFF18E00")
             ' A value is used only if the rubric exists, is in the CALCULE state and has results.
             ' Otherwise the bar is plotted as 0.
-            If rubrique IsNot Nothing AndAlso rubrique.etat = ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul.CALCULE AndAlso rubrique.resultats IsNot Nothing Then
+            If rubrique IsNot Nothing AndAlso rubrique.etat = ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul.OK AndAlso rubrique.resultats IsNot Nothing Then
                 graph.ListeDePoints.Add(CDbl(rubrique.resultats("ACTUEL")))
             Else
                 graph.ListeDePoints.Add(0)
@@ -527,7 +527,7 @@ Partial Public Class ucCalcul
         ' The annual need uses the same CALCULE-state test as the annual-retirement bar, with a 0
         ' fallback.
         rubrique = Communs.Communs.monCalculateur.renvoiRubrique(codeRubriqueBesoinAnnuel)
-        If rubrique IsNot Nothing AndAlso rubrique.etat = ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul.CALCULE AndAlso rubrique.resultats IsNot Nothing Then
+        If rubrique IsNot Nothing AndAlso rubrique.etat = ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul.OK AndAlso rubrique.resultats IsNot Nothing Then
             graph.ListeDePoints.Add(CDbl(rubrique.resultats("ACTUEL")))
         Else
             graph.ListeDePoints.Add(0)

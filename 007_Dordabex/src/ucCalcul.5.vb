@@ -125,7 +125,7 @@ Partial Public Class ucCalcul
 
                         ' The label of answer 145 selects the source of net pay. "TNS" reads
                         ' OPTIMUM_Salaire; any other label reads TAB_OptiSAL_Détaillé_SalaireNet1.
-                        Dim AffichageExplication As ZendaTro.DonneesReponses = Communs.monCalculateur.RenvoiReponse(145)
+                        Dim AffichageExplication As ZendaTro.Reponse = Communs.monCalculateur.RenvoiReponse(145)
                         Dim libelle = AffichageExplication.Libelle
                         If CStr(resultat.Item("nomCalcul")) = "ACTUEL" Then
                             ' Unlike the chart coordinates, the dividend and pay amounts stored
@@ -441,7 +441,7 @@ Partial Public Class ucCalcul
             Communs.monCalculateur.ReponsesAuxQuestions(964).Libelle = "Oui"
             ' Only the first study in the returned list is used when the spouse has more than one
             ' retirement diagnostic.
-            Dim listeEtudeConjoint As ArrayList = ZendaTro.Etude.ListeEtude(Communs.ClientEnCours.Conjoint.Code, 0, False, Nothing, Nothing, False, False, False, Nothing, ZendaTro.Etude.eTypeEtude.DiagnosticRetraite, Nothing)
+            Dim listeEtudeConjoint As ArrayList = ZendaTro.Etude.ListeEtude(Communs.ClientEnCours.Conjoint.Code, 0, False, Nothing, Nothing, False, False, False, Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, Nothing)
             If listeEtudeConjoint.Count > 0 Then
                 Dim numeroEtudeConjoint As Integer = CType(listeEtudeConjoint(0), ZendaTro.Etude).Numero
                 Communs.monCalculateur.ReponsesAuxQuestionsConjoint = ZendaTro.Reponse.ListeReponseHT(Communs.ClientEnCours.Conjoint.Code, numeroEtudeConjoint)

@@ -1,6 +1,5 @@
 Imports System.Windows.Forms
 Imports ZendaTro
-Imports Welvovo.Communs
 Imports Welvovo.Model
 Imports Dordabex.Communs.Communs
 Imports Syncfusion.Windows.Forms.Grid

@@ -1,4 +1,5 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.CarrieresPeriodes
 Imports Dordabex.Communs
 Imports System.Data.SqlClient
@@ -325,7 +326,7 @@ Public Class ucCarrierePeriodes
     End Property
     '-------------------------------------------------------------------------
     Public Sub New(Optional ByVal monRegime As Regimes = Nothing,
-                   Optional ByVal MonTypeCarrieres As DorvoTor.etypeCarriere = DorvoTor.etypeCarriere.Acquise,
+                   Optional ByVal MonTypeCarrieres As DorvoTor.etypeCarriere = DorvoTor.etypeCarriere.Passée,
                    Optional ByVal monLibelleOption1 As String = "",
                     Optional ByVal monTypeReponse1 As eTypeOption = eTypeOption.Aucune,
                     Optional ByVal monLibelleOption2 As String = "",
@@ -390,7 +391,7 @@ Public Class ucCarrierePeriodes
 
         ' Only acquired careers get the add button, so future careers cannot gain rows from the
         ' UI.
-        btnAjouterPeriode.Visible = (_typeCarriere = DorvoTor.etypeCarriere.Acquise)
+        btnAjouterPeriode.Visible = (_typeCarriere = DorvoTor.etypeCarriere.Passée)
     End Sub
 
 
@@ -420,12 +421,12 @@ Public Class ucCarrierePeriodes
 
         'charge uniquement les périodes dont l'année de début est inférieure à la l'année Actuelle 
         Select Case _typeCarriere
-            Case DorvoTor.etypeCarriere.Acquise
+            Case DorvoTor.etypeCarriere.Passée
                 ' Loads this client's periods for this scheme whose AnneeDebut is before the
                 ' current year. In 2024, a period starting in 2023 is acquired and one starting in
                 ' 2024 is not.
                 LesPeriodes = maDataTable.Select("Client = '" & Dordabex.Communs.ClientEnCours.Code & "' AND Regime ='" & _leRegime.Code & "' AND AnneeDebut < " & Now.Year)
-            Case DorvoTor.etypeCarriere.Avenir
+            Case DorvoTor.etypeCarriere.Future
                 ' Takes the complementary set, AnneeDebut from the current year on, so the two
                 ' career types never load the same stored period.
                 LesPeriodes = maDataTable.Select("Client = '" & Dordabex.Communs.ClientEnCours.Code & "' AND Regime ='" & _leRegime.Code & "' AND AnneeDebut >= " & Now.Year)
@@ -481,14 +482,14 @@ Public Class ucCarrierePeriodes
 
             ' When the retirement date was changed, the last future period loaded is stretched to
             ' the maximum career year. UnElement still points at the last row filled by the loop.
-            If Dordabex.Communs.DateDepartRetraiteModifiee AndAlso _typeCarriere = DorvoTor.etypeCarriere.Avenir AndAlso Not UnElement Is Nothing Then
+            If Dordabex.Communs.DateDepartRetraiteModifiee AndAlso _typeCarriere = DorvoTor.etypeCarriere.Future AndAlso Not UnElement Is Nothing Then
                 UnElement.DateFin = _annneMaxiCarriere
                 UnElement.tbDate2_LostFocus(Nothing, Nothing)
             End If
-        ElseIf _typeCarriere = DorvoTor.etypeCarriere.Acquise And (LesPeriodes IsNot Nothing Or LesPeriodes.Length = 0) Then
+        ElseIf _typeCarriere = DorvoTor.etypeCarriere.Passée And (LesPeriodes IsNot Nothing Or LesPeriodes.Length = 0) Then
             ' With no acquired period, one blank row is added so there is something to type into.
             ajouterPeriode(RedimmensionneEcran)
-        ElseIf _typeCarriere = DorvoTor.etypeCarriere.Avenir Then
+        ElseIf _typeCarriere = DorvoTor.etypeCarriere.Future Then
             ' A future career with no stored period gets one fixed row, with its delete icon and
             ' the add button hidden.
             ajouterPeriode(RedimmensionneEcran)
@@ -582,11 +583,11 @@ Public Class ucCarrierePeriodes
             ' On supprime de la HT toutes valeurs  correspondant au régime
 
             Select Case _typeCarriere
-                Case DorvoTor.etypeCarriere.Acquise
+                Case DorvoTor.etypeCarriere.Passée
                     ' Uses the same split as ChargerPeriodes, so the periods cleared are the ones
                     ' this control loaded.
                     LesPeriodes = maDataTable.Select("Client = '" & Dordabex.Communs.ClientEnCours.Code & "' AND Regime ='" & _leRegime.Code & "' AND AnneeDebut < " & Now.Year)
-                Case DorvoTor.etypeCarriere.Avenir
+                Case DorvoTor.etypeCarriere.Future
                     LesPeriodes = maDataTable.Select("Client = '" & Dordabex.Communs.ClientEnCours.Code & "' AND Regime ='" & _leRegime.Code & "' AND AnneeDebut >= " & Now.Year)
             End Select
 
@@ -647,7 +648,7 @@ Public Class ucCarrierePeriodes
                     ' Example: acquired rows of 20 quarters with 4 equivalent and 8 quarters with
                     ' 0 equivalent give ValeurTrimestresAcquis 28 and
                     ' ValeurTrimestresEquivalentsPasses 4.
-                    If TypeCarriere = DorvoTor.etypeCarriere.Acquise Then
+                    If TypeCarriere = DorvoTor.etypeCarriere.Passée Then
                         ValeurTrimestresEquivalentsPasses = ValeurTrimestresEquivalentsPasses + UneCarriere.TrimEquivalents
                         ValeurTrimestresAcquis = ValeurTrimestresAcquis + UneCarriere.NbTrimestres
                     Else
@@ -668,7 +669,7 @@ Public Class ucCarrierePeriodes
 
             'Mise à jour de la question des trimestres acquis/à acquérir pour le régime en cours. Remontée sur l'écran.
 
-            If Not _leRegime.QuestionTrimAcquisSynthese Is Nothing AndAlso _typeCarriere = DorvoTor.etypeCarriere.Acquise Then
+            If Not _leRegime.QuestionTrimAcquisSynthese Is Nothing AndAlso _typeCarriere = DorvoTor.etypeCarriere.Passée Then
 
                 ' The answer value is the acquired total computed above, for the current study.
                 MaReponse = New Reponse(_leRegime.QuestionTrimAcquisSynthese.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, ValeurTrimestresAcquis, "", Now, "", False, Nothing)
@@ -690,7 +691,7 @@ Public Class ucCarrierePeriodes
             End If
 
             ' Same rule for the future-quarters answer, using ValeurTrimestresAAcquerir.
-            If Not _leRegime.QuestionTrimAAcquerirSynthese Is Nothing AndAlso _typeCarriere = DorvoTor.etypeCarriere.Avenir Then
+            If Not _leRegime.QuestionTrimAAcquerirSynthese Is Nothing AndAlso _typeCarriere = DorvoTor.etypeCarriere.Future Then
 
                 MaReponse = New Reponse(_leRegime.QuestionTrimAAcquerirSynthese.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, ValeurTrimestresAAcquerir, "", Now, "", False, Nothing)
 
@@ -726,7 +727,7 @@ Public Class ucCarrierePeriodes
             End If
 
             ' The SAM answer is written only for future careers, from the average income.
-            If _typeCarriere = DorvoTor.etypeCarriere.Avenir AndAlso Not _leRegime.QuestionSAMSynthese Is Nothing Then
+            If _typeCarriere = DorvoTor.etypeCarriere.Future AndAlso Not _leRegime.QuestionSAMSynthese Is Nothing Then
                 If Me.LeRegime.Code = "MSA" Then
                     ' For scheme MSA, answer 787 is also set to "0".
                     Call ZendaTro.Dordabex.Fonctions.AffecterValeurAUneReponse(monCalculateur, 787, "0", False, Dordabex.Communs.ClientEnCours.Code, Dordabex.Communs.EtudeCourante.Numero, False)
@@ -1110,7 +1111,7 @@ Public Class ucCarrierePeriodes
 
             ' Acquired careers lose all their rows and get one blank row; future careers keep
             ' their rows but have every field emptied.
-            If Me.TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.Acquise Then
+            If Me.TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.Passée Then
 
                 For Each MonControl As Control In pnlConteneur.Controls
                     ' Rows are recognised by their full type name, so other panel controls, such

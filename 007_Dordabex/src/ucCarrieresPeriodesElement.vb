@@ -1,4 +1,5 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.DorvoTor
 Imports ZendaTro.CarrieresPeriodes
 Imports ZendaTro.Welvovo.Core
@@ -298,7 +299,7 @@ Public Class ucCarrieresPeriodesElement
             ' masked editor, yes/no uses the check box. Any other value leaves visibility
             ' unchanged.
             Select Case Valeur
-                Case eTypeOption.typeEntier
+                Case eTypeOption.Entier
                     tbOption1.Visible = True
                     mtbOption1.Visible = False
                     chkOption1.Visible = False
@@ -314,7 +315,7 @@ Public Class ucCarrieresPeriodesElement
                     tbOption1.Visible = False
                     mtbOption1.Visible = True
                     chkOption1.Visible = False
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     tbOption1.Visible = False
                     mtbOption1.Visible = False
                     chkOption1.Visible = True
@@ -333,7 +334,7 @@ Public Class ucCarrieresPeriodesElement
             ' The answer is read from whichever editor matches the type, so the type must be set
             ' before reading.
             Select Case TypeOption1
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     ' A check box answer becomes the string "True" or "False" through the implicit
                     ' Boolean-to-String conversion, which the setter below accepts back.
                     maReponse = chkOption1.Checked
@@ -346,7 +347,7 @@ Public Class ucCarrieresPeriodesElement
         End Get
         Set(ByVal Valeur As String)
             Select Case TypeOption1
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     ' Only "true" or "false" in any letter case are parsed; any other text
                     ' unchecks the box rather than keeping its old state.
                     If Valeur.ToLower = "true" Or Valeur.ToLower = "false" Then
@@ -360,7 +361,7 @@ Public Class ucCarrieresPeriodesElement
                     If IsDate(Valeur) Then
                         mtbOption1.Text = Valeur
                     End If
-                Case eTypeOption.typeMontant, eTypeOption.typeEntier
+                Case eTypeOption.typeMontant, eTypeOption.Entier
                     ' Non-numeric text is dropped for whole-number and amount options, keeping the
                     ' previous entry; percentage falls to Case Else and takes any text unchecked.
                     If IsNumeric(Valeur) Then
@@ -399,7 +400,7 @@ Public Class ucCarrieresPeriodesElement
             _typeOption2 = Valeur
             ' Same editor selection as TypeOption1, applied to the second option panel.
             Select Case Valeur
-                Case eTypeOption.typeEntier
+                Case eTypeOption.Entier
                     tbOption2.Visible = True
                     mtbOption2.Visible = False
                     chkOption2.Visible = False
@@ -415,7 +416,7 @@ Public Class ucCarrieresPeriodesElement
                     tbOption2.Visible = False
                     mtbOption2.Visible = True
                     chkOption2.Visible = False
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     tbOption2.Visible = False
                     mtbOption2.Visible = False
                     chkOption2.Visible = True
@@ -433,7 +434,7 @@ Public Class ucCarrieresPeriodesElement
             Dim maReponse As String
             ' Same reading rules as ReponseOption1, for the second option.
             Select Case TypeOption2
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     maReponse = chkOption2.Checked
                 Case eTypeOption.typeTempsTrajet
                     maReponse = mtbOption2.Text
@@ -445,7 +446,7 @@ Public Class ucCarrieresPeriodesElement
         Set(ByVal Valeur As String)
             ' Same parsing rules as ReponseOption1's setter, for the second option.
             Select Case TypeOption2
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     If Valeur.ToLower = "true" Or Valeur.ToLower = "false" Then
                         chkOption2.Checked = CBool(Valeur)
                     Else
@@ -455,7 +456,7 @@ Public Class ucCarrieresPeriodesElement
                     If IsDate(Valeur) Then
                         mtbOption2.Text = Valeur
                     End If
-                Case eTypeOption.typeMontant, eTypeOption.typeEntier
+                Case eTypeOption.typeMontant, eTypeOption.Entier
                     If IsNumeric(Valeur) Then
                         tbOption2.Text = Valeur
                     End If
@@ -492,7 +493,7 @@ Public Class ucCarrieresPeriodesElement
             _typeOption3 = Valeur
             ' Same editor selection as TypeOption1, applied to the third option panel.
             Select Case Valeur
-                Case eTypeOption.typeEntier
+                Case eTypeOption.Entier
                     tbOption3.Visible = True
                     mtbOption3.Visible = False
                     chkOption3.Visible = False
@@ -508,7 +509,7 @@ Public Class ucCarrieresPeriodesElement
                     tbOption3.Visible = False
                     mtbOption3.Visible = True
                     chkOption3.Visible = False
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     tbOption3.Visible = False
                     mtbOption3.Visible = False
                     chkOption3.Visible = True
@@ -526,7 +527,7 @@ Public Class ucCarrieresPeriodesElement
             Dim maReponse As String
             ' Same reading rules as ReponseOption1, for the third option.
             Select Case TypeOption3
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     maReponse = chkOption3.Checked
                 Case eTypeOption.typeTempsTrajet
                     maReponse = mtbOption3.Text
@@ -538,7 +539,7 @@ Public Class ucCarrieresPeriodesElement
         Set(ByVal Valeur As String)
             ' Same parsing rules as ReponseOption1's setter, for the third option.
             Select Case TypeOption3
-                Case eTypeOption.typeVaoui_Non
+                Case eTypeOption.Booleen
                     If Valeur.ToLower = "true" Or Valeur.ToLower = "false" Then
                         chkOption3.Checked = CBool(Valeur)
                     Else
@@ -548,7 +549,7 @@ Public Class ucCarrieresPeriodesElement
                     If IsDate(Valeur) Then
                         mtbOption3.Text = Valeur
                     End If
-                Case eTypeOption.typeMontant, eTypeOption.typeEntier
+                Case eTypeOption.typeMontant, eTypeOption.Entier
                     If IsNumeric(Valeur) Then
                         tbOption3.Text = Valeur
                     End If
@@ -714,7 +715,7 @@ Public Class ucCarrieresPeriodesElement
     ''' All optional settings default so a caller can create a bare past-career block; the option
     ''' types default to percentage, which uses the plain text box.
     ''' </summary>
-    Sub New(monConteneur As ucCarrierePeriodes, Optional ByVal monRegime As Regimes = Nothing, Optional ByVal MonTypeCarrieres As etypeCarriere = etypeCarriere.Passee, Optional ByVal monLibelleOption1 As String = "", Optional ByVal monTypeReponse1 As eTypeOption = eTypeOption.typePourcentage, Optional ByVal monLibelleOption2 As String = "", Optional ByVal monTypeReponse2 As eTypeOption = eTypeOption.typePourcentage, Optional ByVal monLibelleOption3 As String = "", Optional ByVal monTypeReponse3 As eTypeOption = eTypeOption.typePourcentage, Optional ByVal maCouleurFond As Integer = 0, Optional ByVal maCouleurPolice As Integer = 0)
+    Sub New(monConteneur As ucCarrierePeriodes, Optional ByVal monRegime As Regimes = Nothing, Optional ByVal MonTypeCarrieres As etypeCarriere = etypeCarriere.Passée, Optional ByVal monLibelleOption1 As String = "", Optional ByVal monTypeReponse1 As eTypeOption = eTypeOption.typePourcentage, Optional ByVal monLibelleOption2 As String = "", Optional ByVal monTypeReponse2 As eTypeOption = eTypeOption.typePourcentage, Optional ByVal monLibelleOption3 As String = "", Optional ByVal monTypeReponse3 As eTypeOption = eTypeOption.typePourcentage, Optional ByVal maCouleurFond As Integer = 0, Optional ByVal maCouleurPolice As Integer = 0)
 
         ' Cet appel est requis par le concepteur.
         Me.InitializeComponent()
@@ -781,7 +782,7 @@ Public Class ucCarrieresPeriodesElement
         End If
         ' Only past-career periods can be deleted by the user; the future-career block has no
         ' delete icon.
-        imgSupprimer.Visible = TypeCarriere = etypeCarriere.Passee
+        imgSupprimer.Visible = TypeCarriere = etypeCarriere.Passée
     End Sub
 
 #Region "Methodes"
@@ -906,7 +907,7 @@ Public Class ucCarrieresPeriodesElement
             ' Percentage and other types are accepted as typed; only whole-number and amount
             ' options are checked.
             Select Case maTypeOption
-                Case eTypeOption.typeEntier
+                Case eTypeOption.Entier
                     If Not String.IsNullOrEmpty(Unchamps.Text) And Not IsNumeric(Unchamps.Text) Then
                         ' On a bad entry the message is shown, the text is selected and focus goes
                         ' back to the box so the user corrects it.
@@ -975,7 +976,7 @@ Public Class ucCarrieresPeriodesElement
                 ' without saving.
                 If CInt(tbDate1.Text) >= _anneeMiniCarriere AndAlso CInt(tbDate1.Text) <= _anneeMaxiCarriere Then
                     Select Case TypeCarriere
-                        Case etypeCarriere.Passee
+                        Case etypeCarriere.Passée
                             If CInt(tbDate1.Text) >= Now.Year Then
                                 MsgBox("L'année saisie ne correspond pas à une carrière passée")
                                 tbDate1.SelectAll()
@@ -1067,7 +1068,7 @@ Public Class ucCarrieresPeriodesElement
                     ' the box and exits without saving.
                     If CInt(tbDate2.Text) >= _anneeMiniCarriere AndAlso CInt(tbDate2.Text) <= _anneeMaxiCarriere Then
                         Select Case TypeCarriere
-                            Case etypeCarriere.Passee
+                            Case etypeCarriere.Passée
                                 If CInt(tbDate2.Text) >= Now.Year Then
                                     MsgBox("L'année saisie ne correspond pas à une carrière passée")
                                     tbDate2.SelectAll()

@@ -1,4 +1,5 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.DorvoTor
 Imports ZendaTro.Welvovo.Core.LoggingManager
 Imports Dordabex.Communs
@@ -137,59 +138,59 @@ Public Class ucChoixEtude
                     ' report picture.
                     If IsNumeric(drs(i).Item("NumeroPicto")) Then
                         Select Case CType(drs(i).Item("NumeroPicto"), Integer)
-                            Case Scenario.eTypePicto.Accueil
+                            Case Scenario.eTypePicto.picto_accueil
                                 pic.Image = My.Resources.picto_accueil
-                            Case Scenario.eTypePicto.Arco
+                            Case Scenario.eTypePicto.picto_arco
                                 pic.Image = My.Resources.picto_arco
-                            Case Scenario.eTypePicto.CalculsGris
+                            Case Scenario.eTypePicto.picto_calc_gris
                                 pic.Image = My.Resources.picto_calc_gris
-                            Case Scenario.eTypePicto.CalculsJaune
+                            Case Scenario.eTypePicto.picto_calc_jaune
                                 pic.Image = My.Resources.picto_calc_jaune
-                            Case Scenario.eTypePicto.CalculsOrange
+                            Case Scenario.eTypePicto.picto_calc_orange
                                 pic.Image = My.Resources.picto_calc_orange
-                            Case Scenario.eTypePicto.CalculsVertClair
+                            Case Scenario.eTypePicto.picto_calc_vert_clair
                                 pic.Image = My.Resources.picto_calc_vert_clair
-                            Case Scenario.eTypePicto.CalculsVertFonce
+                            Case Scenario.eTypePicto.picto_calc_vert_fonce
                                 pic.Image = My.Resources.picto_calc_vert_fonce
-                            Case Scenario.eTypePicto.Courrier
+                            Case Scenario.eTypePicto.picto_courrier
                                 pic.Image = My.Resources.picto_courrier
-                            Case Scenario.eTypePicto.GenererRapport
+                            Case Scenario.eTypePicto.picto_genererrapport
                                 pic.Image = My.Resources.picto_genrerrapport
-                            Case Scenario.eTypePicto.Grille
+                            Case Scenario.eTypePicto.picto_grille
                                 pic.Image = My.Resources.picto_grille
-                            Case Scenario.eTypePicto.PSGris
+                            Case Scenario.eTypePicto.picto_perso_gris
                                 pic.Image = My.Resources.picto_perso_gris
-                            Case Scenario.eTypePicto.IR
+                            Case Scenario.eTypePicto.picto_ir
                                 pic.Image = My.Resources.picto_ir
-                            Case Scenario.eTypePicto.PSJaune
+                            Case Scenario.eTypePicto.picto_perso_jaune
                                 pic.Image = My.Resources.picto_perso_jne
-                            Case Scenario.eTypePicto.Lettre
+                            Case Scenario.eTypePicto.picto_lettre
                                 pic.Image = My.Resources.picto_lettre
-                            Case Scenario.eTypePicto.Net
+                            Case Scenario.eTypePicto.picto_net
                                 pic.Image = My.Resources.picto_net
-                            Case Scenario.eTypePicto.PSOrange
+                            Case Scenario.eTypePicto.picto_perso_orange
                                 pic.Image = My.Resources.picto_perso_orange
-                            Case Scenario.eTypePicto.PSRouge
+                            Case Scenario.eTypePicto.picto_perso_6
                                 pic.Image = My.Resources.picto_perso_6
-                            Case Scenario.eTypePicto.PS
+                            Case Scenario.eTypePicto.picto_ps
                                 pic.Image = My.Resources.picto_ps
-                            Case Scenario.eTypePicto.RAP
+                            Case Scenario.eTypePicto.picto_rap
                                 pic.Image = My.Resources.picto_rap
-                            Case Scenario.eTypePicto.Retraite
+                            Case Scenario.eTypePicto.picto_retraite
                                 pic.Image = My.Resources.picto_retraite
-                            Case Scenario.eTypePicto.Salaire
+                            Case Scenario.eTypePicto.picto_salaire
                                 pic.Image = My.Resources.poictos_salaire
-                            Case Scenario.eTypePicto.Tableau
+                            Case Scenario.eTypePicto.picto_tableau
                                 pic.Image = My.Resources.picto_tableau
-                            Case Scenario.eTypePicto.PSVert
+                            Case Scenario.eTypePicto.picto_perso_vert_clair
                                 pic.Image = My.Resources.picto_perso_vert
-                            Case Scenario.eTypePicto.PSVertFonce
+                            Case Scenario.eTypePicto.picto_perso_vert_fonce
                                 pic.Image = My.Resources.picto_perso_vert_fonce
-                            Case Scenario.eTypePicto.Lettre2
+                            Case Scenario.eTypePicto.picto_edition_orange
                                 pic.Image = My.Resources.picto_edition_orange
-                            Case Scenario.eTypePicto.Etude
+                            Case Scenario.eTypePicto.picto_note_etude
                                 pic.Image = My.Resources.picto_note_etude
-                            Case Scenario.eTypePicto.Verification
+                            Case Scenario.eTypePicto.picto_oeil
                                 pic.Image = My.Resources.picto_oeil
                             Case Else
                                 pic.Image = My.Resources.picto_genrerrapport

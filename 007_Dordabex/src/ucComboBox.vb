@@ -239,7 +239,7 @@ Public Class ucComboBox
 
                         If Me.sonobjet.ReponseParDefaut Is Nothing = False Then
 
-                            If Me.sonobjet.TypeReponseDefaut = ZendaTro.ObjetGraphique.eTypeReponseDefaut.Calcul Then
+                            If Me.sonobjet.TypeReponseDefaut = ZendaTro.ObjetGraphique.eTypeReponseDefaut.Rubrique Then
                                 Dim reponse As String = String.Empty
 
                                 Dim forcerrecalcul As Boolean = Communs.monCalculateur.forcerrecalcul

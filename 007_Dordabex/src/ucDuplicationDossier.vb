@@ -67,7 +67,7 @@ Public Class ucDuplicationDossier
 
         ' Asks for the given study number, of type ETUDE, for the current client; only the first
         ' returned item is kept.
-        Dim listeEtudes As ArrayList = Etude.ListeEtude(ClientEnCours.Code, numEtude, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.ETUDE, Nothing)
+        Dim listeEtudes As ArrayList = Etude.ListeEtude(ClientEnCours.Code, numEtude, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
         If Not listeEtudes Is Nothing AndAlso listeEtudes.Count > 0 Then
             uneEtude = listeEtudes.Item(0)
             ' For example, study 12 labelled Retraite shows "> Etude sélectionnée : 12-", then the
@@ -94,14 +94,14 @@ Public Class ucDuplicationDossier
             ' the client code.
             Dim numeroEtudeAImporter As Integer = uneEtude.Numero
 
-            Dim dtEtudeAImporter As DataSet = Etude.SelectEtude(ClientEnCours.Code, numeroEtudeAImporter, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.ETUDE, Nothing)
+            Dim dtEtudeAImporter As DataSet = Etude.SelectEtude(ClientEnCours.Code, numeroEtudeAImporter, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
 
             ' SelectRelevesCarrieres returns one regime at a time, so the manual career statements
             ' of every regime are merged into a single table.
             Dim dtReleveCarrieresAImporter As New DataSet
             Dim listeRegimes As ArrayList = Regimes.ListeRegimes(Nothing, Nothing, Nothing, False)
             For Each unRegime As Regimes In listeRegimes
-                Dim dataSet As DataSet = ReleveCarriere.SelectRelevesCarrieres(ClientEnCours.Code, unRegime.Code, -1, -1, -1, -1, -1, ClientEnCours.Bdd, -1, numeroEtudeAImporter, ReleveCarriere.eTypeCarriere.MANUEL)
+                Dim dataSet As DataSet = ReleveCarriere.SelectRelevesCarrieres(ClientEnCours.Code, unRegime.Code, -1, -1, -1, -1, -1, ClientEnCours.Bdd, -1, numeroEtudeAImporter, ReleveCarriere.eTypeCarriere.CarrierePassee)
                 If Not dtReleveCarrieresAImporter Is Nothing Then
                     ' The first regime's empty schema clone creates the merged table, and
                     ' ImportRow then copies the values of each regime's rows into it. For example,

@@ -1,5 +1,4 @@
 Imports DevExpress.Xpf.Charts
-Imports DevExpress.XtraCharts
 Imports ZendaTro.Welvovo.Core
 
 ''' <summary>
@@ -920,10 +919,10 @@ Public Class ucGraphCS_PrestationsWPF
                 ' Example: axis maximum 80, PrestationsActuelles 95000, coefficient 1000 gives 95
                 ' > 80, so the line sits at 80 while its title still reads 95.
                 If DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ActualWholeRange.ActualMaxValueInternal < PrestationsActuelles / CoefficientEchelle Then
-                    DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ConstantLinesInFront(0).Value = DirectCast(DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ActualWholeRange.ActualMaxValueInternal, Double)
+                    DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ConstantLinesInFront(0).Value = CType(DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ActualWholeRange.ActualMaxValueInternal, Double)
                     DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ConstantLinesInFront(0).Title.ShowBelowLine = True
                 Else
-                    DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ConstantLinesInFront(0).Value = DirectCast(PrestationsActuelles / CoefficientEchelle, Double)
+                    DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ConstantLinesInFront(0).Value = CType(PrestationsActuelles / CoefficientEchelle, Double)
                     DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ConstantLinesInFront(0).Title.ShowBelowLine = False
                 End If
                 ' ToString("0") rounds to a whole number. Example: 38600 with a coefficient of

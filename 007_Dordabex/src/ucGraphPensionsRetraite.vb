@@ -132,7 +132,7 @@ Public Class ucGraphPensionsRetraite
 
             ' The surcote quarter count is set to 0 before the pension answers are selected
             ' again for the new index.
-            monCalculateur.NbTrimestreSurcote = 0
+            ZendaTro.Dordabex.FonctionsRetraite.NbTrimestreSurcote = 0
 
             ZendaTro.Dordabex.FonctionsRetraite.SelectionnerReponsesPensionsDiagnosticRetraite(monCalculateur, anneeN, indexAgeRetraiteOrigine, False, ClientEnCours.Code, EtudeCourante.Numero, False)
 

@@ -184,7 +184,7 @@ Public Class ucImportExportClient
             If DorvoTor.ProfilCourant.DroitModifRapports OrElse DorvoTor.ProfilCourant.DroitSupprRapports Then
                 ListeEtudes = Etude.ListeEtude(clientEnCours.Code, 0, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.tous, Nothing).ToArray().Cast(Of Etude)().ToList()
             ElseIf DorvoTor.ProfilCourant.DroitModifProjets OrElse DorvoTor.ProfilCourant.DroitSupprProjets Then
-                ListeEtudes = Etude.ListeEtude(clientEnCours.Code, 0, False, True, True, False, False, True, Nothing, Etude.eTypeEtude.etudes, Nothing).ToArray().Cast(Of Etude)().ToList()
+                ListeEtudes = Etude.ListeEtude(clientEnCours.Code, 0, False, True, True, False, False, True, Nothing, Etude.eTypeEtude.DORDABEX, Nothing).ToArray().Cast(Of Etude)().ToList()
             Else
                 ListeEtudes = New List(Of Etude)
             End If
@@ -383,7 +383,7 @@ Public Class ucImportExportClient
                 listeRegime = Regimes.ListeRegimes(Nothing, Nothing, Nothing, False)
                 For Each Etud As Etude In ListeEtudesAExporter
                     For Each leRegime As Regimes In listeRegime
-                        dtEdition = ReleveCarriere.SelectRelevesCarrieres(clientEnCours.Code, leRegime.Code, -1, -1, -1, -1, -1, clientEnCours.Bdd, -1, Etud.Numero, ReleveCarriere.eTypeCarriere.Tous)
+                        dtEdition = ReleveCarriere.SelectRelevesCarrieres(clientEnCours.Code, leRegime.Code, -1, -1, -1, -1, -1, clientEnCours.Bdd, -1, Etud.Numero, ReleveCarriere.eTypeCarriere.LesDeux)
                         If Not dtCarrieresReleves Is Nothing Then
                             If dtCarrieresReleves.Tables.Count = 0 Then dtCarrieresReleves.Tables.Add(dtEdition.Tables(0).Clone())
                             If dtEdition.Tables(0).Rows.Count > 0 Then
@@ -659,7 +659,7 @@ Public Class ucImportExportClient
 
                 ' Inserts an additional empty study of type etudes, dated now, for the imported
                 ' client before the imported studies.
-                Dim nouvelleEtude As Etude = New Etude(codeClient, -1, DateTime.Now, String.Empty, String.Empty, String.Empty, False, False, 0, 0, String.Empty, Nothing, Etude.eTypeEtude.etudes, "")
+                Dim nouvelleEtude As Etude = New Etude(codeClient, -1, DateTime.Now, String.Empty, String.Empty, String.Empty, False, False, 0, 0, String.Empty, Nothing, Etude.eTypeEtude.DORDABEX, "")
                 nouvelleEtude.Insert()
 
                 ' Holds the number of the study just inserted; the child rows of the current
@@ -1160,7 +1160,7 @@ Public Class ucImportExportClient
     ''' </summary>
     Private Sub SauvegardeBaseDeDonnees()
         Try
-            If DorvoTor.ObjFichierConfig.BDPilote = VariablesConstantesOnyx.etypeBaseDonnees.MSAccess Then
+            If DorvoTor.ObjFichierConfig.BDPilote = VariablesConstantesOnyx.etypeBaseDonnees.ACCESS Then
                 Dim cheminBDFichierSource As String = String.Empty
                 Dim cheminBDFichierDestinationMaj As String = String.Empty
 

@@ -1,4 +1,5 @@
 Imports ZendaTro
+Imports Point = System.Drawing.Point
 Imports ZendaTro.Welvovo.Core
 Imports ZendaTro.Dordabex.Calculateur
 Imports ZendaTro.Dordabex.FonctionsRetraite
@@ -436,7 +437,7 @@ Public Class ucOnglets
 
         Try
             ' Does nothing unless the client's birth year makes them a LURA client.
-            If EstClientLURA(FenetrePrincipale.ClientEnCours.DateNaissance.Year) Then
+            If EstClientLURA(ClientEnCours.DateNaissance.Year) Then
                 Dim listeUcCarrierePeriodes As List(Of ucCarrierePeriodes)
                 Dim valeurTrimestresAcquis As Integer
                 Dim valeurTrimestresAAcquerir As Integer

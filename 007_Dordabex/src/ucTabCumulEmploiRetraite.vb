@@ -177,7 +177,7 @@ Public Class ucTabCumulEmploiRetraite
         Catch ex As Exception
             ' Exceptions are logged and not rethrown, so a failed build leaves a partial table and
             ' a partial code list.
-            Welvovo.Core.LoggingManager.LogException(ex, "ucTabCumulEmploiRetraite.AjouteLignesRegimes", Welvovo.Core.LoggingManager.eTypeLogApplication.Dordabex)
+            ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "ucTabCumulEmploiRetraite.AjouteLignesRegimes", ZendaTro.Welvovo.Core.LoggingManager.eTypeLogApplication.Dordabex)
         End Try
 
     End Sub
@@ -350,7 +350,7 @@ Public Class ucTabCumulEmploiRetraite
             End If
 
         Catch ex As Exception
-            Welvovo.Core.LoggingManager.LogException(ex, "ucTabCumulEmploiRetraite.RepositionneQuestions", Welvovo.Core.LoggingManager.eTypeLogApplication.Dordabex)
+            ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "ucTabCumulEmploiRetraite.RepositionneQuestions", ZendaTro.Welvovo.Core.LoggingManager.eTypeLogApplication.Dordabex)
         End Try
 
     End Sub
@@ -579,7 +579,7 @@ Public Class ucTabCumulEmploiRetraite
 
 
         Catch ex As Exception
-            Welvovo.Core.LoggingManager.LogException(ex, "ucTabCumulEmploiRetraite.lnkRecalculer_LinkClicked", Welvovo.Core.LoggingManager.eTypeLogApplication.Dordabex)
+            ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "ucTabCumulEmploiRetraite.lnkRecalculer_LinkClicked", ZendaTro.Welvovo.Core.LoggingManager.eTypeLogApplication.Dordabex)
         End Try
 
     End Sub

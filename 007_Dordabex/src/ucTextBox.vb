@@ -121,14 +121,14 @@ Public Class ucTextBox
                         ' The rubric is computed first so that renvoiRubrique returns an
                         ' up-to-date resultat.
                         Lecteur.calculer(sonobjet.ReponseParDefaut, False, False, True)
-                        reponse = monCalculateur.renvoiRubrique(sonobjet.ReponseParDefaut.codeRubrique).resultat
+                        reponse = monCalculateur.renvoiRubrique(DirectCast(sonobjet.ReponseParDefaut, DonneesRubriques).codeRubrique).resultat
                         ' Only Nothing counts as missing here, so an empty result is written as
                         ' is. genere instead treats an empty result like a missing one.
                         If reponse IsNot Nothing Then
 
 
                             Me.Text = reponse
-                        ElseIf saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere) Then
+                        ElseIf saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre) Then
                             Me.Text = "0"
                         Else
                             Me.Text = String.Empty
@@ -138,16 +138,16 @@ Public Class ucTextBox
                         reponse = String.Empty
                         ' Reference-data defaults are looked up by codeDonnee. Numeric questions
                         ' take valeurNumerique and the others take valeurText.
-                        Dim unedonnee As DonneesReferences = monCalculateur.renvoiDonnee(sonobjet.ReponseParDefaut.codeDonnee)
+                        Dim unedonnee As DonneesReferences = monCalculateur.renvoiDonnee(DirectCast(sonobjet.ReponseParDefaut, DonneesReferences).codeDonnee)
                         If unedonnee IsNot Nothing Then
 
 
-                            If saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere) Then
+                            If saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre) Then
                                 Me.Text = unedonnee.valeurNumerique
                             Else
                                 Me.Text = unedonnee.valeurText
                             End If
-                        ElseIf saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere) Then
+                        ElseIf saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre) Then
                             Me.Text = "0"
                         Else
                             Me.Text = String.Empty
@@ -160,7 +160,7 @@ Public Class ucTextBox
                     If Me.saquestion.CodeQuestion <> "784" AndAlso Me.saquestion.CodeQuestion <> "785" AndAlso Me.saquestion.CodeQuestion <> "786" Then
 
 
-                        If saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere) Then
+                        If saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre) Then
                             Me.Text = "0"
                         Else
 
@@ -340,12 +340,12 @@ Public Class ucTextBox
                         ' Here an empty rubric result is treated like a missing one and replaced
                         ' by "0" or empty.
                         Lecteur.calculer(sonobjet.ReponseParDefaut, False, False, True) 'on utilise alors le isupdate pour récupérer la valeur le la rubrique calculéé
-                        reponse = monCalculateur.renvoiRubrique(sonobjet.ReponseParDefaut.codeRubrique).resultat
+                        reponse = monCalculateur.renvoiRubrique(DirectCast(sonobjet.ReponseParDefaut, DonneesRubriques).codeRubrique).resultat
                         If Not String.IsNullOrEmpty(reponse) Then
 
                             Me.Text = reponse
                         ElseIf saquestion IsNot Nothing Then
-                            If saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere Then
+                            If saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre Then
                                 Me.Text = "0"
                             Else
                                 Me.Text = String.Empty
@@ -354,19 +354,19 @@ Public Class ucTextBox
 
                     Else
                         Dim reponse As String = String.Empty
-                        Dim unedonnee As DonneesReferences = monCalculateur.renvoiDonnee(sonobjet.ReponseParDefaut.codeDonnee)
+                        Dim unedonnee As DonneesReferences = monCalculateur.renvoiDonnee(DirectCast(sonobjet.ReponseParDefaut, DonneesReferences).codeDonnee)
                         If unedonnee IsNot Nothing Then
 
 
                             If saquestion IsNot Nothing Then
-                                If saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere Then
+                                If saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre Then
                                     Me.Text = unedonnee.valeurNumerique
                                 Else
                                     Me.Text = unedonnee.valeurText
                                 End If
                             End If
                         ElseIf saquestion IsNot Nothing Then
-                            If saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere Then
+                            If saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre Then
                                 Me.Text = "0"
                             Else
                                 Me.Text = String.Empty
@@ -375,7 +375,7 @@ Public Class ucTextBox
                         End If
                     End If
                 ElseIf saquestion IsNot Nothing Then
-                    If saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere Then
+                    If saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre Then
                         Me.Text = "0"
                     Else
                         Me.Text = String.Empty
@@ -390,7 +390,7 @@ Public Class ucTextBox
                 ' again. Example: "1234567" becomes "1 234 567" in a French culture, and "#,#"
                 ' rounds any fraction, so 1234.6 gives "1 235".
                 Select Case .TypeReponse
-                    Case Question.eTypeReponse.Numerique_Decimale
+                    Case Question.eTypeReponse.Montant
                         TextAlign = HorizontalAlignment.Right
                         legende = ChrW(8364)
                         ' The "0" branch exists because "#,#" formats zero as an empty string.
@@ -400,14 +400,14 @@ Public Class ucTextBox
                             Me.Text = "0"
                         End If
 
-                    Case Question.eTypeReponse.Numerique_entiere
+                    Case Question.eTypeReponse.Nombre
                         TextAlign = HorizontalAlignment.Right
                         If Not String.IsNullOrEmpty(Me.Text) AndAlso Me.Text <> "0" Then
                             Me.Text = CDbl(Me.Text.Replace(Chr(160), "")).ToString("#,#")
                         Else
                             Me.Text = "0"
                         End If
-                    Case Question.eTypeReponse.Pourcentage_decimal
+                    Case Question.eTypeReponse.Pourcentage
                         ' Percentages keep their text unchanged and only get right alignment and
                         ' the "%" caption.
                         TextAlign = HorizontalAlignment.Right
@@ -449,7 +449,7 @@ Public Class ucTextBox
         If mtb.Parent Is Nothing OrElse mtb.Parent.Parent Is Nothing OrElse mtb.Parent.Parent.Parent Is Nothing OrElse mtb.Parent.Parent.Parent.Parent Is Nothing OrElse mtb.Parent.Parent.Parent.Parent.Name <> "UcFicheClient1" Then
             If e.KeyCode <> Keys.Tab Then
                 If Not String.IsNullOrEmpty(Me.Text) AndAlso Not Me.Text.EndsWith(",") Then
-                    If Information.IsNumeric(Me.Text) AndAlso String.IsNullOrEmpty(Me.TextBox1.Mask) AndAlso Me.Text.Length > 3 Then
+                    If Microsoft.VisualBasic.Information.IsNumeric(Me.Text) AndAlso String.IsNullOrEmpty(Me.TextBox1.Mask) AndAlso Me.Text.Length > 3 Then
                         Dim astuce As Double = CDbl(Me.Text)
                         ' Whole numbers are regrouped at every key. Decimals are regrouped only
                         ' above 999 and keep one fractional digit: 1234,56 shows as "1 234,6". The
@@ -501,7 +501,7 @@ Public Class ucTextBox
 
                     End If
 
-                    If reponsevalide AndAlso saquestion.TypeReponse = Question.eTypeReponse.Numerique_Decimale Or saquestion.TypeReponse = Question.eTypeReponse.Numerique_entiere Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage_decimal Then
+                    If reponsevalide AndAlso saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Nombre Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Then
 
                         reponsevalide = reponsevalide AndAlso isNumeric()
 

@@ -161,7 +161,7 @@ Public Class ucTextBoxDate
             If LaDate = Nothing OrElse (Me.sonobjet.ReponseDefautPrioritaire AndAlso CalculDefaut = True) Then
 
                 If Not Me.sonobjet.ReponseParDefaut Is Nothing Then
-                    If Me.sonobjet.TypeReponseDefaut = ObjetGraphique.eTypeReponseDefaut.DonneeRubrique Then
+                    If Me.sonobjet.TypeReponseDefaut = ObjetGraphique.eTypeReponseDefaut.Rubrique Then
                         Dim resultat As String = String.Empty
                         ' Forced recalculation is switched on only around this CalculRubrique call
                         ' and then restored, so other computations keep their own setting.

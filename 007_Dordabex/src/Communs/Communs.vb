@@ -6,7 +6,7 @@ Imports System.Collections.Generic
 Imports ZendaTro.Welvovo.Core
 
 Namespace Communs
-Public Class Communs
+Public Module Communs
 
 #Region "Editions"
 
@@ -40,61 +40,61 @@ Public Class Communs
 
 #End Region
 
-    Public Shared Version_Dordabexn As String = "3.7.11"
-    Public Shared NomLogicielEnCours As String = "Welvovo"
+    Public Version_Dordabexn As String = "3.7.11"
+    Public NomLogicielEnCours As String = "Welvovo"
     ''' <summary>
     ''' Shared, application-wide state: every field below lives once for the whole process and is
     ''' read and written by any caller, with no locking.
     ''' </summary>
-    Public Shared monLogiciel As New List(Of ObjetGraphique)
+    Public monLogiciel As New List(Of ObjetGraphique)
 
     ''' <summary>
     ''' Default grey for text (RGB 135, 136, 138).
     ''' </summary>
-    Public Shared CouleurDuTexte As Color = Color.FromArgb(135, 136, 138)
-    Public Shared CodeTableauEnCours As String
-    Public Shared CodeOutilEnCours As String
-    Public Shared CouleurLogicielEnCours As eCouleur
-    Public Shared monCalculateur As ZendaTro.Dordabex.Calculateur
-    Public Shared Lecteur As LecteurScenario
-    Public Shared FenetrePrincipale As frmPrincipale
-    Public Shared FenetreChargement As frmChargement
-    Public Shared EtudeSelectionnee As Integer '20040524
-    Public Shared EtudeSelectionneeLibelle As String
-    Public Shared EtudeSelectionneeParente As Integer
-    Public Shared EtudeSelectionneeParenteLibelle As String
-    Public Shared ClientEnCours As Client
-    Public Shared CaisseRetraiteEnCours As RegimesCaisses
+    Public CouleurDuTexte As Color = Color.FromArgb(135, 136, 138)
+    Public CodeTableauEnCours As String
+    Public CodeOutilEnCours As String
+    Public CouleurLogicielEnCours As eCouleur
+    Public monCalculateur As ZendaTro.Dordabex.Calculateur
+    Public Lecteur As LecteurScenario
+    Public FenetrePrincipale As frmPrincipale
+    Public FenetreChargement As frmChargement
+    Public EtudeSelectionnee As Integer '20040524
+    Public EtudeSelectionneeLibelle As String
+    Public EtudeSelectionneeParente As Integer
+    Public EtudeSelectionneeParenteLibelle As String
+    Public ClientEnCours As Client
+    Public CaisseRetraiteEnCours As RegimesCaisses
     ''' <summary>
     ''' WithEvents on a shared field lets Handles clauses in this class follow whichever study is
     ''' assigned here.
     ''' </summary>
-    Public Shared WithEvents EtudeCourante As Etude
+    Public WithEvents EtudeCourante As Etude
 
-    Public Shared EtudeDemarree As Boolean
-    Public Shared mestypereponseliste As DataSet
+    Public EtudeDemarree As Boolean
+    Public mestypereponseliste As DataSet
     ''' <summary>
     ''' These dictionaries and lists are not created here. They stay Nothing until some caller
     ''' assigns them.
     ''' </summary>
-    Public Shared calculok As Dictionary(Of Integer, Boolean)
-    Public Shared EditionsAtteintes As Dictionary(Of Integer, Boolean)
-    Public Shared EcranEnCours As String
+    Public calculok As Dictionary(Of Integer, Boolean)
+    Public EditionsAtteintes As Dictionary(Of Integer, Boolean)
+    Public EcranEnCours As String
 
 
-    Public Shared ecranModifie As Boolean
+    Public ecranModifie As Boolean
 
-    Public Shared Property UtilisateurEnCours As String
+    Public Property UtilisateurEnCours As String
 
-    Public Shared CouleurOutil As Color
-    Public Shared EtudeFlashCourante As String
-    Public Shared alEtudes As ArrayList
-    Public Shared alEtudesFinies As ArrayList
+    Public CouleurOutil As Color
+    Public EtudeFlashCourante As String
+    Public alEtudes As ArrayList
+    Public alEtudesFinies As ArrayList
 
-    Public Shared DateDepartRetraiteModifiee As Boolean
+    Public DateDepartRetraiteModifiee As Boolean
 
-    Public Shared TypeLogiciel As ETypeLogiciel
-    Public Shared TypeEtudeCourante As ETypeEtude
+    Public TypeLogiciel As ETypeLogiciel
+    Public TypeEtudeCourante As ETypeEtude
 
     Public Enum ETypeProductivite
         Aucun
@@ -160,17 +160,17 @@ Public Class Communs
         Public Mois As Integer
     End Structure
 
-    Public Shared tpsDebut As Date
-    Public Shared tps0 As Date
-    Public Shared tps1 As Date
-    Public Shared tps2 As Date
-    Public Shared tps3 As Date
-    Public Shared tps4 As Date
-    Public Shared tps31 As Date
+    Public tpsDebut As Date
+    Public tps0 As Date
+    Public tps1 As Date
+    Public tps2 As Date
+    Public tps3 As Date
+    Public tps4 As Date
+    Public tps31 As Date
 
-    Private Shared _NbAnneesPensionsEtudeEnCours As Integer
+    Private _NbAnneesPensionsEtudeEnCours As Integer
 
-    Public Shared Property NbAnneesPensionsEtudeEnCours() As Integer
+    Public Property NbAnneesPensionsEtudeEnCours() As Integer
         Get
             Return _NbAnneesPensionsEtudeEnCours
         End Get
@@ -179,11 +179,11 @@ Public Class Communs
         End Set
     End Property
 
-    Private Shared _ListeAgesPensions As List(Of String)
+    Private _ListeAgesPensions As List(Of String)
     ''' <summary>
     ''' Liste des Ages, correspondant au nombres d'années de pensions (retraites obligatoires et complémentaires)
     ''' </summary>
-    Public Shared ReadOnly Property ListeAgesPensions As List(Of String)
+    Public ReadOnly Property ListeAgesPensions As List(Of String)
         Get
             ' The list is created on first read, so callers never receive Nothing and can add to
             ' it directly. The same instance is shared until the process ends.
@@ -201,7 +201,7 @@ Public Class Communs
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function InitDordabex() As Boolean
+    Public Function InitDordabex() As Boolean
 
         Try
             ' Global parameters are initialised from the configured parameters path first, because
@@ -291,7 +291,7 @@ Public Class Communs
     ''' <param name="graphics"></param>
     ''' <param name="rect"></param>
     ''' <remarks></remarks>
-    Public Shared Sub FaireApparaitreDegrade(ByVal graphics As Graphics, ByVal rect As Rectangle)
+    Public Sub FaireApparaitreDegrade(ByVal graphics As Graphics, ByVal rect As Rectangle)
         Try
 
             ' The gradient is drawn only when the rectangle has some size. A rectangle with zero
@@ -322,5 +322,5 @@ Public Class Communs
         End Try
     End Sub
 
-End Class
+End Module
 End Namespace

@@ -58,7 +58,7 @@ Module Fonctions
                     ' Only EUROS and POURCENT answers are reformatted, and other types return the
                     ' label unchanged. EUROS always gets the HTML entity, whatever eurosHtml says.
                     Select Case Question.TypeReponse
-                        Case ZendaTro.Question.eTypeReponse.EUROS
+                        Case ZendaTro.Question.eTypeReponse.Montant
                             If nombreDecimales.HasValue Then
                                 ValeurATransmettre = CDbl(ValeurATransmettre).ToString("F" & nombreDecimales.Value)
                             Else
@@ -66,7 +66,7 @@ Module Fonctions
                             End If
                             ValeurATransmettre = ValeurATransmettre & " " & "&#128;"
 
-                        Case ZendaTro.Question.eTypeReponse.POURCENT
+                        Case ZendaTro.Question.eTypeReponse.Pourcentage
 
                             ValeurATransmettre = CDbl(ValeurATransmettre).ToString()
 
@@ -192,7 +192,7 @@ Module Fonctions
                                 Else
                                     ValeurATransmettre = "Non"
                                 End If
-                            Case ZendaTro.DonneesReferences.eNatureDonnee.MEMO
+                            Case ZendaTro.DonneesReferences.eNatureDonnee.Texte
                                 ' MEMO values drop their decimal part without rounding, so "7,9"
                                 ' becomes 7.
                                 If ValeurATransmettre.Contains(",") Then
@@ -276,7 +276,7 @@ Module Fonctions
                                     End If
                                 Case ZendaTro.DonneesReferences.eNatureDonnee.ENTIER
                                     ValeurATransmettre = CInt(ValeurATransmettre).ToString("### ### ###.####")
-                                Case ZendaTro.DonneesReferences.eNatureDonnee.NOMBRE
+                                Case ZendaTro.DonneesReferences.eNatureDonnee.[float]
                                     If nombreDecimales.HasValue Then
                                         ValeurATransmettre = CDbl(ValeurATransmettre).ToString("F" & nombreDecimales.Value)
                                     Else

@@ -50,7 +50,7 @@ Namespace Communs
         ''' <param name="anneeNaissanceClient"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function ObtenirAnneeFinReleveCarriere(ByVal anneeNaissanceClient As Integer, ByVal calculateur As Dordabex.Calculateur) As Integer
+        Public Function ObtenirAnneeFinReleveCarriere(ByVal anneeNaissanceClient As Integer, ByVal calculateur As ZendaTro.Dordabex.Calculateur) As Integer
             ' When answer 765 exists, its label is read as the end year; CInt raises an error if
             ' the label is not numeric.
             If calculateur.ReponsesAuxQuestions.ContainsKey(765) Then
@@ -166,7 +166,7 @@ Namespace Communs
         ''' Recomputes only the display rubriques mapped to codeRegime; id stays empty and is passed
         ''' by reference to CalculRubrique.
         ''' </summary>
-        Public Sub CalculerRubriquesAffichageSAMs(ByVal calculateur As Dordabex.Calculateur, ByVal codeRegime As String, listeCodesRubriquesAffichageSAMs As Dictionary(Of Integer, String))
+        Public Sub CalculerRubriquesAffichageSAMs(ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByVal codeRegime As String, listeCodesRubriquesAffichageSAMs As Dictionary(Of Integer, String))
             Dim id As String = String.Empty
 
             ' The recalculation flag is raised only around this loop, so that these rubriques are
@@ -183,7 +183,7 @@ Namespace Communs
 
 
         'Initialiser les résultats des calculs de SAM
-        Public Sub InitialiserResultatsCalculsSAMsPensions(ByVal calculateur As Dordabex.Calculateur, ByRef listeCodesRubriquesAffichageSAMs As Dictionary(Of Integer, String))
+        Public Sub InitialiserResultatsCalculsSAMsPensions(ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByRef listeCodesRubriquesAffichageSAMs As Dictionary(Of Integer, String))
 
             ' The ByRef parameter is replaced with a new, fully built map, so the caller's
             ' dictionary reference changes.
@@ -213,7 +213,7 @@ Namespace Communs
         ''' the regime being stored, so a rubrique is refreshed only for its own regime. The ByRef
         ''' argument is overwritten and each key must stay unique because Add rejects duplicates.
         ''' </summary>
-        Private Sub ObtenirListeCalculsSAMsPensions(ByVal calculateur As Dordabex.Calculateur, ByRef listeCodesRubriquesAffichageSAMs As Dictionary(Of Integer, String))
+        Private Sub ObtenirListeCalculsSAMsPensions(ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByRef listeCodesRubriquesAffichageSAMs As Dictionary(Of Integer, String))
 
             listeCodesRubriquesAffichageSAMs = New Dictionary(Of Integer, String)
 
@@ -237,7 +237,7 @@ Namespace Communs
         ''' exist and read "OUI" in any letter case, and the year is before 2004. AndAlso checks
         ''' that each key exists before the answer is read.
         ''' </summary>
-        Public Function NecessiteCalculNRCO(ByVal annee As Integer, ByVal calculateur As Dordabex.Calculateur, ByVal codeRegime As String) As Boolean
+        Public Function NecessiteCalculNRCO(ByVal annee As Integer, ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByVal codeRegime As String) As Boolean
             Return codeRegime = "ORGANIC" AndAlso
                 calculateur.ReponsesAuxQuestions.ContainsKey(QuestionEnum.SuiteMafOrganic) AndAlso calculateur.ReponsesAuxQuestions(QuestionEnum.SuiteMafOrganic).Libelle.ToUpper = "OUI" AndAlso
                 calculateur.ReponsesAuxQuestions.ContainsKey(QuestionEnum.RetraiteAnticipeOrganic) AndAlso calculateur.ReponsesAuxQuestions(QuestionEnum.RetraiteAnticipeOrganic).Libelle.ToUpper = "OUI" AndAlso
@@ -280,7 +280,7 @@ Namespace Communs
         ''' listeSalairesAnnuels. The totals are increased and never reset here, so a caller that
         ''' reuses the same variables accumulates across calls.
         ''' </summary>
-        Private Sub ObtenirSommesReleveCarriere(ByVal calculateur As Dordabex.Calculateur, ByVal codeClient As String, ByVal anneeNaissanceClient As Integer, ByVal codeRegime As String, ByVal anneeDebut As Integer, ByVal anneeFin As Integer, ByVal anneeFinReleve As Integer, ByRef totalTrimestres As Integer, ByRef trimestresAutresTotal As Integer, ByRef listeSalairesAnnuels As Dictionary(Of Integer, Double))
+        Private Sub ObtenirSommesReleveCarriere(ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByVal codeClient As String, ByVal anneeNaissanceClient As Integer, ByVal codeRegime As String, ByVal anneeDebut As Integer, ByVal anneeFin As Integer, ByVal anneeFinReleve As Integer, ByRef totalTrimestres As Integer, ByRef trimestresAutresTotal As Integer, ByRef listeSalairesAnnuels As Dictionary(Of Integer, Double))
             Dim trimestresTotaux As Integer = 0
             Dim trimestresAutres As Integer = 0
             Dim trimestresEquivalents As Integer = 0
@@ -319,7 +319,7 @@ Namespace Communs
                     trimestresTotaux = 0
 
                     'Obtention du relevé de carriere de l'année
-                    Dim releveCarriere = ReleveCarriere.ObtenirReleveCarriere(codeClient, codeRegime, Année, EtudeCourante.Numero)
+                    Dim releveCarriere = ZendaTro.ReleveCarriere.ObtenirReleveCarriere(codeClient, codeRegime, Année, EtudeCourante.Numero)
 
                     ' The values are cleared again so that a year with no record for this regime
                     ' adds nothing and carries no figures from the previous year.
@@ -384,7 +384,7 @@ Namespace Communs
         ''' stores it under the LURA regime. The data items must be configured before the loop; a
         ''' missing one raises an exception.
         ''' </summary>
-        Public Sub CalculerSAMsPensions(ByVal calculateur As Dordabex.Calculateur, ByVal regime As Regimes, ByVal anneeNaissanceClient As Integer, ByVal codeClient As String,
+        Public Sub CalculerSAMsPensions(ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByVal regime As Regimes, ByVal anneeNaissanceClient As Integer, ByVal codeClient As String,
                                         anneeFinTauxPlein As Integer, avecRemplissageDesRubriquesAffichage As Boolean, numeroEtude As Integer)
 
             ' These start values are placeholders; the loop sets both years on every pass.
@@ -568,7 +568,7 @@ Namespace Communs
 
         Private Sub AffecterTrimestresAAcquerir(ByVal nombreTrimestreAAffecter As Integer,
                                                 ByVal regime As Regimes,
-                                                ByVal calculateur As Dordabex.Calculateur,
+                                                ByVal calculateur As ZendaTro.Dordabex.Calculateur,
                                                 ByVal codeClient As String,
                                                 ByVal numeroEtude As Integer)
             ' Writes only to regimes in the future regimes list. The count goes to the regime's
@@ -609,7 +609,7 @@ Namespace Communs
         ''' current value, then in the N slot and, for the first year, in ACTUEL. The display
         ''' rubriques are recomputed before their results are copied.
         ''' </summary>
-        Private Sub MemoriserResultatsCalculsSAMsPensions(ByVal calculateur As Dordabex.Calculateur, ByVal regime As Regimes, ByVal nbAnneesPensions As Integer, ByVal numeroDansLaBoucle As Integer,
+        Private Sub MemoriserResultatsCalculsSAMsPensions(ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByVal regime As Regimes, ByVal nbAnneesPensions As Integer, ByVal numeroDansLaBoucle As Integer,
                                           ByVal sam As Double, ByVal nbAnneesPrisesEnCompte As Integer, ByVal listeCodesRubriquesAffichageSAMs As Dictionary(Of Integer, String))
             Dim DR As DonneesRubriqueCalcul
             Dim indice As String
@@ -675,7 +675,7 @@ Namespace Communs
         ''' CalculerSAMsPensions reads this answer on its first pass and imposes it when it differs
         ''' from the computed SAM. Nothing is written when sam has no value.
         ''' </summary>
-        Public Sub MemoriserSAMLURA(ByVal calculateur As Dordabex.Calculateur, ByVal codeClient As String, ByVal numeroEtude As Integer, sam As Double?)
+        Public Sub MemoriserSAMLURA(ByVal calculateur As ZendaTro.Dordabex.Calculateur, ByVal codeClient As String, ByVal numeroEtude As Integer, sam As Double?)
             ' Each code must be present in HtListeRegimes, because its regime is read before its
             ' question is checked.
             Dim regimes As List(Of String) = New List(Of String)({"LURA", "RG", "ORGANIC", "AVA", "SA_MSA"})
@@ -734,7 +734,7 @@ Namespace Communs
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Function CalculerNombreTrimestresMaxDerniereAnnee(calculateur As Dordabex.Calculateur) As Integer
+        Public Function CalculerNombreTrimestresMaxDerniereAnnee(calculateur As ZendaTro.Dordabex.Calculateur) As Integer
             ' A full year of 4 quarters applies unless a departure date answer gives a month.
             Dim nombreTrimEnCours As Integer = 4
             Dim repAnneeEnCoursPourMDA As Reponse = Nothing
@@ -876,7 +876,7 @@ Namespace Communs
             End If
         End Function
 
-        Public Function MinimumContributifDeclenche(ByVal calculateur As Dordabex.Calculateur) As Boolean
+        Public Function MinimumContributifDeclenche(ByVal calculateur As ZendaTro.Dordabex.Calculateur) As Boolean
             ' The minimum counts as triggered only when this rubrique has a non-empty result above
             ' zero.
             Dim idRubrique As Integer = CodeMaquette.A_318727_Minimum_contributif
@@ -887,7 +887,7 @@ Namespace Communs
             Return False
         End Function
 
-        Public Function RegimeGeneralDansSaCarriere(ByVal calculateur As Dordabex.Calculateur) As Boolean
+        Public Function RegimeGeneralDansSaCarriere(ByVal calculateur As ZendaTro.Dordabex.Calculateur) As Boolean
             ' True when either the general-regime career answer or the continuous-career MDA
             ' answer reads "OUI" in any letter case; AndAlso checks that each key exists before
             ' the answer is read.

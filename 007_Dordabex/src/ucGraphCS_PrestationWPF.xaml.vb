@@ -1,0 +1,2 @@
+Public Class ucGraphCS_PrestationWPF
+End Class

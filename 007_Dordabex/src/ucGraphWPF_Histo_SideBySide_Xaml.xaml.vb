@@ -1,0 +1,2 @@
+Public Class ucGraphWPF_Histo_SideBySide_Xaml
+End Class

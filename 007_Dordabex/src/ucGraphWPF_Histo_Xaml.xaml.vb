@@ -1,0 +1,2 @@
+Public Class ucGraphWPF_Histo_Xaml
+End Class

@@ -1,0 +1,2 @@
+Public Class ucGraphXAML_RetExp
+End Class

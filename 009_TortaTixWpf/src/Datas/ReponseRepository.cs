@@ -35,7 +35,7 @@ namespace TortaTix.Wpf.Datas
         public void SupprimerReponses(List<Reponse> reponses, Etude etude)
         {
             // 1. SUPPRIMER =>  Supprimer les réponses actuelles en base
-            var Toremove = Context.Reponse.Where(obj => (int)obj.TypeReponse == (int)Reponse.TypeReponseEnum.Etude && obj.IdEtude == etude.Id && obj.IdClient == etude.IdClient);
+            var Toremove = Context.Reponse.Where(obj => (int)obj.TypeReponse == (int)ETypeReponse.Etude && obj.IdEtude == etude.Id && obj.IdClient == etude.IdClient);
             // RemoveRange runs the query and marks each match Deleted; the rows stay in the
             // database until the context saves.
             Context.Reponse.RemoveRange(Toremove);
@@ -48,7 +48,7 @@ namespace TortaTix.Wpf.Datas
         public void SupprimerReponsesHypothese(Hypothese hypothese)
         {
             // 1. SUPPRIMER =>  Supprimer les réponses actuelles en base
-            var Toremove = Context.Reponse.Where(obj => (int)obj.TypeReponse == (int)Reponse.TypeReponseEnum.Hypothese && ((ReponseHypothese)obj).IdHypothese == hypothese.Id && obj.IdClient == hypothese.IdClient);
+            var Toremove = Context.Reponse.Where(obj => (int)obj.TypeReponse == (int)ETypeReponse.Hypothese && ((ReponseHypothese)obj).IdHypothese == hypothese.Id && obj.IdClient == hypothese.IdClient);
             Context.Reponse.RemoveRange(Toremove);
         }
 
@@ -71,13 +71,13 @@ namespace TortaTix.Wpf.Datas
         /// </summary>
         public List<Reponse> GetLastReponsesEtude(Etude etude)
         {
-            return Context.Reponse.AsNoTracking().Where(obj => (int)obj.TypeReponse == (int)Reponse.TypeReponseEnum.Etude && obj.IdEtude == etude.Id).Select(r => r.Clone()).ToList();
+            return Context.Reponse.AsNoTracking().Where(obj => (int)obj.TypeReponse == (int)ETypeReponse.Etude && obj.IdEtude == etude.Id).Select(r => r.Clone()).ToList();
         }
 
         public List<ReponseHypothese> GetLastReponsesHypothese(Hypothese hypothese)
         {
             // OfType after Clone keeps only the results that are ReponseHypothese.
-            return Context.Reponse.AsNoTracking().Where(obj => (int)obj.TypeReponse == (int)Reponse.TypeReponseEnum.Hypothese && ((ReponseHypothese)obj).IdHypothese == hypothese.Id).Select(r => r.Clone()).OfType<ReponseHypothese>().ToList();
+            return Context.Reponse.AsNoTracking().Where(obj => (int)obj.TypeReponse == (int)ETypeReponse.Hypothese && ((ReponseHypothese)obj).IdHypothese == hypothese.Id).Select(r => r.Clone()).OfType<ReponseHypothese>().ToList();
         }
 
         public List<Reponse> GetReponsesByIdClient(long idClient)

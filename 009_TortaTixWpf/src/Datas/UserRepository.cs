@@ -56,5 +56,10 @@ namespace TortaTix.Wpf.Datas
             return users;
 
         }
+
+        public User RetournerUtilisateurParLogin(string reponseQuestion)
+        {
+            return Context.User.Include(obj => obj.Logiciel).FirstOrDefault(obj => obj.Login == reponseQuestion);
+        }
     }
 }

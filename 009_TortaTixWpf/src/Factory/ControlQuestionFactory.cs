@@ -17,7 +17,6 @@ using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using Welvovo.Model.Entity;
 using Microsoft.ApplicationInsights;
-using DataHelper = Welvovo.Model.Helpers.DataHelper;
 using Choice = Welvovo.Model.Entity.Choice;
 using Types = Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 
@@ -50,7 +49,7 @@ namespace TortaTix.Wpf.Factory
                         // screen), matching GetControlAP's signature.
                         controlQuestion = GetControlAP(_dataService, controlQuestion, question, unEcranQuestion, ordre, total);
                         break;
-                    case EMission.StatutRemuneration:
+                    case EMission.SREM:
                         // Screen codes are compared exactly and case-sensitively, so
                         // "StatutREM_CotDir" and "StatutRem_FiscDir" must match the stored codes
                         // letter for letter; any other screen uses the general pay and status
@@ -105,9 +104,9 @@ namespace TortaTix.Wpf.Factory
 
             switch (question.TypeReponse)
             {
-                case Question.ETypeReponse.Integer:
+                case Question.ETypeReponse.Nombre:
                 case Question.ETypeReponse.Numerique:
-                case Question.ETypeReponse.Monetaire:
+                case Question.ETypeReponse.Montant:
                     // Codes 1978, 562 and 563 get a numeric control without a tab position; every
                     // other number or amount gets an editable SRem text box placed in tab order by
                     // ordre.
@@ -200,9 +199,9 @@ namespace TortaTix.Wpf.Factory
             {
                 // Integer, text and amount answers all become the same editable SRem text box;
                 // Numerique has no case here and takes the default branch.
-                case Question.ETypeReponse.Integer:
+                case Question.ETypeReponse.Nombre:
                 case Question.ETypeReponse.Texte:
-                case Question.ETypeReponse.Monetaire:
+                case Question.ETypeReponse.Montant:
                     controlQuestion = new QuestionTextBoxSRem() { TabIndex = ordre, EstModifiable = true };
                     break;
 
@@ -283,8 +282,8 @@ namespace TortaTix.Wpf.Factory
 
                 switch (question.TypeReponse)
                 {
-                    case Question.ETypeReponse.Integer:
-                    case Question.ETypeReponse.Monetaire:
+                    case Question.ETypeReponse.Nombre:
+                    case Question.ETypeReponse.Montant:
                     case Question.ETypeReponse.Texte:
                         // Integer, amount and text answers become editable SRem text boxes in tab
                         // order; only Numerique gets the numeric control.
@@ -437,9 +436,9 @@ namespace TortaTix.Wpf.Factory
         {
             switch (question.TypeReponse)
             {
-                case Question.ETypeReponse.Integer:
+                case Question.ETypeReponse.Nombre:
                 case Question.ETypeReponse.Texte:
-                case Question.ETypeReponse.Monetaire:
+                case Question.ETypeReponse.Montant:
                 case Question.ETypeReponse.Numerique:
                     switch (ecranQuestions.CodeEcran)
                     {
@@ -462,7 +461,7 @@ namespace TortaTix.Wpf.Factory
                 case Question.ETypeReponse.Tile:
                     controlQuestion = new QuestionTile();
                     break;
-                case Question.ETypeReponse.Date:
+                case Question.ETypeReponse.Jour:
                     controlQuestion = new QuestionDate();
                     break;
                 case Question.ETypeReponse.Liste:
@@ -524,9 +523,9 @@ namespace TortaTix.Wpf.Factory
         {
             switch (question.TypeReponse)
             {
-                case Question.ETypeReponse.Integer:
+                case Question.ETypeReponse.Nombre:
                 case Question.ETypeReponse.Texte:
-                case Question.ETypeReponse.Monetaire:
+                case Question.ETypeReponse.Montant:
                 case Question.ETypeReponse.Numerique:
                     // All text and number answers share one text box placed in tab order by ordre.
                     controlQuestion = new QuestionTextBox() { TabIndex = ordre };

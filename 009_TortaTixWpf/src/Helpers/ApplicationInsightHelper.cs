@@ -20,13 +20,9 @@ using System.Linq;
 using System.Management;
 using System.Reflection;
 using System.Windows;
-using TortaTix.Wpf.Models;
 using System.Web.Services.Description;
 using Welvovo.Model.STATUTREM;
 using Welvovo.Model.Entity;
-using Welvovo.Model.STATUTREM.OptResults;
-using Welvovo.Model.STATUTREM.TypesEnums;
-using TortaTix.Wpf.ViewModels.ProspectionViewModel.Actualisation.ResponseGestion;
 
 namespace TortaTix.Wpf.Helpers
 {
@@ -308,7 +304,7 @@ namespace TortaTix.Wpf.Helpers
         /// Every event gets a processingTime metric, so Metrics.Add throws if the caller already
         /// added that key. Callers in this class pass 0.
         /// </summary>
-        public void TrackEvent(EventTelemetry eventTelemetry, double durationInSec)
+        public void TrackEvent(EventTelemetry eventTelemetry, double durationInSec = 0)
         {
             eventTelemetry.Timestamp = DateTime.Now;
             eventTelemetry.Metrics.Add("processingTime", durationInSec);

@@ -7,21 +7,10 @@
  * computes and appends a result, without saving. Both read the current client from
  * NavigationService.Instance, so a client must be selected before either is called.
  */
-using TortaTix.Wpf.Asserts.JsonFormatter.ContratoFormatter;
-using TortaTix.Wpf.Commons;
-using TortaTix.Wpf.Models;
-using TortaTix.Wpf.Models.Suivi;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.Soap.SalariesMetierReference;
-using TortaTix.Wpf.Soap.StrategieReference;
-using TortaTix.Wpf.ViewModels.AuditPrevoyance;
-using TortaTix.Wpf.ViewModels.GestionFournisseur;
-using TortaTix.Wpf.ViewModels.SalariesViewModel.EditionEtudesSalaries.ResponseGestion;
-using TortaTix.Wpf.ViewModels.TransfertViewModel;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.Representation;
 using Welvovo.Model.Helpers;
 using GalaSoft.MvvmLight;
 using Microsoft.ApplicationInsights.DataContracts;
@@ -35,9 +24,6 @@ using System.Net.Http;
 using System.Runtime.Serialization.Json;
 using System.Threading.Tasks;
 using System.Windows;
-using Welvovo.Model.DisplayMessage;
-using Welvovo.Model.Entity.RetroCession;
-using ConversionHelper = Welvovo.Model.Helpers.ConversionHelper;
 using DateTimeHelper = Welvovo.Model.Helpers.DateTimeHelper;
 
 namespace TortaTix.Wpf.Helpers

@@ -5,7 +5,7 @@ using CommonServiceLocator;
 using TortaTix.Wpf.Messages;
 using Welvovo.Model;
 using Welvovo.Model.Entity;
-using Microsoft.Toolkit.Mvvm.Messaging;
+using CommunityToolkit.Mvvm.Messaging;
 using MvvmDialogs;
 using System;
 using System.Windows;

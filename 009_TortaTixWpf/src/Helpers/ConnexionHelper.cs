@@ -11,7 +11,6 @@ using TortaTix.Wpf.Services;
 using Microsoft.ApplicationInsights.DataContracts;
 using MvvmDialogs;
 using System;
-using Welvovo.Controls.VNext.ControlesUtilisateur.Dialogs.MessageBox;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.Linq;

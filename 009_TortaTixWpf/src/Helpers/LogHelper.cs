@@ -53,6 +53,14 @@ namespace TortaTix.Wpf.Helpers
             log.Warn(message);
         }
 
+        /// <summary>
+        /// Message de mise au point dans le fichier log
+        /// </summary>
+        public static void MessageDebug(string message, TimeSpan? duree = null, string statut = null)
+        {
+            log.Debug(duree.HasValue ? $"{message} ({duree.Value.TotalMilliseconds} ms{(statut == null ? "" : " / " + statut)})" : message);
+        }
+
         public static void MessagePersonnalise(Exception e, string message)
         {
             log.Fatal(message);

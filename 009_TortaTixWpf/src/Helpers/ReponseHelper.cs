@@ -46,7 +46,7 @@ namespace TortaTix.Wpf.Helpers
                     case Question.ETypeReponse.Booleen:
                         return BooleenHelper.GetBooleenOuiNon(reponse.Valeur);
 
-                    case Question.ETypeReponse.Entier:
+                    case Question.ETypeReponse.Nombre:
                         // Integer answers still go through a decimal conversion, so the custom
                         // format keeps up to two decimals and drops trailing zeros; the space in
                         // the pattern is a literal character.
@@ -55,12 +55,12 @@ namespace TortaTix.Wpf.Helpers
                     case Question.ETypeReponse.Texte:
                         return GetReponsesTypeTexte(reponse);
 
-                    case Question.ETypeReponse.Argent:
+                    case Question.ETypeReponse.Montant:
                         // Money answers give the empty span when the value is empty, otherwise the
                         // amount is formatted as currency.
                         return NewMethod(reponse);
 
-                    case Question.ETypeReponse.Date:
+                    case Question.ETypeReponse.Jour:
                         DateTime.TryParse(reponse.Valeur, out DateTime resultDate);
                         return resultDate.ToShortDateString();
 
@@ -94,7 +94,7 @@ namespace TortaTix.Wpf.Helpers
                         // Percentages always show two decimals, and the percent sign is appended
                         // after formatting.
                         return pourcentage.ToString("# ##0.00") + "%";
-                    case Question.ETypeReponse.BooleenOuiNon:
+                    case Question.ETypeReponse.Oui_Non:
                         return BooleenHelper.GetBooleenOuiNon(reponse.Valeur);
                     default:
                         return "<span></span>";

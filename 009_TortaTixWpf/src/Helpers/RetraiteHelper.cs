@@ -22,7 +22,6 @@ using TortaTix.Wpf.Asserts.JsonFormatter;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
 using Client = Welvovo.Model.Entity.Client;
-using LogHelper = Welvovo.Shared.Utils.RIS.LogHelper;
 using Rubrique = Welvovo.Model.Entity.Rubrique;
 
 namespace TortaTix.Wpf.Helpers
@@ -254,7 +253,7 @@ namespace TortaTix.Wpf.Helpers
             {
                 var cheminUrlFormatter = new CalculRetraiteJsonFormatter(
                     etude.Reponses.ToList(),
-                    etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etude: etude);
+                    etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etudeEnCours: etude);
 
                 var moisSuppTpl = await webDataService.CalculerTauxPlein(cheminUrlFormatter);
 
@@ -311,7 +310,7 @@ namespace TortaTix.Wpf.Helpers
             {
                 var cheminUrlFormatter = new CalculRetraiteJsonFormatter(
                     etude.Reponses.ToList(),
-                    etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etude: etude);
+                    etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etudeEnCours: etude);
 
                 return await webService.CalculerDepartLegale(cheminUrlFormatter);
             }
@@ -359,7 +358,7 @@ namespace TortaTix.Wpf.Helpers
 
                 var cheminUrlFormatter = new CalculRetraiteJsonFormatter(
                             etude.Reponses.ToList(),
-                            etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etude: etude);
+                            etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etudeEnCours: etude);
 
 
                 var nbreMoisDepartAnticipe = await webService.CalculerDepartAnticipe(cheminUrlFormatter);
@@ -406,7 +405,7 @@ namespace TortaTix.Wpf.Helpers
 
             var cheminUrlFormatter = new CalculRetraiteJsonFormatter(
                 etude.Reponses.ToList(),
-                etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etude: etude);
+                etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etudeEnCours: etude);
             
             cheminUrlFormatter.LesReponses.Add(reponseRevenu);
             cheminUrlFormatter.LesReponses.Add(reponseAnnee);
@@ -438,7 +437,7 @@ namespace TortaTix.Wpf.Helpers
 
             var cheminUrlFormatter = new CalculRetraiteJsonFormatter(
                 etude.Reponses.ToList(),
-                etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etude: etude);
+                etude.AnneeCarrieres.ToList(), etude.HypotheseEnCours, client, true, dataWebApiService.ValeurValidationTrimestreCotiseFutur, etudeEnCours: etude);
             
             // Only one of the two income answers is non-null, and this branch adds exactly that
             // one.

@@ -45,7 +45,7 @@ namespace TortaTix.Wpf.Helpers
                                 resultat = rubrique.Valeur;
                             }
                             break;
-                        case ETypeResultat.Montant:
+                        case ETypeResultat.Euros:
 
                             if (!string.IsNullOrEmpty(rubrique.Valeur))
                             {
@@ -71,7 +71,7 @@ namespace TortaTix.Wpf.Helpers
                             resultat = ConversionHelper.ConvertStringToInt(rubrique.Valeur).ToString("N0");
 
                             break;
-                        case ETypeResultat.Decimale:
+                        case ETypeResultat.Float:
 
                             resultat = TraiterDecimalesSelonRubriques(rubrique);
 

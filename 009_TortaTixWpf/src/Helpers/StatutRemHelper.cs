@@ -11,26 +11,20 @@
  * steps succeed; the class keeps no state of its own, and everything shared lives on the
  * Situation, Hypothese and EtudeSrem objects passed in.
  */
+using TortaTix.Wpf.Converters;
 using Welvovo.Controls.Base.ControlesUtilisateur;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
-using Welvovo.Controls.Base.ControlesUtilisateur.Tableau;
-using Welvovo.Model.Asserts.JsonOption;
+using Choice = Welvovo.Controls.Base.ControlesUtilisateur.Questions.Choice;
 using Welvovo.Model.Entity;
 using Welvovo.Model.STATUTREM;
-using Welvovo.Model.TABLEAU_DE_BORD;
-using Welvovo.Model.Utils;
 using System.Security.Policy;
 using Welvovo.Shared.Utils.RIS;
 using Welvovo.Windows8AppUtils;
 using TortaTix.Wpf.Asserts.JsonFormatter;
-using TortaTix.Shared.JsonAnswers;
-using TortaTix.Wpf.Messenging;
 using TortaTix.Wpf.Model.STATUTREM;
 using TortaTix.Wpf.Navigation;
-using TortaTix.Wpf.Navigation.NavigationCommand;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
-using DevExpress.Xpf.Editors.Helpers;
 using Microsoft.EntityFrameworkCore;
 using Microsoft.EntityFrameworkCore.ChangeTracking;
 using Microsoft.EntityFrameworkCore.Infrastructure;
@@ -43,7 +37,6 @@ using System.Threading;
 using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Media.Animation;
-using TortaTix.Wpf.UtilsAndHelper;
 
 
 namespace TortaTix.Wpf.Helpers
@@ -432,7 +425,7 @@ namespace TortaTix.Wpf.Helpers
                 if (question.TypeReponse != null)
                     switch (question.TypeReponse.Value)
                     {
-                        case Question.ETypeReponse.CHOIX:
+                        case Question.ETypeReponse.Liste:
                         case Question.ETypeReponse.CHOIXMULTIPLE:
 
                             #region Gérer le controle Combobox dans l'écran Statut Rem
@@ -482,12 +475,12 @@ namespace TortaTix.Wpf.Helpers
                             break;
                         // Plain numeric text answers are shown exactly as stored, with no suffix
                         // added.
-                        case Question.ETypeReponse.ENTIER:
-                        case Question.ETypeReponse.REEL:
-                        case Question.ETypeReponse.PERCENT:
+                        case Question.ETypeReponse.Nombre:
+                        case Question.ETypeReponse.Numerique:
+                        case Question.ETypeReponse.Pourcentage:
                             ((QuestionTextBoxSRem) controlQuestion).Result = reponse.Valeur;
                             break;
-                        case Question.ETypeReponse.NUMERIQUE:
+                        case Question.ETypeReponse.Montant:
 
                             #region Gérer le controle TextBoxValeurMonetaire dans l'écran StatutRem
                             // Parsed once for every numeric code, including codes that never use
@@ -550,7 +543,7 @@ namespace TortaTix.Wpf.Helpers
                             #endregion
 
                             break;
-                        case Question.ETypeReponse.BOOLEEN:
+                        case Question.ETypeReponse.Booleen:
 
                             // On the "StatutRem_FiscDir" screen a boolean is a checkbox that takes
                             // the raw value. On other screens it is a choice list matched with
@@ -564,7 +557,7 @@ namespace TortaTix.Wpf.Helpers
                                     .FirstOrDefault(p => p.IdChoice == int.Parse(reponse.Valeur));
                             break;
 
-                        case Question.ETypeReponse.OUINON:
+                        case Question.ETypeReponse.Oui_Non:
 
                             // Codes 630 and 631 are toggle switches on every screen. On
                             // "StatutREM_CotDir" other yes/no questions are checkboxes, and
@@ -579,7 +572,7 @@ namespace TortaTix.Wpf.Helpers
                                     .FirstOrDefault(p => p.IdChoice == int.Parse(reponse.Valeur));
                             break;
 
-                        case Question.ETypeReponse.BOOLEENSWITCH:
+                        case Question.ETypeReponse.Switch:
 
                             ((QuestionToggleSwitch) controlQuestion).Result = reponse.Valeur;
                             break;

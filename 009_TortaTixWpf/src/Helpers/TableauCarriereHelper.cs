@@ -761,7 +761,7 @@ namespace TortaTix.Wpf.Helpers
         /// revenusAnnuel is used. VerifierAssietteMinimale is called on the line as a side effect
         /// and may change its fields, while the returned value stays the income-based count.
         /// </summary>
-        public static int CalculerTrimestres(AnneeCarriere anneeCarriere, double revenusAnnuel, Dictionary<int, double> ValeursValidationTrimestreCotise, Etude etudeEnCours = null, double? revenusGroupesCalculs = null)
+        public static int CalculerTrimestres(this AnneeCarriere anneeCarriere, double revenusAnnuel, Dictionary<int, double> ValeursValidationTrimestreCotise, Etude etudeEnCours = null, double? revenusGroupesCalculs = null)
         {
             int nbTrimMaxAnneeLURA = 4;
 

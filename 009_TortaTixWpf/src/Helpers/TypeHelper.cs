@@ -17,7 +17,7 @@ namespace TortaTix.Wpf.Helpers
 
             switch (missionId)
             {
-                case EMission.BilanRetraiteSimplifie :
+                case EMission.RetraiteExpress :
                     typeEtude = typeof(BilanRetraite);
                     break;
 

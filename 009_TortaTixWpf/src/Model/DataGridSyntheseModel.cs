@@ -2,7 +2,7 @@
  * Holds one row of a study synthesis grid: its hypothesis, departure date and age, total net
  * amount, liquidation rate, bonus-malus and intermediate report cells.
  */
-using static TortaTix.Wpf.Model.DataGridSynthese;
+using TortaTix.Wpf.Model.DataGridSynthese;
 using Welvovo.Model.Entity;
 
 namespace TortaTix.Wpf.Model

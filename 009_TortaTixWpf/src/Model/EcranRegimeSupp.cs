@@ -10,7 +10,7 @@
 using System.Collections.Generic;
 using Welvovo.Model.CustomListView;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.ContratSupp;
+using static Welvovo.Model.Entity.ContratSupp;
 using GalaSoft.MvvmLight;
 
 namespace TortaTix.Wpf.Model

@@ -629,7 +629,7 @@ namespace TortaTix.Wpf.Navigation
         /// false, SetContent may dispose it. Returns false only when the current page refuses to be
         /// left.
         /// </summary>
-        public bool Navigate(Type contentType, object param, bool stack, bool isNewHypothese = false)
+        public bool Navigate(Type contentType, object param, bool stack = true, bool isNewHypothese = false)
         {
             // These header updates run before the CanNavigate check. A null param clears
             // ComplementaryTitle. A Client sets it to a space plus first and last name, so Prenom
@@ -724,7 +724,7 @@ namespace TortaTix.Wpf.Navigation
         /// </summary>
         public void GoHome()
         {
-            if (_user.Role == ERole.Administrateur || _user.Role == ERole.UtilisateurSimple) //Administrateur ou Collaborateur
+            if (_user.Role == ERole.Admin || _user.Role == ERole.User) //Administrateur ou Collaborateur
                 Navigate(typeof(AccueilVNext), null, false);
         }
 
@@ -760,7 +760,7 @@ namespace TortaTix.Wpf.Navigation
                     // Tells the studies list it is hosted in the popup before the popup loads its
                     // view models.
                     ViewModelLocator.ListeEtudeVM.Context = ETypeContext.Popup;
-                    Instance.ShowPopupVNext("Données signalétiques et familiales", itemsContent, 955, 750, client: client);
+                    Instance.ShowPopupVNext("Données signalétiques et familiales", itemsContent, 955, 750, Item: client);
                 }
                 timer.Stop();
                 // ShowPopupVNext blocks until the popup closes, so the elapsed seconds recorded
@@ -787,12 +787,12 @@ namespace TortaTix.Wpf.Navigation
         /// </summary>
         public void GoClients(string param)
         {
-            if (_user.Role == ERole.UtilisateurSimple || _user.Role == ERole.Administrateur) //Collaborateur ou Administrateur
+            if (_user.Role == ERole.User || _user.Role == ERole.Admin) //Collaborateur ou Administrateur
                 Navigate(typeof(Clients), param, true);
         }
         public void GoEtudes()
         {
-            if (_user.Role == ERole.UtilisateurSimple || _user.Role == ERole.Administrateur) //Collaborateur ou Administrateur
+            if (_user.Role == ERole.User || _user.Role == ERole.Admin) //Collaborateur ou Administrateur
                 Navigate(typeof(Etudes), null, true);
         }
         /// <summary>
@@ -802,9 +802,9 @@ namespace TortaTix.Wpf.Navigation
         /// </summary>
         public async Task GoSettings()
         {
-            if (_user.Role == ERole.Administrateur || _user.Role == ERole.Visiteur || _user.Role == ERole.NonDefini)
+            if (_user.Role == ERole.Admin || _user.Role == ERole.Visiteur || _user.Role == ERole.NonDefini)
                 Navigate(typeof(Settings), _user, false);
-            if (_user.Role == ERole.UtilisateurSimple)
+            if (_user.Role == ERole.User)
             {
                 Navigate(typeof(Settings), _user, true);
                 var user = Instance.GetUser();

@@ -680,5 +680,29 @@ namespace TortaTix.Wpf.Properties {
                 this["Dordabex"] = value;
             }
         }
+        
+        [global::System.Configuration.UserScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("/api/StrategieRetraite/CalculerHypotheses")]
+        public string StrategieRetraiteCalculerHypotheses {
+            get {
+                return ((string)(this["StrategieRetraiteCalculerHypotheses"]));
+            }
+            set {
+                this["StrategieRetraiteCalculerHypotheses"] = value;
+            }
+        }
+        
+        [global::System.Configuration.UserScopedSettingAttribute()]
+        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+        [global::System.Configuration.DefaultSettingValueAttribute("api/StrategieRetraite/ValiderRubriquesAdoptePremiere")]
+        public string ValiderRubriquesAdoptePremiere {
+            get {
+                return ((string)(this["ValiderRubriquesAdoptePremiere"]));
+            }
+            set {
+                this["ValiderRubriquesAdoptePremiere"] = value;
+            }
+        }
     }
 }

@@ -7,9 +7,7 @@
  */
 using TortaTix.Wpf.Model;
 using TortaTix.Wpf.Model.Authentification;
-using TortaTix.Wpf.Tools;
 using TortaTix.Wpf.Asserts.JsonFormatter;
-using TortaTix.Wpf.EtudesSRemWebApi;
 using TortaTix.Wpf.siteWelvovo;
 
 using Welvovo.Model;
@@ -24,7 +22,6 @@ using System.Net.Sockets;
 using System.Threading;
 using System.Threading.Tasks;
 using Welvovo.Model.CalculPointsArccoAgirc;
-using Welvovo.Model.RetraiteFr;
 using Welvovo.Model.STATUTREM;
 using System.Windows;
 using System.Security.Cryptography;

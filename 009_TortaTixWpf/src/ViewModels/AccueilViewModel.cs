@@ -9,7 +9,9 @@
  * report file, and the commands start external tools or show modal dialogs. Each dialog is wrapped
  * in a ChangeWindowOpacity and ResetWindowOpacity pair on the shared main window view model.
  */
+using TortaTix.Wpf.Views.Windows;
 using System;
+using TortaTix.Wpf.Extensions;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
@@ -24,10 +26,10 @@ using System.Xml;
 using System.Xml.Linq;
 using System.Xml.Serialization;
 using DevExpress.Mvvm.Native;
-using TortaTix.Wpf.Extensions;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Properties;
+using Settings = TortaTix.Wpf.Properties.Settings;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using TortaTix.Wpf.Views.Pages;
@@ -41,7 +43,7 @@ using Welvovo.Model.Focus;
 using Welvovo.Model.STATUTREM;
 using GalaSoft.MvvmLight;
 using Microsoft.ApplicationInsights.DataContracts;
-using Microsoft.Toolkit.Mvvm.Input;
+using CommunityToolkit.Mvvm.Input;
 using MvvmDialogs;
 
 namespace TortaTix.Wpf.ViewModels;
@@ -836,7 +838,7 @@ public class AccueilViewModel : NavigationViewModel
 		{
 			return;
 		}
-		MainWindowViewModel mainWindowViewModel = ViewModelLocator.MainWindowVM;
+		MainViewModel mainWindowViewModel = ViewModelLocator.MainWindowVM;
 		mainWindowViewModel.ChangeWindowOpacity();
 		switch (listViewItem.TypeObject)
 		{
@@ -943,11 +945,11 @@ public class AccueilViewModel : NavigationViewModel
 					EtudeSrem etudeSREM = new EtudeSrem().ConvertiEtudeEnEtudeSREM(etudeEnCours);
 					Application.Current.Dispatcher.Invoke(delegate
 					{
-						NavigationService.Instance.Navigate(typeof(StatutRem), etudeSREM, byKeyboard: true);
+						NavigationService.Instance.Navigate(typeof(StatutRem), etudeSREM, stack: true);
 					});
 					break;
 				}
-			case EMission.RetraiteSociale:
+			case EMission.SR:
 				// If every hypothesis has results, the results page opens. Otherwise BilanRetraite
 				// opens on the first uncomputed hypothesis. For example, with three hypotheses of
 				// which two are computed, BilanRetraite opens on the one without results.
@@ -964,7 +966,7 @@ public class AccueilViewModel : NavigationViewModel
 						NavigationService.Instance.ClientEnCours = _dataService.ListeClientsWithEtudes[((CollectionsReponsesEtAnneeCarrieres)etudeEnCours).IdClient];
 						Application.Current.Dispatcher.Invoke(delegate
 						{
-							NavigationService.Instance.Navigate(typeof(ResultatEtude), etudeEnCours, byKeyboard: true);
+							NavigationService.Instance.Navigate(typeof(ResultatEtude), etudeEnCours, stack: true);
 						});
 					}
 					else
@@ -972,7 +974,7 @@ public class AccueilViewModel : NavigationViewModel
 						etudeEnCours.HypotheseEnCours = etudeEnCours.Hypothese.FirstOrDefault((Hypothese hyp) => hyp.ResultatHypothese.Count == 0);
 						Application.Current.Dispatcher.Invoke(delegate
 						{
-							NavigationService.Instance.Navigate(typeof(BilanRetraite), etudeEnCours, byKeyboard: true);
+							NavigationService.Instance.Navigate(typeof(BilanRetraite), etudeEnCours, stack: true);
 						});
 					}
 				}
@@ -981,14 +983,14 @@ public class AccueilViewModel : NavigationViewModel
 					// A retirement study with no hypotheses goes straight to BilanRetraite.
 					Application.Current.Dispatcher.Invoke(delegate
 					{
-						NavigationService.Instance.Navigate(typeof(BilanRetraite), etudeEnCours, byKeyboard: true);
+						NavigationService.Instance.Navigate(typeof(BilanRetraite), etudeEnCours, stack: true);
 					});
 				}
 				break;
 			case EMission.PlatefomeExpert:
 				Application.Current.Dispatcher.Invoke(delegate
 				{
-					NavigationService.Instance.Navigate(typeof(AuditPrevoyance), etudeEnCours, byKeyboard: true);
+					NavigationService.Instance.Navigate(typeof(AuditPrevoyance), etudeEnCours, stack: true);
 				});
 				break;
 		}
@@ -1167,7 +1169,7 @@ public class AccueilViewModel : NavigationViewModel
 	private void VerifDocumentOfLogiciel(Logiciel logiciel, int nbreLimiteDeRapports)
 	{
 		List<Document> lstDocuments = _dataService.GetAllDocuments();
-		List<Etude> listeEtudes = _dataService.GetEtudes(all: false).ToList();
+		List<Etude> listeEtudes = _dataService.GetEtudes(false).ToList();
 		lstDocuments.ForEach(delegate (Document doc)
 		{
 			// GetValueOrDefault yields 0 for a document with no study. The HasValue check stops
@@ -1268,7 +1270,7 @@ public class AccueilViewModel : NavigationViewModel
 	{
 		return missionType switch
 		{
-			EMission.RetraiteSociale => ViewModelLocator.GenerationDocumentVM, 
+			EMission.SR => ViewModelLocator.GenerationDocumentVM, 
 			EMission.PlatefomeExpert => ViewModelLocator.APGenerationDocumentVM, 
 			_ => null, 
 		};
@@ -1499,7 +1501,7 @@ public class AccueilViewModel : NavigationViewModel
 		User user = NavigationService.Instance.GetUser();
 		switch (mission)
 		{
-			case EMission.RetraiteSociale:
+			case EMission.SR:
 				VerifyLogicielLimitation(user, "Stratégie retraite");
 				break;
 			case EMission.PlatefomeExpert:
@@ -1666,7 +1668,7 @@ public class AccueilViewModel : NavigationViewModel
 		App.InsightHelper.TrackPageView(new PageViewTelemetry("Accueil"));
 		// Leaving a mission context: a new study starts only after ExecuteListClientsCommand sets
 		// a mission.
-		NavigationService.Instance.MissionCourante = EMission.Undefined;
+		NavigationService.Instance.MissionCourante = EMission.Indetermine;
 		GetInfos();
 		GetFocus();
 		ListeClients = new ObservableCollection<Client>(_dataService.ListeClientsWithEtudes.Values);
@@ -1737,13 +1739,13 @@ public class AccueilViewModel : NavigationViewModel
 		list.Add(new ListeAOngletItem
 		{
 			ListName = "Dernières études",
-			ListTypeObject = ListeAOngletItem.ETypeListObject.Etudes,
+			ListTypeObject = ListeAOngletItem.ETypeListObject.ETUDE,
 			ListItems = listOfEtude.ToList()
 		});
 		list.Add(new ListeAOngletItem
 		{
 			ListName = "Derniers rapports",
-			ListTypeObject = ListeAOngletItem.ETypeListObject.Rapports,
+			ListTypeObject = ListeAOngletItem.ETypeListObject.RAPPORT,
 			ListItems = listOfRapport.ToList()
 		});
 		ListOfList = list;
@@ -1818,7 +1820,7 @@ public class AccueilViewModel : NavigationViewModel
 			// A retirement study with no results but with a type-2 document whose name contains
 			// "RapportZoomRis" is labelled as a career zoom. Any other study uses its mission's
 			// DisplayAttribute description.
-			if (flag && missionId == EMission.RetraiteSociale && listeRapports.Any((Document rap) => rap.IdEtude == etude.Id && rap.NomDocument.Contains("RapportZoomRis") && rap.TypeDoc == 2))
+			if (flag && missionId == EMission.SR && listeRapports.Any((Document rap) => rap.IdEtude == etude.Id && rap.NomDocument.Contains("RapportZoomRis") && rap.TypeDoc == 2))
 			{
 				textMiddle = "Zoom Carrière";
 				VisibilityIconeRIS = Visibility.Visible;
@@ -1827,7 +1829,7 @@ public class AccueilViewModel : NavigationViewModel
 			{
 				// Each EMission value reaching this point needs a DisplayAttribute with a
 				// Description.
-				textMiddle = missionId.GetAttribute<DisplayAttribute>().Description;
+				textMiddle = missionId.GetAttributeDescription<DisplayAttribute>().Description;
 			}
 			string iconeMiddle = string.Empty;
 			switch (missionId)
@@ -1835,7 +1837,7 @@ public class AccueilViewModel : NavigationViewModel
 				case EMission.PlatefomeExpert:
 					iconeMiddle = "\ue2bc";
 					break;
-				case EMission.RetraiteSociale:
+				case EMission.SR:
 					iconeMiddle = "\uf277";
 					break;
 				case EMission.SREM:

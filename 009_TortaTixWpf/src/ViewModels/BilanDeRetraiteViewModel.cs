@@ -7,6 +7,7 @@
  * step reports 100. It then sets the shell title, client tile and icon, and always closes the
  * loading popup.
  */
+using TortaTix.Wpf.Views.Pages;
 using GalaSoft.MvvmLight.Messaging;
 using System;
 using System.Collections.Generic;
@@ -17,16 +18,14 @@ using System.Windows.Media;
 using TortaTix.Wpf.Asserts.JsonFormatter;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Messages;
-using TortaTix.Wpf.Models;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.Views.UserControls;
 using Welvovo.Controls.Base.Extensions;
 using Welvovo.Model.Entity;
-using Syncfusion.Windows.Tools.Controls;
 using Microsoft.ApplicationInsights.DataContracts;
-using Microsoft.Toolkit.Mvvm.Input;
+using CommunityToolkit.Mvvm.Input;
 using MvvmDialogs;
 
 namespace TortaTix.Wpf.ViewModels
@@ -179,7 +178,7 @@ namespace TortaTix.Wpf.ViewModels
                 // The title and client name are set only when the client has a surname.
                 if (clientEnCours.Nom != null)
                 {
-                    Title = EMission.RETRAITE.GetDescription();
+                    Title = EMission.SR.GetDescription();
                     ComplementaryTitle = clientEnCours.Prenom + " " + clientEnCours.Nom;
                 }
 

@@ -6,6 +6,7 @@
  * results page. Every failure or cancellation becomes a message string that NavigateLoaded shows.
  * Reset cancels a running call through the shared cancellation source.
  */
+using TortaTix.Wpf.Views.Pages;
 using System;
 using System.Linq;
 using System.Threading;
@@ -19,11 +20,10 @@ using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.Views.UserControls;
 using Welvovo.Model.Entity;
 using Welvovo.Model.Helpers;
-using Welvovo.Model.Properties;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Ioc;
 using Microsoft.ApplicationInsights.DataContracts;
-using Microsoft.Toolkit.Mvvm.DependencyInjection;
+using CommunityToolkit.Mvvm.DependencyInjection;
 using MvvmDialogs;
 using Newtonsoft.Json;
 

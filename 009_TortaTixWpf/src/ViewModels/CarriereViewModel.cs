@@ -15,13 +15,10 @@ using DevExpress.Mvvm.Native;
 using TortaTix.Wpf.Asserts;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
-using TortaTix.Wpf.Reporting;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.Views.UserControls;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Enums;
-using Welvovo.Model.Enums.MessagesCarriere;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;
 using Microsoft.ApplicationInsights.DataContracts;
@@ -262,7 +259,7 @@ namespace TortaTix.Wpf.ViewModels
 
             // Restricted users are those with Pack Office but without Standard. A user holding
             // both falls into the else branch: the banner is hidden and the button enabled.
-            if (logicielsUtilisateur.Any(log => log.CodeLogiciel == (long)LogicielEnum.PACK_OFFICE /*Pack Office*/) && !logicielsUtilisateur.Any(log => log.CodeLogiciel == (long)LogicielEnum.STANDARD) /*standard*/)
+            if (logicielsUtilisateur.Any(log => log.CodeLogiciel == (long)ELogiciel.ZoomCarriere /*Pack Office*/) && !logicielsUtilisateur.Any(log => log.CodeLogiciel == (long)ELogiciel.StrategieRetraite) /*standard*/)
             {
                 NavigationService.Instance.VersionZoomVisibility = Visibility.Visible;
                 IsEnabledBttnDonneesComp = false;

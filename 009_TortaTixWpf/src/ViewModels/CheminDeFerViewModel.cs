@@ -11,7 +11,6 @@
 using TortaTix.Wpf.Asserts.MVVMExtension;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
-using TortaTix.Wpf.ViewModels.ResultatVM;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Command;
 using MvvmDialogs;
@@ -191,7 +190,7 @@ namespace TortaTix.Wpf.ViewModels
         /// <param name="previousName"></param>
         /// <param name="nextName"></param>
         protected void RegisterViewModel(NavigationFrameViewModel<T> viewModel, bool isReadOnly, string stepName,
-            string previousName, string nextName)
+            string previousName = null, string nextName = null)
         {
             try
             {

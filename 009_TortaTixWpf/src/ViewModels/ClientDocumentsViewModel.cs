@@ -266,7 +266,7 @@ namespace TortaTix.Wpf.ViewModels
                         try
                         {
                             string extension = Path.GetExtension(path);
-                            ETypesDeDocument typeDoc = ETypesDeDocument.Inconnu;
+                            ETypesDeDocument typeDoc = ETypesDeDocument.TypeInconnu;
 
                             // The extension is compared exactly as written, so only the listed
                             // forms set a type and any other extension keeps Inconnu. For example,
@@ -274,27 +274,27 @@ namespace TortaTix.Wpf.ViewModels
                             switch (extension)
                             {
                                 case ".pdf":
-                                    typeDoc = ETypesDeDocument.PDF;
+                                    typeDoc = ETypesDeDocument.TypePdfComp;
                                     break;
 
                                 case ".docx":
-                                    typeDoc = ETypesDeDocument.WORD;
+                                    typeDoc = ETypesDeDocument.TypeWordComp;
                                     break;
 
                                 case ".xlsx":
-                                    typeDoc = ETypesDeDocument.EXCEL;
+                                    typeDoc = ETypesDeDocument.TypeExcel;
                                     break;
 
                                 case ".csv":
-                                    typeDoc = ETypesDeDocument.CSV;
+                                    typeDoc = ETypesDeDocument.TypeCsv;
                                     break;
 
                                 case ".html":
-                                    typeDoc = ETypesDeDocument.HTML;
+                                    typeDoc = ETypesDeDocument.TypeHtmlComp;
                                     break;
 
                                 case ".rtf":
-                                    typeDoc = ETypesDeDocument.RTF;
+                                    typeDoc = ETypesDeDocument.TypeRtfComp;
                                     break;
                             }
 
@@ -372,16 +372,16 @@ namespace TortaTix.Wpf.ViewModels
             // Reloads the record by Id so the type check uses stored data. If its name contains
             // ".pdf" but the type differs, the type is set to PDF and saved before opening.
             Document document = _dataService.GetDocument(attachedDocument.Id);
-            if ((document.NomDocument.Contains(".pdf")) && (document.TypeDoc != (int)ETypesDeDocument.PDF))
+            if ((document.NomDocument.Contains(".pdf")) && (document.TypeDoc != (int)ETypesDeDocument.TypePdfComp))
             {
-                document.TypeDoc = (int)ETypesDeDocument.PDF;
+                document.TypeDoc = (int)ETypesDeDocument.TypePdfComp;
                 _dataService.SauvegarderDocument(document);
             }
 
             // HTML-type documents are rebuilt from the embedded report template through the
             // document service, using the study and document types from the reloaded record. Every
             // other type opens the stored path with the program the system associates with it.
-            if (document.TypeDoc == (int)ETypesDeDocument.HTML)
+            if (document.TypeDoc == (int)ETypesDeDocument.TypeHtmlComp)
             {
                 string modele = "TortaTix.Wpf.Rapports.Rapport.html";
 

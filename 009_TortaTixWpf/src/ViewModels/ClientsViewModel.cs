@@ -8,6 +8,7 @@
  * application dispatcher. Export writes a JSON file of the client plus copies of its documents,
  * zips them next to the chosen file, then deletes the loose files.
  */
+using TortaTix.Wpf.Views.Pages;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Model.ListViewGroup;
 using TortaTix.Wpf.Navigation;
@@ -19,7 +20,7 @@ using Welvovo.Controls.Base.ToolBar;
 using Welvovo.Model.CustomListView;
 using Welvovo.Model.Entity;
 using Microsoft.ApplicationInsights.DataContracts;
-using Microsoft.Toolkit.Mvvm.Input;
+using CommunityToolkit.Mvvm.Input;
 using Microsoft.Win32;
 using MvvmDialogs;
 using Newtonsoft.Json;
@@ -185,7 +186,7 @@ namespace TortaTix.Wpf.ViewModels
                         IsBusy = true;
                     });
 
-                NavigationService.Instance.MissionCourante = EMission.NonDefini;
+                NavigationService.Instance.MissionCourante = EMission.Indetermine;
 
                 // RemplirListe runs off the UI thread, which is why ConstruireList wraps each
                 // change to the bound groups in Dispatcher.Invoke.
@@ -728,11 +729,11 @@ namespace TortaTix.Wpf.ViewModels
                                 missionString = "Stratégie Retraite";
                                 break;
 
-                            case EMission.StatutRem:
+                            case EMission.SREM:
                                 missionString = "Statut REM";
                                 break;
 
-                            case EMission.AuditPrevoyance:
+                            case EMission.AP:
                                 missionString = "Audit Prévoyance";
                                 break;
                         }
@@ -777,6 +778,11 @@ namespace TortaTix.Wpf.ViewModels
                             !string.IsNullOrEmpty(cl.Prenom) &&
                             cl.Prenom.ToUpper().Contains(searchText.ToUpper())));
             ConstruireList(resultat);
+        }
+
+        public override void ExecuteCreerCommand()
+        {
+            NavigationService.Instance.GoFicheClient(_dataService, false, new Client());
         }
 
         /// <summary>

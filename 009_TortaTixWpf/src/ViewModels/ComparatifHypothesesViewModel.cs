@@ -3,7 +3,6 @@
  * NavigationViewModel.
  */
 using TortaTix.Wpf.Asserts.MVVMExtension;
-using TortaTix.Wpf.ViewModels.ResultatVM;
 using GalaSoft.MvvmLight.Command;
 using System.Windows;
 

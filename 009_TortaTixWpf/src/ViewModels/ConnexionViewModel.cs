@@ -2,7 +2,6 @@
  * Hosts the Login and Support tabs on the connection page, registering each child view model under
  * its `ESousPages` name. A page view is tracked on each navigation.
  */
-using TortaTix.Wpf.Enumerations;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;

@@ -12,6 +12,7 @@
  */
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
+using QuestionChoice = Welvovo.Controls.Base.ControlesUtilisateur.Questions.QuestionChoice;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Command;
 using GalaSoft.MvvmLight.Messaging;
@@ -1064,7 +1065,7 @@ namespace TortaTix.Wpf.ViewModels
                 // The client birth date must have a value. A null result skips the texts and the
                 // saving but still shows the result area.
                 var resultat = await aps.SendHypothesisCalculationDataAsync(calculRetraiteJsonFormatter, client.DateDeNaissance.Value,
-                                                Item.HypotheseEnCours.DateDebutHypothese);
+                                                Item.HypotheseEnCours.DateDebutHypothese, null, default);
 
                 // si pas d'erreur , on regarde le resultat et on récupère la preco et la ou les limites
                 if (resultat != null)

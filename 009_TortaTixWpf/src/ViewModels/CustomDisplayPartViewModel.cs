@@ -8,7 +8,6 @@ using System.ComponentModel;
 using System.Runtime.CompilerServices;
 using TortaTix.Wpf.Views.UserControls;
 using ToastNotifications.Core;
-using ToastNotifications.Messages;
 
 namespace TortaTix.Wpf.ViewModels
 {

@@ -235,13 +235,13 @@ namespace TortaTix.Wpf.ViewModels
             };
             // Built after VerificationsUser, so the items reflect the Logiciel list just rebuilt
             // from the CRM products rather than the one the user was opened with.
-            ListItemsCheckBox = SelectedUser.Logiciel.ToList().LogicielListToCheckBoxItemList();
-            // Any role other than User.ERole.Wordpress counts as admin. Setting true runs the
+            ListItemsCheckBox = ListConversionHelper.LogicielListToCheckBoxItemList(SelectedUser.Logiciel.ToList());
+            // Any role other than User.ERole.User counts as admin. Setting true runs the
             // IsCheckedAdmin setter, which writes User.ERole.Admin into SelectedUser.Role, so any
             // other non-Wordpress role is rewritten as Admin at this point.
-            IsCheckedAdmin = SelectedUser.Role != User.ERole.Wordpress;
+            IsCheckedAdmin = SelectedUser.Role != User.ERole.User;
             // Kept opposite to the admin flag. When this becomes true, its setter writes
-            // User.ERole.Wordpress into the role.
+            // User.ERole.User into the role.
             IsCheckedUser = !IsCheckedAdmin;
             // The setter writes back into SelectedUser.Mdp. SaveUser later compares that value
             // with the snapshot to choose the last save argument.
@@ -251,7 +251,7 @@ namespace TortaTix.Wpf.ViewModels
             var user = NavigationService.Instance.GetUser();
             // A session whose role is Wordpress gets false here. A true value also switches
             // VisibilityInRead on through the IsNotInRead setter.
-            IsNotInRead = user.Role != User.ERole.Wordpress;
+            IsNotInRead = user.Role != User.ERole.User;
         }
 
         /// <summary>
@@ -365,7 +365,7 @@ namespace TortaTix.Wpf.ViewModels
                 SelectedUser.Logiciel.Clear();
                 // Maps each ELogiciel value to its CRM product id; the product ids returned by the
                 // CRM are looked up by value.
-                Dictionary<ELogiciel, string> LogicielsWithProductId = _crmService.GetDictionaryELogiciel_ProductId();
+                var LogicielsWithProductId = _crmService.GetDictionaryELogiciel_ProductId();
                 foreach (ProductRecords product in products)
                 {
                     // The Any guard keeps the following First calls from throwing on unknown ids.
@@ -2700,7 +2700,7 @@ namespace TortaTix.Wpf.ViewModels
                 {
                     // Requires a non-null SelectedUser; the same role decides read-only mode for a
                     // session user in Init.
-                    SelectedUser.Role = User.ERole.Wordpress;
+                    SelectedUser.Role = User.ERole.User;
                 }
 
                 RaisePropertyChanged(IsCheckedUserPropertyName);

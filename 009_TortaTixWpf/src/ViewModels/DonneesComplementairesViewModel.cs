@@ -381,7 +381,7 @@ namespace TortaTix.Wpf.ViewModels
             // computed, so it can collapse empty steps and pick the first visible one. The
             // computation is started here without being awaited.
             EcranQuestionsViewModel<Etude>.ConditionAffichageChangedEvent += DonneesComplementairesViewModel_ConditionAffichageChangedEvent;
-            CalculerConditionsAffichage().ConfigureAwait(false);
+            CalculerConditionsAffichage(null).ConfigureAwait(false);
 
             AllStepItems = stepItems;
             
@@ -492,7 +492,7 @@ namespace TortaTix.Wpf.ViewModels
         {
             if (!IsReadOnly)
             {
-                var resultat = _dataService.SauvegarderEtude(Item);
+                var resultat = _dataService.SauvegarderEtude(Item, true, true);
                 if (resultat)
                 {
                     _notificationService.Show(string.Empty, "La sauvegarde de l'étude a été effectuée.", "/TortaTix;component/images/information.png");

@@ -7,6 +7,7 @@
  * view. SauvegarderClient saves only when IsValid passes, and it is called by the save command, by
  * the new-study command and on navigating away.
  */
+using TortaTix.Wpf.Views.Windows;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -22,7 +23,6 @@ using Welvovo.Controls.VNext.ControlesUtilisateur.Boutons;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Command;
 using MvvmDialogs;
-using View.Dialogs;
 using TortaTix.Wpf.Services.Interfaces;
 
 namespace TortaTix.Wpf.ViewModels
@@ -92,7 +92,7 @@ namespace TortaTix.Wpf.ViewModels
             // gives AP true and the others false, so Emission becomes ActesPremier. A user with
             // codes 1 and 8 sets no override and keeps MissionCourante.
             if (SR && !AP && !SRem)
-                Emission = EMission.Retraite;
+                Emission = EMission.SR;
 
             if (AP && !SR && !SRem)
                 Emission = EMission.ActesPremier;
@@ -103,7 +103,7 @@ namespace TortaTix.Wpf.ViewModels
             // opens the choice dialog and returns, leaving ContinuerCommand to the dialog.
             switch (Emission)
             {
-                case EMission.Retraite:
+                case EMission.SR:
                     ViewModelLocator.PopUpChoixEtudeVM.IsCheckedSR = true;
                     break;
                 case EMission.ActesPremier:
@@ -112,7 +112,7 @@ namespace TortaTix.Wpf.ViewModels
                 case EMission.SeminaireRem:
                     ViewModelLocator.PopUpChoixEtudeVM.IsCheckedSRem = true;
                     break;
-                case EMission.Aucun:
+                case EMission.Indetermine:
                     var ModalVM = ViewModelLocator.ModalVM;
                     var choixEtudeVM = ViewModelLocator.PopUpChoixEtudeVM;
                     // In this branch the chooser gets the in-memory Item, which replaces the
@@ -398,8 +398,8 @@ namespace TortaTix.Wpf.ViewModels
                 isCheckedMadame = value;
                 if (isCheckedMadame)
                 {
-                    Item.Genre = EGenre.Feminin;
-                    Item.Titre = ETitre.Madame;
+                    Item.Genre = EGenre.Femme;
+                    Item.Titre = ETitre.Mme;
                 }
                 RaisePropertyChanged(IsCheckedMadamePropertyName);
             }
@@ -425,8 +425,8 @@ namespace TortaTix.Wpf.ViewModels
                 _isCheckedMonsieur = value;
                 if (_isCheckedMonsieur)
                 {
-                    Item.Genre = EGenre.Masculin;
-                    Item.Titre = ETitre.Monsieur;
+                    Item.Genre = EGenre.Homme;
+                    Item.Titre = ETitre.Mr;
                 }
                 RaisePropertyChanged(IsCheckedMonsieurPropertyName);
             }
@@ -848,7 +848,7 @@ namespace TortaTix.Wpf.ViewModels
                 {
                     if (situation.GetDescription() == value)
                     {
-                        if (situation == ESituationMatrimoniale.Concubin || situation == ESituationMatrimoniale.PACS)
+                        if (situation == ESituationMatrimoniale.Concubin || situation == ESituationMatrimoniale.Pacsé)
 
                         {
                             VisibilityDateConjoint = Visibility.Visible;
@@ -1205,7 +1205,7 @@ namespace TortaTix.Wpf.ViewModels
 
             // Single, divorced or widowed clients need no partner birth date; every other status
             // requires one before now.
-            if (Item.SituationMatrimoniale == ESituationMatrimoniale.Celibataire || Item.SituationMatrimoniale==ESituationMatrimoniale.Divorce || Item.SituationMatrimoniale == ESituationMatrimoniale.Veuve)
+            if (Item.SituationMatrimoniale == ESituationMatrimoniale.Seul || Item.SituationMatrimoniale==ESituationMatrimoniale.Divorcé || Item.SituationMatrimoniale == ESituationMatrimoniale.Veuf)
                  IsValidDateNaissanceConjoint = true;                   
             else
                 IsValidDateNaissanceConjoint = (Item.DateDeNaissanceConjoint != null && Item.DateDeNaissanceConjoint > DateTime.MinValue && Item.DateDeNaissanceConjoint < DateTime.Now);
@@ -1230,12 +1230,12 @@ namespace TortaTix.Wpf.ViewModels
 
             // Sets the title radio buttons from the stored Titre. Any other title leaves both
             // flags as they were.
-            if (Item.Titre == ETitre.Monsieur)
+            if (Item.Titre == ETitre.Mr)
             {
                 IsCheckedMadame = false;
                 IsCheckedMonsieur = true;
             }
-            if (Item.Titre == ETitre.Madame)
+            if (Item.Titre == ETitre.Mme)
             {
                 IsCheckedMonsieur = false;
                 IsCheckedMadame = true;
@@ -1287,7 +1287,7 @@ namespace TortaTix.Wpf.ViewModels
             IsValidSituationMatrimoniale = Item.SituationMatrimoniale != null;
             IsValidTitre = Item.Titre != null;
 
-            if (Item.SituationMatrimoniale == ESituationMatrimoniale.Celibataire || Item.SituationMatrimoniale == ESituationMatrimoniale.Divorce || Item.SituationMatrimoniale == ESituationMatrimoniale.Veuve)
+            if (Item.SituationMatrimoniale == ESituationMatrimoniale.Seul || Item.SituationMatrimoniale == ESituationMatrimoniale.Divorcé || Item.SituationMatrimoniale == ESituationMatrimoniale.Veuf)
                 IsValidDateNaissanceConjoint = true;
             else
                 IsValidDateNaissanceConjoint = (Item.DateDeNaissanceConjoint != null && Item.DateDeNaissanceConjoint > DateTime.MinValue && Item.DateDeNaissanceConjoint < DateTime.Now);

@@ -134,11 +134,11 @@ namespace TortaTix.Wpf.ViewModels
                     // the earliest DateDernierCalcul. For calc dates 1 March and 5 March, the 1
                     // March hypothesis is chosen.
                     etude.HypotheseEnCours = etude.Hypothese.OrderByDescending(obj => obj.DateDernierCalcul).LastOrDefault();
-                    if (etude.MissionId == EMission.Retraite)
+                    if (etude.MissionId == EMission.SR)
                         NavigationService.Instance.Navigate(typeof(ResultatEtude), etude, true, false);
-                    if (etude.MissionId == EMission.PrevoyanceInd)
+                    if (etude.MissionId == EMission.AP)
                         NavigationService.Instance.Navigate(typeof(AuditPrevoyance), etude, true, false);
-                    if (etude.MissionId == EMission.StatutRem)
+                    if (etude.MissionId == EMission.SREM)
                     {
                         // StatutRem needs its report table loaded from the data service before
                         // conversion to EtudeSrem; the converted object, not the Etude, is passed
@@ -159,17 +159,17 @@ namespace TortaTix.Wpf.ViewModels
 
                     switch (etude.MissionId)
                     {
-                        case EMission.Retraite:
+                        case EMission.SR:
                             NavigationService.Instance.Navigate(typeof(BilanRetraite), etude, true, false);
                             break;
-                        case EMission.PrevoyanceInd:
+                        case EMission.AP:
                             // The study is reloaded with its children, and the earliest-calculated
                             // hypothesis then replaces whatever was picked just above.
                             etude = _dataService.GetEtudeChildrens(etude);
                             etude.HypotheseEnCours = etude.Hypothese.OrderByDescending(obj => obj.DateDernierCalcul).LastOrDefault();
                             NavigationService.Instance.Navigate(typeof(AuditPrevoyance), etude, true, false);
                             break;
-                        case EMission.StatutRem:
+                        case EMission.SREM:
                             etude.TableauRapports = _dataService.GetTableauRapportByIdEtude(etude.Id);
                             EtudeSrem etudeSrem = new EtudeSrem().ConvertiEtudeEnEtudeSREM(etude);
                             // Only this branch marshals the navigation onto the UI dispatcher.
@@ -180,7 +180,7 @@ namespace TortaTix.Wpf.ViewModels
                             break;
                         default:
                             // Any other mission maps to its page type through GetTypeEtude.
-                            NavigationService.Instance.Navigate(etude.MissionId.GetTypeEtude(), etude, true, false);
+                            NavigationService.Instance.Navigate(TypeHelper.GetTypeEtude(etude.MissionId), etude, true, false);
                             break;
                     }
                 }
@@ -193,6 +193,19 @@ namespace TortaTix.Wpf.ViewModels
             {
                 _dialogService.ShowMessageBox(this, "Le logiciel qui permet d'ouvrir et de modifier cette étude, ne semble pas être disponible. Vérifiez dans les paramètres qu'il a bien été activé, sinon veuillez contacter l'assistance Welvovo.");
             }
+        }
+
+        // L'écran des études n'ouvre ni ne supprime une étude seule et n'exporte rien.
+        public override void ExecuteModifierEtudeCommand(Etude etude)
+        {
+        }
+
+        public override void ExecuteSupprimerEtudeCommand(Etude etude)
+        {
+        }
+
+        public override void ExecuteExporterCommand(ContentItem contentItem)
+        {
         }
 
         public override void ExecuteCreerCommand()
@@ -345,7 +358,7 @@ namespace TortaTix.Wpf.ViewModels
             // Toolbar actions left by the previous page are cleared, then replaced by just the
             // search box.
             NavigationService.Instance.ToolBarActions?.Clear();
-            NavigationService.Instance.ToolBarActionsVisibility = Visibility.Hidden;
+            NavigationService.Instance.ToolBarActionsVisibility = (int)Visibility.Hidden;
             NavigationService.Instance.ToolBarActions = new List<ActionBaseType> { toolBarSearchElement };
             NavigationService.Instance.TitreMarginLeft = new Thickness(80, 30, 0, 0);
             NavigationService.Instance.TuileFicheClientVisibility = Visibility.Collapsed;

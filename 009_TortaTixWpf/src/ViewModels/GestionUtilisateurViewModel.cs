@@ -22,8 +22,6 @@ namespace TortaTix.Wpf.ViewModels
 	using Welvovo.Controls.Base.ToolBar;
 	using Welvovo.FontWelvovo;
 	using GalaSoft.MvvmLight.Command;
-	using Welvovo.Controls.VNext.Models;
-	using Welvovo.Controls.VNext.Navigation;
 	using Welvovo.Controls.VNext.ControlesUtilisateur.Models;
 	using Welvovo.Model.CustomListView;
 	using System.Collections.ObjectModel;
@@ -31,12 +29,9 @@ namespace TortaTix.Wpf.ViewModels
 	using Welvovo.Model.DocumentModels;
 	using MvvmDialogs;
 	using System.Windows;
-	using Welvovo.Model.Parameters;
 	using TortaTix.Wpf.Navigation;
-	using Welvovo.Common.Helpers;
 	using Microsoft.ApplicationInsights.DataContracts;
 
-	using Infrastructure;
     
     #endregion
     
@@ -1220,7 +1215,7 @@ namespace TortaTix.Wpf.ViewModels
                                                                                   {
                                                                                       // Rebuilds the list straight from the database with
                                                                                       // the same role filter as RefreshListUsers.
-                                                                                      ListOfUsers = new ObservableCollection<User>(_dataService.GetUsers().Where(u => u.Role != User.ERole.ADMINISTRATEUR));
+                                                                                      ListOfUsers = new ObservableCollection<User>(_dataService.GetUsers().Where(u => u.Role != User.ERole.Admin));
                                                                                   }));
 
         #endregion
@@ -1269,7 +1264,7 @@ namespace TortaTix.Wpf.ViewModels
 
                 // Every role except those not listed, for example COMMERCIAL, sees the button for
                 // adding a user.
-                if (ConnectedUser.Role == User.ERole.ADMINISTRATEUR || ConnectedUser.Role == User.ERole.UTILISATEUR || ConnectedUser.Role == User.ERole.OEM)
+                if (ConnectedUser.Role == User.ERole.Admin || ConnectedUser.Role == User.ERole.User || ConnectedUser.Role == User.ERole.OEM)
                 {
                     AddUserVisibility = Visibility.Visible;
                 }
@@ -1289,9 +1284,9 @@ namespace TortaTix.Wpf.ViewModels
 
                 // The search box is hidden for administrators and shown for every other role.
                 NavigationService.Instance.TextBoxSearchVisibility =
-                    ConnectedUser.Role == User.ERole.ADMINISTRATEUR ? Visibility.Collapsed : Visibility.Visible;
+                    ConnectedUser.Role == User.ERole.Admin ? Visibility.Collapsed : Visibility.Visible;
                 NavigationService.Instance.ButtonRecupClientVisibility = Visibility.Collapsed;
-                VisibilityMsgAdmin = ConnectedUser.Role == User.ERole.ADMINISTRATEUR ? Visibility.Visible : Visibility.Collapsed;
+                VisibilityMsgAdmin = ConnectedUser.Role == User.ERole.Admin ? Visibility.Visible : Visibility.Collapsed;
                 VisibilityRetourListeUtilisateurs = ConnectedUser.Role == User.ERole.COMMERCIAL ? Visibility.Collapsed : Visibility.Visible;
                 AddVisibility = ConnectedUser.Role == User.ERole.COMMERCIAL ? Visibility.Collapsed : Visibility.Visible;
 
@@ -1325,7 +1320,7 @@ namespace TortaTix.Wpf.ViewModels
         public void RefreshListUsers()
         {
             ObservableCollection<User> listUser =
-                new ObservableCollection<User>(_dataService.GetUsers().Where(u => u.Role != User.ERole.ADMINISTRATEUR));
+                new ObservableCollection<User>(_dataService.GetUsers().Where(u => u.Role != User.ERole.Admin));
 
             foreach (var user in listUser)
             {
@@ -1494,7 +1489,7 @@ namespace TortaTix.Wpf.ViewModels
             else
             {
                 SelectedUser.IdRaldavia = userRaldaviaSaved.id;
-                _dataService.SauvegarderUser(SelectedUser);
+                _dataService.SauvegarderUser(SelectedUser, false);
             }
         }
 

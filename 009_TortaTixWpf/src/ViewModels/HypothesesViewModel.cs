@@ -21,16 +21,13 @@ using System.Windows.Input;
 using TortaTix.Wpf.Asserts.JsonFormatter;
 using TortaTix.Wpf.Datas.Core;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Properties.Localization;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
-using TortaTix.Wpf.ViewModels.Common.Layers;
 using TortaTix.Wpf.Views.UserControls;
 using TortaTix.Wpf.Views.Windows;
 using Welvovo.Controls.Base.Extensions;
 using Welvovo.Model;
-using Welvovo.Model.Constants;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Command;
 using Microsoft.ApplicationInsights.DataContracts;
@@ -824,7 +821,7 @@ namespace TortaTix.Wpf.ViewModels
                                                                                                           // years across all scheme groups. These four schemes
                                                                                                           // are passed as a separate list, and the window
                                                                                                           // reference is handed over as well.
-                                                                                                          ViewModelLocator.SaisieExpressRdCVM.Init(Item, allowedTypeCarriere: ETypeCarriere.Future, allowedGroupeRegime: EGroupeRegimes.AllRegimes, new List<Regime>{ _dataService.GetRegime("SA_MSA"), _dataService.GetRegime("RACHAT_TX"), _dataService.GetRegime("AF"), _dataService.GetRegime("MSA_CP") }, window: saisieExpress);
+                                                                                                          ViewModelLocator.SaisieExpressRdCVM.Init(Item, ETypeCarriere.Future, EGroupeRegimes.All, new List<Regime>{ _dataService.GetRegime("SA_MSA"), _dataService.GetRegime("RACHAT_TX"), _dataService.GetRegime("AF"), _dataService.GetRegime("MSA_CP") }, null, saisieExpress);
 
                                                                                                           saisieExpress.WindowStartupLocation = WindowStartupLocation.CenterScreen;
                                                                                                           // ShowDialog blocks until the entry window closes,
@@ -879,7 +876,7 @@ namespace TortaTix.Wpf.ViewModels
                                                                                                    // DuplicateAnneeCarriereSuivante is appended as a
                                                                                                    // new entry, and the whole timeline is then
                                                                                                    // recomputed.
-                                                                                                   Item.HypotheseEnCours.AnneeCarrieres.Add(anneeCarriereToDuplicate.DuplicateAnneeCarriereSuivante());
+                                                                                                   Item.HypotheseEnCours.AnneeCarrieres.Add(anneeCarriereToDuplicate.DuplicateAnneeCarriereSuivante(null));
                                                                                                    RecalculsApresModifRdc(true);
                                                                                                }
                                                                                            }
@@ -1055,7 +1052,7 @@ namespace TortaTix.Wpf.ViewModels
                         // entry sets the flag.
                         if (anneeCarriereToUpdate.Annee == Item.HypotheseEnCours.DateDebutHypothese.Year)
                         {
-                            AnneeCarriere copieAnneeCarriereForcript = anneeCarriereToUpdate.DuplicateAnneeCarriereSuivante();
+                            AnneeCarriere copieAnneeCarriereForcript = anneeCarriereToUpdate.DuplicateAnneeCarriereSuivante(null);
                             copieAnneeCarriereForcript.Annee -= 1;
                             copieAnneeCarriereForcript.EstTrimestresSaisieManuelle = trimSaisieManuel;
                             CalculerTrimestresFuturs(copieAnneeCarriereForcript);
@@ -1444,7 +1441,7 @@ namespace TortaTix.Wpf.ViewModels
                 Item.Hypothese = new ObservableCollection<Hypothese>();
             }
             //Récupère les régimes
-            var allowedRegimes = _dataService.GetRegimeList(EGroupeRegimes.AllRegimes);
+            var allowedRegimes = _dataService.GetRegimeList(EGroupeRegimes.All);
             // Except with the given comparer removes the entries equal to SA_MSA, RACHAT_TX and
             // AF, and also drops duplicates from the result.
             Regimes = new List<Regime>(allowedRegimes.Except(new List<Regime>() { _dataService.GetRegime("SA_MSA")
@@ -1867,7 +1864,7 @@ namespace TortaTix.Wpf.ViewModels
                     if (Item.HypotheseEnCours.AnneeCarrieres != null)
                     {
                         // Telemetry on the entered years, sent only when the screen is editable.
-                        App.InsightHelper.TrackAnneesCarrieres(Item.HypotheseEnCours.AnneeCarrieres.ToList());
+                        App.InsightHelper.TrackAnneesCarrieres(Item.HypotheseEnCours.AnneeCarrieres.ToList(), false);
                     }
 
                     if (IsStartDateChanged)

@@ -268,15 +268,15 @@ namespace TortaTix.Wpf.ViewModels
                             // hypothesis with the earliest DateDernierCalcul. The missions are
                             // tested separately: Retraite opens ResultatEtude, Prevoyance opens
                             // AuditPrevoyance.
-                            if (curEtude.MissionId == EMission.Retraite)
+                            if (curEtude.MissionId == EMission.SR)
                             {
                                 NavigationService.Instance.Navigate(typeof(ResultatEtude), curEtude, true, false);
                             }
-                            if (curEtude.MissionId == EMission.Prevoyance)
+                            if (curEtude.MissionId == EMission.AP)
                             {
                                 NavigationService.Instance.Navigate(typeof(AuditPrevoyance), curEtude, true, false);
                             }
-                            if (curEtude.MissionId == EMission.StatutRem)
+                            if (curEtude.MissionId == EMission.SREM)
                             {
                                 // A StatutRem study needs its report table loaded by study id
                                 // before it is converted to EtudeSrem. TypeHelper then maps the
@@ -329,10 +329,10 @@ namespace TortaTix.Wpf.ViewModels
                             // closed and the timing is still recorded.
                             switch (curEtude.MissionId)
                             {
-                                case EMission.Retraite:
+                                case EMission.SR:
                                     NavigationService.Instance.Navigate(typeof(BilanRetraite), curEtude, true, false);
                                     break;
-                                case EMission.StatutRem:
+                                case EMission.SREM:
                                     // Same conversion as the results path: load the report table,
                                     // convert to EtudeSrem, then navigate to the page type from
                                     // TypeHelper.
@@ -340,7 +340,7 @@ namespace TortaTix.Wpf.ViewModels
                                     EtudeSrem currentEtude = new EtudeSrem().ConvertiEtudeEnEtudeSREM(curEtude);
                                     NavigationService.Instance.Navigate(TypeHelper.GetTypeEtude(curEtude.MissionId), currentEtude, true, false);
                                     break;
-                                case EMission.Prevoyance:
+                                case EMission.AP:
                                     // Prevoyance sets HypotheseEnCours again with the same rule,
                                     // whatever the check above decided.
                                     curEtude.HypotheseEnCours = curEtude.Hypothese.OrderByDescending(obj => obj.DateDernierCalcul).LastOrDefault();
@@ -501,7 +501,7 @@ namespace TortaTix.Wpf.ViewModels
         public override void NavigateLoaded()
         {
             // The page view is recorded under the name of the ListeEtudeClient page.
-            App.InsightHelper.TrackPageView(new PageViewTelemetry($"{nameof(ListeEtudeClient)}"));
+            App.InsightHelper.TrackPageView(new PageViewTelemetry("ListeEtudeClient"));
 
             base.NavigateLoaded();
             // Replaces the shared toolbar contents with the search box before the list is loaded.

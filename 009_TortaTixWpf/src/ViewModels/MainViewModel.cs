@@ -17,8 +17,8 @@ using System.Collections.ObjectModel;
 using MvvmDialogs;
 using System.Windows.Media;
 using GalaSoft.MvvmLight;
-using Microsoft.Toolkit.Mvvm.Input;
-using Microsoft.Toolkit.Mvvm.Messaging;
+using CommunityToolkit.Mvvm.Input;
+using CommunityToolkit.Mvvm.Messaging;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Controls.VNext.ControlesUtilisateur.Models;
@@ -28,7 +28,6 @@ using System.Diagnostics;
 using Welvovo.Model.CustomListView;
 using System.Windows.Input;
 using TortaTix.Wpf.Views.UserControls.ucAP;
-using TortaTix.WPF.Next.VM;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Datas.Core;
@@ -850,7 +849,7 @@ namespace TortaTix.Wpf.ViewModels
         private void GererHamburgerMenuPourAdminCodeClient()
         {
             var user = NavigationService.Instance.GetUser();
-            if (user != null && user.Role == User.ERole.Codeclient)
+            if (user != null && user.Role == User.ERole.AdminCodeClient)
             {
                 IsEnabledHamburgerMenu = false;
                 ToolTipHamburgerMenuVisibility = true;
@@ -923,7 +922,7 @@ namespace TortaTix.Wpf.ViewModels
                 // A null Nom adds nothing after the space, because concatenating null yields an
                 // empty string. The title then reads as the first name followed by a space.
                 item.BigTitre = item.Prenom + " " + item.Nom?.ToUpper();
-                if (item.Genre == EGenre.Féminin)
+                if (item.Genre == EGenre.Femme)
                 {
                     // The null-conditional call turns a missing birth date into an empty date text
                     // here. The age line below reads DateDeNaissance.Value, which throws
@@ -1024,7 +1023,7 @@ namespace TortaTix.Wpf.ViewModels
                 if (client.DateDeNaissance > new DateTime(1961, 8, 31))
                 {
                     client.BigTitre = client.Prenom + " " + client.Nom?.ToUpper();
-                    if (client.Genre == EGenre.Féminin)
+                    if (client.Genre == EGenre.Femme)
                     {
                         client.SousTitre1 = "née le : " + client.DateDeNaissance?.ToShortDateString();
                     }
@@ -1148,7 +1147,7 @@ namespace TortaTix.Wpf.ViewModels
         {
             var stopwatch = Stopwatch.StartNew();
             var user = NavigationService.Instance.GetUser();
-            if (user.Role == User.ERole.SuperAdmin || user.Role == User.ERole.Codeclient)
+            if (user.Role == User.ERole.SuperAdmin || user.Role == User.ERole.AdminCodeClient)
             {
                 return;
             }
@@ -1392,7 +1391,7 @@ namespace TortaTix.Wpf.ViewModels
             {
                 return _creerClientCommand ?? (_creerClientCommand = new RelayCommand(() =>
                 {
-                    NavigationService.Instance.MissionCourante = EMission.Rien; //Mission Rien car accueil
+                    NavigationService.Instance.MissionCourante = EMission.Indetermine; //Mission Rien car accueil
                     var stopwatch = Stopwatch.StartNew();
                     // The spinner text, busy flag and dimming are set on the instance from
                     // ViewModelLocator.MainWindowVM before the synchronous navigation call below.
@@ -1570,7 +1569,7 @@ namespace TortaTix.Wpf.ViewModels
                 {
                     // Uses the NavigationService overload that takes only the data service; this
                     // command passes no client.
-                    Service.GoFicheClient(_dataService);
+                    Service.GoFicheClient(_dataService, false, new Client());
                 }));
             }
         }

@@ -177,7 +177,7 @@ namespace TortaTix.Wpf.ViewModels
             EnableSaveEtudeJSON = Properties.Settings.Default.EnableSaveEtudeJSON;
 
             // Sorted by ascending DateModification, so the first element is the oldest study.
-            var etudeList = _dataService.GetEtudes()
+            var etudeList = _dataService.GetEtudes(true)
                 .OrderBy(et => et.DateModification)
                 .ToList();
 
@@ -397,5 +397,15 @@ namespace TortaTix.Wpf.ViewModels
             base.OnNavigateTo(argument);
         }
         #endregion
+
+        // Assombrit la fenêtre principale pendant l'opération, puis la rétablit au second appel.
+        private void SwapFenetreOpacite()
+        {
+            var fenetre = ViewModelLocator.MainWindowVM;
+            if (fenetre.WindowOpacity < 1.0)
+                fenetre.ResetWindowOpacity();
+            else
+                fenetre.ChangeWindowOpacity();
+        }
     }
 }

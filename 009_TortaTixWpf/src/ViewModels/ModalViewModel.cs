@@ -5,6 +5,7 @@
  * shown, CustomsActions is pointed at that type's list. CloseModal closes whichever open
  * ModalWindow uses this instance as its DataContext.
  */
+using TortaTix.Wpf.Views.Windows;
 using GalaSoft.MvvmLight;
 using MvvmDialogs;
 using System;

@@ -341,7 +341,7 @@ namespace TortaTix.Wpf.ViewModels
         /// runs again. IsReadOnly is set second, so a ReadOnlyChanged override sees the new
         /// StepNumber but still the previous names and radius.
         /// </summary>
-        public void Initialise(int stepNumber, bool isReadOnly, string stepName, string previousName, string nextName, CornerRadius cornerRadius)
+        public void Initialise(int stepNumber, bool isReadOnly, string stepName, string previousName, string nextName, CornerRadius cornerRadius = default)
         {
             StepNumber = stepNumber;
             IsReadOnly = isReadOnly;

@@ -8,7 +8,6 @@
  */
 using CommonServiceLocator;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Messenger;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Model.Entity;

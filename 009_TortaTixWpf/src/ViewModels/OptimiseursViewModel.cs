@@ -6,11 +6,11 @@
  * TuileOptimiseur.CommandExecutedEvent, so whenever that event is raised the popup closes through
  * CloseCommand. Every close sends a timed telemetry event.
  */
+using TortaTix.Wpf.Views.UserControls;
+using TortaTix.Wpf.Views.Windows;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.CommandWpf;
-using TortaTix.Wpf.Views.Windows.SyntheseSR;
 using System.Windows.Input;
-using Welvovo.Controls.VNext.ControlesUtilisateur.EcranSynthese;
 
 namespace TortaTix.Wpf.ViewModels
 {

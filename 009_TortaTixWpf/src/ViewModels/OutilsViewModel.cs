@@ -32,10 +32,10 @@ namespace TortaTix.Wpf.ViewModels
     using TortaTix.Wpf.Services.Interfaces;
     using System.Text;
     using System.Globalization;
+using TortaTix.Wpf.Views.Windows;
 using TortaTix.Wpf.Properties;
     using TortaTix.Wpf.Datas.Interfaces;
     using TortaTix.Wpf.Helpers;
-    using Welvovo.Controls.Base.Animations;
     using System.Web.Services.Description;
     using Syncfusion.Compression.Zip;
 

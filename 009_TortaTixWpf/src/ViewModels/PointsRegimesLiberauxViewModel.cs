@@ -6,9 +6,7 @@
  * GetTotauxPoints asks EnabledPointsTxt whether totals come from the rows or from the Item's _PL
  * fields, and IsValid copies typed totals back to Item before the base checks run.
  */
-using TortaTix.Wpf.Constantes;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Models;
 using TortaTix.Wpf.Views.Windows;
 using GalaSoft.MvvmLight.Command;
 using MvvmDialogs;
@@ -22,12 +20,9 @@ using System.Windows;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
 using GalaSoft.MvvmLight.Threading;
-using Syncfusion.SfDataGrid;
 using Welvovo.Controls.VNext;
 using Welvovo.Model;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Services;
-using TortaTix.Wpf.Views.Controls.Welvovo.Controls.VNext;
 using Syncfusion.UI.Xaml.Grid;
 using Syncfusion.Data;
 using Microsoft.ApplicationInsights.DataContracts;
@@ -70,7 +65,7 @@ namespace TortaTix.Wpf.ViewModels
             ViewModelLocator.PopUpVerificationPointsAgircArccoVM.Init(
                 _dataService.GetClient(Item.IdClient),
                 Item,
-                new ObservableCollection<AnneeCarriere>(Carriere.Where(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.MSA)),
+                new ObservableCollection<AnneeCarriere>(Carriere.Where(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.Reg_MSA)),
                 PopUpVerificationPointsAgircArccoViewModel.KindOfAnnee.PL,
                 MyVerificationPointsAgircArrco
             );

@@ -115,7 +115,7 @@ namespace TortaTix.Wpf.ViewModels
             // _isCheckedSR already starts true, so this call only assigns MissionSelected and
             // returns without raising a change.
             IsCheckedSR = true;
-            MissionSelected = EMission.SimulationRetraite;
+            MissionSelected = EMission.SR;
         }
 
         private bool _isCheckedSR = true;
@@ -132,7 +132,7 @@ namespace TortaTix.Wpf.ViewModels
             set
             {
                 if (value == true)
-                    MissionSelected = EMission.SimulationRetraite;
+                    MissionSelected = EMission.SR;
                 if (_isCheckedSR == value)
                 {
                     return;
@@ -141,7 +141,7 @@ namespace TortaTix.Wpf.ViewModels
                 _isCheckedSR = value;
 
                 if (value == true)
-                    MissionSelected = EMission.SimulationRetraite;
+                    MissionSelected = EMission.SR;
 
                 // Update bindings, no broadcast
                 RaisePropertyChanged(IsCheckedSRPropertyName);
@@ -156,7 +156,7 @@ namespace TortaTix.Wpf.ViewModels
             // Default construction for the chosen mission; the MSAExoExt branch replaces it, and
             // an AvisPassage study is kept as is with nothing copied.
             var etude = new Etude(Item.Id, MissionSelected);
-            if (MissionSelected == EMission.SimulationRetraite)
+            if (MissionSelected == EMission.SR)
             {
                 // Starts empty so a client with no earlier study, or none with career years, still
                 // gets a non-null collection.

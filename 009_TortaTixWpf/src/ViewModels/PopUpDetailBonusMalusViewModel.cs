@@ -5,12 +5,12 @@
  * converted with ConversionHelper and formatted as currency. Opening and closing are both reported
  * to Application Insights.
  */
+using TortaTix.Wpf.Views.Windows;
 using TortaTix.Wpf.Helpers;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;
 using System.Diagnostics;
-using TortaTix.Wpf.Views.Windows.SyntheseSR;
 using Microsoft.ApplicationInsights.DataContracts;
 using System.Linq;
 

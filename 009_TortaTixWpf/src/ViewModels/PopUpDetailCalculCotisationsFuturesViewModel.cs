@@ -6,9 +6,8 @@
  * bindings only when the text changes. A separate rubric decides whether the ASV line is shown,
  * and the close command shuts the stored window and sends a timed telemetry event.
  */
+using TortaTix.Wpf.Views.Windows;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Models;
-using TortaTix.Wpf.Views.Windows.SyntheseSR;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;

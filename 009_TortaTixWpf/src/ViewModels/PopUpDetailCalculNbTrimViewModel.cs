@@ -5,8 +5,7 @@
  * The close command is built once on first access and shuts the stored window while sending a
  * timed telemetry event, so Init must run before the command is invoked.
  */
-using TortaTix.Wpf.Models;
-using TortaTix.Wpf.Views.Windows.SyntheseSR;
+using TortaTix.Wpf.Views.Windows;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;

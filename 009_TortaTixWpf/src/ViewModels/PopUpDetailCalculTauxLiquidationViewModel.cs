@@ -7,8 +7,8 @@
  * changes. CloseCommand relies on Init having run first, because it closes the window that Init
  * stored.
  */
+using TortaTix.Wpf.Views.Windows;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.Views.Windows.SyntheseSR;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Command;
 using Microsoft.ApplicationInsights.DataContracts;

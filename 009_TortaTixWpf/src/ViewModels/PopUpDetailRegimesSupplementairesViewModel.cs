@@ -18,7 +18,6 @@ using Microsoft.ApplicationInsights;
 using Microsoft.ApplicationInsights.DataContracts;
 using System.Diagnostics;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.ViewModels.UserControls;
 using GalaSoft.MvvmLight.Ioc;
 
 namespace TortaTix.Wpf.ViewModels
@@ -656,25 +655,25 @@ namespace TortaTix.Wpf.ViewModels
             RubriqueHypothese = hypothese.ResultatHypothese.First().Rubrique;
 
             //On remplit l'affichage des donnés libelles
-            this.NomRegime1Libelle = this.GetQuestion(1144, ControlesUtilisateur.ETypeResult.Libelle);
+            this.NomRegime1Libelle = this.GetQuestion(1144, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle);
             // Each slot pairs a question's label with the study's answer to the same code. For
             // example, code 1144 gives NomRegime1Libelle from the question list and this value
             // from the answers. Only the first two slots of each group are filled here.
-            this.NomRegime1Valeur = this.GetQuestion(1144, ControlesUtilisateur.ETypeResult.Valeur);
-            this.NomRegime2Libelle = this.GetQuestion(1145, ControlesUtilisateur.ETypeResult.Libelle);
-            this.NomRegime2Valeur = this.GetQuestion(1145, ControlesUtilisateur.ETypeResult.Valeur);
+            this.NomRegime1Valeur = this.GetQuestion(1144, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur);
+            this.NomRegime2Libelle = this.GetQuestion(1145, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle);
+            this.NomRegime2Valeur = this.GetQuestion(1145, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur);
 
             // Each label is set before its value, and each setter raises its own change event; a
             // code with no answer gives an empty value while its label can still show.
-            this.MontantDroits1Libelle = this.GetQuestion(1141, ControlesUtilisateur.ETypeResult.Libelle);
-            this.MontantDroits1Valeur = this.GetQuestion(1141, ControlesUtilisateur.ETypeResult.Valeur);
-            this.MontantDroits2Libelle = this.GetQuestion(1142, ControlesUtilisateur.ETypeResult.Libelle);
-            this.MontantDroits2Valeur = this.GetQuestion(1142, ControlesUtilisateur.ETypeResult.Valeur);
+            this.MontantDroits1Libelle = this.GetQuestion(1141, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle);
+            this.MontantDroits1Valeur = this.GetQuestion(1141, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur);
+            this.MontantDroits2Libelle = this.GetQuestion(1142, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle);
+            this.MontantDroits2Valeur = this.GetQuestion(1142, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur);
 
-            this.MontantDroitsReversion1Libelle = this.GetQuestion(1147, ControlesUtilisateur.ETypeResult.Libelle);
-            this.MontantDroitsReversion1Valeur = this.GetQuestion(1147, ControlesUtilisateur.ETypeResult.Valeur);
-            this.MontantDroitsReversion2Libelle = this.GetQuestion(1148, ControlesUtilisateur.ETypeResult.Libelle);
-            this.MontantDroitsReversion2Valeur = this.GetQuestion(1148, ControlesUtilisateur.ETypeResult.Valeur);
+            this.MontantDroitsReversion1Libelle = this.GetQuestion(1147, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle);
+            this.MontantDroitsReversion1Valeur = this.GetQuestion(1147, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur);
+            this.MontantDroitsReversion2Libelle = this.GetQuestion(1148, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle);
+            this.MontantDroitsReversion2Valeur = this.GetQuestion(1148, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur);
         }
         /// <summary>
         /// Looks up one code in one of two sources: Valeur searches the answers by CodeQuestion,
@@ -682,15 +681,15 @@ namespace TortaTix.Wpf.ViewModels
         /// and when codes repeat, the first match in list order wins. A missing code, or any other
         /// result type, gives the empty string rather than null.
         /// </summary>
-        public string GetQuestion(int numQuestion, ControlesUtilisateur.ETypeResult typeResult)
+        public string GetQuestion(int numQuestion, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult typeResult)
         {
             switch (typeResult)
             {
-                case ControlesUtilisateur.ETypeResult.Valeur:
+                case Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur:
                     // Example: if the answers hold two entries with code 1141, the earlier entry's
                     // value is returned; if they hold none, "" is returned.
                     return (ListeReponse.Any(rep => rep.CodeQuestion == numQuestion)) ? ListeReponse.First(rep => rep.CodeQuestion == numQuestion).Valeur : "";
-                case ControlesUtilisateur.ETypeResult.Libelle:
+                case Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle:
                     return (ListeQuestion.Any(quest => quest.Code == numQuestion)) ? ListeQuestion.First(quest => quest.Code == numQuestion).Libelle : "";
                 default:
                     return "";
@@ -701,7 +700,7 @@ namespace TortaTix.Wpf.ViewModels
         /// on Id. An absent Id returns the empty string before the switch, so both branches below
         /// can call First without throwing.
         /// </summary>
-        public string GetRubrique(int numRubrique, ControlesUtilisateur.ETypeResult typeResult)
+        public string GetRubrique(int numRubrique, Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult typeResult)
         {
             if (!RubriqueHypothese.Any(obj => obj.Id == numRubrique))
             {
@@ -709,9 +708,9 @@ namespace TortaTix.Wpf.ViewModels
             }
             switch (typeResult)
             {
-                case ControlesUtilisateur.ETypeResult.Valeur:
+                case Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Valeur:
                     return RubriqueHypothese.First(obj => obj.Id == numRubrique).Valeur;
-                case ControlesUtilisateur.ETypeResult.Libelle:
+                case Welvovo.Controls.Base.ControlesUtilisateur.ETypeResult.Libelle:
                     return RubriqueHypothese.First(obj => obj.Id == numRubrique).Libelle;
                 // Any result type other than Valeur or Libelle gives the empty string here as
                 // well.

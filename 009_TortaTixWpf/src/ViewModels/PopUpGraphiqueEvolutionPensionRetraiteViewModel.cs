@@ -9,7 +9,6 @@
  */
 using TortaTix.Wpf.Helpers;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Enums;
 using GalaSoft.MvvmLight.Command;
 using Microsoft.ApplicationInsights.DataContracts;
 using Microsoft.ApplicationInsights.Extensibility;

@@ -24,7 +24,6 @@ using MvvmDialogs;
 using Newtonsoft.Json;
 using Syncfusion.Compression;
 using Syncfusion.Compression.Zip;
-using ViewModelLocator = TortaTix.Wpf.ViewModels.Locator.ViewModelLocator;
 
 namespace TortaTix.Wpf.ViewModels
 {

@@ -4,7 +4,6 @@
  * These include the payments made, the acquired capital and the reversion and annuity amounts, as
  * well as fees and insurer pay.
  */
-using Welvovo.Model.AttachedObjects;
 using Welvovo.Model.Entity;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using System.Windows;

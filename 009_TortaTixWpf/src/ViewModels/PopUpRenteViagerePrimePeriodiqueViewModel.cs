@@ -1,4 +1,3 @@
-using Welvovo.Model.AttachedObjects;
 using Welvovo.Model.Entity;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using System.Windows;

@@ -3,7 +3,6 @@
  * acquired capital, reversion, annuity and fee values through ReturnRubriqueValue. Each value has
  * its own fixed identifier, and VersementsEffectues is never set here.
  */
-using Welvovo.Model.AttachedObjects;
 using Welvovo.Model.Entity;
 using System.Windows;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;

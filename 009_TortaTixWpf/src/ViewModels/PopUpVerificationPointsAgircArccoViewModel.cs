@@ -19,7 +19,6 @@ using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Model;
 using Welvovo.Model.Entity;
-using Welvovo.Wpf.ViewModels;
 using GalaSoft.MvvmLight.CommandWpf;
 using Microsoft.ApplicationInsights.DataContracts;
 using TortaTix.Wpf.Views.Windows;

@@ -7,12 +7,12 @@
  * ViewModelLocator.ModalVM and sends telemetry. The bindable properties share one setter pattern,
  * so the view is only notified when a value really changes.
  */
+using TortaTix.Wpf.Navigation;
 namespace TortaTix.Wpf.ViewModels
 {
     #region
 
-    using Microsoft.Toolkit.Mvvm.Input;
-    using Navigation;
+    using CommunityToolkit.Mvvm.Input;
     using System;
     using System.Linq;
     using System.Windows;

@@ -236,7 +236,7 @@ namespace TortaTix.Wpf.ViewModels
                                         jsonFormatter.LesReponses.Add(avis);
                                         // Only this one rubrique is asked for, so its computed
                                         // value is read from the first result.
-                                        jsonFormatter.LesRubriquesACalculer.Add(new Rubrique(546956));
+                                        jsonFormatter.LesRubriquesACalculer.Add(new RubriqueACalculer(546956));
 
                                         var rubrique = await _webDataService.ValidateRubriques(jsonFormatter);
 
@@ -434,7 +434,7 @@ namespace TortaTix.Wpf.ViewModels
             // already sets which steps are visible. AffichagerEcran runs after that calculation
             // has finished.
             ConditionAffichageChangedEvent += QuestionCarriereFutureViewModel_ConditionAffichageChangedEvent;
-            CalculerConditionsAffichage().ContinueWith(AffichagerEcran);
+            CalculerConditionsAffichage(null).ContinueWith(AffichagerEcran);
 
             // The busy state is cleared without waiting for the display-condition calculation
             // started just above.

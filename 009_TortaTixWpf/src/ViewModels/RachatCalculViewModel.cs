@@ -1933,13 +1933,13 @@ namespace TortaTix.Wpf.ViewModels
         /// </summary>
         private void FillRubriqueForRapport()
         {
-            CreateOrUpdateRubrique("VNextRachat_EconomieImpot", ETypeResultat.Montant, EconomieImpot.ToString());
-            CreateOrUpdateRubrique(VNextRachat_CoutTotal, ETypeResultat.Montant, CoutRachatTotal.ToString());
+            CreateOrUpdateRubrique("VNextRachat_EconomieImpot", ETypeResultat.Euros, EconomieImpot.ToString());
+            CreateOrUpdateRubrique(VNextRachat_CoutTotal, ETypeResultat.Euros, CoutRachatTotal.ToString());
             CreateOrUpdateRubrique("VNextRachat_TauxLiquidation_AvtRachat", ETypeResultat.Pourcentage, (Taux_Liquidation_Avant_Rachat / 100).ToString());
             CreateOrUpdateRubrique("VNextRachat_TauxLiquidation_ApresRachat", ETypeResultat.Pourcentage, (Taux_Liquidation_Apres_Rachat / 100).ToString());
-            CreateOrUpdateRubrique("VNextRachat_DelaiAmortissement_Rachat", ETypeResultat.Nombre, AmortissementRachat.ToString());
-            CreateOrUpdateRubrique("VNextRachat_Montant_Pension_Avec_Rachat", ETypeResultat.Montant, MontantRetraiteAvecRachat.ToString());
-            CreateOrUpdateRubrique("VNextRachat_Montant_Pension_Sans_Rachat", ETypeResultat.Montant, MontantRetraiteSansRachat.ToString());
+            CreateOrUpdateRubrique("VNextRachat_DelaiAmortissement_Rachat", ETypeResultat.Entier, AmortissementRachat.ToString());
+            CreateOrUpdateRubrique("VNextRachat_Montant_Pension_Avec_Rachat", ETypeResultat.Euros, MontantRetraiteAvecRachat.ToString());
+            CreateOrUpdateRubrique("VNextRachat_Montant_Pension_Sans_Rachat", ETypeResultat.Euros, MontantRetraiteSansRachat.ToString());
         }
 
         /// <summary>
@@ -2063,7 +2063,7 @@ namespace TortaTix.Wpf.ViewModels
         /// </summary>
         private void AjouterReponsesPLPourCalcul(ref Etude etude_rachat_temp)
         {
-            var regimePL = Item.AnneeCarrieres.FirstOrDefault(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.ProfessionsLiberales)?.Regime;
+            var regimePL = Item.AnneeCarrieres.FirstOrDefault(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.Reg_PL)?.Regime;
 
             if (regimePL != null)
             {
@@ -2085,7 +2085,7 @@ namespace TortaTix.Wpf.ViewModels
         /// </summary>
         private void AjouterReponsesLURAPourCalcul(ref Etude etude_rachat_temp)
         {
-            var regimeLURA = Item.AnneeCarrieres.FirstOrDefault(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.RegimesAlignes)?.Regime;
+            var regimeLURA = Item.AnneeCarrieres.FirstOrDefault(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.Reg_Aligné)?.Regime;
 
             if (regimeLURA != null)
             {
@@ -2619,7 +2619,7 @@ namespace TortaTix.Wpf.ViewModels
             }
 
             SetConditionAffichage();
-            ((QuestionGroupAbstract)LesQuestionsGroup.First()).Questions.ForEach(q => GererConditionsAffichage(q));
+            ((QuestionGroupAbstract)LesQuestionsGroup.First()).Questions.Cast<QuestionBase>().ForEach(q => GererConditionsAffichage(q));
 
             IsBusy = false;
 
@@ -3031,7 +3031,7 @@ namespace TortaTix.Wpf.ViewModels
         private bool IsTentativeDeRachatCNBF()
         {
             var anneesCarriereElements = CarriereHelper.GetAnneeCarrierePasseeWhithTrimManquants(Item.AnneeCarrieres.ToList())
-                ?.Where(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.ProfessionsLiberales);
+                ?.Where(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.Reg_PL);
 
             if (anneesCarriereElements != null)
             {

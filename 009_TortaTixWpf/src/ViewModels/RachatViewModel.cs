@@ -5,7 +5,6 @@
  */
 using Microsoft.ApplicationInsights.DataContracts;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.ModulesViewModels.ParametreEtude.ViewModels;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Model.Entity;

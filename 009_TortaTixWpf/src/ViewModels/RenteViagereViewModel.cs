@@ -8,7 +8,9 @@
  * step, so OnNavigateTo must have loaded a study before any calculation or save.
  */
 #region
+using TortaTix.Wpf.Views.Windows;
 using Microsoft.ApplicationInsights.DataContracts;
+using TortaTix.Wpf.Extensions;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using System;
 using System.Collections.Generic;
@@ -22,7 +24,6 @@ using Welvovo.Model.STATUTREM;
 using Welvovo.Controls.Base;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using TortaTix.Wpf.Asserts.JsonFormatter;
-using TortaTix.Wpf.Extensions;
 using GalaSoft.MvvmLight.Command;
 using TortaTix.Wpf.Navigation;
 using MvvmDialogs;
@@ -305,7 +306,7 @@ namespace TortaTix.Wpf.ViewModels
     /// </summary>
     private void SetToolBarItems()
     {
-      NavigationService.Instance.ToolBarActionsVisibility = Visibility.Hidden;
+      NavigationService.Instance.ToolBarActionsVisibility = (int)Visibility.Hidden;
       NavigationService.Instance.ToolBarBrush = Application.Current.TryFindResource("ColorBrushTorverenBleuVert") as System.Windows.Media.Brush;
       NavigationService.Instance.ToolBarActions = new List<Welvovo.Controls.Base.ToolBar.ActionBaseType>()
       {
@@ -410,7 +411,7 @@ namespace TortaTix.Wpf.ViewModels
     private void PreparerCalculsRVC_Conjoint()
     {
       var dateConjoint = "1900";
-      if (Item.IdClientNavigation?.SituationMatrimoniale == ESituationMatrimoniale.EnUnionLibre || Item.IdClientNavigation?.SituationMatrimoniale == ESituationMatrimoniale.Pacse)
+      if (Item.IdClientNavigation?.SituationMatrimoniale == ESituationMatrimoniale.Concubin || Item.IdClientNavigation?.SituationMatrimoniale == ESituationMatrimoniale.Pacsé)
       {
         if (!Item.IdClientNavigation.DateDeNaissanceConjoint.HasValue)
         {

@@ -12,7 +12,6 @@ using TortaTix.Wpf.Helpers;
 using Microsoft.ApplicationInsights.DataContracts;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.Style;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight;
 using Welvovo.Model;

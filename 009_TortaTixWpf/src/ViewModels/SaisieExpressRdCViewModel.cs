@@ -9,7 +9,6 @@
  */
 using DevExpress.Xpf.Core;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Models;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.Views.Windows;
 using Welvovo.Model.Entity;
@@ -25,7 +24,6 @@ using System.Text;
 using System.Windows;
 using System.Windows.Controls;
 using Syncfusion.XlsIO;
-using Syncfusion.Windows.Tools.Implementation;
 using Syncfusion.Data.Extensions;
 
 namespace TortaTix.Wpf.ViewModels

@@ -42,20 +42,20 @@ namespace TortaTix.Wpf.ViewModels
 		{
 			User user = NavigationService.Instance.GetUser();
 
-			RegisterViewModel(ViewModelLocator.GestionUtilisateurVM, isDisabled: false, title: "Gestion des utilisateurs");
-			RegisterViewModel(ViewModelLocator.OutilsVM, isDisabled: false, title: "Outils");
-			if (user.Role == User.ERole.CONCEPTEUR || user.Role == User.ERole.ADMINISTRATEUR || user.Role == User.ERole.MAINTENANCE)
+			RegisterViewModel(ViewModelLocator.GestionUtilisateurVM, isReadOnly: false, stepName: "Gestion des utilisateurs");
+			RegisterViewModel(ViewModelLocator.OutilsVM, isReadOnly: false, stepName: "Outils");
+			if (user.Role == User.ERole.CONCEPTEUR || user.Role == User.ERole.Admin || user.Role == User.ERole.MAINTENANCE)
 			{
-				RegisterViewModel(ViewModelLocator.ParametresUtilisateurVM, isDisabled: false, title: "Données principales");
+				RegisterViewModel(ViewModelLocator.ParametresUtilisateurVM, isReadOnly: false, stepName: "Données principales");
 			}
 			else
 			{
-				RegisterViewModel(ViewModelLocator.ParametresUtilisateurVM, isDisabled: true, title: "Données principales");
+				RegisterViewModel(ViewModelLocator.ParametresUtilisateurVM, isReadOnly: true, stepName: "Données principales");
 			}
 
 			if (user.Role == User.ERole.CONCEPTEUR)
 			{
-				RegisterViewModel(ViewModelLocator.MaintenanceVM, isDisabled: false, title: "Maintenance");
+				RegisterViewModel(ViewModelLocator.MaintenanceVM, isReadOnly: false, stepName: "Maintenance");
 			}
 		}
 	}

@@ -3,7 +3,6 @@
  * hands over to the base navigation, and the class adds no other behaviour.
  */
 using TortaTix.Wpf.Navigation;
-using TortaTix.Wpf.Views.UserControls.SaisieEtude;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.CommandWpf;
 using MvvmDialogs;

@@ -18,7 +18,6 @@ using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.Views.Pages;
 using TortaTix.Wpf.Views.UserControls;
 using TortaTix.Wpf.Views.Windows;
-using TortaTix.Wpf.Views.Windows.SyntheseSR;
 using Welvovo.Controls.Base;
 using Welvovo.Controls.Base.Extensions;
 using Welvovo.Model.DocumentModels;
@@ -29,6 +28,7 @@ using GalaSoft.MvvmLight.CommandWpf;
 using Microsoft.ApplicationInsights.DataContracts;
 using Microsoft.VisualBasic.Devices;
 using MvvmDialogs;
+using DialogService = TortaTix.Wpf.Services.Implementations.DialogService;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -1543,7 +1543,7 @@ namespace TortaTix.Wpf.ViewModels
                 return _OpenSaisieRenteViagere ?? (_OpenSaisieRenteViagere = new RelayCommand(() =>
                 {
                     Stopwatch sw = Stopwatch.StartNew();
-                    NavigationService.Instance.Navigate(typeof(SaisieRenteViagere), Item, isSubNavigation: true);
+                    NavigationService.Instance.Navigate(typeof(SaisieRenteViagere), Item, stack: true);
                     sw.Stop();
                     App.InsightHelper.TrackEvent(new EventTelemetry("SyntheseViewModel/OpenSaisieRenteViagere"), sw.Elapsed.TotalSeconds);
                 }));

@@ -23,7 +23,6 @@ using System.Windows.Threading;
 using Welvovo.Model;
 using Syncfusion.UI.Xaml.Grid;
 using Syncfusion.XlsIO;
-using Welvovo.Model.Services;
 using Microsoft.ApplicationInsights.DataContracts;
 using TortaTix.Wpf.Services.Interfaces;
 using MvvmDialogs;
@@ -52,7 +51,7 @@ namespace TortaTix.Wpf.ViewModels
             INotificationService notificationService,
             IDocumentService documentService,
             IPassService passService)
-            : base(dataService, webDataService, dataWebApiService, dialogService, notificationService, EGroupeRegimes.DesGroupesRegimesAlignes, documentService)
+            : base(dataService, webDataService, dataWebApiService, dialogService, notificationService, EGroupeRegimes.Reg_Aligné, documentService)
         {
             // _gpesRegimes is set by the base constructor from the group value passed to it, so
             // the list holds the regimes of the aligned-scheme groups.
@@ -486,7 +485,7 @@ namespace TortaTix.Wpf.ViewModels
                     var saisieExpressDialog = new Views.Windows.SaisieExpress();
 
                     // Initialisation avec les données du client et de la carrière du client
-                    ViewModelLocator.SaisieExpressRdCVM.Init(Item, ETypeCarriere.Regime, EGroupeRegimes.DesGroupesRegimesAlignes, new List<Regime>
+                    ViewModelLocator.SaisieExpressRdCVM.Init(Item, ETypeCarriere.Regime, EGroupeRegimes.Reg_Aligné, new List<Regime>
                     {
                         _dataService.GetRegime("MICROSSI")
                     }, this, saisieExpressDialog);
@@ -610,7 +609,7 @@ namespace TortaTix.Wpf.ViewModels
         {
             // Old ceiling errors are cleared first, so a corrected income loses its message on the
             // next check.
-            anneeCarriere.ClearExternalErrors(AnneeCarriere.RevenusAnnuelPropertyName);
+            anneeCarriere.ClearExternalErrors(nameof(AnneeCarriere.RevenusAnnuel));
             // No error is possible when LesPASS is null or holds no entry for this year.
             var pass = this.LesPASS?.FirstOrDefault(obj => obj.Annee == anneeCarriere.Annee);
             // Only an exact match raises an error. For example, with a ceiling of 40000, an income
@@ -621,11 +620,11 @@ namespace TortaTix.Wpf.ViewModels
                 // message uses €.
                 if (anneeCarriere.Annee < 2002)
                 {
-                    anneeCarriere.AddExternalError(AnneeCarriere.RevenusAnnuelPropertyName, string.Format("Le revenu est égal au PASS : {0} F", pass.Valeur));
+                    anneeCarriere.AddExternalError(nameof(AnneeCarriere.RevenusAnnuel), string.Format("Le revenu est égal au PASS : {0} F", pass.Valeur));
                 }
                 else
                 {
-                    anneeCarriere.AddExternalError(AnneeCarriere.RevenusAnnuelPropertyName, string.Format("Le revenu est égal au PASS : {0} €", pass.Valeur));
+                    anneeCarriere.AddExternalError(nameof(AnneeCarriere.RevenusAnnuel), string.Format("Le revenu est égal au PASS : {0} €", pass.Valeur));
                 }
             }
         }
@@ -644,10 +643,10 @@ namespace TortaTix.Wpf.ViewModels
             
             // All four point fields are cleared, even though each regime branch below only adds
             // errors to some of them. This removes a stale error when a year's regime changes.
-            anneeCarriere.ClearExternalErrors(AnneeCarriere.PointsAgircArrcoPropertyName);
-            anneeCarriere.ClearExternalErrors(AnneeCarriere.PointsRCIPropertyName);
-            anneeCarriere.ClearExternalErrors(AnneeCarriere.PointsIrcantecPropertyName);
-            anneeCarriere.ClearExternalErrors(AnneeCarriere.PointsAutresPropertyName);
+            anneeCarriere.ClearExternalErrors(nameof(AnneeCarriere.PointsAgircArrco));
+            anneeCarriere.ClearExternalErrors("PointsRCI");
+            anneeCarriere.ClearExternalErrors(nameof(AnneeCarriere.PointsIrcantec));
+            anneeCarriere.ClearExternalErrors(nameof(AnneeCarriere.PointsAutres));
 
             // Rows are grouped by year, so several rows for the same year, for example two jobs,
             // are judged together as one year.
@@ -687,13 +686,13 @@ namespace TortaTix.Wpf.ViewModels
                     {
                         if (revAnnuelCarriere > 0 && ptsCarriere == 0)
                         {
-                            anneeCarriere.AddExternalError(AnneeCarriere.PointsAgircArrcoPropertyName, "Cette année affiche un revenu sans points Agirc Arrco ou Ircantec");
-                            anneeCarriere.AddExternalError(AnneeCarriere.PointsIrcantecPropertyName, "Cette année affiche un revenu sans points Agirc Arrco ou Ircantec");
+                            anneeCarriere.AddExternalError(nameof(AnneeCarriere.PointsAgircArrco), "Cette année affiche un revenu sans points Agirc Arrco ou Ircantec");
+                            anneeCarriere.AddExternalError(nameof(AnneeCarriere.PointsIrcantec), "Cette année affiche un revenu sans points Agirc Arrco ou Ircantec");
                         }
                         else if (revAnnuelCarriere == 0 && ptsCarriere > 0)
                         {
-                            anneeCarriere.AddExternalError(AnneeCarriere.PointsAgircArrcoPropertyName, "Cette année affiche des points Agirc Arrco ou Ircantec sans revenu");
-                            anneeCarriere.AddExternalError(AnneeCarriere.PointsIrcantecPropertyName, "Cette année affiche des points Agirc Arrco ou Ircantec sans revenu");
+                            anneeCarriere.AddExternalError(nameof(AnneeCarriere.PointsAgircArrco), "Cette année affiche des points Agirc Arrco ou Ircantec sans revenu");
+                            anneeCarriere.AddExternalError(nameof(AnneeCarriere.PointsIrcantec), "Cette année affiche des points Agirc Arrco ou Ircantec sans revenu");
                         }
                         break;
                     }
@@ -708,13 +707,13 @@ namespace TortaTix.Wpf.ViewModels
                         // points, not only the other points.
                         if (revAnnuelCarriere > 0 && ptsCarriere == 0)
                         {
-                            anneeCarriere.AddExternalError(AnneeCarriere.PointsAutresPropertyName, "Cette année affiche un revenu sans points RCI");
+                            anneeCarriere.AddExternalError(nameof(AnneeCarriere.PointsAutres), "Cette année affiche un revenu sans points RCI");
                         }
                         else if (revAnnuelCarriere == 0 && ptsCarriere > 0)
                         {
                             // Any regime not listed, or a year with no regime, gets no point error
                             // after the clear above.
-                            anneeCarriere.AddExternalError(AnneeCarriere.PointsRCIPropertyName, "Cette année affiche des points RCI sans revenu");
+                            anneeCarriere.AddExternalError("PointsRCI", "Cette année affiche des points RCI sans revenu");
                         }
                         break;
                     }
@@ -765,7 +764,7 @@ namespace TortaTix.Wpf.ViewModels
             // id must also be null or one of the listed ids. HasFlag is true when every bit of the
             // year's group is present in that combination.
             this.Carriere = new ObservableCollection<AnneeCarriere>(carriereComplete.Where(ac => ac.Regime != null && 
-            ac.Annee <= this.MaxYearsValue && EGroupeRegimes.DesGroupesRegimesAlignes.HasFlag(ac.Regime.IdGroupeRegimes)
+            ac.Annee <= this.MaxYearsValue && EGroupeRegimes.Reg_Aligné.HasFlag(ac.Regime.IdGroupeRegimes)
             &&
             (ac.IdRegimeRattachementAutreSituation == null || ac.IdRegimeRattachementAutreSituation == 18 || ac.IdRegimeRattachementAutreSituation == 19 || ac.IdRegimeRattachementAutreSituation == 1 || ac.IdRegimeRattachementAutreSituation == 2 || ac.IdRegimeRattachementAutreSituation == 15 || ac.IdRegimeRattachementAutreSituation == 14)));
 

@@ -221,14 +221,14 @@ namespace TortaTix.Wpf.ViewModels
             var groupeParAnnee = carr.GroupBy(ac => ac.Annee);
 
             int totAssimiles = groupeParAnnee.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.RECLAMABLE).Sum(ac => ac.Trimestres), 4));
-            int totEquivalents = groupeParAnnee.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.EQUIVALENT).Sum(ac => ac.Trimestres), 4));
+            int totEquivalents = groupeParAnnee.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.Equivalents).Sum(ac => ac.Trimestres), 4));
 
 
 
             // The validated total is not counted here; it is the `TOTAL_TRIM_VALIDES` rubric of
             // the first hypothesis result, as text, and becomes null if either the result or the
             // rubric is absent.
-            TotalTrimestres = Item.HypotheseEnCours.ResultatHypothese.FirstOrDefault()?.Rubrique.FirstOrDefault(p => p.Id == (ulong)EnumRubriqueRetraite.TOTAL_TRIM_VALIDES)?.Valeur.ToString();
+            TotalTrimestres = Item.HypotheseEnCours.ResultatHypothese.FirstOrDefault()?.Rubrique.FirstOrDefault(p => p.Id == (int)EnumRubriqueRetraite.TOTAL_TRIM_VALIDES)?.Valeur.ToString();
             TotalTrimestresAssimiles = totAssimiles;
             TotalTrimestresEquivalents = totEquivalents;
 

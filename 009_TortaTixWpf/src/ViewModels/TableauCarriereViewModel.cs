@@ -8,7 +8,10 @@
  * and saving. Many steps are virtual hooks, and sibling view models are updated through
  * ViewModelLocator.
  */
+using TortaTix.Wpf.Views.Windows;
 using TortaTix.Wpf.Asserts.JsonFormatter;
+using TortaTix.Wpf.Extensions;
+using Syncfusion.UI.Xaml.Grid.Converter;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Implementations;
@@ -17,7 +20,6 @@ using TortaTix.Wpf.ViewModels;
 using Welvovo.Controls.Base;
 using Welvovo.Model.CalculPointsArccoAgirc;
 using Welvovo.Model.Entity;
-using Welvovo.Shared.Utils.Extensions;
 using Welvovo.Shared.Utils.RIS;
 using GalaSoft.MvvmLight.Command;
 using GalaSoft.MvvmLight.Messaging;
@@ -29,7 +31,6 @@ using MvvmDialogs.FrameworkDialogs.OpenFile;
 using Syncfusion.Pdf;
 using Syncfusion.UI.Xaml.Charts;
 using Syncfusion.UI.Xaml.Grid;
-using Syncfusion.UI.Xaml.Grid.Converter;
 using Syncfusion.XlsIO;
 using System;
 using System.Collections.Generic;
@@ -42,9 +43,7 @@ using System.Threading.Tasks;
 using System.Windows;
 using System.Windows.Input;
 using System.Windows.Media;
-using Welvovo.Model.SerializerEntity;
 using Welvovo.Model;
-using TortaTix.Wpf.Extensions;
 
 namespace TortaTix.Wpf.ViewModels
 {
@@ -356,7 +355,7 @@ namespace TortaTix.Wpf.ViewModels
             if (anneeCarriere == null || anneeCarriere.Annee == MaxYearsValue)
                 return;
 
-            Carriere.Add(anneeCarriere.DuplicateAnneeCarriereSuivante());
+            Carriere.Add(anneeCarriere.DuplicateAnneeCarriereSuivante(null));
 
             stopWatch.Stop();
             App.InsightHelper.TrackEvent(new EventTelemetry($"{nameof(TableauCarriereViewModel)}/{nameof(AddAnneeCarriereCommand)}"), stopWatch.Elapsed.TotalSeconds);
@@ -568,10 +567,10 @@ namespace TortaTix.Wpf.ViewModels
             // the web calculation. Only the two rubriques listed next are requested.
             CalculRetraiteJsonFormatter calculRetraite = new CalculRetraiteJsonFormatter(Item.Reponses, carriereTemp, new Hypothese(), client, false, 0, Item);
             calculRetraite.GetReponsesClient(client);
-            calculRetraite.LesRubriquesACalculer = new List<TortaTix.Wpf.Asserts.JsonFormatter.Rubrique>
+            calculRetraite.LesRubriquesACalculer = new List<TortaTix.Wpf.Asserts.JsonFormatter.RubriqueACalculer>
             {
-                new TortaTix.Wpf.Asserts.JsonFormatter.Rubrique(119473),
-                new TortaTix.Wpf.Asserts.JsonFormatter.Rubrique(446542),
+                new TortaTix.Wpf.Asserts.JsonFormatter.RubriqueACalculer(119473),
+                new TortaTix.Wpf.Asserts.JsonFormatter.RubriqueACalculer(446542),
             };
 
             var rubriques = await _webDataService.ValidateRubriques(calculRetraite);
@@ -592,7 +591,7 @@ namespace TortaTix.Wpf.ViewModels
             var newTrimestresList = carriereTemp.Where(obj => obj.Annee <= dateFinCarriere
                                                               && obj.Regime.Acronyme != "MSA_CES"
                                                               && obj.Regime.Acronyme != "MSA_CC_S"
-                                                              && (ETypeTrimestres.COTISE | ETypeTrimestres.ASSIMILE).HasFlag(obj.Regime.TypeTrimestresDuRegime))
+                                                              && (ETypeTrimestres.Cotisés | ETypeTrimestres.Assimilés).HasFlag(obj.Regime.TypeTrimestresDuRegime))
                                               .GroupBy(obj => obj.Annee)
                                               .OrderBy(obj => obj.Key).ToList();
             client.NombreTrimestresAcquis = (int?)RetraiteHelper.GetTrimestresEcimes(new DateTime(dateFinCarriere, 12, 31), newTrimestresList);
@@ -648,7 +647,7 @@ namespace TortaTix.Wpf.ViewModels
             DocumentsHelpers.CopyFonts();
 
             HtmlDocument doc = _documentService.CreerDocumentHtml(templateUri, fileName, Item,
-                context: null, typeDocument: ETypesDeDocument.ZOOMRIS, isCGP: false, isHypotheseEditable: true);
+                null, ETypesDeDocument.ZOOMRIS, zoomRIS: true);
 
             // Copies the report's static resources from the Rapports\ZoomRIS folder under the
             // current working directory into the working folder, next to the generated HTML, so
@@ -689,7 +688,7 @@ namespace TortaTix.Wpf.ViewModels
                 document.NomDocument = Path.Combine(string.Concat(App.PathRapports, "\\SR\\ZoomRIS"), (fileName + "_" + client.Id.ToString() + "_" + Item.Id.ToString() + ".pdf"));
                 document.IdClient = client.Id;
                 document.IdEtude = Item.Id;
-                document.TypeDoc = (int)Welvovo.Shared.Utils.DocumentType.Pdf;
+                document.TypeDoc = (int)ETypesDeDocument.TypePdfComp;
 
                 System.IO.Directory.CreateDirectory(string.Concat(App.PathRapports, "\\SR\\ZoomRIS"));
                 if (!_documentService.SauvegarderDocumentPdf(pdf, document))
@@ -1180,18 +1179,18 @@ namespace TortaTix.Wpf.ViewModels
 
             switch (fichierATraiter.GetTypeFichierRis())
             {
-                case ETypeFichierRis.Cnav:
+                case ETypeFichierRis.AncienRis:
                     carrieres = fichierATraiter.ExtraireCarriere();
                     break;
-                case ETypeFichierRis.Gipa:
-                case ETypeFichierRis.LURA:
+                case ETypeFichierRis.Ris2021:
+                case ETypeFichierRis.Ris2023:
                     // GIPA and LURA statements are opened again as ExtractionRIS. The reassignment
                     // only changes this method's parameter; the caller's later FormatValide check
                     // still reads the FichierRIS it created.
                     fichierATraiter = new ExtractionRIS(pdfFile);
                     carrieres = ((ExtractionRIS)fichierATraiter).ExtraireCarriere();
                     break;
-                case ETypeFichierRis.Estimation:
+                case ETypeFichierRis.EstimationRetraite:
                     message = "Le fichier sélectionné est une estimation de retraite et non un Relevé Individuel de Situation. " + Environment.NewLine + Environment.NewLine + "Souhaitez-vous afficher la procédure pour obtenir votre RIS ?";
                     fichierATraiter.FormatValide = false;
                     break;
@@ -1367,7 +1366,7 @@ namespace TortaTix.Wpf.ViewModels
                         DateCreation = DateTime.Now,
                         IdClient = Item.IdClient,
                         IdEtude = Item.Id,
-                        TypeDoc = (int)Welvovo.Shared.Utils.DocumentType.Pdf,
+                        TypeDoc = (int)ETypesDeDocument.TypePdfComp,
                     };
 
                     File.Copy(pdfFile, doc.NomDocument, true);
@@ -1459,7 +1458,7 @@ namespace TortaTix.Wpf.ViewModels
                         DateCreation = DateTime.Now,
                         IdClient = Item.IdClient,
                         IdEtude = Item.Id,
-                        TypeDoc = (int)Welvovo.Shared.Utils.DocumentType.Pdf,
+                        TypeDoc = (int)ETypesDeDocument.TypePdfComp,
                     };
 
                     File.Copy(pdfFile, doc.NomDocument, true);
@@ -1485,7 +1484,7 @@ namespace TortaTix.Wpf.ViewModels
         /// </summary>
         private void ConvertirRegimeRIS(Dictionary<Tuple<int, string>, AnneeCarriere> carrieres)
         {
-            var listRegimes = _dataService.GetRegimeList(EGroupeRegimes.SALARIES | EGroupeRegimes.ARRCO | EGroupeRegimes.MSA | EGroupeRegimes.GARDE_ENFANTS | EGroupeRegimes.ARRCO_AGIRC);
+            var listRegimes = _dataService.GetRegimeList(EGroupeRegimes.SALARIES | EGroupeRegimes.ARRCO | EGroupeRegimes.Reg_MSA | EGroupeRegimes.GARDE_ENFANTS | EGroupeRegimes.ARRCO_AGIRC);
 
             foreach (AnneeCarriere anneeDeCarriere in carrieres.Values)
             {
@@ -1545,10 +1544,10 @@ namespace TortaTix.Wpf.ViewModels
         {
             if (anneeDeCarriere.Annee < 2002) // Les Revenus avant le 01 janvier 2002 sont en Francs
             {
-                if (anneeDeCarriere.Monnaie == Monnaies.Euro)
+                if (anneeDeCarriere.Monnaie == Monnaies.EUR)
                 {
                     anneeDeCarriere.RevenusAnnuel = TableauCarriereHelper.ConvertirEnFrancInf2002(anneeDeCarriere.DateDebut, (double)anneeDeCarriere.RevenusAnnuel);
-                    anneeDeCarriere.Monnaie = Monnaies.Franc;
+                    anneeDeCarriere.Monnaie = Monnaies.FRF;
                 }
             }
         }
@@ -1600,7 +1599,7 @@ namespace TortaTix.Wpf.ViewModels
                 // minus the birth year. With no birth date the subtraction is null, the offset
                 // becomes 1920, and only the future-year test below can fail.
                 int dateNaissance = premiereAnnee.Annee;
-                int anneeCorrespondanteAnneesDebutFinCarriere = (dateNaissance - Item.Client?.DateDeNaissance?.Year) ?? 1920;
+                int anneeCorrespondanteAnneesDebutFinCarriere = (dateNaissance - Item.IdClientNavigation?.DateDeNaissance?.Year) ?? 1920;
 
                 // In effect this fires when the first year comes before the birth year, or when
                 // the last year is later than the current year. For example, birth 1960 and a
@@ -1612,11 +1611,11 @@ namespace TortaTix.Wpf.ViewModels
                     // date, instead of stopping the import.
                     if (premiereAnnee.Employeur != null && premiereAnnee.Employeur.Contains("Rachats"))
                     {
-                        premiereAnnee.Annee = Item.Client?.DateDeNaissance?.Year ?? 1920;
+                        premiereAnnee.Annee = Item.IdClientNavigation?.DateDeNaissance?.Year ?? 1920;
                     }
                     else if (derniereAnnee.Employeur != null && derniereAnnee.Employeur.Contains("Rachats"))
                     {
-                        derniereAnnee.Annee = Item.Client?.DateDeNaissance?.Year ?? 1920;
+                        derniereAnnee.Annee = Item.IdClientNavigation?.DateDeNaissance?.Year ?? 1920;
                     }
                     else
                     {
@@ -1836,7 +1835,7 @@ namespace TortaTix.Wpf.ViewModels
                         }
                         break;
 
-                    case EGroupeRegimes.MSA:
+                    case EGroupeRegimes.Reg_MSA:
                         ViewModelLocator.PointsRegimeMsaVM.GetTotauxPoints(anneeCarriere);
                         break;
                 }
@@ -1853,8 +1852,8 @@ namespace TortaTix.Wpf.ViewModels
             List<AnneeCarriere> anneeCarriereAvecParticularitee = new List<AnneeCarriere>();
             List<AnneeCarriere> anneeCarriereCotise = new List<AnneeCarriere>();
             List<int> anneeCarriereRGM = anneeCarrieres.Where(p => p.Regime.IdGroupeRegimes == EGroupeRegimes.ARRCO_AGIRC)
-                                                      .DistinctBy(p => p.Annee)
                                                       .Select(p => p.Annee)
+                                                      .Distinct()
                                                       .ToList();
             foreach (var lac in anneeCarrieres)
             {
@@ -2329,7 +2328,7 @@ namespace TortaTix.Wpf.ViewModels
             }
 
             // Applies to the edited row only.
-            if (EGroupeRegimes.MSA.HasFlag(anneeCarriere.Regime.IdGroupeRegimes) && (anneeCarriere.RevenusAnnuel == 0 || anneeCarriere.Regime.Acronyme == "MSA_CES" || anneeCarriere.Regime.Acronyme == "MSA_CC_S"))
+            if (EGroupeRegimes.Reg_MSA.HasFlag(anneeCarriere.Regime.IdGroupeRegimes) && (anneeCarriere.RevenusAnnuel == 0 || anneeCarriere.Regime.Acronyme == "MSA_CES" || anneeCarriere.Regime.Acronyme == "MSA_CC_S"))
             {
                 anneeCarriere.Trimestres = 0;
             }
@@ -2438,8 +2437,8 @@ namespace TortaTix.Wpf.ViewModels
             // Assimilated and equivalent quarters use the regime's quarter type and are capped at
             // 4 per year on their own. Rows without a regime are left out of these two totals but
             // count in the overall one.
-            int totalTrimestresAssimiles = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.ASSIMILE).Sum(ac => ac.Trimestres), 4));
-            int totalTrimestresEquivalents = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.EQUIVALENT).Sum(ac => ac.Trimestres), 4));
+            int totalTrimestresAssimiles = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.Assimilés).Sum(ac => ac.Trimestres), 4));
+            int totalTrimestresEquivalents = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.Equivalents).Sum(ac => ac.Trimestres), 4));
 
             TotalTrimestres = $"{totalTrimestres}";
             TotalTrimestresAssimiles = totalTrimestresAssimiles;
@@ -2459,8 +2458,8 @@ namespace TortaTix.Wpf.ViewModels
             IEnumerable<IGrouping<int, AnneeCarriere>> alain = carriere.GroupBy(ac => ac.Annee);
 
             int totalTrimestres = alain.Sum(obj => Math.Min(obj.Sum(ac => ac.Trimestres), 4));
-            int totalTrimestresAssimiles = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.ASSIMILE).Sum(ac => ac.Trimestres), 4));
-            int totalTrimestresEquivalents = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.EQUIVALENT).Sum(ac => ac.Trimestres), 4));
+            int totalTrimestresAssimiles = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.Assimilés).Sum(ac => ac.Trimestres), 4));
+            int totalTrimestresEquivalents = alain.Sum(obj => Math.Min(obj.Where(ac => ac.Regime != null && ac.Regime.TypeTrimestresDuRegime == ETypeTrimestres.Equivalents).Sum(ac => ac.Trimestres), 4));
 
             TotalTrimestres = $"{totalTrimestres}";
             TotalTrimestresAssimiles = totalTrimestresAssimiles;
@@ -2556,7 +2555,7 @@ namespace TortaTix.Wpf.ViewModels
                         break;
 
                     case EGroupeRegimes.ARRCO:
-                    case EGroupeRegimes.MSA:
+                    case EGroupeRegimes.Reg_MSA:
                         ac.ClearExternalErrors(nameof(ac.Trimestres));
 
                         if (carriereValide.Where(a => a.Annee == ac.Annee).Sum(a => a.Trimestres) < 4)
@@ -2768,7 +2767,7 @@ namespace TortaTix.Wpf.ViewModels
                 // Sends the saved rows to telemetry only when the grid has any.
                 if (Carriere != null && Carriere.Any())
                 {
-                    App.InsightHelper.TrackAnneesCarrieres(Carriere.ToList());
+                    App.InsightHelper.TrackAnneesCarrieres(Carriere.ToList(), true);
                 }
             }
             return Task.FromResult(true);
@@ -2791,7 +2790,7 @@ namespace TortaTix.Wpf.ViewModels
                         NomDocument = ImportRISFilePath,
                         IdEtude = Item.Id,
                         DateCreation = DateTime.UtcNow,
-                        TypeDoc = (int)Welvovo.Shared.Utils.DocumentType.Pdf,
+                        TypeDoc = (int)ETypesDeDocument.TypePdfComp,
                         IdClient = Item.IdClient,
                     };
 
@@ -2817,7 +2816,7 @@ namespace TortaTix.Wpf.ViewModels
         public override void NavigateLoaded()
         {
 
-            App.InsightHelper.TrackPageView(new PageViewTelemetry($"{nameof(TableauCarriere)}"));
+            App.InsightHelper.TrackPageView(new PageViewTelemetry("TableauCarriere"));
             base.NavigateLoaded();
             if (Item != null)
             {

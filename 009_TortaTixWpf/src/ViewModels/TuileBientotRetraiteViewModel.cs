@@ -25,7 +25,6 @@ using System.Runtime.CompilerServices;
 using System.Linq;
 using TortaTix.Wpf.Services.Interfaces;
 using System.Diagnostics;
-using TortaTix.Wpf.ViewModels.EasyNavigation;
 using Microsoft.ApplicationInsights.DataContracts;
 using TortaTix.Wpf.Services;
 using System.Collections.Generic;

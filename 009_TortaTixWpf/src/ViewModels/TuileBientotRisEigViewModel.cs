@@ -66,14 +66,14 @@ namespace TortaTix.Wpf.ViewModels
             List<Client> eig = new List<Client>();
 
             //  on crée une listeItems complète
-            List<Client> clients = DataService.GetClients();
+            List<Client> clients = DataService.GetClients().ToList();
 
             foreach (Client client in clients)
             {
                 // Display texts are set on every client, including those skipped below.
                 client.BigTitre = client.Prenom + " " + client.Nom?.ToUpper();
 
-                if (client.Genre == EGenre.MADAME)
+                if (client.Genre == EGenre.Femme)
                 {
                     client.SousTitre1 = "née le : " + client.DateDeNaissance?.ToShortDateString();
                 }

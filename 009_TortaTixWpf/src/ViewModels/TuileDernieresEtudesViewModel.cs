@@ -13,13 +13,11 @@ using Welvovo.Model;
 using Welvovo.Model.Entity;
 using Welvovo.Model.STATUTREM;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Models;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using TortaTix.Wpf.Views.Pages;
 using TortaTix.Wpf.Views.UserControls;
-using TortaTix.Wpf.Views.UserControls.Permanents;
 using MvvmDialogs;
 using System;
 using System.Collections.Generic;
@@ -29,7 +27,6 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Input;
 using GalaSoft.MvvmLight.Command;
-using TortaTix.Wpf.ViewModels.EasyNavigation;
 using Microsoft.ApplicationInsights.DataContracts;
 
 namespace TortaTix.Wpf.ViewModels
@@ -148,11 +145,11 @@ namespace TortaTix.Wpf.ViewModels
 								.OrderByDescending(obj => obj.DateDernierCalcul)
 								.FirstOrDefault();
 
-						if (selectedEtude.MissionId == EMission.BilanRetraite)
+						if (selectedEtude.MissionId == EMission.SR)
 						{
 							NavigationService.Instance.Navigate(typeof(ResultatEtude), selectedEtude);
 						}
-						else if (selectedEtude.MissionId == EMission.AuditPrevoyance)
+						else if (selectedEtude.MissionId == EMission.AP)
 						{
 							NavigationService.Instance.Navigate(typeof(APResultatEtude), selectedEtude);
 						}
@@ -174,11 +171,11 @@ namespace TortaTix.Wpf.ViewModels
 				}
 
 				// Input pages by mission; ChiffrageRemuneration opens EtudeSrem.
-				if (selectedEtude.MissionId == EMission.BilanRetraite)
+				if (selectedEtude.MissionId == EMission.SR)
 				{
 					NavigationService.Instance.Navigate(typeof(BilanRetraite), selectedEtude);
 				}
-				else if (selectedEtude.MissionId == EMission.AuditPrevoyance)
+				else if (selectedEtude.MissionId == EMission.AP)
 				{
 					NavigationService.Instance.Navigate(typeof(AuditPrevoyance), selectedEtude);
 				}

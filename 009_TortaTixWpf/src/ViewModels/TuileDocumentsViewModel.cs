@@ -19,7 +19,6 @@ using TortaTix.Wpf.Helpers;
 using System.Collections.Generic;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using Microsoft.ApplicationInsights.DataContracts;
-using TortaTix.Wpf.ViewModels.EasyNavigation;
 
 namespace TortaTix.Wpf.ViewModels
 {

@@ -13,7 +13,6 @@ using System;
 using System.Threading.Tasks;
 using CommonServiceLocator;
 using TortaTix.Wpf.Datas.Core;
-using TortaTix.Wpf.Datas.Implementations;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Implementations;
@@ -21,10 +20,9 @@ using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.APVM;
 using TortaTix.Wpf.ViewModels.STATUTREMVM;
 using TortaTix.Wpf.Views;
-using TortaTix.Wpf.Views.APViews.APResultatsEtudes;
-using TortaTix.Wpf.Views.STATUTREMViews.StatutREMResultats;
 using GalaSoft.MvvmLight.Ioc;
 using MvvmDialogs;
+using DialogService = TortaTix.Wpf.Services.Implementations.DialogService;
 
 namespace TortaTix.Wpf.ViewModels
 {

@@ -96,6 +96,8 @@ namespace Syncfusion.UI.Xaml.Charts
         public Brush Foreground { get; set; }
         public bool IsInversed { get; set; }
         public bool OpposedPosition { get; set; }
+        public bool ShowGridLines { get; set; } = true;
+        public bool IncludeStripLineRange { get; set; }
     }
 
     public class CategoryAxis : ChartAxis { }

@@ -14,7 +14,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
     {
         public ICollection<Reponse> LesReponses { get; set; }
         
-        public List<Rubrique> LesRubriquesACalculer { get; set; } = new List<Rubrique>();
+        public List<RubriqueACalculer> LesRubriquesACalculer { get; set; } = new List<RubriqueACalculer>();
 
         public void SetRubriques(List<int> rubriques)
         {
@@ -23,7 +23,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                 // Cleared first so each call replaces the sections; a null list throws, is logged
                 // and leaves it empty.
                 LesRubriquesACalculer.Clear();
-                rubriques.Select(r => new Rubrique(r)).ToList().ForEach(LesRubriquesACalculer.Add);
+                rubriques.Select(r => new RubriqueACalculer(r)).ToList().ForEach(LesRubriquesACalculer.Add);
             }
             catch (Exception e)
             {

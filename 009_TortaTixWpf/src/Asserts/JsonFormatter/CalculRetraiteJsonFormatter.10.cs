@@ -10,13 +10,13 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
     {
     }
 
-    public class Rubrique
+    public class RubriqueACalculer
     {
         /// <summary>
         /// Constructeur de Rubrique
         /// </summary>
         /// <param name="rubrique"></param>
-        public Rubrique(int rubrique)
+        public RubriqueACalculer(int rubrique)
         {
             Code = rubrique;
         }

@@ -7,7 +7,6 @@
  * attachment ids pair with the same acronyms across methods: 18 with RG, 19 with SA_MSA, 2 with
  * SSIART, 1 with SSICO, 15 with Autres and 14 with ETRANGER.
  */
-using TortaTix.Wpf.Utils.Json;
 using Welvovo.Model.Entity;
 using System;
 using System.Collections.Generic;
@@ -18,6 +17,13 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
 {
     public partial class CalculRetraiteJsonFormatter : AbstractJsonFormatter
     {
+        // Années de carrière des régimes MMO, MMD et MIM (acronyme du régime).
+        private static bool Condition_MMO(AnneeCarriere ac) => ac.Regime != null && ac.Regime.Acronyme == "MMO";
+
+        private static bool Condition_MMD(AnneeCarriere ac) => ac.Regime != null && ac.Regime.Acronyme == "MMD";
+
+        private static bool Condition_MIM(AnneeCarriere ac) => ac.Regime != null && ac.Regime.Acronyme == "MIM";
+
         /// <summary>
         /// Every answer here is a plain integer sum written as a decimal string, so an empty career
         /// or a filter that matches nothing yields "0". Entries whose Regime is null are skipped

@@ -7,7 +7,6 @@
  * totals themselves. A separate list sends a fixed set of point answers as zero. Every method here
  * only reads its inputs and returns a new list.
  */
-using TortaTix.Core.Service;
 using TortaTix.Wpf.ViewModels;
 using Welvovo.Model.Entity;
 using Welvovo.Shared.Utils;

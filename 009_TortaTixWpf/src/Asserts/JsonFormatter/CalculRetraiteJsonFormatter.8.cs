@@ -102,7 +102,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                 // Clearing first makes each call a replacement rather than an append. Duplicate
                 // codes in rubriques become separate Rubrique entries.
                 this.LesRubriquesACalculer.Clear();
-                rubriques.Select(r => new Rubrique(r)).ToList().ForEach(this.LesRubriquesACalculer.Add);
+                rubriques.Select(r => new RubriqueACalculer(r)).ToList().ForEach(this.LesRubriquesACalculer.Add);
             }
             catch (Exception e)
             {

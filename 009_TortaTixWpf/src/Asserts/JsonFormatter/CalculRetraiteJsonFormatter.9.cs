@@ -8,9 +8,7 @@
  */
 using System.Collections.Generic;
 using System.Linq;
-using TortaTix.Wpf.Res;
 using Welvovo.Model.Entity;
-using Welvovo.Windows8AppUtils.Repository;
 using Newtonsoft.Json;
 using log4net;
 

@@ -11,9 +11,7 @@
 
 namespace TortaTix.Wpf.Asserts.JsonFormatter
 {
-    using TortaTix.Wpf.Helpers.Comparer;
     using Welvovo.Model.Entity;
-    using Welvovo.Utils;
     using System;
     using System.Collections.Generic;
     using System.Linq;
@@ -29,7 +27,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
         /// <summary>
         /// Starts as an empty list rather than null; neither constructor fills it.
         /// </summary>
-        public List<Rubrique> LesRubriquesACalculer { get; set; } = new List<Rubrique>();
+        public List<RubriqueACalculer> LesRubriquesACalculer { get; set; } = new List<RubriqueACalculer>();
 
         public ICollection<Reponse> LesReponses { get; set; }
 

@@ -8,9 +8,9 @@
  * is kept. Both paths copy the code 146 answer into code 668 on the hypothesis entity itself.
  */
 using System;
+using TortaTix.Wpf.Extensions;
 using System.Collections.Generic;
 using System.Linq;
-using TortaTix.Wpf.Extensions;
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Model.Entity;
 using Welvovo.Model.STATUTREM;
@@ -87,7 +87,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             var jsonSituationActuelle = new JsonSituation
             {
                 FormeJuridiqueEtFiscalText = etude.SituationActuelle.FormeJuridiqueEtFiscalText,
-                TypeSituation = ResultatStatutRem.ETypesSituation.Actuelle,
+                TypeSituation = ResultatStatutRem.ETypesSituation.ACTUELLE,
                 LesReponses = ObtenirReponsesDepuisSituation(client, etude.SituationActuelle, etude, dataService)
             };
             jsonSituations.Add(jsonSituationActuelle);

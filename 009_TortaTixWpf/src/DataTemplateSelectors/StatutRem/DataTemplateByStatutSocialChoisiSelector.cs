@@ -27,7 +27,7 @@ namespace TortaTix.Wpf.DataTemplateSelectors.StatutRem
             if (m.SituationEnCours is null)
                 return base.SelectTemplate(item, container);
 
-            if (m.SituationEnCours.StatutSocialChoisi == StatutSocial.SALARIE)
+            if (m.SituationEnCours.StatutSocialChoisi == StatutSocial.Salarie)
                 return TemplateSalarie;
 
             if (m.SituationEnCours.StatutSocialChoisi == StatutSocial.TNS)

@@ -3,7 +3,6 @@
  * together as an enumerable, plus the context property.
  */
 using System.Collections.Generic;
-using TortaTix.Wpf.Datas.Repositories;
 using Welvovo.Model.Entity;
 using Welvovo.Model.DocumentModels;
 

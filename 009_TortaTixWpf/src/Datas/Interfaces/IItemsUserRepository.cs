@@ -3,7 +3,6 @@
  * id in a single call.
  */
 using System.Collections.Generic;
-using TortaTix.Wpf.Datas.Repositories;
 using Welvovo.Model.Entity;
 using Welvovo.Model.DocumentModels;
 

@@ -7,7 +7,7 @@ using System.Collections.Generic;
 
 namespace TortaTix.Wpf.Datas.Interfaces
 {
-    public interface IUserRepository : IRepository<User>
+    public partial interface IUserRepository : IRepository<User>
     {
         BaseWelvovoContext basewelvovoContext { get; }
 

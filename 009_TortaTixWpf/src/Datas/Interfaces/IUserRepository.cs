@@ -6,9 +6,8 @@ using Welvovo.Model.Entity;
 
 namespace TortaTix.Wpf.Datas.Interfaces
 {
-    public interface IUserRepository : IRepository<User>
+    public partial interface IUserRepository : IRepository<User>
     {
-        BaseWelvovoContext basewelvovoContext { get; }
 
 
         /// <summary>

@@ -198,7 +198,7 @@ namespace TortaTix.Wpf.Helpers.STATUTREM
                 case ETypeResultat.ImpactEnTaux:
                     texteValeur += " %";
                     break;
-                case ETypeResultat.Boolean:
+                case ETypeResultat.Booleen:
 
                     if (valeur == 1)
                     {

@@ -18,6 +18,11 @@ namespace TortaTix.Wpf.Model.STATUTREM
         PRESTATIONS_RETRAITE = 3,
         INDEMNITES_JOURNALIERES = 4,
         INVALIDITE = 5,
-        CAPITAL_DECES = 6
+        CAPITAL_DECES = 6,
+        NB_CREDITS_INVEST = 7,
+        ENCOURS = 8,
+        TAUX_REMPLACEMENT = 9,
+        TAUX_SURCOMPLEMENTATION = 10,
+        AIDE_RACHAT = 11,
     }
 }

@@ -14,7 +14,7 @@ using System.Linq;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using GalaSoft.MvvmLight;
 using Welvovo.Model.STATUTREM;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using System.ComponentModel;
 
 namespace TortaTix.Wpf.Model.STATUTREM

@@ -8,6 +8,7 @@
  * the data service parameters must hold it before the service is built.
  */
 using log4net;
+using TortaTix.Wpf.Extensions;
 using Microsoft.ApplicationInsights.DataContracts;
 using Newtonsoft.Json;
 using System;
@@ -18,7 +19,6 @@ using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Text;
 using System.Threading.Tasks;
-using TortaTix.Wpf.Extensions;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Model;
 using TortaTix.Wpf.Model.Authentification;

@@ -13,35 +13,10 @@ using TortaTix.Wpf.Extensions;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.Services.Interfaces.UndoRedo.Commands;
-using TortaTix.Wpf.Utilities;
-using Welvovo.FontWelvovo.RIS;
 using Welvovo.Model;
-using Welvovo.Model.AnneeCarrieres;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.Regimes;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using Welvovo.Model.STATUTREM;
-using Welvovo.Model.STATUTREM.Parameters;
-using Welvovo.Model.STATUTREM.SituationPension;
-using Welvovo.Shared.Exceptions;
-using Welvovo.Shared.Utils.LiceneceLogger;
-using Welvovo.Shared.Utils.LiceneceLogger.Info;
-using Welvovo.Wpf.Controls.Behaviours.DragDrop;
-using Welvovo.Wpf.Model;
-using Welvovo.Wpf.Model.Listes;
-using Welvovo.Wpf.Model.Parameters;
-using Welvovo.Wpf.Model.SimulAncRtRad;
-using Welvovo.Wpf.Services.Implementations.CARSAT;
-using Welvovo.Wpf.Services.Implementations.DataExportImportServices.Csv;
-using Welvovo.Wpf.Services.Implementations.DataExportImportServices.Xml;
-using Welvovo.Wpf.Services.Implementations.HRAccess;
-using Welvovo.Wpf.Services.Implementations.Questionnaire;
-using Welvovo.Wpf.Services.Implementations.Simulation;
-using Welvovo.Wpf.Services.Implementations.UndoRedo;
-using Welvovo.Wpf.Services.Implementations.UndoRedo.Execution;
-using Welvovo.Wpf.State.Navigators;
-using Welvovo.Wpf.ViewModel.SimulateurRE;
 using log4net;
 using Microsoft.ApplicationInsights;
 using Microsoft.ApplicationInsights.DataContracts;
@@ -49,12 +24,10 @@ using Microsoft.EntityFrameworkCore;
 using Microsoft.EntityFrameworkCore.ChangeTracking;
 using Microsoft.EntityFrameworkCore.ChangeTracking.Internal;
 using Microsoft.EntityFrameworkCore.Storage;
-using Microsoft.Toolkit.Mvvm.ComponentModel;
+using CommunityToolkit.Mvvm.ComponentModel;
 using Microsoft.VisualBasic.Devices;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using Newtonsoft.Json.Schema;
-using Syncfusion.Windows.Shared;
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -148,16 +121,16 @@ namespace TortaTix.Wpf.Services.Implementations
                     if (situation.HypotheseEnCours.TypeSituation != null)
                         switch (situation.HypotheseEnCours.TypeSituation)
                         {
-                            case ETypesSituation.SituationActuelle:
+                            case ETypesSituation.ACTUELLE:
                                 etude.SituationActuelle = situation;
                                 break;
                             case ETypesSituation.OptimisationPriorite:
                                 etude.SituationOptimisee = situation;
                                 break;
-                            case ETypesSituation.SituationComparee:
+                            case ETypesSituation.COMPAREE:
                                 etude.SituationComparee = situation;
                                 break;
-                            case ETypesSituation.SituationCompareeOptimisee:
+                            case ETypesSituation.COMPAREEOPTIMISEE:
                                 etude.SituationCompareeOptimisee = situation;
                                 break;
                         }
@@ -484,16 +457,16 @@ namespace TortaTix.Wpf.Services.Implementations
                         if (situation.HypotheseEnCours.TypeSituation != null)
                             switch (situation.HypotheseEnCours.TypeSituation)
                             {
-                                case ETypesSituation.SituationActuelle:
+                                case ETypesSituation.ACTUELLE:
                                     etude.SituationActuelle = situation;
                                     break;
                                 case ETypesSituation.OptimisationPriorite:
                                     etude.SituationOptimisee = situation;
                                     break;
-                                case ETypesSituation.SituationComparee:
+                                case ETypesSituation.COMPAREE:
                                     etude.SituationComparee = situation;
                                     break;
-                                case ETypesSituation.SituationCompareeOptimisee:
+                                case ETypesSituation.COMPAREEOPTIMISEE:
                                     etude.SituationCompareeOptimisee = situation;
                                     break;
                             }

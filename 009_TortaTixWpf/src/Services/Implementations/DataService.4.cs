@@ -10,7 +10,6 @@
  * transaction and reports progress through SendMessageEvent. Save and delete durations are sent to
  * Application Insights.
  */
-using TortaTix.Wpf.Constantes;
 using TortaTix.Wpf.Datas.Core;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
@@ -136,30 +135,30 @@ namespace TortaTix.Wpf.Services.Implementations
                         // is saved but not re-attached.
                         switch (hypothese.TypeSituation)
                         {
-                            case ETypesSituation.Actuelle:
+                            case ETypesSituation.ACTUELLE:
                                 etude.SituationActuelle.HypotheseEnCours = hypothese;
-                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.Actuelle) == null)
+                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.ACTUELLE) == null)
                                 {
                                     ((Etude)etude).Hypothese.Add(hypothese);
                                 }
                                 break;
-                            case ETypesSituation.Optimisee:
+                            case ETypesSituation.OPTIMISEE:
                                 etude.SituationOptimisee.HypotheseEnCours = hypothese;
-                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.Optimisee) == null)
+                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.OPTIMISEE) == null)
                                 {
                                     ((Etude)etude).Hypothese.Add(hypothese);
                                 }
                                 break;
-                            case ETypesSituation.Comparee:
+                            case ETypesSituation.COMPAREE:
                                 etude.SituationComparee.HypotheseEnCours = hypothese;
-                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.Comparee) == null)
+                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.COMPAREE) == null)
                                 {
                                     ((Etude)etude).Hypothese.Add(hypothese);
                                 }
                                 break;
-                            case ETypesSituation.CompareeOptimisee:
+                            case ETypesSituation.COMPAREEOPTIMISEE:
                                 etude.SituationCompareeOptimisee.HypotheseEnCours = hypothese;
-                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.CompareeOptimisee) == null)
+                                if (((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.COMPAREEOPTIMISEE) == null)
                                 {
                                     ((Etude)etude).Hypothese.Add(hypothese);
                                 }
@@ -530,8 +529,8 @@ namespace TortaTix.Wpf.Services.Implementations
 
                     // In the study's in-memory scenario list, the first scenario of each optimised
                     // type is looked up and then removed.
-                    Hypothese optimi = ((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.Optimisee);
-                    Hypothese compareeoptimi = ((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.CompareeOptimisee);
+                    Hypothese optimi = ((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.OPTIMISEE);
+                    Hypothese compareeoptimi = ((Etude)etude).Hypothese.FirstOrDefault(p => p.TypeSituation == ETypesSituation.COMPAREEOPTIMISEE);
                     ((Etude)etude).Hypothese.Remove(optimi);
                     ((Etude)etude).Hypothese.Remove(compareeoptimi);
                 }

@@ -8,7 +8,6 @@
  * between the two forms.
  */
 using TortaTix.Wpf.Datas.Core;
-using TortaTix.Wpf.Datas.Repositories;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Properties;
 using TortaTix.Wpf.Services.Interfaces;

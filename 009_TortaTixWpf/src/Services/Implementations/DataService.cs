@@ -490,7 +490,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 // the returned study, not the one they passed in.
                 etude = unitOfWork.Etude.GetEtudeById(etude.Id);
                 //on ne calcul que les carrières passées
-                etude.AnneeCarrieres = GetCarriere(etude, ETypeCarriere.passe);
+                etude.AnneeCarrieres = GetCarriere(etude, ETypeCarriere.Passée);
 
                 // The hypotheses are loaded while the UnitOfWork is still open, like the career
                 // years above.

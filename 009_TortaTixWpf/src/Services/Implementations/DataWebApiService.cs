@@ -122,7 +122,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 Asserts.JsonFormatter.CalculRetraiteJsonFormatter calcul = new Asserts.JsonFormatter.CalculRetraiteJsonFormatter();
                 // The request carries no answers and asks for the single rubric with id 543309.
                 calcul.LesReponses = new List<Welvovo.Model.Entity.Reponse>() { };
-                calcul.LesRubriquesACalculer = new List<Asserts.JsonFormatter.Rubrique>() { new Asserts.JsonFormatter.Rubrique(543309) };
+                calcul.LesRubriquesACalculer = new List<Asserts.JsonFormatter.RubriqueACalculer>() { new Asserts.JsonFormatter.RubriqueACalculer(543309) };
 
                 var lesRubrique = await _webDataService.ValidateRubriques(calcul);
                 if (lesRubrique != null && lesRubrique.Count > 0)

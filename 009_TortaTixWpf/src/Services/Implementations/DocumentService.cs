@@ -22,7 +22,8 @@ using TortaTix.Wpf.ViewModels;
 using Welvovo.Controls.Base.Extensions;
 using Welvovo.Model.DocumentModels;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.Question;
+using static Welvovo.Model.Entity.Question;
+using ETypeReponse = Welvovo.Model.Entity.Question.ETypeReponse;
 using GalaSoft.MvvmLight.Ioc;
 using HtmlAgilityPack;
 using Syncfusion.DocIO.DLS;
@@ -66,6 +67,46 @@ namespace TortaTix.Wpf.Services.Implementations
         #endregion
 
         #region IDocumentService Members
+
+        /// <summary>
+        /// Convertit un document Word en Pdf : le texte du document, paragraphe par paragraphe, sur des pages A4.
+        /// Renvoie null si la conversion échoue.
+        /// </summary>
+        public PdfDocument ConvertirWordEnPdf(string cheminDuDocument)
+        {
+            try
+            {
+                var documentWord = new WordDocument(cheminDuDocument);
+                PdfSharp.Fonts.GlobalFontSettings.UseWindowsFontsUnderWindows = true;
+                var documentPdf = new PdfSharp.Pdf.PdfDocument();
+                var police = new PdfSharp.Drawing.XFont("Arial", 10);
+                const double marge = 40, interligne = 14;
+                PdfSharp.Drawing.XGraphics graphique = null;
+                double y = 0, hauteur = 0, largeur = 0;
+                foreach (var ligne in documentWord.GetText().Split(new[] { Environment.NewLine }, StringSplitOptions.None))
+                {
+                    if (graphique == null || y + interligne > hauteur - marge)
+                    {
+                        graphique?.Dispose();
+                        var page = documentPdf.AddPage();
+                        graphique = PdfSharp.Drawing.XGraphics.FromPdfPage(page);
+                        hauteur = page.Height.Point;
+                        largeur = page.Width.Point;
+                        y = marge;
+                    }
+                    graphique.DrawString(ligne, police, PdfSharp.Drawing.XBrushes.Black, new PdfSharp.Drawing.XRect(marge, y, largeur - 2 * marge, interligne), PdfSharp.Drawing.XStringFormats.TopLeft);
+                    y += interligne;
+                }
+                graphique?.Dispose();
+                return new PdfDocument(documentPdf);
+            }
+            catch (Exception ex)
+            {
+                LogHelper.MessageError(ex);
+                LogHelper.MessageWarning("chemin du document à convertir : " + cheminDuDocument);
+                return null;
+            }
+        }
 
         /// <summary>
         /// Returns null instead of throwing when conversion fails, so callers must check the result
@@ -141,7 +182,7 @@ namespace TortaTix.Wpf.Services.Implementations
             // For the pension study with the RapportSR template, the purchasing-power chart is
             // regenerated on the UI thread before the template is loaded, so the report picks up
             // the current chart.
-            if (etude.MissionId == EMission.Retraite && modeleNameInAssembly.Contains("RapportSR"))
+            if (etude.MissionId == EMission.SR && modeleNameInAssembly.Contains("RapportSR"))
             {
                 Application.Current.Dispatcher.Invoke(() =>
                 {
@@ -952,7 +993,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 {
                     switch (typeReponse)
                     {
-                        case ETypeReponse.NumeriqueEntier:
+                        case ETypeReponse.Nombre:
                             {
                                 var resultatDouble = ConversionHelper.ConvertStringToDouble(resultatReponse);
                                 // In this pattern the space is a literal that separates thousands.
@@ -963,8 +1004,8 @@ namespace TortaTix.Wpf.Services.Implementations
 
                         case ETypeReponse.TexteMemo:
                         case ETypeReponse.Texte:
-                        case ETypeReponse.BinaireOuiNon:
-                        case ETypeReponse.BinaireRadioButton:
+                        case ETypeReponse.Oui_Non:
+                        case ETypeReponse.Radio:
                             return resultatReponse;
 
                         case ETypeReponse.Liste:
@@ -982,7 +1023,7 @@ namespace TortaTix.Wpf.Services.Implementations
 
                         // The booleans stored as "True" and "False" are shown as Vrai and Faux.
                         // Any other text passes through unchanged.
-                        case ETypeReponse.BinaireBooleen:
+                        case ETypeReponse.Booleen:
                             switch (resultatReponse)
                             {
                                 case "True":
@@ -995,7 +1036,7 @@ namespace TortaTix.Wpf.Services.Implementations
                                     return resultatReponse;
                             }
 
-                        case ETypeReponse.Date:
+                        case ETypeReponse.Jour:
                             // A value that does not parse as a date, with the current culture, is
                             // shown unchanged.
                             if (DateTime.TryParse(resultatReponse, out var r))
@@ -1063,7 +1104,7 @@ namespace TortaTix.Wpf.Services.Implementations
             {
                 switch (resultatRubrique.TypeResultat)
                 {
-                    case ETypeResultat.Montant:
+                    case ETypeResultat.Euros:
                         // C2 formats the amount as currency with two decimals in the current
                         // culture.
                         return ConversionHelper.ConvertStringToDec(resultatRubrique.Valeur).ToString("C2");
@@ -1077,22 +1118,22 @@ namespace TortaTix.Wpf.Services.Implementations
                         decimal pourr = ConversionHelper.ConvertStringToDec(resultatRubrique.Valeur) * 100;
                         return pourr.ToString("##0.00");
 
-                    case ETypeResultat.NumeriqueEntier:
+                    case ETypeResultat.Entier:
                         // The fraction is dropped rather than rounded: 1234.9 becomes 1,234 with
                         // the culture's group separator.
                         return Math.Truncate(ConversionHelper.ConvertStringToDec(resultatRubrique.Valeur)).ToString("N0");
 
-                    case ETypeResultat.Entier:
+                    case ETypeResultat.NumeriqueEntier:
                         return ConversionHelper.ConvertStringToInt(resultatRubrique.Valeur).ToString("N0");
 
-                    case ETypeResultat.Numerique:
+                    case ETypeResultat.Float:
                         return ConversionHelper.ConvertStringToDec(resultatRubrique.Valeur).ToString("#0.00");
 
                     case ETypeResultat.Texte:
                         // Text rubrics show their Commentaire, not their Valeur.
                         return resultatRubrique.Commentaire;
 
-                    case ETypeResultat.BinaireBooleen:
+                    case ETypeResultat.Booleen:
                         // Only a value that parses as true gives Oui. False or unparseable text
                         // gives Non.
                         if (bool.TryParse(resultatRubrique.Valeur, out bool bin))

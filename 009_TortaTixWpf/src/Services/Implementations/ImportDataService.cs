@@ -212,21 +212,21 @@ namespace TortaTix.Wpf.Services.Implementations
                     switch (ListReponses.First(rep => rep.CodeQuestion == 34 && rep.IdClient == client.Id).Valeur)
                     {
                         case "Marié(e)":
-                            client.SituationMatrimoniale = ESituationMatrimoniale.Marie;
+                            client.SituationMatrimoniale = ESituationMatrimoniale.Marié;
                             break;
                         case "Pacsé(e)":
-                            client.SituationMatrimoniale = ESituationMatrimoniale.Pacse;
+                            client.SituationMatrimoniale = ESituationMatrimoniale.Pacsé;
                             break;
                         case "Divorcé(e)":
-                            client.SituationMatrimoniale = ESituationMatrimoniale.Divorce;
+                            client.SituationMatrimoniale = ESituationMatrimoniale.Divorcé;
                             break;
                         case "Seul(e)":
-                            client.SituationMatrimoniale = ESituationMatrimoniale.Celibataire;
+                            client.SituationMatrimoniale = ESituationMatrimoniale.Seul;
                             break;
                         // Any other text, including an empty answer, falls back to Celibataire,
                         // the same as "Seul(e)".
                         default:
-                            client.SituationMatrimoniale = ESituationMatrimoniale.Celibataire;
+                            client.SituationMatrimoniale = ESituationMatrimoniale.Seul;
                             break;
                     }
                 }
@@ -422,23 +422,23 @@ namespace TortaTix.Wpf.Services.Implementations
             switch (clientDataRow["cl_civilite"].ToString())
             {
                 case "M.":
-                    clientNew.Titre = ETitre.Monsieur;
+                    clientNew.Titre = ETitre.Mr;
                     break;
                 case "Mme":
-                    clientNew.Titre = ETitre.Madame;
+                    clientNew.Titre = ETitre.Mme;
                     break;
                 case "Mlle":
-                    clientNew.Titre = ETitre.Madame;
+                    clientNew.Titre = ETitre.Mme;
                     break;
                 default:
-                    clientNew.Titre = ETitre.Monsieur;
+                    clientNew.Titre = ETitre.Mr;
                     break;
             }
 
             clientNew.RaisonSociale = clientDataRow["cl_societe"].ToString();
             // These are defaults. ExtractReponses later sets SituationMatrimoniale when an answer
             // to question 34 exists.
-            clientNew.SituationMatrimoniale = ESituationMatrimoniale.Celibataire;
+            clientNew.SituationMatrimoniale = ESituationMatrimoniale.Seul;
             clientNew.HasEnfants = false;
 
             // 0 gives Homme, 1 gives Femme, and any other value gives Homme.

@@ -8,13 +8,13 @@
  * remove the element themselves. Display conditions also write the adviser's choices back into the
  * shared rubrique list.
  */
+using Welvovo.Model.Extensions;
 using System;
 using System.Linq;
 using HtmlAgilityPack;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Helpers.STATUTREM;
 using TortaTix.Wpf.Services.Interfaces;
-using Welvovo.Controls.Base.Extensions;
 using Welvovo.Model.Entity;
 using TortaTix.Wpf.ViewModels;
 using Welvovo.Model.STATUTREM;
@@ -99,7 +99,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 // If no study hypothesis has the item's Id, the result is null.
                 if (listeItemsHypothesesSelectionnes != null && listeItemsHypothesesSelectionnes.Count > 0)
                 {
-                    if (etude.Mission == (long)(EMission.RETRAITE))
+                    if (etude.Mission == (long)(EMission.SR))
                     {
                         hypothese = etude.Hypothese.FirstOrDefault(hyp => hyp.Id == listeItemsHypothesesSelectionnes.FirstOrDefault().Id);
                     }
@@ -597,10 +597,10 @@ namespace TortaTix.Wpf.Services.Implementations
                         case EidentifiantsNode.zoomRISGraphTrimestres:
                             // The zoom graphs are always sized with the DOCX path form, whatever
                             // document type is being built.
-                            result = ReplaceGraphique(ViewModelLocator.CarriereVM.PathTrimestresGraph, ETypesDeDocument.DOCX);
+                            result = ReplaceGraphique(ViewModelLocator.CarriereVM.PathTrimestresGraph, ETypesDeDocument.TypeWordComp);
                             break;
                         case EidentifiantsNode.zoomRISGraphPourcentageAnomalie:
-                            result = ReplaceGraphique(ViewModelLocator.CarriereVM.PathPourcentageAnomalieGraph, ETypesDeDocument.DOCX);
+                            result = ReplaceGraphique(ViewModelLocator.CarriereVM.PathPourcentageAnomalieGraph, ETypesDeDocument.TypeWordComp);
                             break;
                         case EidentifiantsNode.graphEvolPensions:
                             // The view model is pointed at this hypothesis before its screenshot
@@ -838,7 +838,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemCotisationsSocialesActuel(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauxCotisationsSocialesSituationActuelle);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.CotisationSocialActuel);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -853,7 +853,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemCotisationsSocialesOptimisé(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauCotisationSocialeSituationOptimisee);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.CotisationSocialOptimisee);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -868,7 +868,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemCotisationsSocialesComparee(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauCotisationSocialeSituationComparee);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.CotisationSocialComparee);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -883,7 +883,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemCotisationsSocialesCompareeOptimisee(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauCotisationSocialeSituationCompareeOptimisee);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.CotisationSocialCompareeOptimisee);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -898,7 +898,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemIndemnitesJournalieres(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauIndemnitesJournalieres);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.IndemnitesJournalieres);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -913,7 +913,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemPrestationsInvalidite(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauPrestationsInvalidite);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.PrestationsInvalidite);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -928,7 +928,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemPrestationsEnCasDeDeces(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauPrestationsDeces);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.PrestationsEnCasDeDeces);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -943,7 +943,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemPrestationDeRetraite(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauPrestationsRetraite);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.PrestationsDeRetraite);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -958,7 +958,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemPrestationsDuRegimeObligatoire(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauPrestationsRegimeObligatoire);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.ResumePrestationObligatoire);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -973,7 +973,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSremImpotRevenu(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauxImpotSurLeRevenu);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.ImpotRevenu);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -1021,7 +1021,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemControleDividende(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauControleDividende);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.ControleDividende);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -1037,7 +1037,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceTableauSRemCoutEntreprise(EtudeSrem etude)
         {
-            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.TableauCoutEntreprise);
+            TableauRapport tableau = etude.TableauRapports.FirstOrDefault(tab => (int)tab.TypeTableau == (int)TypeTableau.CoutEntreprise);
             if (tableau != null)
             {
                 string tableauxHtml = StatutRemTableauxHtmlHelper.GetTableauxSrem(tableau, etude);
@@ -1170,7 +1170,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string ReplaceNumerotationPageSelonCoche(Etude etude)
         {
-            if (etude.MissionId == EMission.RETRAITE && ViewModelLocator.GenerationDocumentVM.IsNumPageChecked)
+            if (etude.MissionId == EMission.SR && ViewModelLocator.GenerationDocumentVM.IsNumPageChecked)
             {
                 return "<div class=\"page-number\"></div>";
             }
@@ -1207,7 +1207,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string GetResultSelonMissionEtRegime(Etude etude, Hypothese hypothese, ETypesDeDocument typeDocument, string result, string regime)
         {
-            if (etude.Mission == (long)(EMission.RETRAITE))
+            if (etude.Mission == (long)(EMission.SR))
             {
                 result = ReplaceRetraiteFromGPS(etude, hypothese, regime, typeDocument);
             }
@@ -1222,7 +1222,7 @@ namespace TortaTix.Wpf.Services.Implementations
 
         private string GetResultSelonMission(Etude etude, Tuple<EidentifiantsNode, HtmlNode> node, Hypothese hypothese, ETypesDeDocument typeDocument, string result)
         {
-            if (etude.Mission == (long)(EMission.RETRAITE))
+            if (etude.Mission == (long)(EMission.SR))
             {
                 result = ReplaceRetraiteFromGPS(etude, hypothese, node.Item1.ToString(), typeDocument);
             }
@@ -1890,7 +1890,7 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private static string ModificationPathImageEnFonctionTypeDocEtEmplacement(string pathImage, ETypesDeDocument typeDocument)
         {
-            if (typeDocument == ETypesDeDocument.DOCX && pathImage.StartsWith("\\"))
+            if (typeDocument == ETypesDeDocument.TypeWordComp && pathImage.StartsWith("\\"))
             {
                 pathImage = Path.Combine(@"File:\\\", pathImage);
             }
@@ -2274,7 +2274,7 @@ namespace TortaTix.Wpf.Services.Implementations
             // already produced an empty span, so it is not affected.
             if (string.IsNullOrEmpty(resultReponse) && typeReponse != null)
             {
-                if (typeReponse == Question.ETypeReponse.Entier || typeReponse == Question.ETypeReponse.Decimal)
+                if (typeReponse == Question.ETypeReponse.Nombre || typeReponse == Question.ETypeReponse.Numerique)
                 {
                     resultReponse = "0";
                 }
@@ -2284,7 +2284,7 @@ namespace TortaTix.Wpf.Services.Implementations
             // year's career row, not with the stored answer.
             if (identifiantQuestion == 146)
             {
-                if (etude.Mission == (long)(EMission.RETRAITE))
+                if (etude.Mission == (long)(EMission.SR))
                 {
                     resultReponse = anneesCarriere?.FirstOrDefault(ac => ac.Annee == DateTime.Now.Year)?.Regime.Nom;
                     if (resultReponse == null)

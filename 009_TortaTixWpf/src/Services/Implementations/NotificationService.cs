@@ -4,8 +4,8 @@
  * use, and Show forwards each message to it.
  */
 using System;
-using System.Windows;
 using TortaTix.Wpf.Extensions;
+using System.Windows;
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Model;
 using ToastNotifications;

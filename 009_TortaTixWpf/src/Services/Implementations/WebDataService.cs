@@ -15,11 +15,11 @@ using Welvovo.Model.Entity;
 using Welvovo.Model.STATUTREM;
 using Newtonsoft.Json;
 using TortaTix.Wpf.Asserts.JsonFormatter;
+using TortaTix.Wpf.siteWelvovo;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Properties;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.siteWelvovo;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
@@ -824,7 +824,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.ValiderRubriques, messageForClient).
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculRubriques, messageForClient).
                             ConfigureAwait(continueOnCapturedContext: false))
                     {
                         //Si tout s'est passé correctement
@@ -875,7 +875,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 {
                     // The body must hold a JSON date string; text that JsonConvert cannot read as
                     // a DateTime throws and ends in the catch below.
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculerDepartLegale, messageForClient)
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculDateDepartLegale, messageForClient)
                         .ConfigureAwait(continueOnCapturedContext: false))
                     {
 
@@ -924,7 +924,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculerDepartAnticipe, messageForClient).
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculDepartAnticipe, messageForClient).
                         ConfigureAwait(continueOnCapturedContext: false))
                     {
                         //Si tout s'est passé correctement
@@ -971,7 +971,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculerTauxPlein, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculTauxPlein, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1019,7 +1019,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculerPointsAgircArcco, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculPointsAgircArcco, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1068,7 +1068,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculerRubrique, messageForClient))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StrategieRetraiteCalculRubrique, messageForClient))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1126,7 +1126,7 @@ namespace TortaTix.Wpf.Services.Implementations
                     var stopwatch = Stopwatch.StartNew();
 
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.PrevoyanceCalculerAudit, messageForClient))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.AuditPrevoyanceCalcul, messageForClient))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1188,7 +1188,7 @@ namespace TortaTix.Wpf.Services.Implementations
                     var stopwatch = Stopwatch.StartNew();
 
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalculer, messageForClient))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalcul, messageForClient))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1343,7 +1343,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemValiderRubriques, messageForClient))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalculRubriques, messageForClient))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1392,7 +1392,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalculerRemunerationTNS, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemuCalculerRemunerationTNS, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1441,7 +1441,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalculerSalaire + "?Project=" + path, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemuCalculerSalaire + "?Project=" + path, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1489,7 +1489,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (HttpClient client = CreateClient())
                 {
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalculerSalaireEIIR, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemuCalculerSalaireEIIR, messageForClient).ConfigureAwait(continueOnCapturedContext: false))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)

@@ -5,7 +5,6 @@
  * pairs the produced HtmlAgilityPack, WordDocument or PdfDocument object with a Document record.
  */
 using TortaTix.Wpf.Messages;
-using TortaTix.Wpf.Tools;
 using Syncfusion.HtmlConverter;
 using Syncfusion.Pdf;
 using System.Collections.Generic;
@@ -18,12 +17,8 @@ using Syncfusion.DocIO;
 using Syncfusion.DocIO.DLS;
 using GalaSoft.MvvmLight.Messaging;
 using System.Security.Permissions;
-using TortaTix.Wpf.Converters.ConcreteConverters;
-using TortaTix.Wpf.Enums;
-using TortaTix.Wpf.Interfaces;
 using Welvovo.Model.DocumentModels;
 using Welvovo.Model.Entity;
-using TortaTix.Wpf.Datas.Repository;
 
 namespace TortaTix.Wpf.Services.Interfaces
 {

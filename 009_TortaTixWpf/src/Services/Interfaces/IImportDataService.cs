@@ -5,7 +5,6 @@
  */
 using TortaTix.Wpf.Datas.Core;
 using TortaTix.Wpf.Messages;
-using TortaTix.Wpf.Tools;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Messaging;
 using System.Collections.Generic;

@@ -6,10 +6,8 @@ using ToastNotifications;
 using ToastNotifications.Lifetime;
 using ToastNotifications.Position;
 using System.Media;
-using TortaTix.Wpf.Tools;
 using Welvovo.Model.Entity;
 using ToastNotifications.Core;
-using ToastNotifications.Lifetime.Clear;
 using System.Windows;
 
 namespace TortaTix.Wpf.Services.Interfaces

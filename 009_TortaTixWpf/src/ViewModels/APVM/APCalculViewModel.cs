@@ -15,17 +15,14 @@ using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.Views.UserControls;
 using Welvovo.Model;
-using Welvovo.Model.APResultatBuilder;
 using Welvovo.Model.Entity;
-using Welvovo.Model.modele_resultatArrantJson;
-using Mapper = Welvovo.Model.APResultatBuilder.Mapper;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Services.Interfaces;
 using GalaSoft.MvvmLight.Messaging;
 using MvvmDialogs;
 using Newtonsoft.Json;
 using Microsoft.ApplicationInsights.DataContracts;
-using Microsoft.Toolkit.Mvvm.Input;
+using CommunityToolkit.Mvvm.Input;
 
 
 namespace TortaTix.Wpf.ViewModels.APVM

@@ -23,14 +23,8 @@ using ToastNotifications.Core;
 using System.Windows;
 using System.Windows.Input;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Helpers.LinkedDrawCurve;
-using Welvovo.Model.Calcul;
-using TelviVelRaldavia.ViewModel;
-using Welvovo.Model.Entity.Question;
+using static Welvovo.Model.Entity.Question;
 using Newtonsoft.Json;
-using Welvovo.Model.Entity.Calculpivot;
-using TortaTix.Wpf.Controls;
-using Welvovo.SHARED.SMARTREM;
 using Microsoft.ApplicationInsights.DataContracts;
 
 namespace TortaTix.Wpf.ViewModels.APVM
@@ -377,7 +371,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                 {
                     // Hidden numeric-with-comma questions get "0" and all others an empty string,
                     // so hidden answers don't keep stale values.
-                    question.Result = typerep == Welvovo.Model.Entity.Question.ETypeReponse.LIBRE_NUMERIQUE_COMMA ? "0" : string.Empty;
+                    question.Result = typerep == Welvovo.Model.Entity.Question.ETypeReponse.Numerique ? "0" : string.Empty;
                 }
             }
         }

@@ -8,6 +8,7 @@
  * forward only when EstValidee ends up true.
  */
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
+using Choice = Welvovo.Controls.Base.ControlesUtilisateur.Questions.Choice;
 using Welvovo.Controls.VNext.ControlesUtilisateur;
 using Welvovo.Model.Entity;
 using System;
@@ -20,7 +21,8 @@ using System.Windows.Threading;
 using System.Windows;
 using TortaTix.Wpf.Helpers;
 using GalaSoft.MvvmLight;
-using Welvovo.Model.Entity.Question;
+using static Welvovo.Model.Entity.Question;
+using ETypeReponse = Welvovo.Model.Entity.Question.ETypeReponse;
 using System.Windows.Input;
 using TortaTix.Wpf.Views.UserControls.ucAP;
 using System.Collections.Generic;
@@ -228,7 +230,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     AfficheContratSouscritChangedEvent(result);
                 }
 
-                EstValidee = await AuditPrevoyanceHelper.CalculerEtSauvegarder(Item, aps, _dataService, bNouvelleEtude: true, bAvecHypothese: !result.Value);
+                EstValidee = await AuditPrevoyanceHelper.CalculerEtSauvegarder(Item, aps, _dataService, true, !result.Value);
             }
         }
 
@@ -238,7 +240,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
             // earlier save failed.
             if (!EstValidee)
             {
-                EstValidee = await AuditPrevoyanceHelper.CalculerEtSauvegarder(Item, aps, _dataService, bNouvelleEtude: true, bAvecHypothese: true);
+                EstValidee = await AuditPrevoyanceHelper.CalculerEtSauvegarder(Item, aps, _dataService, true, true);
             }
 
             if (EstValidee)
@@ -468,11 +470,11 @@ namespace TortaTix.Wpf.ViewModels.APVM
         {
             if (_dataService.ListeClientsWithEtudes[Item.IdClient].Etude.Any())
             {
-                if (_dataService.ListeClientsWithEtudes[Item.IdClient].Etude.Any(et => et.MissionId == EMission.EtudePrevoyance))
+                if (_dataService.ListeClientsWithEtudes[Item.IdClient].Etude.Any(et => et.MissionId == EMission.AP))
                 {
                     // The studies are sorted newest first, so LastOrDefault takes the matching
                     // study with the oldest DateModification.
-                    Etude etudePrecedente = _dataService.ListeClientsWithEtudes[Item.IdClient].Etude.OrderByDescending(et => et.DateModification).LastOrDefault(et => et.MissionId == EMission.EtudePrevoyance);
+                    Etude etudePrecedente = _dataService.ListeClientsWithEtudes[Item.IdClient].Etude.OrderByDescending(et => et.DateModification).LastOrDefault(et => et.MissionId == EMission.AP);
                     if (etudePrecedente != null)
                     {
                         // Answer Ids are set to 0 so the copied answers count as unsaved. As a

@@ -97,7 +97,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                 if (_modeleSelectionne != null)
                 {
                     RadioButtonWordVisibility = Visibility.Collapsed;
-                    TypeDocument = ETypesDeDocument.HTML;
+                    TypeDocument = ETypesDeDocument.TypeHtmlComp;
                 }
                 RaisePropertyChanged(ModeleSelectionnePropertyName);
             }
@@ -269,7 +269,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
 
             // Only the entry whose MissionType is APP decides whether this screen may create a
             // report.
-            var logiciel = userClient.Logiciel.FirstOrDefault(log => log.MissionType == EMission.APP);
+            var logiciel = userClient.Logiciel.FirstOrDefault(log => log.MissionType == EMission.AP);
             if (logiciel.LimiteAtteinte)
             {
                 // When the limit is reached, the command is disabled and the tooltip shown, and
@@ -308,7 +308,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
 
             // The type is always HTML here, whatever TypeDocument holds, and the resource name
             // comes from the caller.
-            var htmldoc = _documentService.CreerDocumentHtml(modeleNameInAssembly, NomDocument, Item, listeItemsHypothesesSelectionnes, ETypesDeDocument.HTML, brut, false);
+            var htmldoc = _documentService.CreerDocumentHtml(modeleNameInAssembly, NomDocument, Item, listeItemsHypothesesSelectionnes, ETypesDeDocument.TypeHtmlComp, brut, false);
 
             var sb = new System.Text.StringBuilder();
             // The asset source is resolved from the current working directory, unlike the custom

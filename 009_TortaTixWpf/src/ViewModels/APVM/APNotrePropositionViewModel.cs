@@ -6,7 +6,6 @@
  * questions and recomputes step and exclamation visibility. NextCommand calculates and saves the
  * study through AuditPrevoyanceHelper, then asks the parent audit view model to move on.
  */
-using TortaTix.Wpf.Behaviours;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
@@ -155,7 +154,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     {
                         // EstValidee keeps the save outcome. Only a true result shows the
                         // confirmation and advances the audit; false shows a warning.
-                        EstValidee = await AuditPrevoyanceHelper.CalculerEtSauvegarder(Item, aps, _dataService, isAffichageLectureSeule: false, isNavigateToNextView: true);
+                        EstValidee = await AuditPrevoyanceHelper.CalculerEtSauvegarder(Item, aps, _dataService, false, true);
                         if (EstValidee)
                         {
                             _notificationService.Show(string.Empty, "La sauvegarde de l'étude a été effectuée.",

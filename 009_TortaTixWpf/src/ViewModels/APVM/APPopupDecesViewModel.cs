@@ -15,7 +15,6 @@ using System.Windows;
 using System.Windows.Media;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Model.APModel;
-using TortaTix.Wpf.ViewModels.Common;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight.Command;
 using Microsoft.ApplicationInsights.DataContracts;

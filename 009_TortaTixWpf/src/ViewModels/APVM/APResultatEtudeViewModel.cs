@@ -73,7 +73,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
 
             Client client = _dataService.GetClient(Item.IdClient);
 
-            Title = EMission.AuditPrevoyance.GetDescription() + " : étude ";
+            Title = EMission.AP.GetDescription() + " : étude ";
 
             ComplementaryTitle = client.Prenom + " " + client.Nom;
 

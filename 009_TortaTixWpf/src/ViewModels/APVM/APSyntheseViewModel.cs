@@ -11,7 +11,6 @@ using System.Linq;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels.APVM;
-using TortaTix.Wpf.ViewModels.BilanVM.RisqueIndividuel;
 using TortaTix.Wpf.Views.UserControls.ucAP;
 using Welvovo.Model.Entity;
 using Welvovo.Windows8AppUtils;

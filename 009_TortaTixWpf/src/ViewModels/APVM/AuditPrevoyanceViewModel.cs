@@ -19,7 +19,6 @@ using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.Styles;
 using TortaTix.Wpf.Views.UserControls;
 using Welvovo.Controls.Base.Extensions;
 using Welvovo.Model.Entity;
@@ -39,10 +38,10 @@ namespace TortaTix.Wpf.ViewModels.APVM
         /// The command is created on first access and reused afterwards, so the title-bar tile
         /// always gets the same instance.
         /// </summary>
-        private Microsoft.Toolkit.Mvvm.Input.RelayCommand _goFicheClientCommand;
-        public Microsoft.Toolkit.Mvvm.Input.RelayCommand GoFicheClientCommand
+        private CommunityToolkit.Mvvm.Input.RelayCommand _goFicheClientCommand;
+        public CommunityToolkit.Mvvm.Input.RelayCommand GoFicheClientCommand
         {
-            get { return _goFicheClientCommand ?? (_goFicheClientCommand = new Microsoft.Toolkit.Mvvm.Input.RelayCommand(ExecuteGoFicheClientCommand)); }
+            get { return _goFicheClientCommand ?? (_goFicheClientCommand = new CommunityToolkit.Mvvm.Input.RelayCommand(ExecuteGoFicheClientCommand)); }
         }
         #endregion
         #region Constructeurs
@@ -99,7 +98,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
 
                 Item = etude;
 
-                NavigationService.Instance.MissionCourante = EMission.AuditPrevoyance;
+                NavigationService.Instance.MissionCourante = EMission.AP;
 
                 var client = _dataService.ListeClientsWithEtudes[Item.IdClient];
                 #endregion
@@ -175,7 +174,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                 NavigationService.Instance.VisibilityIconSRem = Visibility.Visible;
                 NavigationService.Instance.TitleIcon = "\uE2BC";
 
-                NavigationService.Instance.Title = EnumExtension.GetDescription(EMission.AuditPrevoyance);
+                NavigationService.Instance.Title = EnumExtension.GetDescription(EMission.AP);
                 #endregion
 
                 #endregion

@@ -10,9 +10,7 @@
  * files are copied into the reports folder and recorded, and deletion goes through the data or
  * document service.
  */
-using TortaTix.Wpf.Products;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.ViewModels.NavigationFrameVm;
 using Welvovo.Model.CustomListView;
 using Welvovo.Model.DocumentModels;
 using Welvovo.Model.Entity;
@@ -811,7 +809,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                         case "Modèle rapport audit prévoyance Welvovo":
                             // The record starts as HTML. GererDocumentPDF switches it to PDF when
                             // a PDF is requested.
-                            doc.TypeDoc = (int)ETypesDeDocument.HTML;
+                            doc.TypeDoc = (int)ETypesDeDocument.TypeHtmlComp;
                             // The subclass returns the template path and may set brut, which is
                             // passed on unchanged to SauvegarderDocHtml.
                             path = AddModelePath(ref brut);
@@ -823,13 +821,13 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                             // read the path from there.
                             SauvegarderDocHtml(doc, path, listeItemsHypothesesSelectionnes, brut);
                             // Document PDF à Créer
-                            if (TypeDocument == ETypesDeDocument.PDF)
+                            if (TypeDocument == ETypesDeDocument.TypePdfComp)
                                 GererDocumentPDF(doc, outputFileName);
                             break;
                     }
 
                     // Document HTML a créer
-                    if (TypeDocument != ETypesDeDocument.PDF)
+                    if (TypeDocument != ETypesDeDocument.TypePdfComp)
                     {
                         // Opens the generated HTML with the shell's default program for that file
                         // type.
@@ -877,7 +875,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
         {
             // From here on the record describes the PDF. The HTML path is kept aside first because
             // doc.NomDocument is overwritten on the next lines.
-            doc.TypeDoc = (int)ETypesDeDocument.PDF;
+            doc.TypeDoc = (int)ETypesDeDocument.TypePdfComp;
             BusyMessageInfo = "Sauvegarde du document pdf";
             string outputHtmlFileName = doc.NomDocument;
             string outputFileNamePdf = outputFileName + ".pdf";
@@ -1253,19 +1251,19 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 ETypesDeDocument typeDeDocument = default(ETypesDeDocument);
                 if (extension == ".pdf")
                 {
-                    typeDeDocument = ETypesDeDocument.PDF;
+                    typeDeDocument = ETypesDeDocument.TypePdfComp;
                 }
                 if (extension == ".docx")
                 {
-                    typeDeDocument = ETypesDeDocument.WORD;
+                    typeDeDocument = ETypesDeDocument.TypeWordComp;
                 }
                 if (extension == ".xlsx")
                 {
-                    typeDeDocument = ETypesDeDocument.XLS;
+                    typeDeDocument = ETypesDeDocument.TypeExcel;
                 }
                 if (extension == ".csv")
                 {
-                    typeDeDocument = ETypesDeDocument.CSV;
+                    typeDeDocument = ETypesDeDocument.TypeCsv;
                 }
 
                 // Imported records carry a UTC creation time and no hypothesis Id, unlike

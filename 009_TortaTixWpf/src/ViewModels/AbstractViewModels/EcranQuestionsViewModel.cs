@@ -22,7 +22,7 @@ using Welvovo.Model.Entity;
 using Welvovo.Model.STATUTREM;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;
-using Microsoft.Toolkit.Mvvm.DependencyInjection;
+using CommunityToolkit.Mvvm.DependencyInjection;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -288,7 +288,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             {
                 switch (((Etude) Item).MissionId)
                 {
-                    case EMission.RETRAITE:
+                    case EMission.SR:
                     {
                         // The formatter carries the study answers, career years, current
                         // hypothesis and client. SetRubriques then limits the request to the
@@ -336,7 +336,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                         break;
                     }
 
-                    case EMission.PREVOYANCE:
+                    case EMission.AP:
                     {
                         Mouse.OverrideCursor = Cursors.Wait;
 
@@ -879,7 +879,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     var uneReponse = EtudeOrHypothese.GetReponse(question.Code);
 
                     //STATUTREM
-                    if (((Etude) Item).MissionId == EMission.STATUTREM_ACCES)
+                    if (((Etude) Item).MissionId == EMission.SREM)
                     {
                         // On StatutREM_RecEnv, an empty or "0" study answer is replaced by the
                         // answer from the current situation's hypothesis. Item must then be an
@@ -961,7 +961,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     // On StatutREM_RecEnv, questions 625, 632 and 1995 only display their answer.
                     // The binding is one-way and the answer is not added to the holder, so edits
                     // to these controls are not written back.
-                    if (((Etude) Item).MissionId == EMission.STATUTREM_ACCES &&
+                    if (((Etude) Item).MissionId == EMission.SREM &&
                         unEcranQuestion.CodeEcran == "StatutREM_RecEnv" &&
                         (question.Code == 625 || question.Code == 632 || question.Code == 1995))
                     {
@@ -1024,8 +1024,8 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     eqsAvecCodesValeurParDefaut[(int) unEcranQuestion.DefaultValue].Add(controlQuestion);
                 }
                 else if (!unEcranQuestion.DefaultValue.HasValue && !question.EstObligatoire &&
-                         question.TypeReponse == Question.ETypeReponse.SAISIENUMERIQUE ||
-                         question.TypeReponse == Question.ETypeReponse.POURCENTAGE)
+                         question.TypeReponse == Question.ETypeReponse.Numerique ||
+                         question.TypeReponse == Question.ETypeReponse.Pourcentage)
                 {
                     controlQuestion.Result = "0";
                 }
@@ -1141,12 +1141,12 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                             eqsAvecCodesValeurParDefaut[(int) unEcranQuestion.DefaultValue].Add(controlQuestion);
                         }
                         else if (!unEcranQuestion.DefaultValue.HasValue && !question.EstObligatoire &&
-                                 question.TypeReponse == Question.ETypeReponse.SAISIENUMERIQUE)
+                                 question.TypeReponse == Question.ETypeReponse.Numerique)
                         {
                             controlQuestion.Result = "0 €";
                         }
                         else if (!unEcranQuestion.DefaultValue.HasValue && !question.EstObligatoire &&
-                                 question.TypeReponse == Question.ETypeReponse.POURCENTAGE)
+                                 question.TypeReponse == Question.ETypeReponse.Pourcentage)
                         {
                             controlQuestion.Result = "0 %";
                         }
@@ -1194,7 +1194,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             if (!eqsAvecCodesValeurParDefaut.Keys.Any())
                 return;
             List<Rubrique> rubriques;
-            if (((Etude) Item).MissionId == EMission.STATUTREM_ACCES)
+            if (((Etude) Item).MissionId == EMission.SREM)
             {
                 rubriques =
                     await ObtenirValeurParDefautStatutRem(eqsAvecCodesValeurParDefaut.Keys.ToList(), hypotheseEnCours);
@@ -1229,7 +1229,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                         }
                         else if (string.IsNullOrEmpty(qb.Result))
                         {
-                            if (rub.TypeResultat != ETypeResultat.Taux)
+                            if (rub.TypeResultat != ETypeResultat.Pourcentage)
                                 qb.Result = rub.Valeur;
                             else qb.Result = rub.Commentaire;
                         }

@@ -5,7 +5,7 @@
  * such check and notifies on every assignment, even when the same collection is set again.
  */
 using Welvovo.Controls.VNext.ControlesUtilisateur.Models;
-using Microsoft.Toolkit.Mvvm.ComponentModel;
+using CommunityToolkit.Mvvm.ComponentModel;
 using System.Collections.ObjectModel;
 
 namespace TortaTix.Wpf.ViewModels.AbstractViewModels

@@ -7,8 +7,8 @@
  * loaded yet, or anything throws. So OnLoad has to run before any lookup, or every lookup yields
  * "0".
  */
-using TortaTix.Wpf.Extensions;
 using TortaTix.Wpf.Helpers;
+using TortaTix.Wpf.Extensions;
 using Welvovo.Model.Entity;
 using GalaSoft.MvvmLight;
 using System;

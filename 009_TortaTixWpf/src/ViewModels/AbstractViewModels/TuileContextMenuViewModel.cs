@@ -7,7 +7,9 @@
  * current filtered list directly, while window commands trigger a full refresh. Derived classes
  * supply Init and item-click handling, and set the services and the retirement-age table.
  */
+using TortaTix.Wpf.Views.Windows;
 using TortaTix.Wpf.Services;
+using GalaSoft.MvvmLight;
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Controls.Base;
 using Welvovo.Controls.Main;

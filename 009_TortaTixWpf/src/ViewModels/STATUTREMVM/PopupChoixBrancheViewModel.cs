@@ -5,7 +5,6 @@
  * unless the user's stored display choice for "QuestionArbreSimplifie" is ticked. Each command
  * reports its duration to Application Insights.
  */
-using TortaTix.Shared.Win;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using TortaTix.Wpf.Views.UserControls.ucStatutRem;

@@ -5,14 +5,12 @@
  * current step is marked valid, navigation moves on and the popup closes. PopupChoix must be
  * assigned before a successful save, since CompleteCheminEtGoNext calls Close on it.
  */
+using TortaTix.Wpf.Views.UserControls.ucStatutRem;
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Models;
 using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
-using TortaTix.Wpf.Validation;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using Welvovo.Controls.VNext.DataTemplateSelectors.ControlesUtilisateur;
-using Welvovo.Model.Entity.Common;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;
 using Microsoft.ApplicationInsights.DataContracts;

@@ -7,12 +7,10 @@
  * CloseCommand closes the user control passed to Init.
  */
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.Validation;
 using Welvovo.Controls.Base;
-using Welvovo.Controls.Base.Extensions;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;
 using Microsoft.ApplicationInsights.DataContracts;
@@ -248,15 +246,15 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     situationEnCours = statutRem.SituationActuelle;
                     TextSituation = "actuel non optimisé";
                     break;
-                case ETypesSituation.Optimisé:
+                case ETypesSituation.OPTIMISEE:
                     situationEnCours = statutRem.SituationOptimisee;
                     TextSituation = "actuel optimisé";
                     break;
-                case ETypesSituation.ComparéNonOptimisé:
+                case ETypesSituation.COMPAREE:
                     situationEnCours = statutRem.SituationComparee;
                     TextSituation = "comparé non optimisé";
                     break;
-                case ETypesSituation.ComparéEtOptimisé:
+                case ETypesSituation.COMPAREEOPTIMISEE:
                     situationEnCours = statutRem.SituationCompareeOptimisee;
                     TextSituation = "comparé optimisé";
                     break;
@@ -324,14 +322,14 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         /// </summary>
         private void GetMontantRemu(Welvovo.Model.STATUTREM.Situation situationEnCours)
         {
-            if (situationEnCours.StatutSocialChoisi == StatutSocial.DirigeantSalarie)
+            if (situationEnCours.StatutSocialChoisi == StatutSocial.Salarie)
             {
                 var remu = situationEnCours.HypotheseEnCours.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(obj => obj.Id == 547067);
                 var montantRemu = remu!= null? remu.Valeur.ConvertStringToDec().ToString("C2"):null;
                 MontantRemu = montantRemu;
                 TextRemu = "Rémunération nette du dirigeant salarié :";
             }
-            else if(situationEnCours.StatutSocialChoisi == StatutSocial.Independant)
+            else if(situationEnCours.StatutSocialChoisi == StatutSocial.TNS)
             {
                 // List id 16 switches the label to the operator's withdrawal; the amount is read
                 // and formatted the same way as the others.

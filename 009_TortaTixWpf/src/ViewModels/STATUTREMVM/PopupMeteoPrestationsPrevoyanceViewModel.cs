@@ -852,22 +852,22 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // TextSituation as they were.
             switch (hypotheseEnCours.TypeSituation)
             {
-                case ETypesSituation.ActuelNonOptimise:
+                case ETypesSituation.ACTUELLE:
                     SituationEnCours = etudeSrem.SituationActuelle;
                     TextSituation = "actuel non optimisé";
                     break;
 
-                case ETypesSituation.ActuelOptimise:
+                case ETypesSituation.OPTIMISEE:
                     SituationEnCours = etudeSrem.SituationOptimisee;
                     TextSituation = "actuel optimisé";
                     break;
 
-                case ETypesSituation.CompareNonOptimise:
+                case ETypesSituation.COMPAREE:
                     SituationEnCours = etudeSrem.SituationComparee;
                     TextSituation = "comparé non optimisé";
                     break;
 
-                case ETypesSituation.CompareOptimise:
+                case ETypesSituation.COMPAREEOPTIMISEE:
                     SituationEnCours = etudeSrem.SituationCompareeOptimisee;
                     TextSituation = "comparé optimisé";
                     break;
@@ -894,7 +894,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
             // Married and PACS clients both get a spouse pension row. GetRenteConjoint also sets
             // that row's icon, which is why it is only called when the row is shown.
-            if (client.SituationMatrimoniale == ESituationMatrimoniale.Marié || client.SituationMatrimoniale == ESituationMatrimoniale.PACS)
+            if (client.SituationMatrimoniale == ESituationMatrimoniale.Marié || client.SituationMatrimoniale == ESituationMatrimoniale.Pacsé)
             {
                 VisibilityRenteConjoint = Visibility.Visible;
                 GetRenteConjoint();

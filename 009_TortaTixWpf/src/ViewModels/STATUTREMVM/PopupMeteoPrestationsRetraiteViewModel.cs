@@ -21,7 +21,6 @@ using System.Linq;
 using System.Windows;
 using Microsoft.ApplicationInsights.DataContracts;
 using GalaSoft.MvvmLight.Messaging;
-using TortaTix.Wpf.Helpers.Messaging;
 using System.Windows.Media;
 using ETypesSituation = Welvovo.Model.Entity.ResultatStatutRem.ETypesSituation;
 
@@ -494,7 +493,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         /// Call once the view exists and before it is shown; etude must be an EtudeSrem, otherwise
         /// the cast below throws InvalidCastException.
         /// </summary>
-        public void Init(Model.Entity.Etude etude, Model.Entity.Hypothese hypotheseEnCours, ucPopupMeteoPrestationsRetraite ucPopupMeteoPrestationsRetraite)
+        public void Init(Etude etude, Hypothese hypotheseEnCours, ucPopupMeteoPrestationsRetraite ucPopupMeteoPrestationsRetraite)
         {
             // Records the popup opening as a page view before any data is read.
             App.InsightHelper.TrackPageView(new PageViewTelemetry("ucPopupMeteoPrestationsRetraite"));
@@ -506,19 +505,19 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // The hypothesis type decides which of the study's four situations is displayed.
             switch (hypotheseEnCours.TypeSituation)
             {
-                case ETypesSituation.ACTUELNONOPTIMISE:
+                case ETypesSituation.ACTUELLE:
                     SituationEnCours = etudeSrem.SituationActuelle;
                     TextSituation = "actuel non optimisé";
                     break;
-                case ETypesSituation.ACTUELOPTIMISE:
+                case ETypesSituation.OPTIMISEE:
                     SituationEnCours = etudeSrem.SituationOptimisee;
                     TextSituation = "actuel optimisé";
                     break;
-                case ETypesSituation.COMPARENONOPTIMISE:
+                case ETypesSituation.COMPAREE:
                     SituationEnCours = etudeSrem.SituationComparee;
                     TextSituation = "comparé non optimisé";
                     break;
-                case ETypesSituation.COMPAREOPTIMISE:
+                case ETypesSituation.COMPAREEOPTIMISEE:
                     SituationEnCours = etudeSrem.SituationCompareeOptimisee;
                     TextSituation = "comparé optimisé";
                     break;
@@ -559,7 +558,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
             // The type tested here belongs to SituationEnCours.HypotheseEnCours, not to the
             // hypothesis passed to Init.
-            if (SituationEnCours.HypotheseEnCours.TypeSituation == ETypesSituation.ACTUELNONOPTIMISE)
+            if (SituationEnCours.HypotheseEnCours.TypeSituation == ETypesSituation.ACTUELLE)
             {
                 valeurMeteo = ConversionHelper.ConvertStringToDouble(SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 543266).Valeur);
             }

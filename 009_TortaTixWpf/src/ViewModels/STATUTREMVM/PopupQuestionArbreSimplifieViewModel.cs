@@ -131,7 +131,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         #endregion
 
         #region Methodes
-        public void Init(ucPopupQuestionArbreSimplifie ucPopupQuestionArbreSimplifie, Model.Entity.ChoixAffichageUser choixAffichageUser)
+        public void Init(ucPopupQuestionArbreSimplifie ucPopupQuestionArbreSimplifie, ChoixAffichageUser choixAffichageUser)
         {
             this.ucPopupQuestionArbreSimplifie = ucPopupQuestionArbreSimplifie;
             ChoixAffichageUser = choixAffichageUser;

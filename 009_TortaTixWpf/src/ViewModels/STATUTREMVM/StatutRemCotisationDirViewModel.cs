@@ -13,8 +13,9 @@
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.Question;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.Question;
+using ETypeReponse = Welvovo.Model.Entity.Question.ETypeReponse;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using Welvovo.Model.STATUTREM;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Model.STATUTREM;
@@ -224,18 +225,18 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
         {
             if (this.QuestionsBySituation != null)
             {
-                if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.Actuelle)))
+                if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.ACTUELLE)))
                 {
                     // Only questions with IsVisible are validated, so a hidden question never
                     // blocks the screen.
-                    var questionBaseList = QuestionsBySituation[ETypesSituation.Actuelle].AllQuestionsBase.Where(qb => qb.IsVisible).ToList();
+                    var questionBaseList = QuestionsBySituation[ETypesSituation.ACTUELLE].AllQuestionsBase.Where(qb => qb.IsVisible).ToList();
 
                     // Comparison questions are appended after the current ones, so the current
                     // situation's questions are validated first and the first failure in either
                     // list stops the loop.
-                    if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.Comparaison)))
+                    if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.COMPAREE)))
                     {
-                        questionBaseList.AddRange(QuestionsBySituation[ETypesSituation.Comparaison].AllQuestionsBase.Where(qb => qb.IsVisible));
+                        questionBaseList.AddRange(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase.Where(qb => qb.IsVisible));
                     }
 
                     foreach (var questionBase in questionBaseList)
@@ -451,8 +452,8 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
     {
         if (_selectedStepItem != null)
         {
-            if (_selectedStepItem.TypeSituation.HasFlag(ETypesSituation.Actuelle) ||
-                _selectedStepItem.TypeSituation.HasFlag(ETypesSituation.Comparaison))
+            if (_selectedStepItem.TypeSituation.HasFlag(ETypesSituation.ACTUELLE) ||
+                _selectedStepItem.TypeSituation.HasFlag(ETypesSituation.COMPAREE))
             {
                 QuestionBySituationChoisi = QuestionsBySituation[selectedStepItem.TypeSituation];
             }
@@ -485,7 +486,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
 
             // The current situation is chosen by default; GetQuestionsBySituation always adds that
             // key, so this lookup holds whenever loading succeeded.
-            this.QuestionBySituationChoisi = QuestionsBySituation[ETypesSituation.Actuelle];
+            this.QuestionBySituationChoisi = QuestionsBySituation[ETypesSituation.ACTUELLE];
 
             var stepItems = new List<StepItem>();
 
@@ -496,16 +497,16 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
             // screen code, and null means the step was never rated.
             var stepId = 1;
             bool? estValide = DataService.GetCocheForStepItem(Item.Id, stepId, "StatutREM_CotDir");
-            var statutSituation = QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours.StatutSocialChoisi;
+            var statutSituation = QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours.StatutSocialChoisi;
             // Stays Aucun when there is no comparison model, so step 2 is built only when a
             // comparison exists and its status differs.
-            var statutSituationRef = StatutSocial.Aucun;
-            if (QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.Comparaison)))
+            var statutSituationRef = StatutSocial.AUCUN;
+            if (QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.COMPAREE)))
             {
-                statutSituationRef = QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours.StatutSocialChoisi;
+                statutSituationRef = QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours.StatutSocialChoisi;
             }
 
-            statutSituation = QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours.StatutSocialChoisi;
+            statutSituation = QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours.StatutSocialChoisi;
 
             List<QuestionBase> questionsObligatoires = new List<QuestionBase>();
 
@@ -516,14 +517,14 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
             switch (statutSituation) 
             {
                 case StatutSocial.Salarie:
-                    questionsObligatoires = QuestionsBySituation[ETypesSituation.Actuelle].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_SALARIE);
+                    questionsObligatoires = QuestionsBySituation[ETypesSituation.ACTUELLE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_SALARIE);
                     break;
 
-                case StatutSocial.TravailleurNonSalarie:
-                    questionsObligatoires = QuestionsBySituation[ETypesSituation.Actuelle].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_TNS);
+                case StatutSocial.TNS:
+                    questionsObligatoires = QuestionsBySituation[ETypesSituation.ACTUELLE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_TNS);
                     // specifique TNS
-                    questionsObligatoires.AddRange(QuestionsBySituation[ETypesSituation.Actuelle].GetQuestionsObligatoiresByCategorie(56));
-                    questionsObligatoires.AddRange(QuestionsBySituation[ETypesSituation.Actuelle].GetQuestionsObligatoiresByCategorie(57));
+                    questionsObligatoires.AddRange(QuestionsBySituation[ETypesSituation.ACTUELLE].GetQuestionsObligatoiresByCategorie(56));
+                    questionsObligatoires.AddRange(QuestionsBySituation[ETypesSituation.ACTUELLE].GetQuestionsObligatoiresByCategorie(57));
                     break;
             }
 
@@ -536,9 +537,9 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                 Id = stepId,
                 EstValide = estValide,
                 TextePrincipal = "Paramètres de calcul des cotisations",
-                StatutSocial = QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours.StatutSocialChoisi,
+                StatutSocial = QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours.StatutSocialChoisi,
                 QuestionsObligatoires = questionsObligatoires,
-                TypeSituation = ETypesSituation.Actuelle,
+                TypeSituation = ETypesSituation.ACTUELLE,
                 StepQuestionsDetail = new StepQuestionsDetails()
                 {
                     StepContent = parametresCalcul
@@ -561,7 +562,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
             // differs from the current one. For example, current Salarie with compared
             // TravailleurNonSalarie gives a step 2 with the TNS categories of the comparison
             // model, while two Salarie situations give no step 2.
-            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.Comparaison)) && statutSituation != statutSituationRef)
+            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.COMPAREE)) && statutSituation != statutSituationRef)
             {
                 stepId = 2;
 
@@ -569,14 +570,14 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                 switch (statutSituationRef)
                 {
                     case StatutSocial.Salarie:
-                        questionsObligatoiresRef = QuestionsBySituation[ETypesSituation.Comparaison].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_SALARIE);
+                        questionsObligatoiresRef = QuestionsBySituation[ETypesSituation.COMPAREE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_SALARIE);
                         break;
 
-                    case StatutSocial.TravailleurNonSalarie:
-                        questionsObligatoiresRef = QuestionsBySituation[ETypesSituation.Comparaison].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_TNS);
+                    case StatutSocial.TNS:
+                        questionsObligatoiresRef = QuestionsBySituation[ETypesSituation.COMPAREE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.PARAMETRES_COT_TNS);
                         // specifique TNS
-                        questionsObligatoiresRef.AddRange(QuestionsBySituation[ETypesSituation.Comparaison].GetQuestionsObligatoiresByCategorie(56));
-                        questionsObligatoiresRef.AddRange(QuestionsBySituation[ETypesSituation.Comparaison].GetQuestionsObligatoiresByCategorie(57));
+                        questionsObligatoiresRef.AddRange(QuestionsBySituation[ETypesSituation.COMPAREE].GetQuestionsObligatoiresByCategorie(56));
+                        questionsObligatoiresRef.AddRange(QuestionsBySituation[ETypesSituation.COMPAREE].GetQuestionsObligatoiresByCategorie(57));
                         break;
                 }
 
@@ -591,8 +592,8 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                     Id = stepId,
                     EstValide = estValide,
                     TextePrincipal = "Paramètres de calcul des cotisations",
-                    StatutSocial = QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours.StatutSocialChoisi,
-                    TypeSituation = ETypesSituation.Comparaison,
+                    StatutSocial = QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours.StatutSocialChoisi,
+                    TypeSituation = ETypesSituation.COMPAREE,
                     QuestionsObligatoires = questionsObligatoiresRef,
                     StepQuestionsDetail = new StepQuestionsDetails()
                     {
@@ -610,12 +611,12 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
             // Because the rating checks each question by QuestionId in both models when comparing,
             // a question taken from either list must be answered in both situations.
             estValide = DataService.GetCocheForStepItem(Item.Id, 3, "StatutREM_CotDir");
-            var questionsObligatoirespfs = QuestionsBySituation[ETypesSituation.Actuelle].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_TNS);
-            questionsObligatoirespfs.AddRange(QuestionsBySituation[ETypesSituation.Actuelle].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_SALARIE));
-            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.Comparaison)))
+            var questionsObligatoirespfs = QuestionsBySituation[ETypesSituation.ACTUELLE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_TNS);
+            questionsObligatoirespfs.AddRange(QuestionsBySituation[ETypesSituation.ACTUELLE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_SALARIE));
+            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.COMPAREE)))
             {
-                questionsObligatoirespfs.AddRange(this.QuestionsBySituation[ETypesSituation.Comparaison].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_SALARIE));
-                questionsObligatoirespfs.AddRange(this.QuestionsBySituation[ETypesSituation.Comparaison].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_TNS));
+                questionsObligatoirespfs.AddRange(this.QuestionsBySituation[ETypesSituation.COMPAREE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_SALARIE));
+                questionsObligatoirespfs.AddRange(this.QuestionsBySituation[ETypesSituation.COMPAREE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.COTISATIONS_TNS));
             }
 
             var ucPFS = new ucCotisationsFacultatives();
@@ -640,7 +641,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
             // Step 4 takes only the current situation's savings category, and its rating checks
             // only the current model, so comparison answers never affect it.
             estValide = DataService.GetCocheForStepItem(Item.Id, 4, "StatutREM_CotDir");
-            var questionsObligatoiresES = QuestionsBySituation[ETypesSituation.Actuelle].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.EPARGNE_SALARIALE);
+            var questionsObligatoiresES = QuestionsBySituation[ETypesSituation.ACTUELLE].GetQuestionsObligatoiresByCategorie((int)ModelEcran3CotDir.ECODE_CATAGORIE_ECRAN.EPARGNE_SALARIALE);
 
             var ucES = new ucEpargneSalariale();
 
@@ -682,10 +683,10 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
 
             await CalculerConditionsAffichageStatutRem(this.QuestionBySituationChoisi.SituationEnCours.HypotheseEnCours);
 
-            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.Comparaison)))
+            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.COMPAREE)))
             {
-                LesQuestions = this.QuestionsBySituation[ETypesSituation.Comparaison].AllQuestionsBase;
-                await CalculerConditionsAffichageStatutRem(this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours.HypotheseEnCours);
+                LesQuestions = this.QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase;
+                await CalculerConditionsAffichageStatutRem(this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours.HypotheseEnCours);
             }
 
             #endregion
@@ -694,10 +695,10 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
 
             // The handlers are attached only after automatic answers and display conditions are
             // done, so only later edits reach QuestionSituation_PropertyChanged.
-            this.QuestionsBySituation[ETypesSituation.Actuelle].PropertyChanged += this.QuestionSituation_PropertyChanged;
-            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.Comparaison)))
+            this.QuestionsBySituation[ETypesSituation.ACTUELLE].PropertyChanged += this.QuestionSituation_PropertyChanged;
+            if (this.QuestionsBySituation.Any(qs => qs.Key.HasFlag(ETypesSituation.COMPAREE)))
             {
-                this.QuestionsBySituation[ETypesSituation.Comparaison].PropertyChanged += this.QuestionSituation_PropertyChanged;
+                this.QuestionsBySituation[ETypesSituation.COMPAREE].PropertyChanged += this.QuestionSituation_PropertyChanged;
             }
 
             #endregion
@@ -727,15 +728,15 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
 
         // Both calls use the same screen code and are awaited one after the other; FillEcran reads
         // LesQuestionsGroup right after refilling it, so the two loads must not overlap.
-        var ecran1 = await FillEcran(Item.SituationActuelle, "StatutREM_CotDir", ETypesSituation.Actuelle);
+        var ecran1 = await FillEcran(Item.SituationActuelle, "StatutREM_CotDir", ETypesSituation.ACTUELLE);
 
-        questionsBySituation.Add(ETypesSituation.Actuelle, ecran1);
+        questionsBySituation.Add(ETypesSituation.ACTUELLE, ecran1);
 
         if (this.Item.EstAvecComparaison.Value)
         {
-            var ecran3Comp = await FillEcran(Item.SituationComparee, "StatutREM_CotDir", ETypesSituation.Comparaison);
+            var ecran3Comp = await FillEcran(Item.SituationComparee, "StatutREM_CotDir", ETypesSituation.COMPAREE);
 
-            questionsBySituation.Add(ETypesSituation.Comparaison, ecran3Comp);
+            questionsBySituation.Add(ETypesSituation.COMPAREE, ecran3Comp);
         }
         
         this.QuestionsBySituation = questionsBySituation;
@@ -788,12 +789,12 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                 // The same QuestionId is looked up in each model; FirstOrDefault on a dictionary
                 // yields a default pair whose Value is null when the id is absent, and the code
                 // expects the current model to hold it.
-                var questionBaseSituationEnCours = QuestionsBySituation[ETypesSituation.Actuelle].DicoQuestions.FirstOrDefault(p => p.Key == model.QuestionBaseChanged.QuestionId).Value;
+                var questionBaseSituationEnCours = QuestionsBySituation[ETypesSituation.ACTUELLE].DicoQuestions.FirstOrDefault(p => p.Key == model.QuestionBaseChanged.QuestionId).Value;
                 QuestionBase questionBaseSituationRef = null;
 
                 if (this.Item.EstAvecComparaison == true)
                 {
-                    questionBaseSituationRef = QuestionsBySituation[ETypesSituation.Comparaison].DicoQuestions.FirstOrDefault(p => p.Key == model.QuestionBaseChanged.QuestionId).Value;
+                    questionBaseSituationRef = QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions.FirstOrDefault(p => p.Key == model.QuestionBaseChanged.QuestionId).Value;
                 }
 
                 // Decides where to save: visible in both means both situations, visible only in
@@ -804,18 +805,18 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                 if (questionBaseSituationEnCours.Visibility == Visibility.Visible && questionBaseSituationRef != null && questionBaseSituationRef != null
                     && questionBaseSituationRef.Visibility == Visibility.Visible)
                 {
-                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours);
-                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours);
+                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours);
+                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
                 }
                 else if (questionBaseSituationEnCours.Visibility == Visibility.Visible
                     && (questionBaseSituationRef == null || (questionBaseSituationRef != null && questionBaseSituationRef.Visibility == Visibility.Collapsed)))
                 {
-                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours);
+                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours);
                 }
                 else if (questionBaseSituationEnCours.Visibility == Visibility.Collapsed && questionBaseSituationRef != null && questionBaseSituationRef != null
                     && questionBaseSituationRef.Visibility == Visibility.Visible)
                 {
-                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours);
+                    StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, result, this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
                 }
 
                 // on met à jour tout le tableau de bord
@@ -851,7 +852,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                     foreach (var qb in SelectedStepItem.QuestionsObligatoires.Where(qb => qb.IsVisible).ToList())
                     {
                         // On test si une question obligatoire est répondue
-                        if (!(QuestionsBySituation[ETypesSituation.Actuelle].VerifieQuestionEstRepondue(qb.QuestionId)))
+                        if (!(QuestionsBySituation[ETypesSituation.ACTUELLE].VerifieQuestionEstRepondue(qb.QuestionId)))
                         {
                             estValide = false;
                             break;
@@ -871,7 +872,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                         foreach (var qb in SelectedStepItem.QuestionsObligatoires.Where(qb => qb.IsVisible).ToList())
                         {
                             // On test si une question obligatoire est répondue
-                            if (!(QuestionsBySituation[ETypesSituation.Comparaison].VerifieQuestionEstRepondue(qb.QuestionId)))
+                            if (!(QuestionsBySituation[ETypesSituation.COMPAREE].VerifieQuestionEstRepondue(qb.QuestionId)))
                             {
                                 estValide = false;
                                 break;
@@ -892,14 +893,14 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                             if ((this.Item.EstAvecComparaison != null) && (this.Item.EstAvecComparaison == true))
                             {
                                 // On test si une question obligatoire est répondue
-                                if (!(QuestionsBySituation[ETypesSituation.Actuelle].VerifieQuestionEstRepondue(qb.QuestionId)))
+                                if (!(QuestionsBySituation[ETypesSituation.ACTUELLE].VerifieQuestionEstRepondue(qb.QuestionId)))
                                 {
                                     estValide = false;
                                     break;
                                 }
 
                                 // On test si une question de la situation de référence obligatoire est répondue
-                                if (!(QuestionsBySituation[ETypesSituation.Comparaison].VerifieQuestionEstRepondue(qb.QuestionId)))
+                                if (!(QuestionsBySituation[ETypesSituation.COMPAREE].VerifieQuestionEstRepondue(qb.QuestionId)))
                                 {
                                     estValide = false;
                                     break;
@@ -908,7 +909,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                             else
                             {
                                 // On test si une question obligatoire est répondue
-                                if (!QuestionsBySituation[ETypesSituation.Actuelle].VerifieQuestionEstRepondue(qb.QuestionId))
+                                if (!QuestionsBySituation[ETypesSituation.ACTUELLE].VerifieQuestionEstRepondue(qb.QuestionId))
                                 {
                                     estValide = false;
                                     break;
@@ -928,7 +929,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                         foreach (var qb in SelectedStepItem.QuestionsObligatoires.Where(qb => qb.IsVisible).ToList())
                         {
                             // On test si une question obligatoire est répondue
-                            if (!(QuestionsBySituation[ETypesSituation.Actuelle].VerifieQuestionEstRepondue(qb.QuestionId)))
+                            if (!(QuestionsBySituation[ETypesSituation.ACTUELLE].VerifieQuestionEstRepondue(qb.QuestionId)))
                             {
                                 estValide = false;
                                 break;
@@ -983,13 +984,13 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
     /// </summary>
     private void ReponseAutomatiqueQuestionCaisseTNS()
     {
-        var statutSituation = QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours.StatutSocialChoisi;
-        var statutSituationRef = StatutSocial.Aucun;
+        var statutSituation = QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours.StatutSocialChoisi;
+        var statutSituationRef = StatutSocial.AUCUN;
         // Without a comparison model the compared status stays Aucun, so only the current
         // situation can be answered.
-        if (QuestionsBySituation.TryGetValue(ETypesSituation.Comparaison, out ModelEcran3CotDir qec))
+        if (QuestionsBySituation.TryGetValue(ETypesSituation.COMPAREE, out ModelEcran3CotDir qec))
         {
-            statutSituationRef = this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours.StatutSocialChoisi;
+            statutSituationRef = this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours.StatutSocialChoisi;
         }
 
         ReponseHypothese codeQuestionCaisseRetraite = null;
@@ -998,19 +999,19 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
         var caisseRetraiteActuelle = false;
         var caisseRetraiteRef = false;
 
-        if (statutSituation == StatutSocial.TravailleurNonSalarie)
+        if (statutSituation == StatutSocial.TNS)
         {
             caisseRetraiteActuelle = true;
             // Every CodeQuestion is converted to an integer while searching, so a non-numeric code
             // throws.
-            codeQuestionCaisseRetraite = this.QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours.HypotheseEnCours.Reponses
+            codeQuestionCaisseRetraite = this.QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours.HypotheseEnCours.Reponses
                 .FirstOrDefault(rep => Convert.ToInt32(rep.CodeQuestion) == 146);
         }
 
-        if (statutSituationRef == StatutSocial.TravailleurNonSalarie)
+        if (statutSituationRef == StatutSocial.TNS)
         {
             caisseRetraiteRef = true;
-            codeQuestionCaisseRetraiteRef = this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours.HypotheseEnCours.Reponses
+            codeQuestionCaisseRetraiteRef = this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours.HypotheseEnCours.Reponses
                 .FirstOrDefault(rep => Convert.ToInt32(rep.CodeQuestion) == 146);
         }
 
@@ -1036,31 +1037,31 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                 case ECAISSE_RETRAITE_TNS.CAVEC:
                     if (caisseRetraiteActuelle)
                     {
-                        StatutRemHelper.SaveReponseInSituation(506, "True", this.QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours);
+                        StatutRemHelper.SaveReponseInSituation(506, "True", this.QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours);
                     }
                     if (caisseRetraiteRef)
                     {
-                        StatutRemHelper.SaveReponseInSituation(506, "True", this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours);
+                        StatutRemHelper.SaveReponseInSituation(506, "True", this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
                     }
                     break;
                 case ECAISSE_RETRAITE_TNS.CAVAMAC:
                     if (caisseRetraiteActuelle)
                     {
-                        StatutRemHelper.SaveReponseInSituation(963, "True", this.QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours);
+                        StatutRemHelper.SaveReponseInSituation(963, "True", this.QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours);
                     }
                     if (caisseRetraiteRef)
                     {
-                        StatutRemHelper.SaveReponseInSituation(963, "True", this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours);
+                        StatutRemHelper.SaveReponseInSituation(963, "True", this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
                     }
                     break;
                 case ECAISSE_RETRAITE_TNS.CNBF:
                     if (caisseRetraiteActuelle)
                     {
-                        StatutRemHelper.SaveReponseInSituation(660, "True", this.QuestionsBySituation[ETypesSituation.Actuelle].SituationEnCours);
+                        StatutRemHelper.SaveReponseInSituation(660, "True", this.QuestionsBySituation[ETypesSituation.ACTUELLE].SituationEnCours);
                     }
                     if (caisseRetraiteRef)
                     {
-                        StatutRemHelper.SaveReponseInSituation(660, "True", this.QuestionsBySituation[ETypesSituation.Comparaison].SituationEnCours);
+                        StatutRemHelper.SaveReponseInSituation(660, "True", this.QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
                     }
                     break;
                 default:

@@ -13,7 +13,6 @@ using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.Extension;
 using Welvovo.Model.STATUTREM;
 using GalaSoft.MvvmLight.Command;
 using System;

@@ -139,20 +139,20 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         return;
                     }
 
-                    doc.TypeDoc = (int)(ETypesDeDocument.Html);
+                    doc.TypeDoc = (int)(ETypesDeDocument.TypeHtmlComp);
 
                     string htmlFile = @"TortaTix.Wpf.Rapports.StatutRem.RapportStatutRem.html";
                     // Sets doc.NomDocument to the saved HTML path, which the open step below and
                     // the PDF conversion both rely on.
                     SauvegargerDocHtml(doc, htmlFile);
 
-                    if (TypeDocument == ETypesDeDocument.Pdf)
+                    if (TypeDocument == ETypesDeDocument.TypePdfComp)
                     {
                         GererDocumentPDF(doc, outputFileName);
                     }
 
                     //Ouvrir le document
-                    if (TypeDocument != ETypesDeDocument.Pdf)
+                    if (TypeDocument != ETypesDeDocument.TypePdfComp)
                         Process.Start(doc.NomDocument);
                 });
             }
@@ -179,7 +179,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         public void GererDocumentPDF(Document doc, string outputFileName)
         {
 
-            doc.TypeDoc = (int)ETypesDeDocument.Pdf;
+            doc.TypeDoc = (int)ETypesDeDocument.TypePdfComp;
 
             // Captures the HTML path before doc.NomDocument is overwritten with the PDF path two
             // lines below.
@@ -260,7 +260,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             string path;
 
             // Fills the embedded template named by modeleNameInAssembly with data from Item.
-            HtmlDocument htmlDocument = _documentService.CreerDocumentHtml(modeleNameInAssembly, NomDocument, Item, null, ETypesDeDocument.Html, false, false);
+            HtmlDocument htmlDocument = _documentService.CreerDocumentHtml(modeleNameInAssembly, NomDocument, Item, null, ETypesDeDocument.TypeHtmlComp, false, false);
 
             //Copier les fichiers du répertoire dans le dossier temporaire
             StringBuilder downloadfolder = new StringBuilder();

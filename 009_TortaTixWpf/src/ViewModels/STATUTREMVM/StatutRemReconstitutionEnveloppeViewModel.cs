@@ -12,6 +12,7 @@
 using DevExpress.Mvvm.Native;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Model.STATUTREM.Ecran6RAP;
+using TortaTix.Wpf.Services;
 using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels.AbstractViewModels;
 using TortaTix.Wpf.Views.UserControls.ucStatutRem;
@@ -153,7 +154,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                 {
                                     Item.ContrainteRemuneration = EContrainteRemuneration.RienSaufSalaireActuel;
                                 }
-                                else if (Item.ContrainteRemuneration == EContrainteRemuneration.Libre)
+                                else if (Item.ContrainteRemuneration == EContrainteRemuneration.ChoixLibre)
                                 {
                                     Item.RemunerationLibre = MontantRemuLibre;
                                 }

@@ -12,8 +12,9 @@
  * the study, pauses the listeners and opens the simulation-type popup.
  */
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
+using Choice = Welvovo.Controls.Base.ControlesUtilisateur.Questions.Choice;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using Welvovo.Model.STATUTREM;
 using DevExpress.Mvvm.Native;
 using TortaTix.Wpf.Helpers;
@@ -306,10 +307,10 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         /// </summary>
         private async Task<bool> CheckIsValidQuestionsBySituation()
         {
-            LesQuestions = QuestionsBySituation[ETypesSituation.SituationActuelle].AllQuestionsBase;
-            if (QuestionsBySituation.ContainsKey(ETypesSituation.SituationCompareeNew))
+            LesQuestions = QuestionsBySituation[ETypesSituation.ACTUELLE].AllQuestionsBase;
+            if (QuestionsBySituation.ContainsKey(ETypesSituation.COMPAREE))
             {
-                LesQuestions.AddRange(QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase);
+                LesQuestions.AddRange(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase);
             }
             return await base.IsValid();
         }
@@ -867,7 +868,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                 // QuestionCombobox for the cast to succeed.
                 if (Item.SituationComparee.StatutSocialChoisi == StatutSocial.TNS && Item.SituationActuelle.StatutSocialChoisi == StatutSocial.TNS)
                 {
-                    ((QuestionCombobox)(QuestionsBySituation[ETypesSituation.SituationCompareeNew].DicoQuestions[146])).IsEnabled = false;
+                    ((QuestionCombobox)(QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions[146])).IsEnabled = false;
                 }
 
                 VisibilityRegimeFiscalE2 = System.Windows.Visibility.Visible;
@@ -891,7 +892,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                 // With no compared form, the fiscal regime block is collapsed and manual entry is
                 // cancelled, which also clears the SC1 amounts.
                 VisibilityRegimeFiscalE2 = System.Windows.Visibility.Collapsed;
-                AnnulerRemCommand.Execute(ETypesSituation.SituationCompareeNew);
+                AnnulerRemCommand.Execute(ETypesSituation.COMPAREE);
             }
 
             // The choice limits need the compared question set, which exists only when
@@ -1029,8 +1030,8 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // Both choice collections are cast to List<Choice> so they can be indexed by position,
             // and the casts fail if the questions hold another collection type. Both questions are
             // read from the compared set.
-            List<Choice> ChoicesComparee = (List<Choice>)((QuestionOptions)this.QuestionsBySituation[ETypesSituation.SituationCompareeNew].DicoQuestions[36]).Choices;
-            List<Choice> ChoicesRegimeFiscalComparee = (List<Choice>)((QuestionOptions)this.QuestionsBySituation[ETypesSituation.SituationCompareeNew].DicoQuestions[1429]).Choices;
+            List<Choice> ChoicesComparee = (List<Choice>)((QuestionOptions)this.QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions[36]).Choices;
+            List<Choice> ChoicesRegimeFiscalComparee = (List<Choice>)((QuestionOptions)this.QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions[1429]).Choices;
 
             Tuple<List<int>, List<int>> ComparaisonPossible;
             // On effectue la requête si le statut actuel est bien dans notre dico de choix.
@@ -1119,9 +1120,9 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // FillModelSituationData fills the inherited LesQuestionsGroup and reads it straight
             // away, so the two situations are loaded one after the other, each awaited before the
             // next starts.
-            var AllQuestionsActuelleModel = await FillModelSituationData(Item.SituationActuelle, "StatutREM_RemuDir_SituationActuelle", ETypesSituation.SituationActuelle);
+            var AllQuestionsActuelleModel = await FillModelSituationData(Item.SituationActuelle, "StatutREM_RemuDir_SituationActuelle", ETypesSituation.ACTUELLE);
 
-            questionsBySituation.Add(ETypesSituation.SituationActuelle, AllQuestionsActuelleModel);
+            questionsBySituation.Add(ETypesSituation.ACTUELLE, AllQuestionsActuelleModel);
 
             if (Item.EstAvecComparaison.Value)
             {
@@ -1131,11 +1132,11 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                 // object carries only that hypothesis.
                 if (Item.SituationComparee.HypotheseEnCours.Reponses.Count == 0)
                 {
-                    Item.SituationComparee = new Situation() { HypotheseEnCours = new Hypothese() { TypeSituation = ETypesSituation.SituationCompareeNew } };
+                    Item.SituationComparee = new Situation() { HypotheseEnCours = new Hypothese() { TypeSituation = ETypesSituation.COMPAREE } };
                 }
 
-                var allQuestionCompare = await FillModelSituationData(Item.SituationComparee, "StatutREM_RemuDir_SituationComparee", ETypesSituation.SituationCompareeNew);
-                questionsBySituation.Add(ETypesSituation.SituationCompareeNew, allQuestionCompare);
+                var allQuestionCompare = await FillModelSituationData(Item.SituationComparee, "StatutREM_RemuDir_SituationComparee", ETypesSituation.COMPAREE);
+                questionsBySituation.Add(ETypesSituation.COMPAREE, allQuestionCompare);
 
                 // After loading, LesQuestions points at the compared set. Without a comparison, it
                 // keeps whatever it held before.
@@ -1163,9 +1164,9 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     // comparison. It is passed as the target whenever an amount changed on the
                     // current side has to be carried over.
                     ModelEcran2RemuDir QsSituationActuelle = null;
-                    if (QuestionsBySituation.ContainsKey(ETypesSituation.SituationCompareeNew))
+                    if (QuestionsBySituation.ContainsKey(ETypesSituation.COMPAREE))
                     {
-                        QsSituationActuelle = QuestionsBySituation[ETypesSituation.SituationCompareeNew];
+                        QsSituationActuelle = QuestionsBySituation[ETypesSituation.COMPAREE];
                     }
                     
                     switch (model.QuestionBaseChanged.QuestionId)
@@ -1180,7 +1181,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                             var selectedFormJuridique = _dataService.GetFormeJuridiqueById(idFormeJuridique);
 
                             // Reinitialiser le choix du régime d'affiliation TNS
-                            var questionRegimeTns = (QuestionCombobox)QuestionsBySituation[ETypesSituation.SituationCompareeNew].DicoQuestions[QuestionId.RegimeAffiliationTns];
+                            var questionRegimeTns = (QuestionCombobox)QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions[QuestionId.RegimeAffiliationTns];
                             if (questionRegimeTns != null)
                             {
                                 // Both the selected choice and Result are cleared, so the
@@ -1197,7 +1198,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                 _dataService.SupprimerHypothese(Item.SituationComparee.HypotheseEnCours);
                             }
 
-                            Item.SituationComparee.HypotheseEnCours = new Hypothese() { TypeSituation = ETypesSituation.SituationCompareeNew };
+                            Item.SituationComparee.HypotheseEnCours = new Hypothese() { TypeSituation = ETypesSituation.COMPAREE };
                             Item.SituationComparee.FormeJuridiqueChoisie = selectedFormJuridique;
                             
 
@@ -1266,7 +1267,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                             // social statuses are known.
                             ChoixRegimeFiscal();
                             GererReportParts();
-                            StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase, Item.SituationComparee);
+                            StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase, Item.SituationComparee);
                             StatutRemHelper.StyleControleAffichagePart(LesQuestions, Item.SituationComparee);
                             await RepportRegimeDeRetraite();
                             break;
@@ -1275,7 +1276,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         // conditions tested below. If no choice is selected, the case just breaks
                         // and the shared refresh after the switch still runs.
                         case QuestionId.RegimeFiscalCompare:
-                            var questionRegimeFiscal = (QuestionOptions)(QuestionsBySituation[ETypesSituation.SituationCompareeNew].DicoQuestions[QuestionId.RegimeFiscalCompare]);
+                            var questionRegimeFiscal = (QuestionOptions)(QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions[QuestionId.RegimeFiscalCompare]);
                             if (questionRegimeFiscal.SelectedChoice != null)
                             {
                                 var idChoixRegimeFiscale = questionRegimeFiscal.SelectedChoice.IdChoice;
@@ -1290,7 +1291,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                     // then uses it instead of inferring the regime from the
                                     // current side.
                                     ChoixRegimeFiscal(idChoixRegimeFiscale);
-                                    StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase, Item.SituationComparee);
+                                    StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase, Item.SituationComparee);
                                     StatutRemHelper.StyleControleAffichagePart(LesQuestions, Item.SituationComparee);
                                     await RepportRegimeDeRetraite();
                                 }
@@ -1316,7 +1317,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                 // The entry is fetched by the list id 4 and the selected choice
                                 // id, exactly as passed.
                                 Item.SituationComparee.RegimeAffiliationTNS = _dataService.GetTypeReponseListeByIdListeAndIdDansLaListe(4, affiliationTns);
-                                await TraiterSituationRevenuTNS(QuestionsBySituation[ETypesSituation.SituationActuelle], model);
+                                await TraiterSituationRevenuTNS(QuestionsBySituation[ETypesSituation.ACTUELLE], model);
                             }
 
                             break;
@@ -1327,10 +1328,10 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         case QuestionId.MontantRemunerationBrutSc1Q625:
                             switch (model.TypesSituation)
                             {
-                                case ETypesSituation.SituationActuelle:
+                                case ETypesSituation.ACTUELLE:
                                     await TraiterSituationRevenu(model, QsSituationActuelle);
                                     break;
-                                case ETypesSituation.SituationCompareeNew:                                 
+                                case ETypesSituation.COMPAREE:                                 
                                     await TraiterSituationRevenu(model, null);
                                     break;
                             }
@@ -1344,7 +1345,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                             StatutRemHelper.SaveReponseInSituation(model.QuestionBaseChanged.QuestionId, model.QuestionBaseChanged.Result, model.SituationEnCours);
                             StatutRemHelper.RemoveReponse(QuestionId.MontantRemunerationBrutSc1Q625, model.SituationEnCours);
                             StatutRemHelper.RemoveReponse(QuestionId.MontantDividendesBrutTns, model.SituationEnCours);
-                            if (model.TypesSituation == ETypesSituation.SituationActuelle)
+                            if (model.TypesSituation == ETypesSituation.ACTUELLE)
                             {
                                 await TraiterSituationRevenuTNS(model, QsSituationActuelle);
                             }
@@ -1354,7 +1355,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         // Only a change on the current side triggers the SELARL flow; a Q1995
                         // change on the compared side is not handled by this case.
                         case QuestionId.MontantRemunerationBrutSc1Q1995:
-                            if (model.TypesSituation == ETypesSituation.SituationActuelle)
+                            if (model.TypesSituation == ETypesSituation.ACTUELLE)
                             {
                                 await TraiterSituationRevenuSELARL(model, QsSituationActuelle);
                             }
@@ -1367,10 +1368,10 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         case QuestionId.MontantDividendesBrutTns:
                             switch (model.TypesSituation)
                             {
-                                case ETypesSituation.SituationActuelle:
+                                case ETypesSituation.ACTUELLE:
                                     await TraiterSituationMontantPrelevementExploitant(model, QsSituationActuelle);
                                     break;
-                                case ETypesSituation.SituationCompareeNew:
+                                case ETypesSituation.COMPAREE:
                                     await TraiterSituationMontantPrelevementExploitant(model, null);
                                     break;
                             }
@@ -1387,7 +1388,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                             QuestionTextBoxSRem questionBaseSc1Q625 = (QuestionTextBoxSRem)(model.DicoQuestions[QuestionId.MontantRemunerationBrutSc1Q625]);
                             QuestionTextBoxSRem questionBaseSc1Q632 = (QuestionTextBoxSRem)(model.DicoQuestions[QuestionId.MontantRemunerationNetSc1Q632]);
 
-                            if (Item.SituationActuelle.StatutSocialChoisi == StatutSocial.Assimile
+                            if (Item.SituationActuelle.StatutSocialChoisi == StatutSocial.Salarie
                                 && model.SituationEnCours.StatutSocialChoisi == StatutSocial.TNS)
                             {
                                 questionBaseSc1Q625.EstModifiable = false;
@@ -1395,18 +1396,18 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                             else
                             {
                                 if (Item.SituationActuelle.StatutSocialChoisi == StatutSocial.TNS
-                                    && model.SituationEnCours.StatutSocialChoisi == StatutSocial.Assimile)
+                                    && model.SituationEnCours.StatutSocialChoisi == StatutSocial.Salarie)
                                 {
                                     questionBaseSc1Q632.EstModifiable = false;
                                 }
                             }
                             // The parts display is always refreshed for the compared side, even
                             // when the shares answer changed on the current side.
-                            StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase, Item.SituationComparee);
+                            StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase, Item.SituationComparee);
                             StatutRemHelper.StyleControleAffichagePart(LesQuestions, Item.SituationComparee);
                             break;
                         case QuestionId.FormeJuridiqueCompareRIS:
-                            StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase, Item.SituationComparee);
+                            StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase, Item.SituationComparee);
                             StatutRemHelper.StyleControleAffichagePart(LesQuestions, Item.SituationComparee);
                             break;
 
@@ -1427,9 +1428,9 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                             || model.QuestionBaseChanged.QuestionId == QuestionId.FormeJuridiqueCompareRIS
                             || model.QuestionBaseChanged.QuestionId == QuestionId.PartSalarieDansCapital)
                         {
-                            this.LesQuestions = QuestionsBySituation[ETypesSituation.SituationActuelle].AllQuestionsBase;
+                            this.LesQuestions = QuestionsBySituation[ETypesSituation.ACTUELLE].AllQuestionsBase;
                             await CalculerConditionsAffichageStatutRem(Item.SituationActuelle.HypotheseEnCours);
-                            this.LesQuestions = QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase;
+                            this.LesQuestions = QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase;
                             await CalculerConditionsAffichageStatutRem(Item.SituationComparee.HypotheseEnCours);
                         }
                     }
@@ -1452,7 +1453,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // saved earlier in place.
             if (ConversionHelper.ConvertStringToDouble(MontantSaisiSC1Q632) != 0)
             {
-                StatutRemHelper.SaveReponseInSituation(QuestionId.MontantRemunerationNetSc1Q632, MontantSaisiSC1Q632, QuestionsBySituation[ETypesSituation.SituationCompareeNew].SituationEnCours);
+                StatutRemHelper.SaveReponseInSituation(QuestionId.MontantRemunerationNetSc1Q632, MontantSaisiSC1Q632, QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
             }
         }
         /// <summary>
@@ -1464,7 +1465,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // compared situation.
             if (ConversionHelper.ConvertStringToDouble(MontantSaisiSC1Q625) != 0)
             {
-                StatutRemHelper.SaveReponseInSituation(QuestionId.MontantRemunerationBrutSc1Q625, MontantSaisiSC1Q625, QuestionsBySituation[ETypesSituation.SituationCompareeNew].SituationEnCours);
+                StatutRemHelper.SaveReponseInSituation(QuestionId.MontantRemunerationBrutSc1Q625, MontantSaisiSC1Q625, QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
             }
         }
         /// <summary>
@@ -1476,7 +1477,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // situation.
             if (ConversionHelper.ConvertStringToDouble(MontantSaisiSC1Q1995) != 0)
             {
-                StatutRemHelper.SaveReponseInSituation(QuestionId.MontantRemunerationBrutSc1Q1995, MontantSaisiSC1Q1995, QuestionsBySituation[ETypesSituation.SituationCompareeNew].SituationEnCours);
+                StatutRemHelper.SaveReponseInSituation(QuestionId.MontantRemunerationBrutSc1Q1995, MontantSaisiSC1Q1995, QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours);
             }
         }
         #endregion
@@ -1532,7 +1533,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         // The target question must exist in the compared set, or FirstOrDefault
                         // returns null and the assignment throws. The value is written into the
                         // control's Result.
-                        QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase
+                        QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase
                             .FirstOrDefault(q => q.QuestionId == QuestionId.PartSalarieDansCapital).Result =
                             reponseConservee.Valeur;
                         break;
@@ -1541,7 +1542,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     case EFORME_JURIDIQUE.SELAS:
                     case EFORME_JURIDIQUE.SA:
                     case EFORME_JURIDIQUE.SASU:
-                        QuestionsBySituation[ETypesSituation.SituationCompareeNew].AllQuestionsBase
+                        QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase
                             .FirstOrDefault(q => q.QuestionId == QuestionId.PartsSocialesDetenuesParChef).Result =
                             reponseConservee.Valeur;
                         break;
@@ -1563,7 +1564,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             if (Item.SituationComparee.StatutSocialChoisi == StatutSocial.TNS && Item.SituationActuelle.StatutSocialChoisi == StatutSocial.TNS)
             {
 
-                var questionCompareeRegimeRetraite = (QuestionCombobox)QuestionsBySituation[ETypesSituation.SituationCompareeNew].DicoQuestions[QuestionId.RegimeAffiliationTns];
+                var questionCompareeRegimeRetraite = (QuestionCombobox)QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions[QuestionId.RegimeAffiliationTns];
                 questionCompareeRegimeRetraite.SelectedChoice = questionCompareeRegimeRetraite
                                      .Choices
                                      .Cast<Choice>()
@@ -1575,7 +1576,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
                 // The TNS rebuild is then called with the current set as source and the compared
                 // set as target.
-                await TraiterSituationRevenuTNS(QuestionsBySituation[ETypesSituation.SituationActuelle], QuestionsBySituation[ETypesSituation.SituationCompareeNew]);
+                await TraiterSituationRevenuTNS(QuestionsBySituation[ETypesSituation.ACTUELLE], QuestionsBySituation[ETypesSituation.COMPAREE]);
             }
         }
 
@@ -1590,7 +1591,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // on this question. The method then decides the compared regime from the compared
             // form's FormeJuridiqueTypeReponsesLists.
             VisibilityRegimeFiscalE2 = System.Windows.Visibility.Visible;
-            var questionRegimeFiscal = (QuestionOptions)(QuestionsBySituation[ETypesSituation.SituationCompareeNew].DicoQuestions[QuestionId.RegimeFiscalCompare]);
+            var questionRegimeFiscal = (QuestionOptions)(QuestionsBySituation[ETypesSituation.COMPAREE].DicoQuestions[QuestionId.RegimeFiscalCompare]);
 
             /* On réinitialise les choix du régime fiscal en attente de décision de la forme juridique.*/
             questionRegimeFiscal.Choices.Cast<Choice>().ForEach(choice => choice.Aide = null);
@@ -1681,7 +1682,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                 // Any other current entry stops here. No regime is chosen, the
                                 // choices stay enabled, and because of the return, no answer is
                                 // saved and SituationEnCours is not reassigned.
-                                Item.SituationComparee.StatutSocialChoisi = StatutSocial.NonTrouve;
+                                Item.SituationComparee.StatutSocialChoisi = StatutSocial.AUCUN;
                                 return;
                             }
                         }
@@ -1715,7 +1716,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                 StatutRemHelper.SaveReponseInSituation(QuestionId.RegimeFiscalCompare, idRegimeFiscale.ToString(), Item.SituationComparee);
                 StatutRemHelper.SaveReponseInSituation(QuestionId.FormeJuridiqueCompare,
                     Item.SituationComparee.FormeJuridiqueEtRegimeFiscal.IdDansLaListeFormeJuridique.ToString(), Item.SituationComparee);
-                QuestionsBySituation[ETypesSituation.SituationCompareeNew].SituationEnCours = Item.SituationComparee;
+                QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours = Item.SituationComparee;
             }
         }
 
@@ -1762,7 +1763,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                 // An Assimile compared side gets a salary rebuilt from the current hypothesis
                 // instead of a copied amount.
                 if (questionSituationComparee != null && questionSituationComparee.SituationEnCours
-                                                             .StatutSocialChoisi == StatutSocial.Assimile)
+                                                             .StatutSocialChoisi == StatutSocial.Salarie)
                 {
                     await ReconstitutionSalaireEIIR(questionSituationComparee);
                 }
@@ -1803,7 +1804,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                 QsSituationActuelle.SituationEnCours);
             StatutRemHelper.RemoveReponse(QuestionId.MontantRemunerationNetSc1Q632, QsSituationActuelle.SituationEnCours);
             StatutRemHelper.RemoveReponse(QuestionId.MontantDividendesBrutTns, QsSituationActuelle.SituationEnCours);
-            AnnulerRemCommand.Execute(ETypesSituation.SituationCompareeNew);
+            AnnulerRemCommand.Execute(ETypesSituation.COMPAREE);
             // A TNS compared side whose form list entry is not 16 receives the same gross text as
             // its Q625 answer. Only the answers are updated, not the compared control. An Assimile
             // compared side gets a rebuilt salary instead, and any other status gets nothing.
@@ -1818,7 +1819,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             }
             else
             {
-                if (QsSituationComparee != null && QsSituationComparee.SituationEnCours.StatutSocialChoisi == StatutSocial.Assimile)
+                if (QsSituationComparee != null && QsSituationComparee.SituationEnCours.StatutSocialChoisi == StatutSocial.Salarie)
                 {
                     await ObtenirSalaireReconstitueEtAffecterSauvegarder(QsSituationActuelle.SituationEnCours, QsSituationComparee);
                 }
@@ -1869,9 +1870,9 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             StatutRemHelper.RemoveReponse(QuestionId.MontantRemunerationBrutSc1Q625, QsSituationActuelle.SituationEnCours);
             StatutRemHelper.RemoveReponse(QuestionId.MontantRemunerationNetSc1Q632, QsSituationActuelle.SituationEnCours);
             StatutRemHelper.RemoveReponse(QuestionId.MontantDividendesBrutTns, QsSituationActuelle.SituationEnCours);
-            AnnulerRemCommand.Execute(ETypesSituation.SituationCompareeNew);
+            AnnulerRemCommand.Execute(ETypesSituation.COMPAREE);
             if (QsSituationComparee != null && QsSituationComparee.SituationEnCours.StatutSocialChoisi ==
-                                                StatutSocial.Assimile)
+                                                StatutSocial.Salarie)
             {
                 await ObtenirSalaireReconstitueEtAffecterSauvegarder(QsSituationActuelle.SituationEnCours, QsSituationComparee, true);
             }
@@ -1885,9 +1886,9 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         /// </summary>
         private async Task TraiterSituationRevenuTNS(ModelEcran2RemuDir QsSituationActuelle, ModelEcran2RemuDir QsSituationComparee)
         {
-            if (QsSituationComparee != null && QsSituationComparee.SituationEnCours.StatutSocialChoisi == StatutSocial.TNS && QsSituationActuelle.SituationEnCours.StatutSocialChoisi == StatutSocial.Assimile)
+            if (QsSituationComparee != null && QsSituationComparee.SituationEnCours.StatutSocialChoisi == StatutSocial.TNS && QsSituationActuelle.SituationEnCours.StatutSocialChoisi == StatutSocial.Salarie)
             {
-                AnnulerRemCommand.Execute(ETypesSituation.SituationCompareeNew);
+                AnnulerRemCommand.Execute(ETypesSituation.COMPAREE);
                 StatutRemHelper.SaveReponseInSituation(QuestionId.MontantRemunerationNetSc1Q632,
                     QsSituationActuelle.DicoQuestions[QuestionId.MontantRemunerationNetSc1Q632].Result,
                     QsSituationComparee.SituationEnCours);

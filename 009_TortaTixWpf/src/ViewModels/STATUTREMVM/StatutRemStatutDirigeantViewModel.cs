@@ -14,6 +14,7 @@ using System.Linq;
 using System.Windows;
 using TortaTix.Wpf.Helpers;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
+using Choice = Welvovo.Controls.Base.ControlesUtilisateur.Questions.Choice;
 using GalaSoft.MvvmLight.Command;
 using Syncfusion.Data;
 using Syncfusion.Data.Extensions;
@@ -283,7 +284,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                 // Choosing a legal form replaces the whole current situation with
                                 // an empty one whose hypothesis is typed Actuel, so all earlier
                                 // answers in it are dropped.
-                                Item.SituationActuelle = new Situation() { HypotheseEnCours = new Hypothese() { TypeSituation = ResultatStatutRem.ETypesSituation.Actuel } };
+                                Item.SituationActuelle = new Situation() { HypotheseEnCours = new Hypothese() { TypeSituation = ResultatStatutRem.ETypesSituation.ACTUELLE } };
 
                                 // Clears the affiliation-regime combobox (146), because its
                                 // previous answer belonged to the discarded situation.
@@ -570,7 +571,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // study no longer holds the deleted comparison.
             var hypotheseAsuppr =
                      ((Etude)(this.Item)).
-                     Hypothese.FirstOrDefault(p => p.TypeSituation.GetValueOrDefault() == ResultatStatutRem.ETypesSituation.Compare);
+                     Hypothese.FirstOrDefault(p => p.TypeSituation.GetValueOrDefault() == ResultatStatutRem.ETypesSituation.COMPAREE);
             ((Etude)(this.Item)).Hypothese.Remove(hypotheseAsuppr);
 
             // Because the new compared situation has no legal form, later changes do not call this

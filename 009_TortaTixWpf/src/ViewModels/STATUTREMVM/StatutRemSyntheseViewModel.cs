@@ -730,7 +730,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
                         // Series 2 is considered only when every point defines Value2, so a single
                         // UNDEFINED point leaves series 2 hidden and its values unused.
-                        var areValue2Defined = pageGraphiqueSynthese.Datas.All(d => d.KIND_GRAPH_VALUE2 != KIND_GRAPH.UNDEFINED);
+                        var areValue2Defined = pageGraphiqueSynthese.Datas.All(d => d.KIND_GRAPH_VALUE2 != GraphiqueData.KIND_OF_GRAPH_VALUE.AUCUNE);
                         if (areValue2Defined)
                         {
                             double valeurMinimale2 = pageGraphiqueSynthese.Datas.Min(d => d.Value2);

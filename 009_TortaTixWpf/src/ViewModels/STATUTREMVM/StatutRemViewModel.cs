@@ -8,6 +8,7 @@
  * client-file command reads it again when invoked. OuvrirPopUp is a separate helper that shows a
  * two-choice popup over a dimmed window.
  */
+using TortaTix.Wpf.Views.UserControls.ucStatutRem;
 using Welvovo.Model.STATUTREM;
 using System;
 using System.Linq;
@@ -22,7 +23,7 @@ using System.Windows;
 using Microsoft.ApplicationInsights.DataContracts;
 using System.Windows.Media;
 using System.Windows.Media.Imaging;
-using Microsoft.Toolkit.Mvvm.Input;
+using CommunityToolkit.Mvvm.Input;
 using TortaTix.Wpf.Navigation;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Model.STATUTREM;
@@ -162,7 +163,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
                 if (argument.Parameter is EtudeSrem etudeSrem)
                 {
-                    NavigationService.Instance.MissionCourante = EMission.StatutRem;
+                    NavigationService.Instance.MissionCourante = EMission.SREM;
                     Item = etudeSrem;
                     // The client is read from the data service's cached list by the study's
                     // IdClient; if this lookup throws, every later step in the try block is
@@ -190,7 +191,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     }
                     else
                     {
-                        etudeSrem.SituationActuelle.HypotheseEnCours.TypeSituation = Welvovo.Model.Entity.ResultatStatutRem.ETypesSituation.Actuelle;
+                        etudeSrem.SituationActuelle.HypotheseEnCours.TypeSituation = Welvovo.Model.Entity.ResultatStatutRem.ETypesSituation.ACTUELLE;
                     }
                     // Closes the loading popup synchronously on the UI dispatcher at Render
                     // priority, before the start step is chosen.
@@ -218,7 +219,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                 NavigationService.Instance.TitreMarginLeft = new Thickness(80.0, 30.0, 0.0, 0.0);
                 NavigationService.Instance.TuileFicheClientVisibility = Visibility.Visible;
                 NavigationService.Instance.TuileFicheClientBandeauTitreCommand = GoFicheClientCommand;
-                NavigationService.Instance.Title = EMission.StatutRem.GetDescription();
+                NavigationService.Instance.Title = EMission.SREM.GetDescription();
                 Service.VisibilityIconSRem = Visibility.Visible;
                 NavigationService.Instance.TitleIcon = "\uE02F";
             }
@@ -429,7 +430,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     ReponseHypothese statutSocial = reponses.FirstOrDefault(qs => qs.CodeQuestion== 145);
                     if (statutSocial != null)
                     {
-                        StatutSocial statutSocialType = StatutSocial.Inconnu;
+                        StatutSocial statutSocialType = StatutSocial.AUCUN;
 
                         // Convert.ToInt32 returns 0 for a null string, so a null value, like any
                         // code other than 1 or 2, leaves the status Inconnu; a non-numeric value
@@ -437,10 +438,10 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         switch (Convert.ToInt32(statutSocial.Valeur))
                         {
                             case 1:
-                                statutSocialType = StatutSocial.Assimile_Salarie;
+                                statutSocialType = StatutSocial.Salarie;
                                 break;
                             case 2:
-                                statutSocialType = StatutSocial.Travailleur_Non_Salarie;
+                                statutSocialType = StatutSocial.TNS;
                                 break;
                             default:
                                 break;

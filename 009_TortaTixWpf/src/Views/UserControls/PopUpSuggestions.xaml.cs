@@ -5,9 +5,7 @@
 using System.Data.SqlTypes;
 using System.Windows.Controls;
 using TortaTix.Wpf.Views.Windows;
-using TortaTix.ViewModels.Interface.IShared;
 using GalaSoft.MvvmLight.Messaging;
-using Welvovo.ClientSAAS;
 using log4net;
 using System.Windows;
 

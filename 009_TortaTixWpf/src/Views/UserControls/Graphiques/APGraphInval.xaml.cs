@@ -7,7 +7,6 @@ using TortaTix.Wpf.ViewModels;
 
 using System.Windows.Controls;
 using Syncfusion.UI.Xaml.Charts;
-using Welvovo.Controls.Base.VNextObjets.Graphiques;
 
 namespace TortaTix.Wpf.Views.UserControls.Graphiques
 {

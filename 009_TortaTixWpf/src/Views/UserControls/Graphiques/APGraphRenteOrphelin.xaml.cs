@@ -6,7 +6,6 @@
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.ViewModels;
 using Welvovo.Controls.Base.ControlesUtilisateur.Graphiques;
-using Welvovo.Controls.Base.VNextObjets.Graphiques;
 using System.Windows.Controls;
 
 namespace TortaTix.Wpf.Views.UserControls.Graphiques

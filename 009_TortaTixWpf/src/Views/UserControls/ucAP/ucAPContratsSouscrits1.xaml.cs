@@ -6,18 +6,11 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Threading;
 
-using Welvovo.Controls.Base.VNextObjets.Classes_de_base;
-using Welvovo.Controls.VNext.ControlesUtilisateur.Autres;
 
 using TortaTix.Wpf.Views.UserControls.ucAP;
 
-using Syncfusion.Pdf;
-using Syncfusion.Pdf.Grid;
 using Welvovo.Controls.VNext.ControlesUtilisateur.Boutons;
-using Microsoft.Toolkit.Mvvm.Input;
-using Welvovo.Controls.VNext.ControlesUtilisateur.Eléments_de_grille;
 
-using TortaTix.Wpf.Views.Windows.APTableaux;
 
 
 namespace TortaTix.Wpf.Views.UserControls.ucAP

@@ -10,7 +10,6 @@ using TortaTix.Wpf.ViewModels;
 
 using Welvovo.Controls.VNext.ControlesUtilisateur;
 using Welvovo.Controls.VNext.ControlesUtilisateur.Boutons;
-using Welvovo.Model.Entities;
 
 using GalaSoft.MvvmLight;
 using GalaSoft.MvvmLight.Command;

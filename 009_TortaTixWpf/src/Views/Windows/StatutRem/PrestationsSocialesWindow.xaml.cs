@@ -7,12 +7,10 @@
  * question set that is currently chosen.
  */
 using TortaTix.Wpf.Helpers;
-using TortaTix.Wpf.ViewModels.CONGEVM;
 using TortaTix.Wpf.ViewModels.STATUTREMVM;
-using Welvovo.Controls.Base.ControlesBases;
 using Welvovo.Controls.Base.ControlesUtilisateur.Questions;
 using Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using Welvovo.Model.STATUTREM;
 using System;
 using System.Linq;

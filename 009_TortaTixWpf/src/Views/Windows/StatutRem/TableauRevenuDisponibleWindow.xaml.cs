@@ -14,7 +14,6 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media;
-using Welvovo.ClientSAAS;
 using Welvovo.Model.Entity;
 using Welvovo.Model.STATUTREM;
 using GalaSoft.MvvmLight.Command;
@@ -462,7 +461,7 @@ namespace TortaTix.Wpf.Views.Windows.StatutRem
                     break;
                 // The text is replaced completely: Oui only when the parsed value equals 1, and
                 // Non for any other number or for text that did not parse.
-                case ETypeResultat.Logique:
+                case ETypeResultat.Booleen:
                     if (valeur == 1)
                     {
                         texteValeur = "Oui";

@@ -9,7 +9,7 @@
  */
 using TortaTix.Wpf.Helpers;
 using Welvovo.Model.Entity;
-using Welvovo.Model.Entity.ResultatStatutRem;
+using static Welvovo.Model.Entity.ResultatStatutRem;
 using Welvovo.Model.STATUTREM;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -521,18 +521,18 @@ namespace TortaTix.Wpf.Model.STATUTREM.EcranSynthese.Graphiques
                 {
                     // Each case reads the matching situation of the study, which must be non-null
                     // when a hypothesis has that type, or the lookup throws.
-                    case ETypesSituation.SITUATION_ACTUELLE:
+                    case ETypesSituation.ACTUELLE:
                         // For example, a FormeJuridiqueEtFiscalText of "EURL" gives the header
                         // "EURL/Situation actuelle/non optimisée".
                         motCle = etudeSrem.SituationActuelle.FormeJuridiqueEtFiscalText + "/Situation actuelle/non optimisée";
                         break;
-                    case ETypesSituation.SITUATION_OPTIMISEE:
+                    case ETypesSituation.OPTIMISEE:
                         motCle = etudeSrem.SituationOptimisee.FormeJuridiqueEtFiscalText + "/Situation actuelle/optimisée";
                         break;
-                    case ETypesSituation.SITUATION_COMPAREE:
+                    case ETypesSituation.COMPAREE:
                         motCle = etudeSrem.SituationComparee.FormeJuridiqueEtFiscalText + "/Situation comparée/non optimisée";
                         break;
-                    case ETypesSituation.COMPAREE_OPTI:
+                    case ETypesSituation.COMPAREEOPTIMISEE:
                         motCle = etudeSrem.SituationCompareeOptimisee.FormeJuridiqueEtFiscalText + "/Situation comparée/optimisée";
                         break;
                 }

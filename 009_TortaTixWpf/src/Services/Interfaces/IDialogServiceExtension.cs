@@ -1,0 +1,12 @@
+using System;
+
+namespace TortaTix.Wpf.Services.Interfaces
+{
+    /// <summary>
+    /// Signale l'ouverture (true) et la fermeture (false) d'une boîte de message.
+    /// </summary>
+    public static class IDialogServiceExtension
+    {
+        public static event Action<bool> MessageBoxDisplayed;
+    }
+}

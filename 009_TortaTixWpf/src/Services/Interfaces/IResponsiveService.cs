@@ -1,0 +1,6 @@
+namespace TortaTix.Wpf.Services.Interfaces
+{
+    public interface IResponsiveService
+    {
+    }
+}

@@ -1,0 +1,13 @@
+/*
+ * Work-and-pension page: the question groups of CumulEmploiRetraiteViewModel.
+ */
+namespace TortaTix.Wpf.Views.Pages
+{
+    public partial class CumulEmploiRetraite : PageView
+    {
+        public CumulEmploiRetraite()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,0 +1,15 @@
+/*
+ * Detail of the quarters counted (PopUpDetailCalculNbTrimViewModel).
+ */
+using System.Windows;
+
+namespace TortaTix.Wpf.Views.Windows
+{
+    public partial class TrimestresRetenusDetails : Window
+    {
+        public TrimestresRetenusDetails()
+        {
+            InitializeComponent();
+        }
+    }
+}

@@ -1,6 +1,6 @@
 /*
- * Maps a mission to the page type that opens its study: simplified retirement review, group
- * insurance audit or status information.
+ * Maps a mission to the page type that opens its study: retirement strategy, protection
+ * audit or pay-status study.
  */
 using TortaTix.Wpf.Views.Pages;
 using Welvovo.Model.Entity;
@@ -17,15 +17,15 @@ namespace TortaTix.Wpf.Helpers
 
             switch (missionId)
             {
-                case EMission.RetraiteExpress :
+                case EMission.SR :
                     typeEtude = typeof(BilanRetraite);
                     break;
 
-                case EMission.AuditAssuranceCollective :
+                case EMission.AP :
                     typeEtude = typeof(AuditPrevoyance);
                     break;
 
-                case EMission.InformationStatut :
+                case EMission.SREM :
                     typeEtude = typeof(StatutRem);
                     break;
             }

@@ -987,7 +987,7 @@ public class AccueilViewModel : NavigationViewModel
 					});
 				}
 				break;
-			case EMission.PlatefomeExpert:
+			case EMission.AP:
 				Application.Current.Dispatcher.Invoke(delegate
 				{
 					NavigationService.Instance.Navigate(typeof(AuditPrevoyance), etudeEnCours, stack: true);
@@ -1271,7 +1271,7 @@ public class AccueilViewModel : NavigationViewModel
 		return missionType switch
 		{
 			EMission.SR => ViewModelLocator.GenerationDocumentVM, 
-			EMission.PlatefomeExpert => ViewModelLocator.APGenerationDocumentVM, 
+			EMission.AP => ViewModelLocator.APGenerationDocumentVM, 
 			_ => null, 
 		};
 	}
@@ -1302,7 +1302,7 @@ public class AccueilViewModel : NavigationViewModel
 					text2 = "6";
 					text3 = "BONUS";
 					break;
-				case EMission.PlatefomeExpert:
+				case EMission.AP:
 					text2 = "8";
 					text3 = "AUDIT_PREVOYANCE";
 					break;
@@ -1504,7 +1504,7 @@ public class AccueilViewModel : NavigationViewModel
 			case EMission.SR:
 				VerifyLogicielLimitation(user, "Stratégie retraite");
 				break;
-			case EMission.PlatefomeExpert:
+			case EMission.AP:
 				VerifyLogicielLimitation(user, "Audit prévoyance");
 				break;
 			case EMission.Bonus:
@@ -1834,7 +1834,7 @@ public class AccueilViewModel : NavigationViewModel
 			string iconeMiddle = string.Empty;
 			switch (missionId)
 			{
-				case EMission.PlatefomeExpert:
+				case EMission.AP:
 					iconeMiddle = "\ue2bc";
 					break;
 				case EMission.SR:

@@ -89,16 +89,16 @@ namespace TortaTix.Wpf.ViewModels
 
 
             // Exactly one family present forces the mission. For example, a user with code 8 only
-            // gives AP true and the others false, so Emission becomes ActesPremier. A user with
+            // gives AP true and the others false, so Emission becomes AP. A user with
             // codes 1 and 8 sets no override and keeps MissionCourante.
             if (SR && !AP && !SRem)
                 Emission = EMission.SR;
 
             if (AP && !SR && !SRem)
-                Emission = EMission.ActesPremier;
+                Emission = EMission.AP;
 
             if (SRem && !AP && !SR)
-                Emission = EMission.SeminaireRem;
+                Emission = EMission.SREM;
             // A known mission preselects the matching check box and continues straight away. Aucun
             // opens the choice dialog and returns, leaving ContinuerCommand to the dialog.
             switch (Emission)
@@ -106,10 +106,10 @@ namespace TortaTix.Wpf.ViewModels
                 case EMission.SR:
                     ViewModelLocator.PopUpChoixEtudeVM.IsCheckedSR = true;
                     break;
-                case EMission.ActesPremier:
+                case EMission.AP:
                     ViewModelLocator.PopUpChoixEtudeVM.IsCheckedAP = true;
                     break;
-                case EMission.SeminaireRem:
+                case EMission.SREM:
                     ViewModelLocator.PopUpChoixEtudeVM.IsCheckedSRem = true;
                     break;
                 case EMission.Indetermine:

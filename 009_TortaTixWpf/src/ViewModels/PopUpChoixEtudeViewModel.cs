@@ -3,8 +3,8 @@
  * it, pre-fills it from the client's earlier studies and navigates to its screen. Three check
  * properties act as a radio group: setting one to true records its mission in MissionSelected,
  * which starts as the retirement simulation. On Continuer a retirement simulation copies career
- * years and point totals, an MSAExoExt study copies the answers of the last such study, and an
- * AvisPassage study starts empty; the modal closes before navigation.
+ * years and point totals, an SREM study copies the answers of the last such study, and an
+ * AP study starts empty; the modal closes before navigation.
  */
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Navigation;
@@ -48,7 +48,7 @@ namespace TortaTix.Wpf.ViewModels
                 // checked option still makes it the selected one; setting false never changes
                 // MissionSelected, so the option set to true last wins.
                 if (value == true)
-                    MissionSelected = EMission.AvisPassage;
+                    MissionSelected = EMission.AP;
                 if (_isCheckedAP == value)
                 {
                     return;
@@ -57,7 +57,7 @@ namespace TortaTix.Wpf.ViewModels
                 _isCheckedAP = value;
 
                 if (value == true)
-                    MissionSelected = EMission.AvisPassage;
+                    MissionSelected = EMission.AP;
 
                 // Update bindings, no broadcast
                 RaisePropertyChanged(IsCheckedAPPropertyName);
@@ -77,7 +77,7 @@ namespace TortaTix.Wpf.ViewModels
             set
             {
                 if (value == true)
-                    MissionSelected = EMission.MSAExoExt;
+                    MissionSelected = EMission.SREM;
                 if (_isCheckedSRem == value)
                 {
                     return;
@@ -86,7 +86,7 @@ namespace TortaTix.Wpf.ViewModels
                 _isCheckedSRem = value;
 
                 if (value == true)
-                    MissionSelected = EMission.MSAExoExt;
+                    MissionSelected = EMission.SREM;
 
                 // Update bindings, no broadcast
                 RaisePropertyChanged(IsCheckedSRemPropertyName);
@@ -153,8 +153,8 @@ namespace TortaTix.Wpf.ViewModels
             var sw = Stopwatch.StartNew();
             NavigationService.Instance.MissionCourante = MissionSelected;
 
-            // Default construction for the chosen mission; the MSAExoExt branch replaces it, and
-            // an AvisPassage study is kept as is with nothing copied.
+            // Default construction for the chosen mission; the SREM branch replaces it, and
+            // an AP study is kept as is with nothing copied.
             var etude = new Etude(Item.Id, MissionSelected);
             if (MissionSelected == EMission.SR)
             {
@@ -190,12 +190,12 @@ namespace TortaTix.Wpf.ViewModels
                     }
                 }
             }
-            else if (MissionSelected == EMission.MSAExoExt)
+            else if (MissionSelected == EMission.SREM)
             {
                 // EtudeSrem is built without arguments, so mission and client are set by hand
                 // before answers are copied.
                 etude = new EtudeSrem();
-                etude.MissionId = EMission.MSAExoExt;
+                etude.MissionId = EMission.SREM;
                 etude.IdClient = Item.Id;
 
                 GetReponsesDerniereEtude(etude);
@@ -217,7 +217,7 @@ namespace TortaTix.Wpf.ViewModels
         }
 
         /// <summary>
-        /// Takes the client's last study with mission MSAExoExt, last meaning last in the stored
+        /// Takes the client's last study with mission SREM, last meaning last in the stored
         /// list order, and copies only answers of type Reponses, each rebuilt as a new Reponse for
         /// the new study's client so no answer object is shared. With no such study nothing is
         /// added.
@@ -228,7 +228,7 @@ namespace TortaTix.Wpf.ViewModels
 
             if (listeEtudes.Any())
             {
-                var derniereEtude = listeEtudes.LastOrDefault(x => x.MissionId == EMission.MSAExoExt);
+                var derniereEtude = listeEtudes.LastOrDefault(x => x.MissionId == EMission.SREM);
                 if (derniereEtude != null)
                 {
                     foreach (var rep in new ObservableCollection<Reponse>(derniereEtude.Reponses.Where(rep => rep.TypeReponse == ETypeReponse.Reponses)))

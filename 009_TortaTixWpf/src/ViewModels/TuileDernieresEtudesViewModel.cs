@@ -170,7 +170,7 @@ namespace TortaTix.Wpf.ViewModels
 							.FirstOrDefault(hyp => hyp.ResultatHypothese.Count == 0);
 				}
 
-				// Input pages by mission; ChiffrageRemuneration opens EtudeSrem.
+				// Input pages by mission; SREM opens StatutRem.
 				if (selectedEtude.MissionId == EMission.SR)
 				{
 					NavigationService.Instance.Navigate(typeof(BilanRetraite), selectedEtude);
@@ -179,9 +179,9 @@ namespace TortaTix.Wpf.ViewModels
 				{
 					NavigationService.Instance.Navigate(typeof(AuditPrevoyance), selectedEtude);
 				}
-				else if (selectedEtude.MissionId == EMission.ChiffrageRemuneration)
+				else if (selectedEtude.MissionId == EMission.SREM)
 				{
-					NavigationService.Instance.Navigate(typeof(EtudeSrem), selectedEtude);
+					NavigationService.Instance.Navigate(typeof(StatutRem), selectedEtude);
 				}
 			}
 			catch (Exception ex)

@@ -96,7 +96,7 @@ public class AccueilViewModel : NavigationViewModel
 
 	public const string IconeMissionPropertyName = "IconeMission";
 
-	public const string VisibilityIconeEtudePropertyName = "VisibilityIconeEtudeCalculee";
+	public const string VisibilityIconeEtudePropertyName = "VisibilityIconeEtude";
 
 	public const string VisibilityIconeMissionPropertyName = "VisibilityIconeMission";
 
@@ -388,7 +388,7 @@ public class AccueilViewModel : NavigationViewModel
 			if (_visibilityIconeEtude != value)
 			{
 				_visibilityIconeEtude = value;
-				RaisePropertyChanged("VisibilityIconeEtudeCalculee");
+				RaisePropertyChanged("VisibilityIconeEtude");
 			}
 		}
 	}

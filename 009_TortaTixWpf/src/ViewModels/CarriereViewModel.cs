@@ -77,7 +77,7 @@ namespace TortaTix.Wpf.ViewModels
         /// <summary>
         /// Le nom de la propriété dépendante <see cref="IsEnabledBttnDonneesComp"/>.
         /// </summary>
-        public const string LimiteZoomCarrierePropertyName = "LimiteZoomCarriere";
+        public const string LimiteZoomCarrierePropertyName = "IsEnabledBttnDonneesComp";
 
         /// <summary>
         /// Starts enabled. NavigateLoaded disables it only for users holding the Pack Office
@@ -106,7 +106,7 @@ namespace TortaTix.Wpf.ViewModels
         /// <summary>
         /// Le nom de la propriété dépendante <see cref="PopUpToolTipLimitationZoomVisibility"/>.
         /// </summary>
-        public const string ToolTipLimitationZoomVisibilityPropertyName = "ToolTipLimitationZoomVisibility";
+        public const string ToolTipLimitationZoomVisibilityPropertyName = "PopUpToolTipLimitationZoomVisibility";
 
         /// <summary>
         /// NavigateLoaded forces it to false for users who are not restricted.

@@ -279,7 +279,7 @@ namespace TortaTix.Wpf.ViewModels
             // A working-time study with at least one hypothesis opens directly on its results
             // page. This happens only when every hypothesis already has a result. Every other
             // study opens in the editor for its mission type.
-            if (etude.MissionId == EMission.TempsDeTravail
+            if (etude.MissionId == EMission.SR
                 && etude.Hypothese != null
                 && etude.Hypothese.Count > 0)
             {
@@ -725,7 +725,7 @@ namespace TortaTix.Wpf.ViewModels
                         // le …".
                         switch (etude.MissionId)
                         {
-                            case EMission.TempsDeTravail:
+                            case EMission.SR:
                                 missionString = "Stratégie Retraite";
                                 break;
 

@@ -798,7 +798,7 @@ namespace TortaTix.Wpf.ViewModels
             }
         }
 
-        public const string ListTitrePropertyName = "ListTitre";
+        public const string ListTitrePropertyName = "ListeTitre";
 
         /// <summary>
         /// All ETitre values, in enum order.

@@ -201,7 +201,7 @@ namespace TortaTix.Wpf.ViewModels
         }
 
         /// <summary>
-        /// Fills one scenario's node (itemTree.Tag is the scenario id) with the Supports sections.
+        /// Fills one scenario's node (itemTree.Tag is the scenario id) with the SR sections.
         /// Availability flags are computed once here and passed to AddSubItem, which uses them to
         /// override the checked state of the gated sections.
         /// </summary>
@@ -212,7 +212,7 @@ namespace TortaTix.Wpf.ViewModels
 
             // Sections are taken in Niveau then Ordre order, but the final collection is re-sorted
             // by Ordre alone at the end.
-            var subItemsSource = _dataService.GetAllItemsTreeViewGenerationDocument().Where(obj => obj.Mission == (int)EMission.Supports).OrderBy(obj => obj.Niveau).ThenBy(obj => obj.Ordre);
+            var subItemsSource = _dataService.GetAllItemsTreeViewGenerationDocument().Where(obj => obj.Mission == (int)EMission.SR).OrderBy(obj => obj.Niveau).ThenBy(obj => obj.Ordre);
 
             var path = @"/Temp/CER/";
 
@@ -357,7 +357,7 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Item must be set first, because NavigateLoaded and the tree building read the study and
-        /// its scenarios. The header is then switched to the Supports mission's look and title
+        /// its scenarios. The header is then switched to the SR mission's look and title
         /// before loading.
         /// </summary>
         public override void OnNavigateTo(NavigationEventArgs argument)
@@ -370,7 +370,7 @@ namespace TortaTix.Wpf.ViewModels
             NavigationService.Instance.UpdateTitleForeground(new SolidColorBrush((Color)ColorConverter.ConvertFromString("#11B1A9")));
             NavigationService.Instance.VisibilityIconSRem = Visibility.Visible;
             NavigationService.Instance.TitleIcon = "\uF277";
-            NavigationService.Instance.Title = EMission.Supports.GetDescription();
+            NavigationService.Instance.Title = EMission.SR.GetDescription();
 
             NavigateLoaded();
             base.OnNavigateTo(argument);
@@ -383,7 +383,7 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Refreshes the limit state of every software entry that has a non-zero report maximum,
-        /// then reads the Supports entry. When its limit is reached, the command is disabled, the
+        /// then reads the SR entry. When its limit is reached, the command is disabled, the
         /// explanatory tooltip is shown, and no document is generated. Otherwise both are reset and
         /// generation proceeds in the base class.
         /// </summary>
@@ -396,7 +396,7 @@ namespace TortaTix.Wpf.ViewModels
             {
                 ViewModelLocator.AccueilVM.AppliquerLimite(log, log.NombreRapportsMax);
             });
-            var logiciel = user.Logiciel.FirstOrDefault(log => log.MissionType == EMission.Supports);
+            var logiciel = user.Logiciel.FirstOrDefault(log => log.MissionType == EMission.SR);
             if (logiciel.LimiteAtteinte)
             {
                 CanExecuteCreerDocumentCommand = false;

@@ -2,8 +2,9 @@
  * Backs the Login tab of the connection page. ConnexionCommand looks the user up by login and
  * password (DataService.GetUserIfExist: BCrypt check of the stored hash); an unknown user or a
  * wrong password gets a message and stays on the page. A known user becomes the session's user,
- * the main window switches to MainViewModel and the home page opens. SuperAdmin tells whether the
- * session is a super-administrator's, whose last-connection date is then not saved.
+ * the main window switches to MainViewModel and GoHome opens the home page (administrators and
+ * users only). SuperAdmin tells whether the session is a super-administrator's, whose
+ * last-connection date is then not saved.
  */
 using System.Windows;
 using GalaSoft.MvvmLight.CommandWpf;
@@ -47,9 +48,9 @@ namespace TortaTix.Wpf.ViewModels
 
         public bool SuperAdmin { get; private set; }
 
-        public RelayCommand ConnexionCommand => _connexionCommand ?? (_connexionCommand = new RelayCommand(async () => await ExecuteConnexionCommand()));
+        public RelayCommand ConnexionCommand => _connexionCommand ?? (_connexionCommand = new RelayCommand(ExecuteConnexionCommand));
 
-        private async System.Threading.Tasks.Task ExecuteConnexionCommand()
+        private void ExecuteConnexionCommand()
         {
             User user = _dataService.GetUserIfExist(Identifiant, MotDePasse);
 
@@ -63,7 +64,7 @@ namespace TortaTix.Wpf.ViewModels
             NavigationService.Instance.SetUser(user);
             NavigationService.Instance.SetDefault(typeof(AccueilVNext));
             Application.Current.MainWindow.DataContext = ViewModelLocator.MainWindowVM;
-            await NavigationService.Instance.GoDefault();
+            NavigationService.Instance.GoHome();
         }
     }
 }

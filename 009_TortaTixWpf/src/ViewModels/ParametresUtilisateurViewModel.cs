@@ -240,7 +240,7 @@ namespace TortaTix.Wpf.ViewModels
         /// <summary>
         /// The <see cref="DbPath" /> property's name.
         /// </summary>
-        public const string DbPathPropertyName = "DataBasePath";
+        public const string DbPathPropertyName = "DbPath";
 
         /// <summary>
         /// Backing field for `DbPath`. `CopyBaseOrCancel` also writes it directly to restore the

@@ -163,7 +163,7 @@ namespace TortaTix.Wpf.ViewModels
             }
         }
 
-        public const string GenerateScreenShotEvolutionPropertyName = "GenerateScreenShot";
+        public const string GenerateScreenShotEvolutionPropertyName = "GenerateScreenShotEvolution";
         private bool _GenerateScreenShotEvolution = false;
         public bool GenerateScreenShotEvolution
         {

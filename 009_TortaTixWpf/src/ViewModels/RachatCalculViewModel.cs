@@ -853,7 +853,7 @@ namespace TortaTix.Wpf.ViewModels
             }
         }
 
-        public const string ScreenRachatDetailsResultatsPropertyName = "ScreenRachatResultats";
+        public const string ScreenRachatDetailsResultatsPropertyName = "ScreenRachatDetailsResultats";
         private Visual _screenRachatDetailsResultats;
         public Visual ScreenRachatDetailsResultats
         {
@@ -1141,7 +1141,7 @@ namespace TortaTix.Wpf.ViewModels
             }
         }
 
-        public const string TextRachatTauxPropertyName = "TextTaux";
+        public const string TextRachatTauxPropertyName = "TextRachatTaux";
         private string _textRachatTaux = string.Empty;
         public string TextRachatTaux
         {

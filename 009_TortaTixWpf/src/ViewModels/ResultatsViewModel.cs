@@ -105,7 +105,7 @@ namespace TortaTix.Wpf.ViewModels
             // The client is also stored as the navigation service's current client, shared with
             // other screens.
             var client = NavigationService.Instance.ClientEnCours = _dataService.GetClient(Item.IdClient);
-            Title = $@"{EMission.RisTA.GetDescription()} : Résultats et hypothèses de l'étude ";
+            Title = $@"{EMission.SR.GetDescription()} : Résultats et hypothèses de l'étude ";
             ComplementaryTitle = $@"{client.Prenom} {client.Nom}";
 
             // Gestion des onglets du ruban

@@ -144,7 +144,7 @@ namespace TortaTix.Wpf.ViewModels
         /// notification name passed here is the constant's value as written, not the property's own
         /// name.
         /// </summary>
-        public const string DecrochagePouvoirAchatPropertyName = "ChartsSeries";
+        public const string DecrochagePouvoirAchatPropertyName = "DecrochagePouvoirAchatCollection";
         private ObservableCollection<DecrochagePouvoirAchatModel> decrochagePouvoirAchatCollection = new ObservableCollection<DecrochagePouvoirAchatModel>();
         public ObservableCollection<DecrochagePouvoirAchatModel> DecrochagePouvoirAchatCollection
         {
@@ -1915,7 +1915,7 @@ namespace TortaTix.Wpf.ViewModels
             SolidColorBrush textGreen = (SolidColorBrush)Application.Current.Resources["textPrimaryGreen"];
             NavigationService.Instance.UpdateTitleForeground(textGreen);
             NavigationService.Instance.TuileFicheClientVisibility = Visibility.Visible;
-            Title = EMission.SurfeurDeLaRetraite.GetDescription();
+            Title = EMission.SR.GetDescription();
             NavigationService.Instance.VisibilityIconSRem = Visibility.Visible;
             NavigationService.Instance.TitleIcon = "\uF277";
             NavigationService.Instance.TitreMarginLeft = new Thickness(0, -20, 0, 0);

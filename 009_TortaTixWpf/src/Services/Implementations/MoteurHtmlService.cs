@@ -95,7 +95,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 }
 
                 // A non-empty selection overrides the default. Retirement reports use the first
-                // selected item and FinDroitAP reports the last; other missions keep the default.
+                // selected item and AP reports the last; other missions keep the default.
                 // If no study hypothesis has the item's Id, the result is null.
                 if (listeItemsHypothesesSelectionnes != null && listeItemsHypothesesSelectionnes.Count > 0)
                 {
@@ -103,7 +103,7 @@ namespace TortaTix.Wpf.Services.Implementations
                     {
                         hypothese = etude.Hypothese.FirstOrDefault(hyp => hyp.Id == listeItemsHypothesesSelectionnes.FirstOrDefault().Id);
                     }
-                    else if (etude.Mission == (long)(EMission.FinDroitAP))
+                    else if (etude.Mission == (long)(EMission.AP))
                     {
                         hypothese = etude.Hypothese.FirstOrDefault(hyp => hyp.Id == listeItemsHypothesesSelectionnes.LastOrDefault().Id);
                     }
@@ -638,7 +638,7 @@ namespace TortaTix.Wpf.Services.Implementations
                             result = CreationPageIntercalaire(hypothese, listeItemsHypothesesSelectionnes);
                             break;
                         // For these identifiers the enum name itself is the folder name passed to
-                        // the legal-page loader. A mission other than RETRAITE or FinDroitAP
+                        // the legal-page loader. A mission other than SR or AP
                         // leaves the result empty.
                         case EidentifiantsNode.cavamac:
                         case EidentifiantsNode.cnbf:
@@ -1174,7 +1174,7 @@ namespace TortaTix.Wpf.Services.Implementations
             {
                 return "<div class=\"page-number\"></div>";
             }
-            if (etude.MissionId == EMission.FinDroitAP && ViewModelLocator.APGenerationDocumentVM.IsNumPageChecked)
+            if (etude.MissionId == EMission.AP && ViewModelLocator.APGenerationDocumentVM.IsNumPageChecked)
             {
                 return "<div class=\"page-number\"></div>";
             }
@@ -1202,7 +1202,7 @@ namespace TortaTix.Wpf.Services.Implementations
         }
 
         /// <summary>
-        /// Only RETRAITE and FinDroitAP produce legal pages. The two tests check one value, so at
+        /// Only SR and AP produce legal pages. The two tests check one value, so at
         /// most one applies.
         /// </summary>
         private string GetResultSelonMissionEtRegime(Etude etude, Hypothese hypothese, ETypesDeDocument typeDocument, string result, string regime)
@@ -1212,7 +1212,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 result = ReplaceRetraiteFromGPS(etude, hypothese, regime, typeDocument);
             }
 
-            if (etude.Mission == (long)(EMission.FinDroitAP))
+            if (etude.Mission == (long)(EMission.AP))
             {
                 result = ReplaceAPFromGPS(etude, hypothese, regime, typeDocument);
             }
@@ -1227,7 +1227,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 result = ReplaceRetraiteFromGPS(etude, hypothese, node.Item1.ToString(), typeDocument);
             }
 
-            if (etude.Mission == (long)(EMission.FinDroitAP))
+            if (etude.Mission == (long)(EMission.AP))
             {
                 result = ReplaceAPFromGPS(etude, hypothese, node.Item1.ToString(), typeDocument);
             }
@@ -1586,7 +1586,7 @@ namespace TortaTix.Wpf.Services.Implementations
         }
 
         /// <summary>
-        /// Both answers are read only for FinDroitAP, and FirstOrDefault(...).Valeur needs answers
+        /// Both answers are read only for AP, and FirstOrDefault(...).Valeur needs answers
         /// 1069 and 1068 to exist. Regime 27 or a Oui to 1068 selects chirurgiens-dentistes. Regime
         /// 16 or a Oui to 1069 selects sages_femmes; that test comes last, so it wins when both
         /// match. When neither matches, the name is empty.
@@ -1596,7 +1596,7 @@ namespace TortaTix.Wpf.Services.Implementations
             string reponseFemmes = string.Empty;
             string reponseDentistes = string.Empty;
 
-            if (etude.Mission == (long)EMission.FinDroitAP)
+            if (etude.Mission == (long)EMission.AP)
             {
                 reponseFemmes = etude.Reponses.FirstOrDefault(q => q.CodeQuestion == 1069).Valeur;
                 reponseDentistes = etude.Reponses.FirstOrDefault(q => q.CodeQuestion == 1068).Valeur;

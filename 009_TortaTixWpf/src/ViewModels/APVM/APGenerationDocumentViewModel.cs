@@ -267,7 +267,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     });
             }
 
-            // Only the entry whose MissionType is APP decides whether this screen may create a
+            // Only the entry whose MissionType is AP decides whether this screen may create a
             // report.
             var logiciel = userClient.Logiciel.FirstOrDefault(log => log.MissionType == EMission.AP);
             if (logiciel.LimiteAtteinte)

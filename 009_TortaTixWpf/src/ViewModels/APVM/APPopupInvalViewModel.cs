@@ -23,7 +23,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
         /// <summary>
         /// The <see cref="GraphInvalAP" /> property's name.
         /// </summary>
-        public const string GraphInvalAPPropertyName = "GraphIJAP";
+        public const string GraphInvalAPPropertyName = "GraphInvalAP";
 
         /// <summary>
         /// Holds the last chart visual received. The setter compares by reference, so passing the

@@ -64,7 +64,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
         /// </summary>
         private int _SelectedNbItemsDisplayed = 0;
 
-        public const string ListeItemsPropertyName = "ListeClients";
+        public const string ListeItemsPropertyName = "ListeItems";
         private ObservableCollection<Client> _listeItems;
 
         private RelayCommand _trierDans6MoisCommand;

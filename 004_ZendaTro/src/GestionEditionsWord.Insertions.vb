@@ -138,17 +138,10 @@ Partial Public Class GestionEditionsWord
 	Public Sub InsererBandeau(ByVal strImage As String)
 		Try
 			If Not File.Exists(strImage) Then Return
-			Dim intItem As Integer = 1
-			For Each section As Word.Section In _objDoc.Sections
-				With section.Headers(Word.WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes.AddPicture(strImage, False, True)
-					.Name = "imgBandeau" & CStr(intItem)
-					.LockAspectRatio = Core.MsoTriState.msoTrue
-					.Width = 595
-					.Top = -36
-					.Left = -60
-					.ZOrder(Core.MsoZOrderCmd.msoSendBehindText)
-				End With
-				intItem += 1
+			For Each image As Word.Shape In ImagesEntetes(strImage, "imgBandeau")
+				image.Width = 595
+				image.Top = -36
+				image.Left = -60
 			Next
 		Catch ex As Exception
 			Welvovo.Core.LoggingManager.LogException(ex, "GestionEditionsWord.InsererBandeau", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
@@ -162,19 +155,28 @@ Partial Public Class GestionEditionsWord
 	Public Sub InsererImageFiligrane(ByVal strImage As String)
 		Try
 			If Not File.Exists(strImage) Then Return
-			Dim intItem As Integer = 1
-			For Each section As Word.Section In _objDoc.Sections
-				With section.Headers(Word.WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes.AddPicture(strImage, False, True)
-					.Name = "imgProjet" & CStr(intItem)
-					.LockAspectRatio = Core.MsoTriState.msoTrue
-					.ZOrder(Core.MsoZOrderCmd.msoSendBehindText)
-					.WrapFormat.Side = Word.WdWrapSideType.wdWrapBoth
-				End With
-				intItem += 1
+			For Each image As Word.Shape In ImagesEntetes(strImage, "imgProjet")
+				image.WrapFormat.Side = Word.WdWrapSideType.wdWrapBoth
 			Next
 		Catch ex As Exception
 			Welvovo.Core.LoggingManager.LogException(ex, "GestionEditionsWord.InsererImageFiligrane", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
 		End Try
 	End Sub
+
+	''' <summary>
+	''' Puts the picture file strImage behind the text of the primary header of every section, its
+	''' proportions kept, named prefixe1, prefixe2...; returns the pictures.
+	''' </summary>
+	Private Function ImagesEntetes(ByVal strImage As String, ByVal prefixe As String) As List(Of Word.Shape)
+		Dim images As New List(Of Word.Shape)
+		For Each section As Word.Section In _objDoc.Sections
+			Dim image As Word.Shape = section.Headers(Word.WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes.AddPicture(strImage, False, True)
+			image.Name = prefixe & CStr(images.Count + 1)
+			image.LockAspectRatio = Core.MsoTriState.msoTrue
+			image.ZOrder(Core.MsoZOrderCmd.msoSendBehindText)
+			images.Add(image)
+		Next
+		Return images
+	End Function
 
 End Class

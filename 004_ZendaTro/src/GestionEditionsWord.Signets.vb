@@ -89,8 +89,8 @@ Partial Public Class GestionEditionsWord
 	''' </summary>
 	Public Sub SupprimerSelection(ByVal signetDebut As String, ByVal signetFin As String)
 		Try
-			If Not (_objDoc.Bookmarks.Exists(signetDebut) AndAlso _objDoc.Bookmarks.Exists(signetFin)) Then Return
-			_objDoc.Range(_objDoc.Bookmarks(signetDebut).Range.Start, _objDoc.Bookmarks(signetFin).Range.End).Delete()
+			Dim plage As Word.Range = PlageEntreSignets(signetDebut, signetFin)
+			If plage IsNot Nothing Then plage.Delete()
 		Catch ex As Exception
 			Welvovo.Core.LoggingManager.LogException(ex, "GestionEditionsWord.SupprimerSelection : " & signetDebut, Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
 		End Try

@@ -52,20 +52,29 @@ Partial Public Class GestionMAJ
         Return col
     End Function
 
+    ''' <summary>What the three tables share: their rows read by position, of the table's row type.</summary>
+    Public MustInherit Class TableMAJ(Of TRow As DataRow)
+        Inherits TypedTableBase(Of TRow)
+
+        Default Public ReadOnly Property Item(index As Integer) As TRow
+            Get
+                Return CType(Rows(index), TRow)
+            End Get
+        End Property
+
+        Protected Overrides Function GetRowType() As Type
+            Return GetType(TRow)
+        End Function
+    End Class
+
     Public Class MAJDataTable
-        Inherits TypedTableBase(Of MAJRow)
+        Inherits TableMAJ(Of MAJRow)
 
         Public Sub New()
             TableName = "MAJ"
             Columns.Add("dateGeneration", GetType(Date)).ColumnMapping = MappingType.Attribute
             ColonneCle(Me, "MAJ_Id", True)
         End Sub
-
-        Default Public ReadOnly Property Item(index As Integer) As MAJRow
-            Get
-                Return CType(Rows(index), MAJRow)
-            End Get
-        End Property
 
         Public Function AddMAJRow(dateGeneration As Date) As MAJRow
             Dim row As MAJRow = CType(NewRow(), MAJRow)
@@ -77,14 +86,10 @@ Partial Public Class GestionMAJ
         Protected Overrides Function NewRowFromBuilder(builder As DataRowBuilder) As DataRow
             Return New MAJRow(builder)
         End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(MAJRow)
-        End Function
     End Class
 
     Public Class APPLICATIONDataTable
-        Inherits TypedTableBase(Of APPLICATIONRow)
+        Inherits TableMAJ(Of APPLICATIONRow)
 
         Public Sub New()
             TableName = "APPLICATION"
@@ -96,12 +101,6 @@ Partial Public Class GestionMAJ
             ColonneCle(Me, "APPLICATION_Id", True)
             ColonneCle(Me, "MAJ_Id", False)
         End Sub
-
-        Default Public ReadOnly Property Item(index As Integer) As APPLICATIONRow
-            Get
-                Return CType(Rows(index), APPLICATIONRow)
-            End Get
-        End Property
 
         Public Function AddAPPLICATIONRow(nom As String, version As String, priorite As Integer, description As String, dateMAJ As Date, parentMAJRow As MAJRow) As APPLICATIONRow
             Dim row As APPLICATIONRow = CType(NewRow(), APPLICATIONRow)
@@ -118,14 +117,10 @@ Partial Public Class GestionMAJ
         Protected Overrides Function NewRowFromBuilder(builder As DataRowBuilder) As DataRow
             Return New APPLICATIONRow(builder)
         End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(APPLICATIONRow)
-        End Function
     End Class
 
     Public Class FICHIERDataTable
-        Inherits TypedTableBase(Of FICHIERRow)
+        Inherits TableMAJ(Of FICHIERRow)
 
         Public Sub New()
             TableName = "FICHIER"
@@ -137,12 +132,6 @@ Partial Public Class GestionMAJ
             Columns.Add("taille", GetType(Long)).ColumnMapping = MappingType.Attribute
             ColonneCle(Me, "APPLICATION_Id", False)
         End Sub
-
-        Default Public ReadOnly Property Item(index As Integer) As FICHIERRow
-            Get
-                Return CType(Rows(index), FICHIERRow)
-            End Get
-        End Property
 
         Public Function AddFICHIERRow(nom As String, type As String, destination As String, version As Integer, [Date] As Date, aExecuter As String, taille As Long, parentAPPLICATIONRow As APPLICATIONRow) As FICHIERRow
             Dim row As FICHIERRow = CType(NewRow(), FICHIERRow)
@@ -160,10 +149,6 @@ Partial Public Class GestionMAJ
 
         Protected Overrides Function NewRowFromBuilder(builder As DataRowBuilder) As DataRow
             Return New FICHIERRow(builder)
-        End Function
-
-        Protected Overrides Function GetRowType() As Type
-            Return GetType(FICHIERRow)
         End Function
     End Class
 

@@ -9,10 +9,7 @@ Imports ClosedXML.Excel
 Namespace Microsoft.Office.Interop.Excel
 
     Public Enum XlFileFormat
-        xlWorkbookDefault
         xlOpenXMLWorkbook
-        xlCSV
-        xlHtml
     End Enum
 
     <System.Runtime.InteropServices.ProgId("Excel.Application")>
@@ -40,7 +37,6 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Public Property Visible As Boolean
-        Public Property DisplayAlerts As Boolean
 
         ''' <summary>The workbook opened or added last, Nothing when none is open.</summary>
         Public ReadOnly Property ActiveWorkbook As Workbook

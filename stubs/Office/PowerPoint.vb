@@ -93,19 +93,12 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Shapes
-        Implements IEnumerable
-        Friend ReadOnly Liste As New List(Of Shape)
+        Inherits ListeOffice(Of Shape)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Shape
+        Default Public Overrides ReadOnly Property Item(Index As Object) As Shape
             Get
                 If TypeOf Index Is String Then Return Liste.First(Function(s) s.Name = CStr(Index))
-                Return Liste(CInt(Index) - 1)
+                Return MyBase.Item(Index)
             End Get
         End Property
 
@@ -151,10 +144,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Ajouter(s)
             Return New ShapeRange()
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.ToList().GetEnumerator()
-        End Function
     End Class
 
     Public Class Hyperlink
@@ -163,24 +152,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Hyperlinks
-        Implements IEnumerable
-        Friend ReadOnly Liste As New List(Of Hyperlink)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As Hyperlink
-            Get
-                Return Liste(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.GetEnumerator()
-        End Function
+        Inherits ListeOffice(Of Hyperlink)
     End Class
 
     Public Class Slide
@@ -220,20 +192,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Slides
-        Implements IEnumerable
-        Friend ReadOnly Liste As New List(Of Slide)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Slide
-            Get
-                Return Liste(CInt(Index) - 1)
-            End Get
-        End Property
+        Inherits ListeOffice(Of Slide)
 
         Public Function Range(Optional Index As Object = Nothing) As SlideRange
             If Index Is Nothing Then Return New SlideRange(Liste.ToList())
@@ -245,10 +204,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Liste.Add(s)
             Return s
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.ToList().GetEnumerator()
-        End Function
     End Class
 
     Public Class Presentation
@@ -257,11 +212,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public ReadOnly Property SlideMaster As New Master()
         Public ReadOnly Property TitleMaster As Master
         Public ReadOnly Property HasTitleMaster As MsoTriState
-        Public Property FullName As String
 
         Friend Sub New(app As Application, fichier As String)
             _app = app
-            FullName = fichier
             Dim racine As XElement = Nothing
             Try
                 racine = XElement.Load(fichier)
@@ -306,7 +259,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
                 racine.Add(es)
             Next
             racine.Save(FileName)
-            FullName = FileName
         End Sub
 
         Public Sub Close()
@@ -315,19 +267,12 @@ Namespace Microsoft.Office.Interop.PowerPoint
     End Class
 
     Public Class Presentations
-        Implements IEnumerable
+        Inherits ListeOffice(Of Presentation)
         Private ReadOnly _app As Application
-        Friend ReadOnly Liste As New List(Of Presentation)
 
         Friend Sub New(app As Application)
             _app = app
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
 
         Public Function Open(FileName As String, Optional [ReadOnly] As MsoTriState = MsoTriState.msoFalse, Optional Untitled As MsoTriState = MsoTriState.msoFalse, Optional WithWindow As MsoTriState = MsoTriState.msoTrue) As Presentation
             If Not File.Exists(FileName) Then Throw New FileNotFoundException(FileName)
@@ -335,14 +280,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Liste.Add(p)
             Return p
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.GetEnumerator()
-        End Function
     End Class
 
     Public Class DocumentWindow
-        Public Property Caption As String
     End Class
 
     <System.Runtime.InteropServices.ProgId("PowerPoint.Application")>

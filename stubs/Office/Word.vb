@@ -18,14 +18,9 @@ Namespace Microsoft.Office.Interop.Word
     End Enum
     Public Enum WdGoToItem
         wdGoToBookmark
-        wdGoToPage
-        wdGoToLine
     End Enum
     Public Enum WdUnits
         wdCharacter
-        wdWord
-        wdLine
-        wdParagraph
         wdStory
     End Enum
     Public Enum WdCollapseDirection
@@ -35,7 +30,6 @@ Namespace Microsoft.Office.Interop.Word
     Public Enum WdFindWrap
         wdFindStop
         wdFindContinue
-        wdFindAsk
     End Enum
     Public Enum WdReplace
         wdReplaceNone
@@ -44,20 +38,13 @@ Namespace Microsoft.Office.Interop.Word
     End Enum
     Public Enum WdProtectionType
         wdNoProtection
-        wdAllowOnlyRevisions
-        wdAllowOnlyComments
         wdAllowOnlyFormFields
-        wdAllowOnlyReading
     End Enum
     Public Enum WdSaveOptions
         wdDoNotSaveChanges
-        wdSaveChanges
-        wdPromptToSaveChanges
     End Enum
     Public Enum WdHeaderFooterIndex
         wdHeaderFooterPrimary = 1
-        wdHeaderFooterFirstPage
-        wdHeaderFooterEvenPages
     End Enum
     Public Enum WdLineStyle
         wdLineStyleNone
@@ -77,49 +64,35 @@ Namespace Microsoft.Office.Interop.Word
         wdTextureNone
     End Enum
     Public Enum WdLineWidth
-        wdLineWidth025pt
         wdLineWidth050pt
     End Enum
     Public Enum WdWrapSideType
         wdWrapBoth
-        wdWrapLeft
-        wdWrapRight
         wdWrapLargest
     End Enum
     Public Enum WdWrapType
-        wdWrapSquare
         wdWrapTight
-        wdWrapInline
     End Enum
     Public Enum WdViewType
-        wdNormalView
         wdPrintView
     End Enum
     Public Enum WdSeekView
         wdSeekMainDocument
-        wdSeekCurrentPageHeader
-        wdSeekCurrentPageFooter
     End Enum
     Public Enum WdRecoveryType
         wdPasteDefault
     End Enum
     Public Enum WdPasteDataType
-        wdPasteText
         wdPasteRTF
     End Enum
     Public Enum WdParagraphAlignment
         wdAlignParagraphLeft
-        wdAlignParagraphCenter
-        wdAlignParagraphRight
-        wdAlignParagraphJustify
     End Enum
     Public Enum WdPageNumberStyle
         wdPageNumberStyleArabic
         wdPageNumberStyleArabicLetter1
     End Enum
     Public Enum WdPageNumberAlignment
-        wdAlignPageNumberLeft
-        wdAlignPageNumberCenter
         wdAlignPageNumberRight
     End Enum
     Public Enum WdUnderline
@@ -132,8 +105,6 @@ Namespace Microsoft.Office.Interop.Word
     End Enum
     Public Enum WdBreakType
         wdPageBreak
-        wdSectionBreakNextPage
-        wdLineBreak
     End Enum
 
     ''' <summary>A text flow (body, header or footer) with the shapes placed in it.</summary>
@@ -291,12 +262,6 @@ Namespace Microsoft.Office.Interop.Word
             _fin = [End] + texte.Length
         End Sub
 
-        Public Sub InsertBefore(texte As String)
-            Dim f As Integer = [End]
-            Story.Remplacer(Start, Start, texte)
-            _fin = f + texte.Length
-        End Sub
-
         Public Sub Collapse(Optional Direction As Object = Nothing)
             If Direction IsNot Nothing AndAlso CInt(Direction) = WdCollapseDirection.wdCollapseEnd Then
                 _debut = [End]
@@ -370,12 +335,6 @@ Namespace Microsoft.Office.Interop.Word
             Return 0
         End Function
 
-        Public Function EndKey(Optional Unit As Object = Nothing, Optional Extend As Object = Nothing) As Integer
-            [End] = Story.Texte.Length
-            If Extend Is Nothing OrElse Not CBool(Extend) Then Start = [End]
-            Return 0
-        End Function
-
         Public Sub WholeStory()
             Start = 0
             [End] = Story.Texte.Length
@@ -434,8 +393,6 @@ Namespace Microsoft.Office.Interop.Word
 
     Public Class Border
         Public Property LineStyle As Object
-        Public Property LineWidth As Object
-        Public Property Color As Object
     End Class
 
     Public Class Borders
@@ -619,31 +576,24 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Bookmarks
-        Implements IEnumerable
+        Inherits ListeOffice(Of Bookmark)
         Private ReadOnly _doc As _Document
         Private ReadOnly _range As Range
-        Friend ReadOnly Liste As List(Of Bookmark)
 
         Friend Sub New(doc As _Document, Optional range As Range = Nothing)
+            MyBase.New(doc?.ListeSignets)
             _doc = doc
             _range = range
-            Liste = If(doc Is Nothing OrElse doc.ListeSignets Is Nothing, New List(Of Bookmark), doc.ListeSignets)
         End Sub
 
         Friend Function Trouver(nom As String) As Bookmark
             Return Liste.FirstOrDefault(Function(b) String.Equals(b.Name, nom, StringComparison.OrdinalIgnoreCase))
         End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Object) As Bookmark
+        Default Public Overrides ReadOnly Property Item(Index As Object) As Bookmark
             Get
                 If TypeOf Index Is String Then Return Trouver(CStr(Index))
-                Return Liste(CInt(Index) - 1)
+                Return MyBase.Item(Index)
             End Get
         End Property
 
@@ -658,10 +608,6 @@ Namespace Microsoft.Office.Interop.Word
             Dim b As New Bookmark(Name, r.Story, r.Start, r.End)
             Liste.Add(b)
             Return b
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.ToList().GetEnumerator()
         End Function
     End Class
 
@@ -725,11 +671,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return New Range(Story, 0, Story.Texte.Length)
             End Get
         End Property
-        Public ReadOnly Property HasText As Boolean
-            Get
-                Return Story.Texte.Length > 0
-            End Get
-        End Property
     End Class
 
     Public Class Shape
@@ -742,7 +683,6 @@ Namespace Microsoft.Office.Interop.Word
         Public Property Top As Single
         Public Property LockAspectRatio As Object
         Public Property ShapeStyle As Object
-        Public Property FichierImage As String
         Public ReadOnly Property WrapFormat As New WrapFormat()
         Public ReadOnly Property TextFrame As TextFrame
         Public Property HasTextFrame As Object
@@ -780,27 +720,21 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Shapes
-        Implements IEnumerable
+        Inherits ListeOffice(Of Shape)
         Private ReadOnly _doc As _Document
-        Friend ReadOnly Liste As List(Of Shape)
         Friend Sub New(doc As _Document, liste As List(Of Shape))
+            MyBase.New(liste)
             _doc = doc
-            Me.Liste = liste
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(Index As Object) As Shape
+        Default Public Overrides ReadOnly Property Item(Index As Object) As Shape
             Get
                 If TypeOf Index Is String Then Return Liste.FirstOrDefault(Function(s) s.Name = CStr(Index))
-                Return Liste(CInt(Index) - 1)
+                Return MyBase.Item(Index)
             End Get
         End Property
         Public Function AddPicture(FileName As String, Optional LinkToFile As Object = Nothing, Optional SaveWithDocument As Object = Nothing, Optional Left As Object = Nothing, Optional Top As Object = Nothing, Optional Width As Object = Nothing, Optional Height As Object = Nothing, Optional Anchor As Object = Nothing) As Shape
             If Not File.Exists(FileName) Then Throw New FileNotFoundException(FileName)
-            Dim s As New Shape(_doc, Liste, False) With {.FichierImage = FileName, .Name = "Picture " & (Liste.Count + 1)}
+            Dim s As New Shape(_doc, Liste, False) With {.Name = "Picture " & (Liste.Count + 1)}
             Using img As System.Drawing.Image = System.Drawing.Image.FromFile(FileName)
                 s.Width = img.Width * 0.75F
                 s.Height = img.Height * 0.75F
@@ -813,15 +747,11 @@ Namespace Microsoft.Office.Interop.Word
             Liste.Add(s)
             Return s
         End Function
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.ToList().GetEnumerator()
-        End Function
     End Class
 
     Public Class PageNumbers
         Public Property NumberStyle As Object
         Public Property Alignment As Object
-        Public Property ShowFirstPageNumber As Boolean
         Public ReadOnly Property Count As Integer
             Get
                 Return If(Alignment Is Nothing, 0, 1)
@@ -829,7 +759,6 @@ Namespace Microsoft.Office.Interop.Word
         End Property
         Public Function Add(Optional PageNumberAlignment As Object = Nothing, Optional FirstPage As Object = Nothing) As Object
             Alignment = If(PageNumberAlignment, WdPageNumberAlignment.wdAlignPageNumberRight)
-            ShowFirstPageNumber = FirstPage IsNot Nothing AndAlso CBool(FirstPage)
             Return Me
         End Function
     End Class
@@ -860,7 +789,6 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class HeadersFooters
-        Implements IEnumerable
         Private ReadOnly _elements As New Dictionary(Of Integer, HeaderFooter)
         Private ReadOnly _doc As _Document
         Private ReadOnly _entete As Boolean
@@ -880,9 +808,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return _elements.Values
             End Get
         End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _elements.Values.ToList().GetEnumerator()
-        End Function
     End Class
 
     Public Class Section
@@ -903,54 +828,20 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Sections
-        Implements IEnumerable
-        Friend ReadOnly Liste As New List(Of Section)
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(Index As Integer) As Section
-            Get
-                Return Liste(Index - 1)
-            End Get
-        End Property
-        Public ReadOnly Property First As Section
-            Get
-                Return Liste(0)
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.GetEnumerator()
-        End Function
+        Inherits ListeOffice(Of Section)
     End Class
 
     Public Class Hyperlink
         Public Property Address As String
-        Public Property SubAddress As String
         Public Property TextToDisplay As String
     End Class
 
     Public Class Hyperlinks
-        Implements IEnumerable
-        Friend ReadOnly Liste As New List(Of Hyperlink)
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(Index As Object) As Hyperlink
-            Get
-                Return Liste(CInt(Index) - 1)
-            End Get
-        End Property
+        Inherits ListeOffice(Of Hyperlink)
         Public Function Add(Anchor As Object, Optional Address As Object = Nothing, Optional SubAddress As Object = Nothing, Optional ScreenTip As Object = Nothing, Optional TextToDisplay As Object = Nothing) As Hyperlink
-            Dim h As New Hyperlink With {.Address = CStr(Address), .SubAddress = CStr(SubAddress), .TextToDisplay = CStr(TextToDisplay)}
+            Dim h As New Hyperlink With {.Address = CStr(Address), .TextToDisplay = CStr(TextToDisplay)}
             Liste.Add(h)
             Return h
-        End Function
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.GetEnumerator()
         End Function
     End Class
 
@@ -962,33 +853,20 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Style
-        Public ReadOnly Property NameLocal As String
         Public ReadOnly Property Font As New Font()
         Public ReadOnly Property ParagraphFormat As New ParagraphFormat()
-        Friend Sub New(nom As String)
-            NameLocal = nom
-        End Sub
     End Class
 
     ''' <summary>The document's styles; a name not met before makes a new style.</summary>
     Public Class Styles
-        Implements IEnumerable
         Private ReadOnly _styles As New Dictionary(Of String, Style)(StringComparer.OrdinalIgnoreCase)
         Default Public ReadOnly Property Item(Index As Object) As Style
             Get
                 Dim nom As String = CStr(Index)
-                If Not _styles.ContainsKey(nom) Then _styles(nom) = New Style(nom)
+                If Not _styles.ContainsKey(nom) Then _styles(nom) = New Style()
                 Return _styles(nom)
             End Get
         End Property
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _styles.Count
-            End Get
-        End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _styles.Values.ToList().GetEnumerator()
-        End Function
     End Class
 
     Public Class Template
@@ -1102,10 +980,6 @@ Namespace Microsoft.Office.Interop.Word
             Saved = True
         End Sub
 
-        Public Sub SaveAs2(Optional FileName As Object = Nothing, Optional FileFormat As Object = Nothing)
-            SaveAs(FileName, FileFormat)
-        End Sub
-
         Public Sub Save()
             SaveAs(FullName)
         End Sub
@@ -1149,10 +1023,10 @@ Namespace Microsoft.Office.Interop.Word
                 Hyperlinks.Liste.Add(New Hyperlink With {.Address = e.@adresse, .TextToDisplay = e.@texte})
             Next
             For Each e As XElement In racine.Elements("entete")
-                Sections.First.Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story.Texte.Append(e.Value)
+                Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story.Texte.Append(e.Value)
             Next
             For Each e As XElement In racine.Elements("pied")
-                Sections.First.Footers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story.Texte.Append(e.Value)
+                Sections(1).Footers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story.Texte.Append(e.Value)
             Next
         End Sub
 
@@ -1166,22 +1040,11 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Documents
-        Implements IEnumerable
+        Inherits ListeOffice(Of Document)
         Private ReadOnly _app As Application
-        Friend ReadOnly Liste As New List(Of Document)
         Friend Sub New(app As Application)
             _app = app
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Liste.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(Index As Object) As Document
-            Get
-                Return Liste(CInt(Index) - 1)
-            End Get
-        End Property
 
         ''' <summary>A new document, holding a copy of the template file when one is given.</summary>
         Public Function Add(Optional Template As Object = Nothing, Optional NewTemplate As Object = Nothing, Optional DocumentType As Object = Nothing, Optional Visible As Object = Nothing) As Document
@@ -1202,18 +1065,12 @@ Namespace Microsoft.Office.Interop.Word
             doc.FullName = CStr(FileName)
             Return doc
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Liste.GetEnumerator()
-        End Function
     End Class
 
     Public Class Options
         Public Property DefaultBorderLineStyle As Object
         Public Property DefaultBorderLineWidth As Object
         Public Property DefaultBorderColor As Object
-        Public Property CheckSpellingAsYouType As Boolean
-        Public Property CheckGrammarAsYouType As Boolean
     End Class
 
     Public Class View
@@ -1229,7 +1086,6 @@ Namespace Microsoft.Office.Interop.Word
     Public Class Window
         Public ReadOnly Property View As New View()
         Public ReadOnly Property ActivePane As New Pane()
-        Public ReadOnly Property Panes As New List(Of Pane)
     End Class
 
     ''' <summary>The old WordBasic macro object; UpdateTableOfContents has nothing to lay out here.</summary>
@@ -1246,9 +1102,6 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property ActiveWindow As New Window()
         Public ReadOnly Property WordBasic As New WordBasic()
         Public Property Visible As Boolean
-        Public Property DisplayAlerts As Object
-        Public Property ScreenUpdating As Boolean = True
-        Public ReadOnly Property Version As String = "15.0"
         ''' <summary>Text copied when the system clipboard cannot be used.</summary>
         Friend PressePapiers As String
 
@@ -1256,12 +1109,6 @@ Namespace Microsoft.Office.Interop.Word
             Documents = New Documents(Me)
             Selection = New Selection(New Story(Nothing))
         End Sub
-
-        Public ReadOnly Property ActiveDocument As Document
-            Get
-                Return DirectCast(Selection.Story.Document, Document)
-            End Get
-        End Property
 
         Public Function CentimetersToPoints(Centimeters As Single) As Single
             Return Centimeters * 72.0F / 2.54F

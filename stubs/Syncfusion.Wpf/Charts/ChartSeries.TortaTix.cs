@@ -8,19 +8,19 @@ using System.Windows.Media;
 
 namespace Syncfusion.UI.Xaml.Charts
 {
-    public enum ChartColorPalette { None, Metro, Custom }
+    public enum ChartColorPalette { None, Custom }
 
-    public enum AdornmentsLabelPosition { Auto, Inner, Outer, Default, Center, TopRight }
+    public enum AdornmentsLabelPosition { Auto, Inner, Default, Center, TopRight }
 
-    public enum AdornmentsPosition { Top, Bottom, TopAndBottom }
+    public enum AdornmentsPosition { Top, Bottom }
 
-    public enum LabelContent { YValue, Percentage, XValue, LabelContentPath, DateTime }
+    public enum LabelContent { YValue, Percentage, DateTime }
 
-    public enum ChartDock { Left, Top, Right, Bottom, Floating }
+    public enum ChartDock { Left, Top, Right, Bottom }
 
     public enum ChartOrientation { Default, Horizontal, Vertical }
 
-    public enum SplineType { Natural, Monotonic, Cardinal, Clamped }
+    public enum SplineType { Natural, Monotonic }
 
     public class ChartColorModel
     {
@@ -145,8 +145,6 @@ namespace Syncfusion.UI.Xaml.Charts
             DependencyProperty.RegisterAttached("ShowDuration", typeof(int), typeof(ChartTooltip), new PropertyMetadata(0));
 
         public static void SetShowDuration(UIElement element, int value) => element.SetValue(ShowDurationProperty, value);
-
-        public static int GetShowDuration(UIElement element) => (int)element.GetValue(ShowDurationProperty);
     }
 
     public class AnnotationCollection : ObservableCollection<VerticalLineAnnotation> { }

@@ -14,7 +14,7 @@ using Syncfusion.UI.Xaml.ScrollAxis;
 
 namespace Syncfusion.UI.Xaml.Grid
 {
-    public enum AddNewRowPosition { None, FixedTop, Top, Bottom }
+    public enum AddNewRowPosition { None, Top, Bottom }
 
     public class GridColumn : DependencyObject
     {
@@ -25,8 +25,6 @@ namespace Syncfusion.UI.Xaml.Grid
     }
 
     public class GridTextColumn : GridColumn { }
-
-    public class GridCheckBoxColumn : GridColumn { }
 
     public class GridTemplateColumn : GridColumn
     {
@@ -75,14 +73,12 @@ namespace Syncfusion.UI.Xaml.Grid
 
     public class GridCellInfo
     {
-        public GridCellInfo(GridColumn column, object rowData)
+        public GridCellInfo(GridColumn column)
         {
             Column = column;
-            RowData = rowData;
         }
 
         public GridColumn Column { get; }
-        public object RowData { get; }
     }
 
     public class GridCurrentCell
@@ -210,17 +206,7 @@ namespace Syncfusion.UI.Xaml.Grid
         }
     }
 
-    public class GridItemsSourceChangedEventArgs : EventArgs
-    {
-        public GridItemsSourceChangedEventArgs(object oldItemsSource, object newItemsSource)
-        {
-            OldItemsSource = oldItemsSource;
-            NewItemsSource = newItemsSource;
-        }
-
-        public object OldItemsSource { get; }
-        public object NewItemsSource { get; }
-    }
+    public class GridItemsSourceChangedEventArgs : EventArgs { }
 
     public class GridQueryCoveredRangeEventArgs : EventArgs
     {
@@ -229,13 +215,11 @@ namespace Syncfusion.UI.Xaml.Grid
             RowColumnIndex = rowColumnIndex;
             GridColumn = gridColumn;
             Record = record;
-            OriginalSource = originalSource;
         }
 
         public RowColumnIndex RowColumnIndex { get; }
         public GridColumn GridColumn { get; }
         public object Record { get; }
-        public object OriginalSource { get; }
         public CoveredCellInfo Range { get; set; }
         public bool Handled { get; set; }
     }
@@ -266,14 +250,12 @@ namespace Syncfusion.UI.Xaml.Grid
 
     public class CurrentCellActivatedEventArgs : EventArgs
     {
-        public CurrentCellActivatedEventArgs(RowColumnIndex currentRowColumnIndex, RowColumnIndex previousRowColumnIndex)
+        public CurrentCellActivatedEventArgs(RowColumnIndex currentRowColumnIndex)
         {
             CurrentRowColumnIndex = currentRowColumnIndex;
-            PreviousRowColumnIndex = previousRowColumnIndex;
         }
 
         public RowColumnIndex CurrentRowColumnIndex { get; }
-        public RowColumnIndex PreviousRowColumnIndex { get; }
     }
 
     public class AddNewRowInitiatingEventArgs : EventArgs
@@ -286,20 +268,7 @@ namespace Syncfusion.UI.Xaml.Grid
         public object NewObject { get; set; }
     }
 
-    public class GridCellToolTipOpeningEventArgs : EventArgs
-    {
-        public GridCellToolTipOpeningEventArgs(RowColumnIndex rowColumnIndex, object record, GridColumn column)
-        {
-            RowColumnIndex = rowColumnIndex;
-            Record = record;
-            Column = column;
-        }
-
-        public RowColumnIndex RowColumnIndex { get; }
-        public object Record { get; }
-        public GridColumn Column { get; }
-        public ToolTip ToolTip { get; set; }
-    }
+    public class GridCellToolTipOpeningEventArgs : EventArgs { }
 
     public class SfDataGrid : ContentControl
     {
@@ -363,7 +332,7 @@ namespace Syncfusion.UI.Xaml.Grid
                 newSource.CollectionChanged += grid.Source_CollectionChanged;
             grid.View = e.NewValue == null ? null : new GridView(grid);
             grid.RefreshView(null);
-            grid.ItemsSourceChanged?.Invoke(grid, new GridItemsSourceChangedEventArgs(e.OldValue, e.NewValue));
+            grid.ItemsSourceChanged?.Invoke(grid, new GridItemsSourceChangedEventArgs());
             grid.RefreshCoveredCells();
         }
 
@@ -397,8 +366,7 @@ namespace Syncfusion.UI.Xaml.Grid
 
         internal int FirstColumnIndex => ShowRowHeader ? 1 : 0;
 
-        internal int FirstRecordRowIndex =>
-            1 + (AddNewRowPosition == AddNewRowPosition.Top || AddNewRowPosition == AddNewRowPosition.FixedTop ? 1 : 0);
+        internal int FirstRecordRowIndex => AddNewRowPosition == AddNewRowPosition.Top ? 2 : 1;
 
         internal int AddNewRowIndex
         {
@@ -445,13 +413,12 @@ namespace Syncfusion.UI.Xaml.Grid
             if (needToClearSelection)
                 selectedCells.Clear();
             var manager = SelectionController.CurrentCellManager;
-            var previous = manager.CurrentCell.RowColumnIndex;
-            bool changed = !manager.HasCurrentCell || !previous.Equals(rowColumnIndex);
+            bool changed = !manager.HasCurrentCell || !manager.CurrentCell.RowColumnIndex.Equals(rowColumnIndex);
             manager.CurrentCell.RowColumnIndex = rowColumnIndex;
             manager.CurrentCell.IsEditing = false;
             manager.HasCurrentCell = true;
             if (changed)
-                CurrentCellActivated?.Invoke(this, new CurrentCellActivatedEventArgs(rowColumnIndex, previous));
+                CurrentCellActivated?.Invoke(this, new CurrentCellActivatedEventArgs(rowColumnIndex));
         }
 
         public void ScrollInView(RowColumnIndex rowColumnIndex)
@@ -462,7 +429,7 @@ namespace Syncfusion.UI.Xaml.Grid
 
         public void SelectCell(object rowData, GridColumn column)
         {
-            selectedCells.Add(new GridCellInfo(column, rowData));
+            selectedCells.Add(new GridCellInfo(column));
         }
 
         public void ClearSelections(bool exceptCurrentRow)

@@ -19,35 +19,10 @@ Namespace Database
         Private ReadOnly _serveur As Process
 
         Public Sub New()
-            Dim racine As String = AppDomain.CurrentDomain.BaseDirectory
-            While Not Directory.Exists(Path.Combine(racine, "stubs", "SqlServer"))
-                racine = Path.GetDirectoryName(racine.TrimEnd(Path.DirectorySeparatorChar))
-            End While
-            Dim sql As String = Path.Combine(racine, "004_ZendaTro", "sql")
-            Dossier = Path.Combine(Path.GetTempPath(), "zendatro-bd-" & Guid.NewGuid().ToString("N"))
-            Directory.CreateDirectory(Dossier)
-
-            Dim xml As XDocument = XDocument.Load(Path.Combine(sql, "Parametres.xml"))
-            Dim ns As XNamespace = xml.Root.Name.Namespace
-            Dim bd As XElement = xml.Root.Element(ns + "ParametresBD")
-            bd.Element(ns + "BDServeur").Value = "127.0.0.1," & Port
-            bd.Element(ns + "BDServeur2").Value = "127.0.0.1," & Port
-            bd.Element(ns + "BDServeur3").Value = "127.0.0.1," & Port
-            For Each chemin As String In {"PathApplicationExe", "PathApplicationData", "PathApplicationMaj", "PathUserData"}
-                bd.Add(New XElement(ns + chemin, Dossier & Path.DirectorySeparatorChar))
-            Next
-            xml.Save(Path.Combine(Dossier, "Parametres.xml"))
-
-            Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}"" ""WelvovoClient={3}"" ""Dordabex={4}""",
-                Path.Combine(racine, "stubs", "SqlServer", "bin", "Debug", "SqlServer.exe"), Port, Path.Combine(Dossier, "donnees"),
-                Path.Combine(sql, "client.sql"), Path.Combine(sql, "reference.sql")))
-            info.UseShellExecute = False
-            info.RedirectStandardOutput = True
-            _serveur = Process.Start(info)
-            Dim ligne As String = _serveur.StandardOutput.ReadLine()
-            If ligne Is Nothing OrElse Not ligne.StartsWith("Listening") Then
-                Throw New InvalidOperationException("Le serveur SQL de remplacement n'a pas démarré.")
-            End If
+            Dossier = ServeurSql.NouveauDossier("zendatro-bd-")
+            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "004_ZendaTro", "sql", "Parametres.xml"), Dossier, Port,
+                {"BDServeur", "BDServeur2", "BDServeur3"}, {"PathApplicationExe", "PathApplicationData", "PathApplicationMaj", "PathUserData"})
+            _serveur = ServeurSql.Demarrer(Port, Dossier)
 
             DorvoTor.InitialiseVariablesGlobalesDLL(Dossier & Path.DirectorySeparatorChar)
             ConnexionClient = DorvoTor.ConnexionBD()
@@ -59,12 +34,66 @@ Namespace Database
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            If DorvoTor.ObjGestionBDClient IsNot Nothing Then DorvoTor.ObjGestionBDClient.FermeBDD()
-            If VariablesConstantesOnyx.ObjGestionBD IsNot Nothing Then VariablesConstantesOnyx.ObjGestionBD.FermeBDD()
-            If Not _serveur.HasExited Then _serveur.Kill()
-            _serveur.WaitForExit()
+            ServeurSql.Arreter(_serveur)
             Directory.Delete(Dossier, True)
         End Sub
     End Class
+
+    ''' <summary>The SQL Server stand-in on new copies of the databases of 004_ZendaTro/sql, for the fixtures.</summary>
+    Friend Module ServeurSql
+
+        ''' <summary>The repository folder, found above the test binaries.</summary>
+        Friend Function Racine() As String
+            Dim dossier As String = AppDomain.CurrentDomain.BaseDirectory
+            While Not Directory.Exists(Path.Combine(dossier, "stubs", "SqlServer"))
+                dossier = Path.GetDirectoryName(dossier.TrimEnd(Path.DirectorySeparatorChar))
+            End While
+            Return dossier
+        End Function
+
+        Friend Function NouveauDossier(prefixe As String) As String
+            Dim dossier As String = Path.Combine(Path.GetTempPath(), prefixe & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(dossier)
+            Return dossier
+        End Function
+
+        ''' <summary>Writes a copy of the Parametres.xml modele in dossier, its servers pointing at the stand-in, its paths at dossier.</summary>
+        Friend Sub EcrireParametres(modele As String, dossier As String, port As Integer, serveurs As String(), chemins As String())
+            Dim xml As XDocument = XDocument.Load(modele)
+            Dim ns As XNamespace = xml.Root.Name.Namespace
+            Dim bd As XElement = xml.Root.Element(ns + "ParametresBD")
+            For Each serveur As String In serveurs
+                bd.Element(ns + serveur).Value = "127.0.0.1," & port
+            Next
+            For Each chemin As String In chemins
+                bd.Add(New XElement(ns + chemin, dossier & Path.DirectorySeparatorChar))
+            Next
+            xml.Save(Path.Combine(dossier, "Parametres.xml"))
+        End Sub
+
+        Friend Function Demarrer(port As Integer, dossier As String) As Process
+            Dim sql As String = Path.Combine(Racine(), "004_ZendaTro", "sql")
+            Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}"" ""WelvovoClient={3}"" ""Dordabex={4}""",
+                Path.Combine(Racine(), "stubs", "SqlServer", "bin", "Debug", "SqlServer.exe"), port, Path.Combine(dossier, "donnees"),
+                Path.Combine(sql, "client.sql"), Path.Combine(sql, "reference.sql")))
+            info.UseShellExecute = False
+            info.RedirectStandardOutput = True
+            Dim serveur As Process = Process.Start(info)
+            Dim ligne As String = serveur.StandardOutput.ReadLine()
+            If ligne Is Nothing OrElse Not ligne.StartsWith("Listening") Then
+                Throw New InvalidOperationException("Le serveur SQL de remplacement n'a pas démarré.")
+            End If
+            Return serveur
+        End Function
+
+        ''' <summary>Closes ZendaTro's connections, then the server.</summary>
+        Friend Sub Arreter(serveur As Process)
+            If DorvoTor.ObjGestionBDClient IsNot Nothing Then DorvoTor.ObjGestionBDClient.FermeBDD()
+            If VariablesConstantesOnyx.ObjGestionBD IsNot Nothing Then VariablesConstantesOnyx.ObjGestionBD.FermeBDD()
+            If Not serveur.HasExited Then serveur.Kill()
+            serveur.WaitForExit()
+        End Sub
+
+    End Module
 
 End Namespace

@@ -1,6 +1,6 @@
 Imports System.IO
-Imports System.Xml.Linq
 Imports Xunit
+Imports ZendaTro.Tests.Database
 Imports Programme = Dordabex
 Imports Commun = Dordabex.Communs.Communs
 
@@ -27,36 +27,12 @@ Namespace DordabexTests
         Private ReadOnly _serveur As Process
 
         Public Sub New()
-            Dim racine As String = AppDomain.CurrentDomain.BaseDirectory
-            While Not Directory.Exists(Path.Combine(racine, "stubs", "SqlServer"))
-                racine = Path.GetDirectoryName(racine.TrimEnd(Path.DirectorySeparatorChar))
-            End While
-            Dim sql As String = Path.Combine(racine, "004_ZendaTro", "sql")
-            Dossier = Path.Combine(Path.GetTempPath(), "dordabex-" & Guid.NewGuid().ToString("N"))
-            Directory.CreateDirectory(Dossier)
-
+            Dossier = ServeurSql.NouveauDossier("dordabex-")
             ' Dordabex's own Parametres.xml: PathApplicationData stays empty, since InitDordabex puts it in
             ' front of the server name.
-            Dim xml As XDocument = XDocument.Load(Path.Combine(racine, "007_Dordabex", "config", "Parametres.xml"))
-            Dim ns As XNamespace = xml.Root.Name.Namespace
-            Dim bd As XElement = xml.Root.Element(ns + "ParametresBD")
-            bd.Element(ns + "BDServeur").Value = "127.0.0.1," & Port
-            bd.Element(ns + "BDServeur2").Value = "127.0.0.1," & Port
-            For Each chemin As String In {"PathApplicationExe", "PathApplicationMaj", "PathUserData"}
-                bd.Add(New XElement(ns + chemin, Dossier & Path.DirectorySeparatorChar))
-            Next
-            xml.Save(Path.Combine(Dossier, "Parametres.xml"))
-
-            Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}"" ""WelvovoClient={3}"" ""Dordabex={4}""",
-                Path.Combine(racine, "stubs", "SqlServer", "bin", "Debug", "SqlServer.exe"), Port, Path.Combine(Dossier, "donnees"),
-                Path.Combine(sql, "client.sql"), Path.Combine(sql, "reference.sql")))
-            info.UseShellExecute = False
-            info.RedirectStandardOutput = True
-            _serveur = Process.Start(info)
-            Dim ligne As String = _serveur.StandardOutput.ReadLine()
-            If ligne Is Nothing OrElse Not ligne.StartsWith("Listening") Then
-                Throw New InvalidOperationException("Le serveur SQL de remplacement n'a pas démarré.")
-            End If
+            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "007_Dordabex", "config", "Parametres.xml"), Dossier, Port,
+                {"BDServeur", "BDServeur2"}, {"PathApplicationExe", "PathApplicationMaj", "PathUserData"})
+            _serveur = ServeurSql.Demarrer(Port, Dossier)
 
             ' PathParametres is an application setting of Dordabex (read-only for its code): the test
             ' puts the folder in the settings object, as the program's .config file does.
@@ -78,10 +54,7 @@ Namespace DordabexTests
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            If ZendaTro.DorvoTor.ObjGestionBDClient IsNot Nothing Then ZendaTro.DorvoTor.ObjGestionBDClient.FermeBDD()
-            If ZendaTro.VariablesConstantesOnyx.ObjGestionBD IsNot Nothing Then ZendaTro.VariablesConstantesOnyx.ObjGestionBD.FermeBDD()
-            If Not _serveur.HasExited Then _serveur.Kill()
-            _serveur.WaitForExit()
+            ServeurSql.Arreter(_serveur)
         End Sub
     End Class
 

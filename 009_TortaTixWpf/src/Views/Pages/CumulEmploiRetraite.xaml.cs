@@ -1,6 +1,9 @@
 /*
  * Work-and-pension page: the question groups of CumulEmploiRetraiteViewModel.
  */
+using GalaSoft.MvvmLight.Messaging;
+using TortaTix.Wpf.ViewModels;
+
 namespace TortaTix.Wpf.Views.Pages
 {
     public partial class CumulEmploiRetraite : PageView
@@ -8,6 +11,7 @@ namespace TortaTix.Wpf.Views.Pages
         public CumulEmploiRetraite()
         {
             InitializeComponent();
+            Messenger.Default.Register<string>(this, "GetScreen", msg => ((CumulEmploiRetraiteViewModel)DataContext).GetScreenCERCommand.Execute(gridCER));
         }
     }
 }

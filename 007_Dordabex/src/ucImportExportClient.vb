@@ -470,7 +470,7 @@ Public Class ucImportExportClient
             temp = temp.Replace(" ", "_")
             ' The client's name goes into the file name unchanged, so it must not contain
             ' characters that Windows forbids in file names.
-            Dim cheminFichier As String = strRepertoire & "\\Export_de_" & ClientEnCours.Nom & "_" & temp
+            Dim cheminFichier As String = strRepertoire & Path.DirectorySeparatorChar & "Export_de_" & ClientEnCours.Nom & "_" & temp
 
             If rdbExcel.Checked Then
                 cheminFichier = cheminFichier & ".xlsx"

@@ -3,6 +3,7 @@ using System.Collections.ObjectModel;
 using System.IO;
 using System.Windows;
 using System.Windows.Controls;
+using System.Windows.Data;
 using System.Windows.Media;
 using System.Windows.Media.Imaging;
 
@@ -25,7 +26,8 @@ namespace Syncfusion.UI.Xaml.Charts
     public class SfChart : Control
     {
         public static readonly DependencyProperty SeriesProperty =
-            DependencyProperty.Register("Series", typeof(ChartSeriesCollection), typeof(SfChart), new PropertyMetadata(null));
+            DependencyProperty.Register("Series", typeof(ChartSeriesCollection), typeof(SfChart),
+                new PropertyMetadata(null, (d, e) => ((SfChart)d).FollowSeries((ChartSeriesCollection)e.NewValue)));
 
         public SfChart()
         {
@@ -38,6 +40,22 @@ namespace Syncfusion.UI.Xaml.Charts
         {
             get { return (ChartSeriesCollection)GetValue(SeriesProperty); }
             set { SetValue(SeriesProperty, value); }
+        }
+
+        // Series are not in the logical tree: each takes the chart's DataContext, so that its ItemsSource binding resolves.
+        private void FollowSeries(ChartSeriesCollection series)
+        {
+            if (series == null) return;
+            foreach (var item in series) BindContext(item);
+            series.CollectionChanged += (o, e) =>
+            {
+                if (e.NewItems != null) foreach (ChartSeriesBase item in e.NewItems) BindContext(item);
+            };
+        }
+
+        private void BindContext(ChartSeriesBase series)
+        {
+            series.SetBinding(DataContextProperty, new Binding("DataContext") { Source = this });
         }
 
         public ChartAxis PrimaryAxis { get; set; }

@@ -157,13 +157,13 @@ Partial Public Class DorvoTor
             Dim timsp As New TimeSpan(CInt(joursEcoules), 0, 0, 0)
             If ObjParametresClient.ValiditeMAJ < joursEcoules Then
                 If joursEcoules - ObjParametresClient.ValiditeMAJ > 10000 Then
+                    majExpiree = True
                     lbl.Text = "Votre installation n'est pas complètement terminée."
                     lbl.Visible = True
-                    majExpiree = True
                 Else
+                    majExpiree = True
                     lbl.Text = "La date de validité de vos mises à jour est dépassée depuis " & CStr(joursEcoules - ObjParametresClient.ValiditeMAJ) & " jour(s). Veuillez vous connecter à internet pour mettre à jour les logiciels Welvovo."
                     lbl.Visible = True
-                    majExpiree = True
                 End If
 
             ElseIf ObjParametresClient.ValiditeMAJ - joursEcoules <= ObjParametresClient.DureeRappel Then

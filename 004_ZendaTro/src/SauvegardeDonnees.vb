@@ -4,11 +4,20 @@ Imports ZendaTro.Welvovo.Core
 ''' <summary>
 ''' Backup and restore of the client data: the folder holding the client database is zipped into
 ''' ParametresClient.SauvegardeChemin, with SauvegardeMotDePasse when one is set. Each function
-''' returns an empty string on success, the message to show otherwise.
+''' returns an empty string on success, the message to show otherwise. As in the program's own copy
+''' before an import, only an Access database (a folder of files) is backed up: other database
+''' types get none, and no restore.
 ''' </summary>
 Public NotInheritable Class SauvegardeDonnees
 
     Private Const PREFIXE As String = "Sauvegarde_"
+    Private Const BASE_NON_ACCESS As String = " n'est possible que pour une base de données Access : la base de ce poste est sur le serveur "
+
+    ''' <summary>The message that the operation cannot be made, when the client database is no Access folder.</summary>
+    Private Shared Function BaseNonSauvegardable(ByVal operation As String) As String
+        If DorvoTor.ObjFichierConfig.BDPilote = VariablesConstantesOnyx.etypeBaseDonnees.ACCESS Then Return String.Empty
+        Return operation & BASE_NON_ACCESS & DorvoTor.ObjFichierConfig.BDServeur & "."
+    End Function
 
     ''' <summary>Folder of the client database named by Parametres.xml.</summary>
     Private Shared Function DossierDonnees() As String
@@ -17,6 +26,8 @@ Public NotInheritable Class SauvegardeDonnees
 
     Public Shared Function Sauvegarder() As String
         Try
+            Dim message As String = BaseNonSauvegardable("La sauvegarde des données")
+            If message <> String.Empty Then Return message
             Dim dossierCible As String = DorvoTor.ObjParametresClient.SauvegardeChemin
             If String.IsNullOrEmpty(dossierCible) Then Return "Aucun dossier de sauvegarde n'est défini."
             If Not Directory.Exists(dossierCible) Then Return "Le dossier de sauvegarde n'existe pas : " & dossierCible
@@ -59,6 +70,8 @@ Public NotInheritable Class SauvegardeDonnees
                                      Optional ByVal pfHandler As ICSharpCode.SharpZipLib.Core.ProcessFileHandler = Nothing,
                                      Optional ByVal motDePasse As String = "") As String
         Try
+            Dim message As String = BaseNonSauvegardable("La restauration des données")
+            If message <> String.Empty Then Return message
             Dim fichier As String = dossierSauvegarde
             If Directory.Exists(dossierSauvegarde) Then
                 fichier = Directory.GetFiles(dossierSauvegarde, PREFIXE & "*.zip").OrderByDescending(Function(f) f).FirstOrDefault()

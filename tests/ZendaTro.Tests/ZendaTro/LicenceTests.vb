@@ -38,6 +38,22 @@ Namespace Bibliotheque
             End Using
         End Sub
 
+        ''' <summary>The login screen of TelviVel passes no label: an expired period still blocks.</summary>
+        <Theory>
+        <InlineData(400)>
+        <InlineData(20000)>
+        Public Sub VerifieValiditeMaj_SansEtiquette_UnePeriodeDepasseeExpire(joursEcoules As Integer)
+            Using etat As New EtatPartage()
+                DorvoTor.ObjParametresClient = New ParametresClient With {
+                    .DateDerniereConnexionOK = Now.AddDays(-joursEcoules), .ValiditeMAJ = 180, .DureeRappel = 15}
+                Dim majExpiree, rappel As Boolean
+
+                DorvoTor.VerifieValiditeMaj(Nothing, majExpiree, rappel)
+
+                Assert.True(majExpiree)
+            End Using
+        End Sub
+
         <Fact>
         Public Sub InterpreteNumLicenceClient_UneExpirationPasseeDonneUneDateDepassee()
             Using etat As New EtatPartage()

@@ -18,6 +18,7 @@ namespace Welvovo.Tests.Raldavia
         private const string StrategieRetraite = "66e10a4a-ad6e-11e6-846e-fa163e3d194a";
         private const string AuditPrevoyance = "0f52e102-b7cf-11e6-9693-fa163e3d194a";
         private const string LeClub = "9284014a-c077-11e6-a165-fa163e3d194a";
+        private const string Rachat = "calculateur-rachat";
 
         private readonly string _dataFile = Path.GetTempFileName();
         private CrmServer.Server _server;
@@ -62,7 +63,8 @@ namespace Welvovo.Tests.Raldavia
                     Line("opp-won", AuditPrevoyance, 2),
                     Line("opp-ended", StrategieRetraite, 10),
                     Line("opp-open", AuditPrevoyance, 10),
-                    Line("opp-other", LeClub, 7))
+                    Line("opp-other", LeClub, 7),
+                    Line("opp-other", Rachat, 1))
             };
             File.WriteAllText(_dataFile, data.ToString());
             _server = CrmServer.Server.FromConfig(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config.xml"), _dataFile);
@@ -170,6 +172,17 @@ namespace Welvovo.Tests.Raldavia
             Assert.Equal(2, client.Contacts.Length);
 
             Assert.False((await ws.RemplirClientAsync("C9999")).Exist);
+        }
+
+        [Fact]
+        public async Task CalculatorNeedsTheAccountPasswordAndALicence()
+        {
+            StartServer();
+            RaldaviaWS ws = await RaldaviaWS.BuildRaldaviaWSAsync();
+
+            Assert.Equal("OK", await ws.UtilisationCalculateursAutoriseeAsync("C0002", "pw2", RaldaviaWS.ECalculateurs.Rachat));
+            Assert.StartsWith("Vous n'avez pas de licence", await ws.UtilisationCalculateursAutoriseeAsync("C0002", "pw2", RaldaviaWS.ECalculateurs.OptimiseurPerp));
+            Assert.StartsWith("Erreur de mot de passe", await ws.UtilisationCalculateursAutoriseeAsync("C0002", "pw1", RaldaviaWS.ECalculateurs.Rachat));
         }
 
         [Fact]

@@ -115,13 +115,14 @@ namespace TelviVel.ViewModels
 
         private void FillProfilList()
         {
-            var liste = new List<ZendaTro.Profil>();
+            // The existing list is cleared and refilled in place, so the private setter and its
+            // aProfilList notification are bypassed.
+            aProfilList.Clear();
             var aListProfil = ZendaTro.Profil.ListeProfils(ZendaTro.DorvoTor.eRole.Inconnu, false, null, null, null);
             foreach (ZendaTro.Profil aProfil in aListProfil)
             {
-                liste.Add(aProfil);
+                aProfilList.Add(aProfil);
             }
-            aProfilList = liste;
         }
 
         private bool canAnnuler()

@@ -38,6 +38,7 @@ using System.Collections.ObjectModel;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using static MoreLinq.Extensions.DistinctByExtension;
 using System.Text;
 using System.Threading.Tasks;
 using System.Windows;
@@ -1852,8 +1853,8 @@ namespace TortaTix.Wpf.ViewModels
             List<AnneeCarriere> anneeCarriereAvecParticularitee = new List<AnneeCarriere>();
             List<AnneeCarriere> anneeCarriereCotise = new List<AnneeCarriere>();
             List<int> anneeCarriereRGM = anneeCarrieres.Where(p => p.Regime.IdGroupeRegimes == EGroupeRegimes.ARRCO_AGIRC)
+                                                      .DistinctBy(p => p.Annee)
                                                       .Select(p => p.Annee)
-                                                      .Distinct()
                                                       .ToList();
             foreach (var lac in anneeCarrieres)
             {

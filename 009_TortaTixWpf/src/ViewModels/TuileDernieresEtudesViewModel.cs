@@ -181,7 +181,8 @@ namespace TortaTix.Wpf.ViewModels
 				}
 				else if (selectedEtude.MissionId == EMission.SREM)
 				{
-					NavigationService.Instance.Navigate(typeof(StatutRem), selectedEtude);
+					selectedEtude.TableauRapports = DataService.GetTableauRapportByIdEtude(selectedEtude.Id);
+					NavigationService.Instance.Navigate(typeof(StatutRem), new EtudeSrem().ConvertiEtudeEnEtudeSREM(selectedEtude));
 				}
 			}
 			catch (Exception ex)

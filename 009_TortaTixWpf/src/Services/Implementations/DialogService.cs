@@ -7,6 +7,7 @@
  * here throw NotSupportedException.
  */
 using TortaTix.Wpf.Helpers;
+using TortaTix.Wpf.Services.Interfaces;
 using TortaTix.Wpf.ViewModels;
 using TortaTix.Wpf.Views.Windows;
 using Welvovo.Controls.Base;
@@ -187,7 +188,9 @@ namespace TortaTix.Wpf.Services.Implementations
 
             // The caption becomes the header, so the default empty caption gives an empty header.
             CustomMessageBox msgWindow = new CustomMessageBox(button, icon) { HeaderText = caption, Text = messageBoxText, WindowStartupLocation = WindowStartupLocation.CenterScreen };
+            IDialogServiceExtension.OnMessageBoxDisplayed(true);
             msgWindow.ShowDialog();
+            IDialogServiceExtension.OnMessageBoxDisplayed(false);
             // Read after ShowDialog returns, once the box has been closed.
             var result = msgWindow.Result;
 

@@ -1118,12 +1118,12 @@ namespace TortaTix.Wpf.Services.Implementations
                         decimal pourr = ConversionHelper.ConvertStringToDec(resultatRubrique.Valeur) * 100;
                         return pourr.ToString("##0.00");
 
-                    case ETypeResultat.Entier:
+                    case ETypeResultat.NumeriqueEntier:
                         // The fraction is dropped rather than rounded: 1234.9 becomes 1,234 with
                         // the culture's group separator.
                         return Math.Truncate(ConversionHelper.ConvertStringToDec(resultatRubrique.Valeur)).ToString("N0");
 
-                    case ETypeResultat.NumeriqueEntier:
+                    case ETypeResultat.Entier:
                         return ConversionHelper.ConvertStringToInt(resultatRubrique.Valeur).ToString("N0");
 
                     case ETypeResultat.Float:

@@ -8,5 +8,7 @@ namespace TortaTix.Wpf.Services.Interfaces
     public static class IDialogServiceExtension
     {
         public static event Action<bool> MessageBoxDisplayed;
+
+        public static void OnMessageBoxDisplayed(bool isDisplayed) => MessageBoxDisplayed?.Invoke(isDisplayed);
     }
 }

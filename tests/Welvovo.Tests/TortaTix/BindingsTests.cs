@@ -102,8 +102,10 @@ namespace Welvovo.Tests.TortaTix
                 {
                     var propriete = enfant.Name.LocalName.Contains('.') ? enfant.Name.LocalName.Substring(enfant.Name.LocalName.IndexOf('.') + 1) : null;
                     if (propriete == "ItemTemplate" || propriete == "Columns" || propriete == "ItemContainerStyle") Parcourir(enfant, items);
+                    else if (propriete == "ContentTemplate" && nom == "TabControl") Parcourir(enfant, items);
                     else if (propriete == "ContentTemplate") Parcourir(enfant, contenu);
-                    else if (enfant.Name.LocalName == "DataTemplate" && enfant.Attribute("DataType") == null) Parcourir(enfant, null);
+                    // a template of no type sees what its property hands it (above), else what can't be told
+                    else if (enfant.Name.LocalName == "DataTemplate" && enfant.Attribute("DataType") == null && !Regex.IsMatch(nom, @"\.(ItemTemplate|ContentTemplate|CellTemplate|CellEditingTemplate)$")) Parcourir(enfant, null);
                     else Parcourir(enfant, ctx);
                 }
             }

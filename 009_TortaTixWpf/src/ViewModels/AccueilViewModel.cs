@@ -1676,6 +1676,11 @@ public class AccueilViewModel : NavigationViewModel
 			orderby et.DateModification descending
 			select et);
 		RemplirTuileActivites();
+		// The home tiles are filled from the same cache.
+		ViewModelLocator.TuileDernieresEtudesVM.Init();
+		ViewModelLocator.TuileBientotRetraiteVM.Init();
+		ViewModelLocator.TuileBientotRisEigVM.Init();
+		ViewModelLocator.TuileDocumentsVM.Init();
 		GetParametresV2();
 		ConnexionHelper.VerifyConnexionAndPopup();
 		Service.VisibilityIconSRem = Visibility.Collapsed;

@@ -1185,6 +1185,19 @@ namespace TortaTix.Wpf.ViewModels
         }
 
         /// <summary>
+        /// Opened as the FicheClient page with the chosen client: it is loaded as the client popup loads it.
+        /// </summary>
+        public override void OnNavigateTo(NavigationEventArgs argument)
+        {
+            base.OnNavigateTo(argument);
+            if (argument.Parameter is Client client)
+            {
+                Item = client;
+                NavigateLoaded();
+            }
+        }
+
+        /// <summary>
         /// Des actions a effectuer quand les items sont chargés
         /// </summary>
         public override void NavigateLoaded()

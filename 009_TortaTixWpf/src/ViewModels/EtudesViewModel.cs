@@ -195,17 +195,24 @@ namespace TortaTix.Wpf.ViewModels
             }
         }
 
-        // L'écran des études n'ouvre ni ne supprime une étude seule et n'exporte rien.
+        // A study handed alone opens or is deleted as its row is; a study is exported with its client, as the clients list does.
         public override void ExecuteModifierEtudeCommand(Etude etude)
         {
+            ExecuteModifierCommand(new ContentItem { AttachedObject = etude });
         }
 
         public override void ExecuteSupprimerEtudeCommand(Etude etude)
         {
+            ExecuteSupprimerCommand(new ContentItem { AttachedObject = etude });
         }
 
         public override void ExecuteExporterCommand(ContentItem contentItem)
         {
+            if (contentItem?.AttachedObject is Etude etude)
+            {
+                ViewModelLocator.ClientsVM.RemplirListe();
+                ViewModelLocator.ClientsVM.ExecuteExporterCommand(new ContentItem { TypeObject = EtypeObject.Client, IdItem = etude.IdClient });
+            }
         }
 
         public override void ExecuteCreerCommand()

@@ -18,6 +18,7 @@ namespace Welvovo.Tests.TortaTix
     {
         [Theory]
         [InlineData("009_TortaTixWpf/src", "TortaTix.Wpf")]
+        [InlineData("009_TortaTixWpf/src/TelviVel", "TelviVel")]
         public void ChaqueBindingDesignUnMembreDuViewModel(string dossier, string programme)
         {
             var racine = AppDomain.CurrentDomain.BaseDirectory;

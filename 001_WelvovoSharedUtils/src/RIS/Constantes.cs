@@ -1,9 +1,9 @@
 /*
- * Defines the enumerations that statement-reading code uses to tag a file's format and the
- * pension scheme an entry belongs to (the currency is Welvovo.Model.Entity.Monnaies). Scheme members carry a
+ * Defines the enumerations that statement-reading code uses to tag a file's format, the currency
+ * of an amount and the pension scheme an entry belongs to. Currency and scheme members carry a
  * Display attribute that pairs a readable description with the label printed on the statement, so
  * code can move between a member and the statement text. Formats are bit flags, so one value can
- * hold several of them, while schemes are single values. Both are stored as
+ * hold several of them, while currencies and schemes are single values. All three are stored as
  * Int16.
  */
 using System;
@@ -53,6 +53,25 @@ namespace Welvovo.Shared.Utils.RIS
         /// Novembre 2022 : nouveau RIS sans le tableau des caisses complémentaires
         /// </summary>
         Ris2023 = 1 << 5
+    }
+
+    public enum Monnaies : Int16
+    {
+        /// <summary>
+        /// Being zero, this is what default(Monnaies) and an uninitialised field hold.
+        /// </summary>
+        [Model.Extensions.Display(Description = "?", LibelleRIS = "")]
+        Inconnue = 0,
+
+        /// <summary>
+        /// FRF and EUR take the implicit values 1 and 2, so reordering them changes the stored
+        /// numbers.
+        /// </summary>
+        [Model.Extensions.Display(Description = "Franc", LibelleRIS = "FRF")]
+        FRF,
+
+        [Model.Extensions.Display(Description = "Euro", LibelleRIS = "€")]
+        EUR
     }
 
     /// <summary>

@@ -651,7 +651,7 @@ namespace Welvovo.Shared.Utils.RIS
                 int offset = 0;
                 Regime regime = null;
                 double revenu = 0.0;
-                Monnaies monnaie = Monnaies.EUR;
+                Welvovo.Model.Entity.Monnaies monnaie = Welvovo.Model.Entity.Monnaies.EUR;
                 DateTime dateDebut = DateTime.MinValue;
                 DateTime dateFin = DateTime.MinValue;
 
@@ -741,7 +741,7 @@ namespace Welvovo.Shared.Utils.RIS
         /// previous row, and a row without employer keeps the one passed in. offset receives the
         /// index of the start-date group, and stays 0 when the dates do not parse.
         /// </summary>
-        private void RemplirProprietesAnneeDeCarriereParTypeDeLigne(int idxType, Match m, ref int offset, ref DateTime dateDebut, ref DateTime dateFin, ref Regime regime, ref double revenu, ref Monnaies monnaie, ref string employeur)
+        private void RemplirProprietesAnneeDeCarriereParTypeDeLigne(int idxType, Match m, ref int offset, ref DateTime dateDebut, ref DateTime dateFin, ref Regime regime, ref double revenu, ref Welvovo.Model.Entity.Monnaies monnaie, ref string employeur)
         {
             int idxDate = idxType;
             string libelleRegime = null;
@@ -751,12 +751,12 @@ namespace Welvovo.Shared.Utils.RIS
                     employeur = m.Groups[2].Value.Trim();
                     idxDate = 3;
                     revenu = ConversionHelper.ConvertStringToDouble(m.Groups[5].Value);
-                    monnaie = EnumHelper.GetValueFromLibelleRIS<Monnaies>(m.Groups[6].Value);
+                    monnaie = EnumHelper.GetValueFromLibelleRIS<Welvovo.Model.Entity.Monnaies>(m.Groups[6].Value);
                     libelleRegime = m.Groups[7].Value + m.Groups[8].Value;
                     break;
                 case 9:
                     revenu = ConversionHelper.ConvertStringToDouble(m.Groups[11].Value);
-                    monnaie = EnumHelper.GetValueFromLibelleRIS<Monnaies>(m.Groups[12].Value);
+                    monnaie = EnumHelper.GetValueFromLibelleRIS<Welvovo.Model.Entity.Monnaies>(m.Groups[12].Value);
                     libelleRegime = m.Groups[13].Value + m.Groups[14].Value;
                     break;
                 case 15:
@@ -766,7 +766,7 @@ namespace Welvovo.Shared.Utils.RIS
                     break;
                 case 19:
                     revenu = ConversionHelper.ConvertStringToDouble(m.Groups[21].Value);
-                    monnaie = EnumHelper.GetValueFromLibelleRIS<Monnaies>(m.Groups[22].Value);
+                    monnaie = EnumHelper.GetValueFromLibelleRIS<Welvovo.Model.Entity.Monnaies>(m.Groups[22].Value);
                     break;
                 case 24:
                     break;

@@ -1447,7 +1447,7 @@ namespace Welvovo.Shared.Utils.RIS
                 // appended before the text is passed to ConversionHelper.ConvertStringToDouble.
                 double revenusAnnuel = ConversionHelper.ConvertStringToDouble($"{System.Text.RegularExpressions.Regex.Replace(sSalaireAnnuel, @" ", "")}\n");
                 anneeDeCarriere.RevenusAnnuel = revenusAnnuel;
-                anneeDeCarriere.Monnaie = EnumHelper.GetValueFromLibelleRIS<Monnaies>(sMonnaie);
+                anneeDeCarriere.Monnaie = EnumHelper.GetValueFromLibelleRIS<Welvovo.Model.Entity.Monnaies>(sMonnaie);
                 int.TryParse(sNbTrimestres, out int nbTrimestres);
                 anneeDeCarriere.Trimestres = nbTrimestres;
                 // IRCANTEC rows skip the employer-based reclassification, so they keep the

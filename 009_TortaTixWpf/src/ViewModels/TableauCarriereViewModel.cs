@@ -1544,10 +1544,10 @@ namespace TortaTix.Wpf.ViewModels
         {
             if (anneeDeCarriere.Annee < 2002) // Les Revenus avant le 01 janvier 2002 sont en Francs
             {
-                if (anneeDeCarriere.Monnaie == Monnaies.EUR)
+                if (anneeDeCarriere.Monnaie == Welvovo.Model.Entity.Monnaies.EUR)
                 {
                     anneeDeCarriere.RevenusAnnuel = TableauCarriereHelper.ConvertirEnFrancInf2002(anneeDeCarriere.DateDebut, (double)anneeDeCarriere.RevenusAnnuel);
-                    anneeDeCarriere.Monnaie = Monnaies.FRF;
+                    anneeDeCarriere.Monnaie = Welvovo.Model.Entity.Monnaies.FRF;
                 }
             }
         }

@@ -4,6 +4,7 @@ using Welvovo.Model.Entity;
 using Welvovo.Model.Extensions;
 using Welvovo.Shared.Utils;
 using Welvovo.Shared.Utils.RIS;
+using Monnaies = Welvovo.Model.Entity.Monnaies;
 using Xunit;
 
 namespace Welvovo.Tests.SharedUtils

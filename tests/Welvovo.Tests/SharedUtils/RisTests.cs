@@ -8,6 +8,7 @@ using UglyToad.PdfPig.Core;
 using UglyToad.PdfPig.Writer;
 using Welvovo.Model.Entity;
 using Welvovo.Shared.Utils.RIS;
+using Monnaies = Welvovo.Model.Entity.Monnaies;
 using Xunit;
 
 namespace Welvovo.Tests.SharedUtils

@@ -14,9 +14,9 @@ namespace Welvovo.Tests.Model
             SQLitePCL.raw.SetProvider(new SQLitePCL.SQLite3Provider_e_sqlite3());
         }
 
-        // Client, User and Etude hold System.Windows.Visibility properties (PresentationCore), which Mono does not have:
-        // the entity types cannot load there, so this runs only where WPF is installed.
-        [Fact(Skip = "needs PresentationCore (WPF), absent from Mono")]
+        // Client, User and Etude hold System.Windows.Visibility (PresentationCore): under Mono the stand-in in
+        // stubs/PresentationCore is copied beside the tests.
+        [Fact]
         public void ContextCreatesDatabaseAndReadsBackClientWithStudyAndAnswers()
         {
             string dbPath = Path.Combine(Path.GetTempPath(), "welvovo-" + Guid.NewGuid().ToString("N") + ".sqlite");

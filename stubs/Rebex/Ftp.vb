@@ -114,28 +114,47 @@ Namespace Rebex.Net
             End Try
         End Function
 
-        ''' <summary>Opens the connection and returns the server's greeting.</summary>
+        ''' <summary>Returns the server's greeting, read on a connection of its own: FluentFTP logs in as it connects and
+        ''' then sends commands that need the login, so its connection is opened by Login.</summary>
         Public Function Connect(serverName As String, serverPort As Integer) As String
             Return Executer(Function()
-                                _client = New FtpClient(serverName) With {.Port = serverPort}
-                                _client.Credentials = Nothing
+                                _client = New ClientFtp(serverName, serverPort)
                                 Appliquer()
-                                _client.Connect()
-                                ' FluentFTP sends more commands after the greeting; the greeting is the reply to no command.
-                                Dim accueil As FtpReply = _client.LastReplies.LastOrDefault(Function(r) String.IsNullOrEmpty(r.Command))
-                                Return Texte(If(String.IsNullOrEmpty(accueil.Code), _client.LastReply, accueil))
+                                Using tcp As New System.Net.Sockets.TcpClient(serverName, serverPort), lecteur As New StreamReader(tcp.GetStream())
+                                    tcp.ReceiveTimeout = _delai
+                                    ' A greeting of several lines ("220-") ends on the line "220 ".
+                                    Dim ligne As String = lecteur.ReadLine()
+                                    While ligne IsNot Nothing AndAlso ligne.Length > 3 AndAlso ligne(3) = "-"c
+                                        ligne = lecteur.ReadLine()
+                                    End While
+                                    Return ligne
+                                End Using
                             End Function)
         End Function
 
-        ''' <summary>Sends USER and PASS and returns the last reply.</summary>
+        ''' <summary>Connects with these credentials (USER and PASS) and returns the server's reply to the login.</summary>
         Public Function Login(userName As String, password As String) As String
             Return Executer(Function()
                                 _client.Credentials = New System.Net.NetworkCredential(userName, password)
-                                Dim r As FtpReply = _client.Execute("USER " & userName)
-                                If r.Code = "331" Then r = _client.Execute("PASS " & password)
-                                Return Texte(r)
+                                _client.Connect()
+                                Return Texte(DirectCast(_client, ClientFtp).ReponseLogin)
                             End Function)
         End Function
+
+        ''' <summary>FluentFTP's client, keeping the server's reply to the login.</summary>
+        Private Class ClientFtp
+            Inherits FtpClient
+            Public ReponseLogin As FtpReply
+
+            Public Sub New(serveur As String, port As Integer)
+                MyBase.New(serveur, port)
+            End Sub
+
+            Protected Overrides Sub Authenticate(userName As String, password As String, account As String)
+                MyBase.Authenticate(userName, password, account)
+                ReponseLogin = LastReply
+            End Sub
+        End Class
 
         Public Function Disconnect() As String
             Return Executer(Function()
@@ -192,7 +211,8 @@ Namespace Rebex.Net
 
         ''' <summary>The server's listing lines as it sent them.</summary>
         Public Function GetRawList() As String()
-            Return Executer(Function() _client.GetListing().Select(Function(i) i.Input).ToArray())
+            ' LIST rather than MLSD: FluentFTP keeps the line of each entry of a LIST reply.
+            Return Executer(Function() _client.GetListing(_client.GetWorkingDirectory(), FtpListOption.ForceList).Select(Function(i) i.Input).ToArray())
         End Function
 
         Private Sub Progression(p As FtpProgress)

@@ -73,15 +73,19 @@ Namespace Database
 
         Friend Function Demarrer(port As Integer, dossier As String) As Process
             Dim sql As String = Path.Combine(Racine(), "004_ZendaTro", "sql")
-            Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}"" ""WelvovoClient={3}"" ""Dordabex={4}""",
-                Path.Combine(Racine(), "stubs", "SqlServer", "bin", "Debug", "SqlServer.exe"), port, Path.Combine(dossier, "donnees"),
-                Path.Combine(sql, "client.sql"), Path.Combine(sql, "reference.sql")))
+            Return Lancer("SqlServer", String.Format("{0} ""{1}"" ""WelvovoClient={2}"" ""Dordabex={3}""",
+                port, Path.Combine(dossier, "donnees"), Path.Combine(sql, "client.sql"), Path.Combine(sql, "reference.sql")))
+        End Function
+
+        ''' <summary>Starts the server stubs/nom (built with the tests) and waits until it listens.</summary>
+        Friend Function Lancer(nom As String, arguments As String) As Process
+            Dim info As New ProcessStartInfo("mono", String.Format("""{0}"" {1}", Path.Combine(Racine(), "stubs", nom, "bin", "Debug", nom & ".exe"), arguments))
             info.UseShellExecute = False
             info.RedirectStandardOutput = True
             Dim serveur As Process = Process.Start(info)
             Dim ligne As String = serveur.StandardOutput.ReadLine()
             If ligne Is Nothing OrElse Not ligne.StartsWith("Listening") Then
-                Throw New InvalidOperationException("Le serveur SQL de remplacement n'a pas démarré.")
+                Throw New InvalidOperationException("Le serveur de remplacement " & nom & " n'a pas démarré.")
             End If
             Return serveur
         End Function

@@ -31,7 +31,15 @@ namespace FtpServer
             using (var provider = services.BuildServiceProvider())
             {
                 var host = provider.GetRequiredService<IFtpServerHost>();
+                // StartAsync ends before the port is open: the server says it listens once its listener has started.
+                var ecoute = new ManualResetEventSlim();
+                provider.GetRequiredService<IFtpServer>().ListenerStarted += (s, e) => ecoute.Set();
                 host.StartAsync(CancellationToken.None).Wait();
+                if (!ecoute.Wait(TimeSpan.FromSeconds(30)))
+                {
+                    Console.Error.WriteLine("the FTP server did not start listening on port " + args[0]);
+                    return 1;
+                }
                 Console.WriteLine("Listening on 127.0.0.1:" + args[0]);
                 var stop = new ManualResetEvent(false);
                 Console.CancelKeyPress += (s, e) => { e.Cancel = true; stop.Set(); };

@@ -638,6 +638,17 @@ namespace TortaTix.Wpf.ViewModels
 
         #region Methodes
         /// <summary>
+        /// The RegimesSupplementaires page is navigated to with the study (SyntheseViewModel,
+        /// PopUpGraphiqueDecrochagePouvoirDAchatViewModel): it shows the study's current hypothesis.
+        /// </summary>
+        public override void OnNavigateTo(TortaTix.Wpf.Navigation.NavigationEventArgs argument)
+        {
+            base.OnNavigateTo(argument);
+            if (argument?.Parameter is Etude etude)
+                Init(etude.HypotheseEnCours, etude);
+        }
+
+        /// <summary>
         /// Initialise l'affichage des régimes supplémentaires de l'hypothèse sélectionnée
         /// </summary>
         public void Init(Hypothese SelectedHypothese, Etude etude)

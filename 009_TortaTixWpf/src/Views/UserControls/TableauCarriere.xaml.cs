@@ -1,9 +1,9 @@
 /*
  * Career table of a study (TableauCarriereViewModel and its variants, given as DataContext): the
- * career years shown and edited in grilleCarriere, with the import, quick entry, points, export and
- * clear commands. As the career grid control of the first commit (ReleveDeCarriere) does, each
- * edited row and each added row goes to ValidateCommand, and any other change of the rows
- * revalidates the table.
+ * career years shown and edited in grilleCarriere, with the import, year, points, export and clear
+ * commands (each career tab adds its own above it, in BilanRetraite). As the career grid control
+ * of the first commit (ReleveDeCarriere) does, each edited row and each added row goes to
+ * ValidateCommand, and a removed row revalidates the table.
  */
 using System;
 using System.Collections.Specialized;
@@ -26,10 +26,13 @@ namespace TortaTix.Wpf.Views.UserControls
 
         /// <summary>
         /// An added row is validated with its quarters recomputed, { row, true, false, false };
-        /// a row with no regime yet waits for its edit. Any other change revalidates the table.
+        /// a row with no regime yet waits for its edit. A removed row revalidates the table. A
+        /// reset (new rows given, table cleared) is left to the view model, which totals it itself.
         /// </summary>
         private void Carriere_CollectionChanged(object sender, NotifyCollectionChangedEventArgs e)
         {
+            if (e.Action == NotifyCollectionChangedAction.Reset)
+                return;
             if (e.Action != NotifyCollectionChangedAction.Add)
             {
                 ViewModel?.ValidateCommand.Execute(null);

@@ -19,6 +19,16 @@ namespace TortaTix.Wpf.Views.UserControls
         }
 
         /// <summary>
+        /// A departure date chosen by the user (not the first one shown) updates the departure
+        /// year through IsStartDateChanged.
+        /// </summary>
+        private void DateDepart_SelectedDateChanged(object sender, SelectionChangedEventArgs e)
+        {
+            if (e.RemovedItems.Count > 0 && DataContext is HypothesesViewModel vm)
+                vm.IsStartDateChanged = true;
+        }
+
+        /// <summary>
         /// The income and the regime recompute the quarters; the quarters are marked as entered by
         /// hand.
         /// </summary>

@@ -639,7 +639,8 @@ namespace TortaTix.Wpf.ViewModels
         #region Methodes
         /// <summary>
         /// The RegimesSupplementaires page is navigated to with the study (SyntheseViewModel,
-        /// PopUpGraphiqueDecrochagePouvoirDAchatViewModel): it shows the study's current hypothesis.
+        /// PopUpGraphiqueDecrochagePouvoirDAchatViewModel), whose RegimesSupplementairesViewModel
+        /// hands the move on here: it shows the study's current hypothesis.
         /// </summary>
         public override void OnNavigateTo(TortaTix.Wpf.Navigation.NavigationEventArgs argument)
         {

@@ -115,6 +115,7 @@ namespace TortaTix.Wpf.ViewModels
             SimpleIoc.Default.Register<DemarrageViewModel>();
 
             SimpleIoc.Default.Register<PopUpDetailRegimesSupplementairesViewModel>();
+            SimpleIoc.Default.Register<RegimesSupplementairesViewModel>();
 
             SimpleIoc.Default.Register<GenerationDocumentViewModel>();
 
@@ -505,6 +506,8 @@ namespace TortaTix.Wpf.ViewModels
         /// Gets the PopUpDetailRegimesSupplementaires property.
         /// </summary>
         public static PopUpDetailRegimesSupplementairesViewModel PopUpDetailRegimesSupplementairesVM => SimpleIoc.Default.GetInstance<PopUpDetailRegimesSupplementairesViewModel>();
+
+        public static RegimesSupplementairesViewModel RegimesSupplementairesVM => SimpleIoc.Default.GetInstance<RegimesSupplementairesViewModel>();
 
         /// <summary>
         /// Gets the GenerationDocument property.

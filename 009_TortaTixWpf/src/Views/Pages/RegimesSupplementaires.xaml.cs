@@ -1,5 +1,6 @@
 /*
- * Supplementary schemes of the study, shown by PopUpDetailRegimesSupplementairesViewModel.
+ * Supplementary schemes page: the contracts of each type and the entry of one
+ * (RegimesSupplementairesViewModel), above them the study's schemes (PopUpDetailRegimesSupplementairesViewModel).
  */
 namespace TortaTix.Wpf.Views.Pages
 {

@@ -389,6 +389,31 @@ GO
 INSERT INTO ObjGraphiquesReponseListes (orl_codeObjGraphique, orl_codeScenario, orl_codeListe, orl_codeReponseListe) VALUES ('12', 'ECR5', 1, 2)
 GO
 
+-- The tool's results screen (8, SolEcranRapports), reached from its "Editions" object, with two checkable editions:
+-- the study report in Word and the study table in Excel (fiches of type 5, RapportDordabex; templates in Dordabex/Donnees/).
+INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
+VALUES ('RES5', 'Résultats', 1, 8, 0, '20240105 09:00:00', 'admin')
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_noteInterne, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('Dordabex5', '4', 'Résultats', 'Editions', '3', NULL, 0, 'RES5', 0, 'EDITIONS', 'SIM5', 0, 0, 0, 0)
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('RES5', '20', 'Rapport d''étude (Word)', 'Edition', 1, 0, 20, 40, 60, 400)
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('RES5', '21', 'Tableau d''étude (Excel)', 'Edition', 1, 0, 20, 110, 60, 400)
+GO
+INSERT INTO Fiches (fi_code, fi_type, fi_codeScenario, fi_nom, fi_fichierWord, fi_dateCreation, fi_utilCreation, fi_annulation, fi_planifiable)
+VALUES ('RAP5', 5, 'RES5', 'Rapport d''étude', 'Rapport_Dordabex5.docx', '20240105 09:00:00', 'admin', 0, 0)
+GO
+INSERT INTO Fiches (fi_code, fi_type, fi_codeScenario, fi_nom, fi_fichierWord, fi_dateCreation, fi_utilCreation, fi_annulation, fi_planifiable)
+VALUES ('TAB5', 5, 'RES5', 'Tableau d''étude', 'Tableau_Dordabex5.xlsx', '20240105 09:00:00', 'admin', 0, 0)
+GO
+INSERT INTO ObjGraphiqueFiches (of_codeObjetGraphique, of_codeFiche, of_typeFiche, of_codeScenario) VALUES ('20', 'RAP5', 5, 'RES5')
+GO
+INSERT INTO ObjGraphiqueFiches (of_codeObjetGraphique, of_codeFiche, of_typeFiche, of_codeScenario) VALUES ('21', 'TAB5', 5, 'RES5')
+GO
+
 INSERT INTO Questions (qu_code, qu_libelle, qu_annulation, qu_typeReponse, qu_reponseObligatoire, qu_codeListe, qu_visible, qu_famille, qu_codeWelvovo, qu_dateCreation, qu_utilCreation)
 VALUES ('101', 'Revenu annuel', 0, 4, 1, 0, 1, 'C', 'GEN_REVENU', '20240105 09:00:00', 'admin')
 GO

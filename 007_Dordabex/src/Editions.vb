@@ -744,33 +744,17 @@ Public Class Editions
                             Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSynthese1.UcGraphOptimum1.chartCtrl), "Courbe", "Courbe")
 
                         Case "OPTIMUM BONUS ENTREPRISE", "OPTIMUM BONUS DIRIGEANT"
-                            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSynthese1.UcGraphWPF_Histo1.chartCtrl), "Courbe", "Courbe")
+                            InsererGraphiqueHisto(Docword)
 
                         Case "ERE"
-                            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSynthese1.UcGraphWPF_Histo1.chartCtrl), "Courbe", "Courbe")
+                            InsererGraphiqueHisto(Docword)
 
                         Case Else
                             ' Studies whose note is not one of the named ones fall back to a chart
                             ' set chosen by CodeOutilEnCours. An unknown tool inserts no chart and
                             ' removes nothing.
                             If CodeOutilEnCours = "Dordabex1" Then
-                                ' Insertion du graphique 
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS1.chartCtrl), "Courbe", "Courbe")
-                                If FenetrePrincipale.UcSyntheseCS1.GraphiquePhase2 Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS2.chartCtrl), "Courbe_Phase2", "Courbe_Phase2")
-                                End If
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations1.chartCtrl), "CourbeIJ", "CourbeIJ")
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations2.chartCtrl), "CourbePI", "CourbePI")
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations3.chartCtrl), "CourbeDC", "CourbeDC")
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations9.chartCtrl), "CourbeDC2", "CourbeDC2")
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations4.chartCtrl), "CourbeRT", "CourbeRT")
-                                If FenetrePrincipale.UcSyntheseCS1.GraphiquePhase2 Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations5.chartCtrl), "CourbeIJ_Phase2", "CourbeIJ_Phase2")
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations6.chartCtrl), "CourbePI_Phase2", "CourbePI_Phase2")
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations7.chartCtrl), "CourbeDC_Phase2", "CourbeDC_Phase2")
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations10.chartCtrl), "CourbeDC2_Phase2", "CourbeDC2_Phase2")
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations8.chartCtrl), "CourbeRT_Phase2", "CourbeRT_Phase2")
-                                End If
+                                InsererGraphiquesCS(Docword)
                             ElseIf CodeOutilEnCours = "Dordabex2" Then
                                 ' Dordabex2 images are PNG files already saved in the temp folder,
                                 ' named <prefix><client code>_<n>.png. With client code C12 and n
@@ -812,76 +796,13 @@ Public Class Editions
                                     End If
                                 End If
 
-                                ' The pension chart is left out when either retirement age test is
-                                ' true for the calculator.
-                                If Not ZendaTro.Dordabex.FonctionsRetraite.EstOuSeraVieux(monCalculateur) AndAlso Not ZendaTro.Dordabex.FonctionsRetraite.EstTropJeune(monCalculateur) Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSynthesePensionsRetraite1.UcGraphPensionsRetraite1.ucGraphWPF_Histo_PR.chartCtrl), "CourbePensions", "CourbePensions")
-                                End If
+                                InsererGraphiquePensions(Docword)
 
                             ElseIf CodeOutilEnCours = "Dordabex7" AndAlso noteInterneEtude <> "STANDARD" Then
-                                ' For Dordabex7 studies other than STANDARD, the pension chart
-                                ' follows the same age rule as Dordabex2. Each retirement chart is
-                                ' then inserted only when its display flag is set.
-                                If Not ZendaTro.Dordabex.FonctionsRetraite.EstOuSeraVieux(monCalculateur) AndAlso Not ZendaTro.Dordabex.FonctionsRetraite.EstTropJeune(monCalculateur) Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSynthesePensionsRetraite1.UcGraphPensionsRetraite1.ucGraphWPF_Histo_PR.chartCtrl), "CourbePensions", "CourbePensions")
-                                End If
-
-                                ' Insertion du graphique 
-                                If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RV Then
-                                    ' The RV, RT, Dep and DC charts are each gated by their own
-                                    ' display flag.
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp1.chartCtrl), "CourbeRV", "CourbeRV")
-                                End If
-                                If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RT Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp2.chartCtrl), "CourbeRT", "CourbeRT")
-                                End If
-                                If FenetrePrincipale.ucSyntheseRetExp1.Affichage_Dep Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp3.chartCtrl), "CourbeDep", "CourbeDep")
-                                End If
-                                If FenetrePrincipale.ucSyntheseRetExp1.Affichage_DC Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp4.chartCtrl), "CourbeDC", "CourbeDC")
-                                End If
-
-                                ' Phase 2 uses the same chart controls as phase 1, written again
-                                ' into the _Phase2 bookmarks.
-                                If FenetrePrincipale.ucSyntheseRetExp1.GraphiquePhase2 Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSynthesePensionsRetraite1.UcGraphPensionsRetraite1.ucGraphWPF_Histo_PR.chartCtrl), "CourbePension_Phase2s", "CourbePensions_Phase2")
-
-                                    ' Insertion du graphique 
-                                    If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RV Then
-                                        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp1.chartCtrl), "CourbeRV_Phase2", "CourbeRV_Phase2")
-                                    End If
-                                    If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RT Then
-                                        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp2.chartCtrl), "CourbeRT_Phase2", "CourbeRT_Phase2")
-                                    End If
-                                    If FenetrePrincipale.ucSyntheseRetExp1.Affichage_Dep Then
-                                        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp3.chartCtrl), "CourbeDep_Phase2", "CourbeDep_Phase2")
-                                    End If
-                                    If FenetrePrincipale.ucSyntheseRetExp1.Affichage_DC Then
-                                        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp4.chartCtrl), "CourbeDC_Phase2", "CourbeDC_Phase2")
-                                    End If
-                                End If
+                                InsererGraphiquesRetExp(Docword)
 
                             ElseIf CodeOutilEnCours = "Dordabex8" Then
-                                ' Dordabex8 uses the overload whose third argument is a number: 100
-                                ' for every chart except the PD_RD pair, which gets 80.
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_IJ.chartCtrl), "CourbeIJ", 100)
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PI.chartCtrl), "CourbePI", 100)
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD.chartCtrl), "CourbePD_RD", 80)
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD2.chartCtrl), "CourbePD_RC", 100)
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD3.chartCtrl), "CourbePD_RE", 100)
-                                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.chartCtrl), "CourbeFG", 100)
-
-                                ' Phase 2 repeats the six charts into the _Phase2 bookmarks with
-                                ' the same numbers.
-                                If FenetrePrincipale.ucSyntheseGraphAP1.GraphiquePhase2 Then
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_IJ.chartCtrl), "CourbeIJ_Phase2", 100)
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PI.chartCtrl), "CourbePI_Phase2", 100)
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD.chartCtrl), "CourbePD_RD_Phase2", 80)
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD2.chartCtrl), "CourbePD_RC_Phase2", 100)
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD3.chartCtrl), "CourbePD_RE_Phase2", 100)
-                                    Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.chartCtrl), "CourbeFG_Phase2", 100)
-                                End If
+                                InsererGraphiquesAP(Docword)
 
                             End If
 
@@ -1040,6 +961,111 @@ Public Class Editions
         End Try
         Return False
     End Function
+
+    ' The WPF charts are read in their own methods: a method that names them cannot run where WPF is missing (Mono),
+    ' so the reports of the other tools are written there too.
+
+    ''' <summary>The histogram of the Optimum synthesis (WPF chart), for the Bonus and ERE studies.</summary>
+    Private Sub InsererGraphiqueHisto(ByVal Docword As GestionEditionsWord)
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSynthese1.UcGraphWPF_Histo1.chartCtrl), "Courbe", "Courbe")
+    End Sub
+
+    ''' <summary>The charts of the status choice synthesis (Dordabex1, WPF charts).</summary>
+    Private Sub InsererGraphiquesCS(ByVal Docword As GestionEditionsWord)
+        ' Insertion du graphique 
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS1.chartCtrl), "Courbe", "Courbe")
+        If FenetrePrincipale.UcSyntheseCS1.GraphiquePhase2 Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS2.chartCtrl), "Courbe_Phase2", "Courbe_Phase2")
+        End If
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations1.chartCtrl), "CourbeIJ", "CourbeIJ")
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations2.chartCtrl), "CourbePI", "CourbePI")
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations3.chartCtrl), "CourbeDC", "CourbeDC")
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations9.chartCtrl), "CourbeDC2", "CourbeDC2")
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations4.chartCtrl), "CourbeRT", "CourbeRT")
+        If FenetrePrincipale.UcSyntheseCS1.GraphiquePhase2 Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations5.chartCtrl), "CourbeIJ_Phase2", "CourbeIJ_Phase2")
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations6.chartCtrl), "CourbePI_Phase2", "CourbePI_Phase2")
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations7.chartCtrl), "CourbeDC_Phase2", "CourbeDC_Phase2")
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations10.chartCtrl), "CourbeDC2_Phase2", "CourbeDC2_Phase2")
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.UcSyntheseCS1.UcGraphCS_Prestations8.chartCtrl), "CourbeRT_Phase2", "CourbeRT_Phase2")
+        End If
+    End Sub
+
+    ''' <summary>The pension chart (WPF), for Dordabex2 and Dordabex7.</summary>
+    Private Sub InsererGraphiquePensions(ByVal Docword As GestionEditionsWord)
+        ' The pension chart is left out when either retirement age test is
+        ' true for the calculator.
+        If Not ZendaTro.Dordabex.FonctionsRetraite.EstOuSeraVieux(monCalculateur) AndAlso Not ZendaTro.Dordabex.FonctionsRetraite.EstTropJeune(monCalculateur) Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSynthesePensionsRetraite1.UcGraphPensionsRetraite1.ucGraphWPF_Histo_PR.chartCtrl), "CourbePensions", "CourbePensions")
+        End If
+    End Sub
+
+    ''' <summary>The pension and retirement charts of a Dordabex7 study (WPF charts).</summary>
+    Private Sub InsererGraphiquesRetExp(ByVal Docword As GestionEditionsWord)
+        ' For Dordabex7 studies other than STANDARD, the pension chart
+        ' follows the same age rule as Dordabex2. Each retirement chart is
+        ' then inserted only when its display flag is set.
+        InsererGraphiquePensions(Docword)
+
+        ' Insertion du graphique 
+        If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RV Then
+            ' The RV, RT, Dep and DC charts are each gated by their own
+            ' display flag.
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp1.chartCtrl), "CourbeRV", "CourbeRV")
+        End If
+        If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RT Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp2.chartCtrl), "CourbeRT", "CourbeRT")
+        End If
+        If FenetrePrincipale.ucSyntheseRetExp1.Affichage_Dep Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp3.chartCtrl), "CourbeDep", "CourbeDep")
+        End If
+        If FenetrePrincipale.ucSyntheseRetExp1.Affichage_DC Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp4.chartCtrl), "CourbeDC", "CourbeDC")
+        End If
+
+        ' Phase 2 uses the same chart controls as phase 1, written again
+        ' into the _Phase2 bookmarks.
+        If FenetrePrincipale.ucSyntheseRetExp1.GraphiquePhase2 Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSynthesePensionsRetraite1.UcGraphPensionsRetraite1.ucGraphWPF_Histo_PR.chartCtrl), "CourbePension_Phase2s", "CourbePensions_Phase2")
+
+            ' Insertion du graphique 
+            If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RV Then
+                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp1.chartCtrl), "CourbeRV_Phase2", "CourbeRV_Phase2")
+            End If
+            If FenetrePrincipale.ucSyntheseRetExp1.Affichage_RT Then
+                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp2.chartCtrl), "CourbeRT_Phase2", "CourbeRT_Phase2")
+            End If
+            If FenetrePrincipale.ucSyntheseRetExp1.Affichage_Dep Then
+                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp3.chartCtrl), "CourbeDep_Phase2", "CourbeDep_Phase2")
+            End If
+            If FenetrePrincipale.ucSyntheseRetExp1.Affichage_DC Then
+                Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseRetExp1.ucGraphWPF_RetExp4.chartCtrl), "CourbeDC_Phase2", "CourbeDC_Phase2")
+            End If
+        End If
+    End Sub
+
+    ''' <summary>The protection audit charts of Dordabex8 (WPF charts).</summary>
+    Private Sub InsererGraphiquesAP(ByVal Docword As GestionEditionsWord)
+        ' Dordabex8 uses the overload whose third argument is a number: 100
+        ' for every chart except the PD_RD pair, which gets 80.
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_IJ.chartCtrl), "CourbeIJ", 100)
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PI.chartCtrl), "CourbePI", 100)
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD.chartCtrl), "CourbePD_RD", 80)
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD2.chartCtrl), "CourbePD_RC", 100)
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD3.chartCtrl), "CourbePD_RE", 100)
+        Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.chartCtrl), "CourbeFG", 100)
+
+        ' Phase 2 repeats the six charts into the _Phase2 bookmarks with
+        ' the same numbers.
+        If FenetrePrincipale.ucSyntheseGraphAP1.GraphiquePhase2 Then
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_IJ.chartCtrl), "CourbeIJ_Phase2", 100)
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PI.chartCtrl), "CourbePI_Phase2", 100)
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD.chartCtrl), "CourbePD_RD_Phase2", 80)
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD2.chartCtrl), "CourbePD_RC_Phase2", 100)
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_PD3.chartCtrl), "CourbePD_RE_Phase2", 100)
+            Docword.InsererImage(ObtenirImageGraphique(FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.chartCtrl), "CourbeFG_Phase2", 100)
+        End If
+    End Sub
 
     ''' <summary>
     ''' Inserts a logo between LogoDebut and LogoFin at 256 by 80, read from PathUserData\Images. A

@@ -52,8 +52,8 @@ Public Class ucEdition
     End Function
 
     ''' <summary>
-    ''' Generates each report fiche of the object into the temporary folder; with "Impression"
-    ''' the generated file is sent to the printer.
+    ''' Generates each report fiche of the object into the temporary folder (an Excel report from
+    ''' a copy of its template); with "Impression" the generated file is sent to the printer.
     ''' </summary>
     Public Function LanceFusion(ByVal modeSortie As String, ByVal etudeCouranteFusion As Etude) As Boolean
         If sonobjet Is Nothing OrElse sonobjet.ListeFiches Is Nothing Then Return False
@@ -61,6 +61,11 @@ Public Class ucEdition
         Dim chemin As String = DorvoTor.PathRepertoireTemp
         For Each f As Fiche In sonobjet.ListeFiches
             Dim nomFichier As String = f.Code & "_" & Now.ToString("yyyyMMddHHmmss") & IO.Path.GetExtension(f.FichierWord)
+            ' The Excel generator fills the workbook found at the output path: the template goes there first.
+            Dim modele As String = DorvoTor.PathApplicationData & "Dordabex\Donnees\" & f.FichierWord
+            If {".XLS", ".XLSX"}.Contains(IO.Path.GetExtension(f.FichierWord).ToUpper()) AndAlso IO.File.Exists(modele) Then
+                IO.File.Copy(modele, chemin & nomFichier, True)
+            End If
             Dim edition As New Editions(chemin, nomFichier, lblInfo, pbEdition, f, ucRapports.eTypeRapports.editions,
                                         Communs.FenetrePrincipale.UcRapports1.TabTexteConclusion, Communs.FenetrePrincipale.UcRapports1.TypeProductivite,
                                         Nothing, Editions.ETypeRapport.Rapport, etudeCouranteFusion)

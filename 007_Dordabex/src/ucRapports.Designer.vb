@@ -14,7 +14,7 @@ Partial Class ucRapports
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.panelRapports = New System.Windows.Forms.Panel()
+        Me.panelRapports = New Dordabex.ucQuestions()
         Me.SuspendLayout()
         '
         'panelRapports
@@ -35,5 +35,5 @@ Partial Class ucRapports
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents panelRapports As System.Windows.Forms.Panel
+    Friend WithEvents panelRapports As Dordabex.ucQuestions
 End Class

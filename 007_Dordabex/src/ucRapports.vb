@@ -3,7 +3,9 @@ Imports ZendaTro
 ''' <summary>
 ''' Report screen of the tool: lists the reports of the tool's "Editions" objects, one check box
 ''' each, and sorts their fiches into reports, sub-reports, tables (the synthesis tables apart)
-''' and the entered-data report, which Editions reads when it builds a document.
+''' and the entered-data report, which Editions reads when it builds a document. panelRapports is
+''' the question host that the RES_ menu fills with the results screen: the preview and print
+''' buttons of that host generate its ticked editions (ucEdition.LanceFusion).
 ''' </summary>
 Public Class ucRapports
 
@@ -41,11 +43,12 @@ Public Class ucRapports
     End Function
 
     ''' <summary>
-    ''' Rebuilds the lists; with avecCases each report gets a check box (checked) in panelRapports.
+    ''' Rebuilds the lists; with avecCases each report gets a new check box (checked) in
+    ''' panelRapports, which the caller has emptied. Without, the host and the boxes stay as they
+    ''' are: the results screen may be on it, and the boxes keep the choices made.
     ''' </summary>
     Public Sub creelisteRapports(ByVal avecCases As Boolean)
-        panelRapports.Controls.Clear()
-        _cases.Clear()
+        If avecCases Then _cases.Clear()
         _sousRapports.Clear()
         _tableaux.Clear()
         _tableauxSynthese.Clear()

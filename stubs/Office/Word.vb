@@ -1,10 +1,13 @@
 ' Stand-in for Microsoft Word, the host program reached by CreateObject("Word.Application") or
 ' New Word.Application. It keeps the text, bookmarks, shapes and links it is given; SaveAs writes
-' the document to a file (an XML form of text and bookmarks that Documents.Open/Add reads back).
+' the document as .docx (text, bookmarks, header, footer, links) through DocumentFormat.OpenXml, and
+' Documents.Open/Add read a .docx back.
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
-Imports System.Xml.Linq
+Imports DocumentFormat.OpenXml.Packaging
+Imports X = DocumentFormat.OpenXml
+Imports W = DocumentFormat.OpenXml.Wordprocessing
 
 Namespace Microsoft.Office.Interop.Word
 
@@ -961,7 +964,7 @@ Namespace Microsoft.Office.Interop.Word
             ProtectionType = WdProtectionType.wdNoProtection
         End Sub
 
-        ''' <summary>Writes the document: text and bookmarks as XML, or plain text for text, HTML and PDF outputs.</summary>
+        ''' <summary>Writes the document: .docx, or plain text for text, HTML and PDF outputs.</summary>
         Public Sub SaveAs(Optional FileName As Object = Nothing, Optional FileFormat As Object = Nothing, Optional LockComments As Object = Nothing, Optional Password As Object = Nothing, Optional AddToRecentFiles As Object = Nothing, Optional WritePassword As Object = Nothing, Optional ReadOnlyRecommended As Object = Nothing, Optional EmbedTrueTypeFonts As Object = Nothing, Optional SaveNativePictureFormat As Object = Nothing, Optional SaveFormsData As Object = Nothing, Optional SaveAsAOCELetter As Object = Nothing)
             Dim nom As String = If(FileName Is Nothing OrElse TypeOf FileName Is System.Reflection.Missing, FullName, CStr(FileName))
             Dim format As Integer = WdSaveFormat.wdFormatDocument
@@ -984,49 +987,134 @@ Namespace Microsoft.Office.Interop.Word
             SaveAs(FullName)
         End Sub
 
+        ''' <summary>Writes the document as .docx: each story's text in paragraphs with its bookmarks, the header and
+        ''' footer in their parts, the links in a last paragraph.</summary>
         Private Sub Enregistrer(nom As String)
-            Dim racine As New XElement("document", New XElement("texte", Corps.Texte.ToString()))
-            For Each b As Bookmark In ListeSignets.Where(Function(s) s.Story Is Corps)
-                racine.Add(New XElement("signet", New XAttribute("nom", b.Name), New XAttribute("debut", b.PosDebut), New XAttribute("fin", b.PosFin)))
-            Next
-            For Each h As Hyperlink In Hyperlinks.Liste
-                racine.Add(New XElement("lien", New XAttribute("adresse", If(h.Address, "")), New XAttribute("texte", If(h.TextToDisplay, ""))))
-            Next
-            For Each s As Section In Sections.Liste
-                For Each h As HeaderFooter In s.Headers.Elements.Concat(s.Footers.Elements)
-                    racine.Add(New XElement(If(h.IsHeader, "entete", "pied"), h.Story.Texte.ToString()))
+            Using paquet As WordprocessingDocument = WordprocessingDocument.Create(nom, X.WordprocessingDocumentType.Document)
+                Dim principal As MainDocumentPart = paquet.AddMainDocumentPart()
+                Dim corpsXml As New W.Body()
+                EcrireStory(Corps, corpsXml)
+                Dim liens As New W.Paragraph()
+                For Each h As Hyperlink In Hyperlinks.Liste
+                    Dim id As String = principal.AddHyperlinkRelationship(New Uri(If(h.Address, ""), UriKind.RelativeOrAbsolute), True).Id
+                    liens.Append(New W.Hyperlink(New W.Run(New W.Text(If(h.TextToDisplay, "")) With {.Space = X.SpaceProcessingModeValues.Preserve})) With {.Id = id})
                 Next
-            Next
-            ' Paragraph marks (CR) are kept as character references so that reading gives them back.
-            Using ecrivain As Xml.XmlWriter = Xml.XmlWriter.Create(nom, New Xml.XmlWriterSettings With {.Indent = True, .NewLineHandling = Xml.NewLineHandling.Entitize})
-                racine.Save(ecrivain)
+                If liens.HasChildren Then corpsXml.Append(liens)
+                Dim section As New W.SectionProperties()
+                For Each s As Section In Sections.Liste
+                    For Each h As HeaderFooter In s.Headers.Elements.Concat(s.Footers.Elements)
+                        If h.IsHeader Then
+                            Dim partie As HeaderPart = principal.AddNewPart(Of HeaderPart)()
+                            partie.Header = New W.Header()
+                            EcrireStory(h.Story, partie.Header)
+                            section.Append(New W.HeaderReference With {.Type = W.HeaderFooterValues.Default, .Id = principal.GetIdOfPart(partie)})
+                        Else
+                            Dim partie As FooterPart = principal.AddNewPart(Of FooterPart)()
+                            partie.Footer = New W.Footer()
+                            EcrireStory(h.Story, partie.Footer)
+                            section.Append(New W.FooterReference With {.Type = W.HeaderFooterValues.Default, .Id = principal.GetIdOfPart(partie)})
+                        End If
+                    Next
+                Next
+                corpsXml.Append(section)
+                principal.Document = New W.Document(corpsXml)
             End Using
         End Sub
 
-        ''' <summary>Reads a file written by SaveAs; any other file is taken as plain text.</summary>
+        ''' <summary>One paragraph per CR; tabs, page and line breaks as Word writes them; bookmarks where they start and end.</summary>
+        Private Sub EcrireStory(story As Story, cible As X.OpenXmlCompositeElement)
+            Dim texte As String = story.Texte.ToString()
+            Dim signets As List(Of Bookmark) = ListeSignets.Where(Function(b) b.Story Is story).ToList()
+            Dim paragraphe As New W.Paragraph()
+            cible.Append(paragraphe)
+            Dim enCours As New StringBuilder()
+            Dim vider As Action = Sub()
+                                      If enCours.Length = 0 Then Return
+                                      paragraphe.Append(New W.Run(New W.Text(enCours.ToString()) With {.Space = X.SpaceProcessingModeValues.Preserve}))
+                                      enCours.Clear()
+                                  End Sub
+            For i As Integer = 0 To texte.Length
+                For Each b As Bookmark In signets.Where(Function(x) x.PosDebut = i)
+                    vider()
+                    paragraphe.Append(New W.BookmarkStart With {.Id = ListeSignets.IndexOf(b).ToString(), .Name = b.Name})
+                Next
+                For Each b As Bookmark In signets.Where(Function(x) x.PosFin = i)
+                    vider()
+                    paragraphe.Append(New W.BookmarkEnd With {.Id = ListeSignets.IndexOf(b).ToString()})
+                Next
+                If i = texte.Length Then Exit For
+                Dim c As Char = texte(i)
+                If c >= " "c Then
+                    enCours.Append(c)
+                    Continue For
+                End If
+                vider()
+                Select Case c
+                    Case ControlChars.Cr
+                        paragraphe = New W.Paragraph()
+                        cible.Append(paragraphe)
+                    Case ControlChars.Tab
+                        paragraphe.Append(New W.Run(New W.TabChar()))
+                    Case ChrW(12)
+                        paragraphe.Append(New W.Run(New W.Break With {.Type = W.BreakValues.Page}))
+                    Case ChrW(11), ControlChars.Lf
+                        paragraphe.Append(New W.Run(New W.Break()))
+                End Select
+            Next
+            vider()
+        End Sub
+
+        ''' <summary>Reads a .docx (a template or a file written by SaveAs); any other file is taken as plain text.</summary>
         Friend Sub Charger(nom As String)
-            Dim contenu As String = File.ReadAllText(nom)
-            Dim racine As XElement = Nothing
+            Dim paquet As WordprocessingDocument
             Try
-                racine = XElement.Parse(contenu, LoadOptions.PreserveWhitespace)
+                paquet = WordprocessingDocument.Open(nom, False)
             Catch ex As Exception
-            End Try
-            If racine Is Nothing OrElse racine.Name <> "document" Then
-                Corps.Texte.Append(contenu.Replace(vbCrLf, vbCr))
+                Corps.Texte.Append(File.ReadAllText(nom).Replace(vbCrLf, vbCr))
                 Return
-            End If
-            Corps.Texte.Append(racine.Element("texte").Value)
-            For Each e As XElement In racine.Elements("signet")
-                ListeSignets.Add(New Bookmark(e.@nom, Corps, CInt(e.@debut), CInt(e.@fin)))
-            Next
-            For Each e As XElement In racine.Elements("lien")
-                Hyperlinks.Liste.Add(New Hyperlink With {.Address = e.@adresse, .TextToDisplay = e.@texte})
-            Next
-            For Each e As XElement In racine.Elements("entete")
-                Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story.Texte.Append(e.Value)
-            Next
-            For Each e As XElement In racine.Elements("pied")
-                Sections(1).Footers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story.Texte.Append(e.Value)
+            End Try
+            Using paquet
+                Dim principal As MainDocumentPart = paquet.MainDocumentPart
+                LireStory(principal.Document.Body, Corps)
+                For Each lien As W.Hyperlink In principal.Document.Body.Descendants(Of W.Hyperlink)()
+                    Dim relation As HyperlinkRelationship = principal.HyperlinkRelationships.FirstOrDefault(Function(r) r.Id = lien.Id?.Value)
+                    Hyperlinks.Liste.Add(New Hyperlink With {.Address = If(relation Is Nothing, lien.Anchor?.Value, relation.Uri.OriginalString), .TextToDisplay = lien.InnerText})
+                Next
+                For Each ref As W.HeaderReference In principal.Document.Body.Descendants(Of W.HeaderReference)().Where(Function(r) r.Type Is Nothing OrElse r.Type.Value = W.HeaderFooterValues.Default)
+                    LireStory(CType(principal.GetPartById(ref.Id.Value), HeaderPart).Header, Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story)
+                Next
+                For Each ref As W.FooterReference In principal.Document.Body.Descendants(Of W.FooterReference)().Where(Function(r) r.Type Is Nothing OrElse r.Type.Value = W.HeaderFooterValues.Default)
+                    LireStory(CType(principal.GetPartById(ref.Id.Value), FooterPart).Footer, Sections(1).Footers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Story)
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>The text of the paragraphs (links apart), joined by CR, and the bookmarks at their places in it.</summary>
+        Private Sub LireStory(source As X.OpenXmlElement, story As Story)
+            Dim noms As New Dictionary(Of String, String)
+            Dim debuts As New Dictionary(Of String, Integer)
+            Dim premier As Boolean = True
+            For Each e As X.OpenXmlElement In source.Descendants()
+                If TypeOf e Is W.Paragraph Then
+                    If Not premier Then story.Texte.Append(vbCr)
+                    premier = False
+                ElseIf TypeOf e Is W.BookmarkStart Then
+                    Dim debut As W.BookmarkStart = CType(e, W.BookmarkStart)
+                    noms(debut.Id.Value) = debut.Name.Value
+                    debuts(debut.Id.Value) = story.Texte.Length
+                ElseIf TypeOf e Is W.BookmarkEnd AndAlso noms.ContainsKey(CType(e, W.BookmarkEnd).Id.Value) Then
+                    Dim id As String = CType(e, W.BookmarkEnd).Id.Value
+                    ListeSignets.Add(New Bookmark(noms(id), story, debuts(id), story.Texte.Length))
+                ElseIf e.Ancestors(Of W.Hyperlink)().Any() Then
+                    Continue For
+                ElseIf TypeOf e Is W.Text Then
+                    story.Texte.Append(CType(e, W.Text).Text)
+                ElseIf TypeOf e Is W.TabChar Then
+                    story.Texte.Append(vbTab)
+                ElseIf TypeOf e Is W.Break Then
+                    Dim saut As W.Break = CType(e, W.Break)
+                    story.Texte.Append(If(saut.Type IsNot Nothing AndAlso saut.Type.Value = W.BreakValues.Page, ChrW(12), ChrW(11)))
+                End If
             Next
         End Sub
 

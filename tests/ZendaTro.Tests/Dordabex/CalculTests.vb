@@ -16,7 +16,7 @@ Namespace DordabexTests
             _dx = dx
         End Sub
 
-        Private Shared Sub Repondre(ByVal code As Integer, ByVal valeur As String)
+        Friend Shared Sub Repondre(ByVal code As Integer, ByVal valeur As String)
             Commun.monCalculateur.ReponsesAuxQuestions(code) = New ZendaTro.Reponse(code.ToString(), "0", -2, valeur, "", Now)
         End Sub
 

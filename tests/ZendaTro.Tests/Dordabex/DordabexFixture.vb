@@ -9,7 +9,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' Starts the SQL Server stand-in on new copies of the client and reference databases (the scripts
+    ''' Registers the Office stand-in as installed, starts the SQL Server stand-in on new copies of the client and reference databases (the scripts
     ''' of 004_ZendaTro/sql), writes Dordabex's Parametres.xml pointing at it in a new folder, points Dordabex's PathParametres
     ''' setting at its folder and runs Dordabex's own start for tool Dordabex5 and user "conseil":
     ''' InitDordabex, MiseAJourBaseClient, the user lookup and ChargeLogicielV2.
@@ -27,6 +27,8 @@ Namespace DordabexTests
         Private ReadOnly _serveur As Process
 
         Public Sub New()
+            ' The Office install step of the README's start: Word, Excel and PowerPoint registered as installed.
+            Microsoft.Office.Interop.Installation.Main()
             Dossier = ServeurSql.NouveauDossier("dordabex-")
             ' Dordabex's own Parametres.xml: PathApplicationData stays empty, since InitDordabex puts it in
             ' front of the server name.

@@ -1,0 +1,81 @@
+Imports System.IO
+Imports Xunit
+Imports Programme = Dordabex
+Imports Commun = Dordabex.Communs.Communs
+
+Namespace DordabexTests
+
+    ''' <summary>
+    ''' The reports (J9): the results screen that the RES_ menu builds into the report host, whose preview button
+    ''' generates the ticked editions of a computed Dordabex5 study: a Word report and an Excel table.
+    ''' </summary>
+    <Collection("Dordabex")>
+    Public Class EditionsTests
+
+        Private ReadOnly _dx As DordabexFixture
+
+        Public Sub New(dx As DordabexFixture)
+            _dx = dx
+        End Sub
+
+        <Fact>
+        Public Sub Apercu_EcritLeRapportWordEtLeTableauExcelDeLEtude()
+            Dim client As New ZendaTro.Client() With {.Nom = "Marchand", .Prenom = "Lucie", .DateCreation = Now, .DateModification = Now}
+            Assert.True(client.Insert() >= 0)
+            Commun.ClientEnCours = client
+            ' As the client search does when the adviser opens it.
+            ZendaTro.DorvoTor.ProfilCourant = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.UtilisateurCourant.RoleParDefaut)
+            Commun.EtudeCourante = New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", False, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, "Etude")
+            Assert.Equal(1, Commun.EtudeCourante.Insert())
+            Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
+            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
+            ' The study computed (J7) from its answers.
+            CalculTests.Repondre(101, "40000")
+            CalculTests.Repondre(104, "9000")
+            CalculTests.Repondre(102, "45")
+            Using calcul As New Programme.ucCalcul()
+                Assert.True(calcul.LancerLesCalculsDesRubriques())
+            End Using
+            ' The data folder holds Dordabex\Donnees\ (the templates): the repository, as when Dordabex starts from it.
+            ZendaTro.DorvoTor.PathApplicationData = ZendaTro.Tests.Database.ServeurSql.Racine() & Path.DirectorySeparatorChar
+            ZendaTro.DorvoTor.PathUserData = _dx.Dossier & Path.DirectorySeparatorChar
+            Dim debut As Date = Now.AddSeconds(-1)
+
+            ' The main window cannot be built under Mono (its synthesis holds WPF charts): the report host that it
+            ' holds as UcRapports1 is given to an empty one, which is all the editions read from it.
+            Commun.FenetrePrincipale = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Programme.frmPrincipale)), Programme.frmPrincipale)
+            Using f As New Form(), rapports As New Programme.ucRapports(), fermeture As New Timer With {.Interval = 500}
+                GetType(Programme.frmPrincipale).GetProperty("UcRapports1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Commun.FenetrePrincipale, rapports)
+                f.Controls.Add(rapports)
+                f.Show()
+                ' What the RES_ menu does, then the user ticks both editions and clicks the preview button.
+                Dim ecran As Programme.ucQuestions = CType(rapports.Controls.Find("panelRapports", True)(0), Programme.ucQuestions)
+                Commun.Lecteur.LireScenario("RES5", ecran, False)
+                Dim editions As List(Of Programme.ucEdition) = ecran.Controls.OfType(Of Programme.ucEdition)().ToList()
+                Assert.Equal(2, editions.Count)
+                For Each edition As Programme.ucEdition In editions
+                    CType(edition.Controls.Find("chkEdition", True)(0), CheckBox).Checked = True
+                Next
+                ' A generation error ends on a message box: it is closed, and the report is then missing.
+                AddHandler fermeture.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(m) m.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(m) m.Close())
+                fermeture.Start()
+                ecran.AfficherEditions(Nothing, EventArgs.Empty)
+            End Using
+
+            Dim ecrit As Func(Of String, String) = Function(motif) Directory.GetFiles(ZendaTro.DorvoTor.PathRepertoireTemp, motif).Single(Function(fichier) File.GetLastWriteTime(fichier) >= debut)
+            ' The Word report: the client's bookmarks and the computed total (revenue 40000 + savings 9000).
+            Using doc As DocumentFormat.OpenXml.Packaging.WordprocessingDocument = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(ecrit("RAP5_*.docx"), False)
+                Dim texte As String = doc.MainDocumentPart.Document.Body.InnerText
+                Assert.Contains("Lucie Marchand", texte)
+                Assert.Matches("Revenu et épargne : +49 000 €", texte)
+            End Using
+            ' The Excel table: its cells name an answer and a rubrique, replaced by their values.
+            Using classeur As New ClosedXML.Excel.XLWorkbook(ecrit("TAB5_*.xlsx"))
+                Dim feuille As ClosedXML.Excel.IXLWorksheet = classeur.Worksheet(1)
+                Assert.Equal("49 000", feuille.Cell("B3").GetString().Trim())
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1096,6 +1096,8 @@ Namespace Microsoft.Office.Interop.Word
             Dim premier As Boolean = True
             For Each e As X.OpenXmlElement In source.Descendants()
                 If TypeOf e Is W.Paragraph Then
+                    ' The paragraph of links that SaveAs adds holds no text of the story.
+                    If e.HasChildren AndAlso e.ChildElements.All(Function(c) TypeOf c Is W.Hyperlink) Then Continue For
                     If Not premier Then story.Texte.Append(vbCr)
                     premier = False
                 ElseIf TypeOf e Is W.BookmarkStart Then

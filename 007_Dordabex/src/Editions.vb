@@ -635,9 +635,10 @@ Public Class Editions
                         If Regimes.DonneeAffichageReleveCarriere IsNot Nothing AndAlso Regimes.DonneeAffichageReleveCarriere.valeurNumerique = 1 Then
 
 
-                            ' Looks up calculated statements for this client, regime and study.
+                            ' Looks up calculated statements for this client, regime and study;
+                            ' the -1 and Nothing arguments leave the other criteria open.
                             Dim relevesExistent As DataSet = ReleveCarriere.SelectRelevesCarrieres(ClientEnCours.Code, Regimes.Code, _
-                                         numEtude:=EtudeCourante.Numero, monTypeCarriere:=ReleveCarriere.eTypeCarriere.CarriereFuture)
+                                         numEtude:=EtudeCourante.Numero, monTypeCarriere:=ReleveCarriere.eTypeCarriere.LesDeux)
 
                             ' An image is inserted only when stored statements exist, a bitmap was
                             ' captured for the regime, and the caller's list holds a numeric true

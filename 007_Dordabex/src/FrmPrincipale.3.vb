@@ -1,9 +1,11 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.Welvovo
 Imports ZendaTro.Welvovo.Utils
 Imports Dordabex.Communs
+Imports Dordabex.Diagnostic
+Imports Dordabex.Utilitaires
 Imports ZendaTro.Dordabex
+Imports Dordabex.SynthesePrevo
 Imports Infragistics.Win.UltraWinTree
 Imports System.Windows.Forms.TreeListView
 Imports Infragistics.Win
@@ -437,7 +439,7 @@ Partial Public Class frmPrincipale
                 pbOptimisation.Name = pbChoixScenario.Name
                 pbOptimisation.Image = pbChoixScenario.Image
                 pbOptimisation.Size = pbChoixScenario.Size
-                pbOptimisation.Location = New Point(0, y + 2)
+                pbOptimisation.Location = New System.Drawing.Point(0, y + 2)
                 pnlEcrans.Controls.Add(pbOptimisation)
 
                 'Label de Choix de menu optimisation
@@ -453,7 +455,7 @@ Partial Public Class frmPrincipale
                 _label.Text = "Optimisations"
                 ' Unlike AjoutMenu, this tag has no study number: "name-count".
                 _label.Tag = "lblChoixOptimisation-Optimisations" & "-" & _listeEcrans.Count
-                _label.Location = New Point(lblChoixScenario.Location.X, y + 2)
+                _label.Location = New System.Drawing.Point(lblChoixScenario.Location.X, y + 2)
                 pnlEcrans.Controls.Add(_label)
                 _label.Cursor = Cursors.Hand
                 RemoveHandler _label.Click, AddressOf Menu_Click
@@ -516,9 +518,9 @@ Partial Public Class frmPrincipale
         lblQuitter.BackColor = CouleurOutil
 
         lblQuitter.Tag = "lblQuitter" & "-" & "Quitter" & "-" & (nbMenu + 5).ToString
-        lblQuitter.Location = New Point(15, y)
+        lblQuitter.Location = New System.Drawing.Point(15, y)
 
-        pbQuitter.Location = New Point(0, y)
+        pbQuitter.Location = New System.Drawing.Point(0, y)
         pnlEcrans.Height = y + 22
         pnlEcrans.Controls.Add(lblQuitter)
         pnlEcrans.Controls.Add(pbQuitter)
@@ -566,13 +568,13 @@ Partial Public Class frmPrincipale
         Select Case MenuNiveau
             Case 1
                 Label.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-                Label.Location = New Point(15, y)
+                Label.Location = New System.Drawing.Point(15, y)
             Case 2
                 Label.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-                Label.Location = New Point(22, y)
+                Label.Location = New System.Drawing.Point(22, y)
             Case 3
                 Label.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-                Label.Location = New Point(42, y)
+                Label.Location = New System.Drawing.Point(42, y)
         End Select
 
         Label.ForeColor = Color.White

@@ -1,10 +1,12 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
+Imports Dordabex.Welvovo.Core.Reporting
+Imports Dordabex.Outils.Onglets
 Imports System.Data.SqlClient
 Imports System.Windows.Forms.Integration
 Imports Welvovo.Shared.Utils.RIS
+Imports Dordabex.Outils
 
 Partial Public Class frmPrincipale
     Inherits System.Windows.Forms.Form
@@ -227,7 +229,7 @@ Partial Public Class frmPrincipale
             ' 1000-pixel form and a 300-pixel panel place it at x = 350.
             If monCalculateur.ChargementEnCours Then
                 Me.bsuivant.Enabled = False
-                Me.pnlFinChargement.Location = New Point(CInt((Me.Width - Me.pnlFinChargement.Width) / 2), CInt((Me.Height - Me.pnlFinChargement.Height) / 2))
+                Me.pnlFinChargement.Location = New System.Drawing.Point(CInt((Me.Width - Me.pnlFinChargement.Width) / 2), CInt((Me.Height - Me.pnlFinChargement.Height) / 2))
                 Me.pnlFinChargement.Visible = True
                 Me.pnlFinChargement.BringToFront()
                 While monCalculateur.ChargementEnCours

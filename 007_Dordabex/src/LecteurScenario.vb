@@ -1,5 +1,4 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.Dordabex
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
@@ -90,7 +89,7 @@ Public Class LecteurScenario
         ' displayable. A later displayable edition takes the first queued position and queues its
         ' own, so visible editions slide into the gaps in order. It stays Nothing until the first
         ' hidden edition is met, and is set back to Nothing once an info label has used it.
-        Dim listepointsEditionsCoches As List(Of Point) = Nothing
+        Dim listepointsEditionsCoches As List(Of System.Drawing.Point) = Nothing
         Try
 
 
@@ -325,7 +324,7 @@ Public Class LecteurScenario
                             End If
 
                             estenboite.Name = "REP_" + objetg.CodeQuestion
-                            estenboite.Location = New Point(objetg.location.X, objetg.location.Y)
+                            estenboite.Location = New System.Drawing.Point(objetg.location.X, objetg.location.Y)
                             ' The tab order is Y times 2000 plus X, so tabbing goes top to bottom
                             ' and left to right within a row while X stays below 2000. Example: a
                             ' control at (120, 40) gets 80120 and one at (30, 41) gets 82030, so
@@ -389,7 +388,7 @@ Public Class LecteurScenario
                             End If
 
                             estenboite.Name = "REP_" + objetg.CodeQuestion
-                            estenboite.Location = New Point(objetg.location.X, objetg.location.Y + 1)
+                            estenboite.Location = New System.Drawing.Point(objetg.location.X, objetg.location.Y + 1)
                             estenboite.TabIndex = (estenboite.Location.Y * 2000) + estenboite.Location.X
 
                             Try
@@ -462,7 +461,7 @@ Public Class LecteurScenario
 
                                 ' The field sits 15 pixels right of the stored position, lining up
                                 ' with the label's extra 15 pixels of width.
-                                laDate.Location = New Point(objetg.location.X + 15, objetg.location.Y)
+                                laDate.Location = New System.Drawing.Point(objetg.location.X + 15, objetg.location.Y)
                                 laDate.TabIndex = (laDate.Location.Y * 2000) + laDate.Location.X
 
                                 Try
@@ -505,7 +504,7 @@ Public Class LecteurScenario
 
                                 lacase.Name = "REP_" + objetg.CodeQuestion
 
-                                lacase.Location = New Point(objetg.location.X + 15, objetg.location.Y)
+                                lacase.Location = New System.Drawing.Point(objetg.location.X + 15, objetg.location.Y)
                                 lacase.TabIndex = (lacase.Location.Y * 2000) + lacase.Location.X
 
                                 Try
@@ -530,7 +529,7 @@ Public Class LecteurScenario
                             menu.SelectedIndex = -1
                             menu.Name = "REP_" + objetg.CodeQuestion
 
-                            menu.Location = New Point(objetg.location.X + 15, objetg.location.Y)
+                            menu.Location = New System.Drawing.Point(objetg.location.X + 15, objetg.location.Y)
                             menu.TabIndex = (menu.Location.Y * 2000) + menu.Location.X
                             If Not String.IsNullOrEmpty(reponse) Then
                                 menu.AncienneReponse = reponse
@@ -586,7 +585,7 @@ Public Class LecteurScenario
                                 listepointsEditionsCoches.RemoveAt(0)
                                 listepointsEditionsCoches.Add(New Drawing.Point(objetg.location.X, objetg.location.Y - pasduplus))
                             Else
-                                edit.Location = New Point(objetg.location.X, objetg.location.Y - pasduplus)
+                                edit.Location = New System.Drawing.Point(objetg.location.X, objetg.location.Y - pasduplus)
                             End If
 
                             ' TypeInfo doubles as the checkable flag. Any checkable edition turns
@@ -876,7 +875,7 @@ Public Class LecteurScenario
                                                                                       Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
                                                                                       Nothing, Nothing, Nothing, Nothing, Nothing, Nothing),
                                                                           0, "Option1", 0, "Option2", 0, "Option3", 0, valeurOption1, valeurOption2, Ecran)
-                                laCarrierepassee.Location = New Point(objetg.x, objetg.y)
+                                laCarrierepassee.Location = New System.Drawing.Point(objetg.x, objetg.y)
                                 laCarrierepassee.Initialiser(Nothing, Nothing)
 
                             End If
@@ -996,7 +995,7 @@ Public Class LecteurScenario
 
                                 End If
 
-                                libelle.Location = New Point(objetg.location.X, objetg.location.Y - pasduplus)
+                                libelle.Location = New System.Drawing.Point(objetg.location.X, objetg.location.Y - pasduplus)
                                 EcranCourantComporteReleveCarriere = False
                                 listepointsEditionsCoches = Nothing
 
@@ -2875,27 +2874,27 @@ Public Class LecteurScenario
                 Return My.Resources.bt_editions_taux
             Case Fiche.eTypeIcone.bt_editions_veto
                 Return My.Resources.bt_editions_veto
-            Case Fiche.eTypeIcone.bt_editions_calc
+            Case Fiche.eTypeIcone.old_Calculatrice
                 Return My.Resources.bt_editions_calc
-            Case Fiche.eTypeIcone.bt_editions_office_excel
+            Case Fiche.eTypeIcone.old_Tableau_XL
                 Return My.Resources.bt_editions_office_excel
-            Case Fiche.eTypeIcone.bt_editions_office_excel
+            Case Fiche.eTypeIcone.old_Excel
                 Return My.Resources.bt_editions_office_excel
-            Case Fiche.eTypeIcone.bt_editions_office_powerpoint
+            Case Fiche.eTypeIcone.old_PowerPoint_2007
                 Return My.Resources.bt_editions_office_powerpoint
-            Case Fiche.eTypeIcone.bt_editions_office_powerpoint
+            Case Fiche.eTypeIcone.old_PowerPoint
                 Return My.Resources.bt_editions_office_powerpoint
-            Case Fiche.eTypeIcone.bt_editions_tableau_orange
+            Case Fiche.eTypeIcone.bt_editions_tableau_orange_noir
                 Return My.Resources.bt_editions_tableau_orange
-            Case Fiche.eTypeIcone.bt_editions_tableau_orange
+            Case Fiche.eTypeIcone.old_Tableau
                 Return My.Resources.bt_editions_tableau_orange
-            Case Fiche.eTypeIcone.bt_editions_office_word
+            Case Fiche.eTypeIcone.old_Word
                 Return My.Resources.bt_editions_office_word
-            Case Fiche.eTypeIcone.bt_editions_office_word
+            Case Fiche.eTypeIcone.old_Word_2007
                 Return My.Resources.bt_editions_office_word
             Case Fiche.eTypeIcone.picto_AccueilRond
                 Return My.Resources.bt_accueil
-            Case Fiche.eTypeIcone.picto_AccueilRond
+            Case Fiche.eTypeIcone.picto_AccueilCarre
                 Return My.Resources.picto_accueil
             Case Fiche.eTypeIcone.bt_editions_arco
                 Return My.Resources.picto_arco
@@ -2935,9 +2934,9 @@ Public Class LecteurScenario
                 Return My.Resources.picto_perso_vert_fonce
             Case Fiche.eTypeIcone.bt_editions_PS
                 Return My.Resources.picto_ps
-            Case Fiche.eTypeIcone.bt_editions_rap
+            Case Fiche.eTypeIcone.bt_editions_rap_vert
                 Return My.Resources.picto_rap
-            Case Fiche.eTypeIcone.bt_editions_rap
+            Case Fiche.eTypeIcone.bt_editions_rapport_generique
                 Return My.Resources.picto_rap
             Case Fiche.eTypeIcone.bt_editions_retraite
                 Return My.Resources.picto_retraite

@@ -1,10 +1,9 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.Dordabex
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
 Imports Welvovo.Shared.Utils.RIS
-Imports AnneeCarriere = Welvovo.Model.Entity.AnneeCarriere
+Imports Welvovo.Model.Entity
 
 
 ''' <summary>
@@ -26,7 +25,7 @@ Public Class UcCarrieresReleves
     ''' supplementary-points columns; any other code gets the 8 income and quarter columns only.
     ''' </summary>
     Private _regime As Regimes
-    Private _client As Client
+    Private _client As ZendaTro.Client
     Private _tailleX As Integer
     Private _tailleY As Integer
     Private _anneeDebut As Integer
@@ -156,11 +155,11 @@ Public Class UcCarrieresReleves
         End Set
     End Property
 
-    Public Property Client() As Client
+    Public Property Client() As ZendaTro.Client
         Get
             Return _client
         End Get
-        Set(ByVal value As Client)
+        Set(ByVal value As ZendaTro.Client)
             _client = value
         End Set
     End Property
@@ -274,7 +273,7 @@ Public Class UcCarrieresReleves
     ''' calculator, not from monClient. OngletsParent must be set before AfficherComposant runs,
     ''' because LURA clients need the parent's dictionaries.
     ''' </summary>
-    Public Sub New(ByVal monRegime As Regimes, ByVal monClient As Client, ByVal maTailleX As Integer, ByVal maTailleY As Integer, ByVal CouleurFond As Color, ByVal CouleurPolice As Color, ByVal CouleurFondAlternative As Color, ByVal CouleurPoliceAlternative As Color, ByVal mesInfosBulles As String, ucOngletsParent As ucOnglets)
+    Public Sub New(ByVal monRegime As Regimes, ByVal monClient As ZendaTro.Client, ByVal maTailleX As Integer, ByVal maTailleY As Integer, ByVal CouleurFond As Color, ByVal CouleurPolice As Color, ByVal CouleurFondAlternative As Color, ByVal CouleurPoliceAlternative As Color, ByVal mesInfosBulles As String, ucOngletsParent As ucOnglets)
         ' Cet appel est requis par le concepteur.
         InitializeComponent()
         Dim aInfosBulles() As String
@@ -413,7 +412,7 @@ Public Class UcCarrieresReleves
             Me.Size = New Size(_tailleX, _tailleY)
             ' Keeps the results panel, 256 by 106 as designed, at the bottom right corner of the
             ' resized control.
-            pnlResultats.Location = New Point((_tailleX - 256), TailleY - 106)
+            pnlResultats.Location = New System.Drawing.Point((_tailleX - 256), TailleY - 106)
             pnlImpressionNbTrim.Visible = False
             pnlImpressionNbAutresTrim.Visible = False
             ' The label of the average-income total comes from the scheme when it defines one.
@@ -917,9 +916,9 @@ Public Class UcCarrieresReleves
                 reponseStatutCadre = "Non"
             End If
 
-            monCalculateur.TempReponsesAuxQuestions.Item(1435) = New Reponse("1435", ClientEnCours.Code, EtudeCourante.Numero(), reponseStatutCadre, "", Date.Now, "", False)
-            monCalculateur.TempReponsesAuxQuestions.Item(1433) = New Reponse("1433", ClientEnCours.Code, EtudeCourante.Numero(), salaireAnnuel.ToString, "", Date.Now, "", False)
-            monCalculateur.TempReponsesAuxQuestions.Item(1434) = New Reponse("1434", ClientEnCours.Code, EtudeCourante.Numero(), anneeReleve.ToString, "", Date.Now, "", False)
+            monCalculateur.TempReponsesAuxQuestions.Item(1435) = New ZendaTro.Reponse("1435", ClientEnCours.Code, EtudeCourante.Numero(), reponseStatutCadre, "", Date.Now, "", False)
+            monCalculateur.TempReponsesAuxQuestions.Item(1433) = New ZendaTro.Reponse("1433", ClientEnCours.Code, EtudeCourante.Numero(), salaireAnnuel.ToString, "", Date.Now, "", False)
+            monCalculateur.TempReponsesAuxQuestions.Item(1434) = New ZendaTro.Reponse("1434", ClientEnCours.Code, EtudeCourante.Numero(), anneeReleve.ToString, "", Date.Now, "", False)
             ' Forces the calculator to recompute with the temporary answers instead of reusing
             ' earlier results.
             monCalculateur.forcerrecalcul = True
@@ -1005,12 +1004,12 @@ Public Class UcCarrieresReleves
             If EtudeCourante IsNot Nothing Then
                 numeroEtude = EtudeCourante.Numero
             Else
-                numeroEtude = Etude.ObtenirNumeroDerniereEtudeDordabex(_client.Code)
+                numeroEtude = ZendaTro.Etude.ObtenirNumeroDerniereEtudeDordabex(_client.Code)
             End If
             If numeroEtude.HasValue Then
                 ' The stored answer is rounded up to a whole amount; for example, 1234.2 is stored
                 ' as "1235". The value returned keeps its decimals.
-                Dim maReponse As New Reponse(_regime.QuestionSAMSynthese.CodeQuestion, _client.Code, numeroEtude, Math.Ceiling(sam).ToString, "", Now)
+                Dim maReponse As New ZendaTro.Reponse(_regime.QuestionSAMSynthese.CodeQuestion, _client.Code, numeroEtude, Math.Ceiling(sam).ToString, "", Now)
                 maReponse.modifie = True
 
                 ' Update du Dico. Il faut qu'il reste cohérent avec le dico HT lors de la sauvegarde.
@@ -1061,14 +1060,14 @@ Public Class UcCarrieresReleves
     ''' the updated instance, and Update then saves it.
     ''' </summary>
     Private Sub AffecterNombreTotalTrimestresTravailles(ByVal nbTrimestresTravailles As Integer)
-         Dim maReponse As Reponse
+         Dim maReponse As ZendaTro.Reponse
 
          If monCalculateur.ReponsesAuxQuestions.ContainsKey(806) Then
              ' on retire l'enregistrement et on le remet à jour
              maReponse = monCalculateur.ReponsesAuxQuestions(806)
              monCalculateur.ReponsesAuxQuestions.Remove(806)
          Else
-             maReponse = New Reponse("806", _client.Code, EtudeCourante.Numero, "0", "", Date.Now)
+             maReponse = New ZendaTro.Reponse("806", _client.Code, EtudeCourante.Numero, "0", "", Date.Now)
          End If
 
          maReponse.Libelle = nbTrimestresTravailles
@@ -1090,7 +1089,7 @@ Public Class UcCarrieresReleves
             Dim trimAcquis As Integer = 0
             Dim trimAAcquerir As Integer = 0
             Dim monReleveCarriere As ReleveCarriere
-            Dim maReponse As Reponse
+            Dim maReponse As ZendaTro.Reponse
             Dim sommePointsArrcoTA As Double
             Dim sommePointsArrcoT2 As Double
             Dim sommePointsAgircTB As Double
@@ -1112,7 +1111,7 @@ Public Class UcCarrieresReleves
             If EtudeCourante IsNot Nothing Then
                 numeroEtude = EtudeCourante.Numero
             Else
-                numeroEtude = Etude.ObtenirNumeroDerniereEtudeDordabex(_client.Code)
+                numeroEtude = ZendaTro.Etude.ObtenirNumeroDerniereEtudeDordabex(_client.Code)
             End If
             ' Everything for the study is deleted first, so rows cleared in the grid disappear
             ' from storage.
@@ -1192,7 +1191,7 @@ Public Class UcCarrieresReleves
                     If monCalculateur.ReponsesAuxQuestions.ContainsKey(_regime.QuestionTrimAcquisSynthese.CodeQuestion) Then
                         monCalculateur.ReponsesAuxQuestions.Remove(_regime.QuestionTrimAcquisSynthese.CodeQuestion)
                     End If
-                    maReponse = New Reponse(_regime.QuestionTrimAcquisSynthese.CodeQuestion, _client.Code, numeroEtude, trimAcquis, "", Date.Now)
+                    maReponse = New ZendaTro.Reponse(_regime.QuestionTrimAcquisSynthese.CodeQuestion, _client.Code, numeroEtude, trimAcquis, "", Date.Now)
                     maReponse.modifie = True
                     If trimAcquis > 0 Then
                         monCalculateur.ReponsesAuxQuestions.Add(_regime.QuestionTrimAcquisSynthese.CodeQuestion, maReponse)
@@ -1202,7 +1201,7 @@ Public Class UcCarrieresReleves
 
                 If _regime.QuestionTrimAAcquerirSynthese IsNot Nothing Then
                     ' The to-acquire total is always replaced, even when it is 0.
-                    maReponse = New Reponse(_regime.QuestionTrimAAcquerirSynthese.CodeQuestion, _client.Code, numeroEtude, trimAAcquerir, "", Date.Now)
+                    maReponse = New ZendaTro.Reponse(_regime.QuestionTrimAAcquerirSynthese.CodeQuestion, _client.Code, numeroEtude, trimAAcquerir, "", Date.Now)
                     maReponse.modifie = True
                     If monCalculateur.ReponsesAuxQuestions.ContainsKey(_regime.QuestionTrimAAcquerirSynthese.CodeQuestion) Then
                         monCalculateur.ReponsesAuxQuestions.Remove(_regime.QuestionTrimAAcquerirSynthese.CodeQuestion)
@@ -1276,7 +1275,7 @@ Public Class UcCarrieresReleves
             If EtudeCourante IsNot Nothing Then
                 numeroEtude = EtudeCourante.Numero
             Else
-                numeroEtude = Etude.ObtenirNumeroDerniereEtudeDordabex(_client.Code)
+                numeroEtude = ZendaTro.Etude.ObtenirNumeroDerniereEtudeDordabex(_client.Code)
             End If
 
             ' Without a change and without Forcer, only the index table is regenerated below.
@@ -1417,7 +1416,7 @@ Public Class UcCarrieresReleves
 
         pnlImpressionEnCours.Visible = True
         pnlImpressionEnCours.Size = New Size(_tailleX - 10, 70)
-        pnlImpressionEnCours.Location = New Point(5, 260)
+        pnlImpressionEnCours.Location = New System.Drawing.Point(5, 260)
         lblImpressionEnCours.Text = "Vérification des éléments." & vbNewLine & "Veuillez Patienter..."
         ' DoEvents lets the progress panel repaint before the blocking Word calls.
         Application.DoEvents()

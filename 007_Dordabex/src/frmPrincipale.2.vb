@@ -2,6 +2,7 @@ Imports DevExpress.XtraCharts
 Imports ZendaTro
 Imports ZendaTro.Welvovo.Core
 Imports Dordabex.Communs
+Imports Dordabex.FeuillesVolantes
 Imports System.ComponentModel
 Imports System.Threading
 

@@ -1,4 +1,8 @@
 Imports System.Threading
+Imports Dordabex.FctSQL
+Imports Dordabex.FctCalculDiverses
+Imports Dordabex.FonctionsGeneriques
+Imports Dordabex.FonctionsExportMSOffice
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frmPrincipale

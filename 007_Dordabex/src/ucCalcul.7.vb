@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports ZendaTro
+Imports Welvovo.Communs
 Imports Welvovo.Model
 Imports Dordabex.Communs.Communs
 Imports Syncfusion.Windows.Forms.Grid

@@ -1,5 +1,4 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.CarrieresPeriodes
 Imports Dordabex.Communs
 Imports System.Data.SqlClient
@@ -953,7 +952,7 @@ Public Class ucCarrierePeriodes
         pnlConteneur.Controls.Add(UneCarriere)
         _ListeElements.Add(UneCarriere)
         ' Temporary position; the restack below sets the real one from the list order.
-        UneCarriere.Location = New Point(0, 0)
+        UneCarriere.Location = New System.Drawing.Point(0, 0)
         ' The caller's flag decides whether the host screen's controls are shifted by the added
         ' height.
         RedimmenssionnerCarrierePeriode(RedimmensionneEcran)
@@ -999,7 +998,7 @@ Public Class ucCarrierePeriodes
         pnlConteneur.Size = New Size(Me.Width - 2, Me.Height - 2)
         ' The button is centred horizontally and sits at the bottom of the panel, e.g. a 340-pixel
         ' panel and the 140-pixel button give x = 100.
-        btnAjouterPeriode.Location = New Point((pnlConteneur.Width - btnAjouterPeriode.Width) / 2,
+        btnAjouterPeriode.Location = New System.Drawing.Point((pnlConteneur.Width - btnAjouterPeriode.Width) / 2,
                                                 pnlConteneur.Height - btnAjouterPeriode.Height)
 
         If RedimmensionneEcran Then
@@ -1025,7 +1024,7 @@ Public Class ucCarrierePeriodes
 
                     ' Moves the sibling by the change in height, e.g. a change from 150 to 190
                     ' moves it down 40, and a change from 190 to 150 moves it up 40.
-                    Controle.Location = New Point(Controle.Location.X, Controle.Location.Y - HauteurOrigine + Me.Size.Height)
+                    Controle.Location = New System.Drawing.Point(Controle.Location.X, Controle.Location.Y - HauteurOrigine + Me.Size.Height)
 
                 End If
             Next

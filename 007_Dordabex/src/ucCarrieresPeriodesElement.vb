@@ -1,5 +1,4 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.DorvoTor
 Imports ZendaTro.CarrieresPeriodes
 Imports ZendaTro.Welvovo.Core
@@ -823,9 +822,9 @@ Public Class ucCarrieresPeriodesElement
                 pbAideOption1.Visible = Not String.IsNullOrEmpty(_aideOption1)
                 ' Moves are relative to the current positions, so every call shifts the visible
                 ' rows up again by the same amounts.
-                lblOption1.Location = New Point(lblOption1.Location.X, lblOption1.Location.Y - monOffset)
-                pnlOption1.Location = New Point(pnlOption1.Location.X, pnlOption1.Location.Y - monOffset)
-                pbAideOption1.Location = New Point(pbAideOption1.Location.X, pbAideOption1.Location.Y - monOffset)
+                lblOption1.Location = New System.Drawing.Point(lblOption1.Location.X, lblOption1.Location.Y - monOffset)
+                pnlOption1.Location = New System.Drawing.Point(pnlOption1.Location.X, pnlOption1.Location.Y - monOffset)
+                pbAideOption1.Location = New System.Drawing.Point(pbAideOption1.Location.X, pbAideOption1.Location.Y - monOffset)
             End If
 
             ' The second and third rows follow the same hide-or-shift rule as the first, using the
@@ -839,9 +838,9 @@ Public Class ucCarrieresPeriodesElement
                 pnlOption2.Visible = True
                 pnlOption2.Visible = True
                 pbAideOption2.Visible = Not String.IsNullOrEmpty(_aideOption2)
-                lblOption2.Location = New Point(lblOption2.Location.X, lblOption2.Location.Y - monOffset)
-                pnlOption2.Location = New Point(pnlOption2.Location.X, pnlOption2.Location.Y - monOffset)
-                pbAideOption2.Location = New Point(pbAideOption2.Location.X, pbAideOption2.Location.Y - monOffset)
+                lblOption2.Location = New System.Drawing.Point(lblOption2.Location.X, lblOption2.Location.Y - monOffset)
+                pnlOption2.Location = New System.Drawing.Point(pnlOption2.Location.X, pnlOption2.Location.Y - monOffset)
+                pbAideOption2.Location = New System.Drawing.Point(pbAideOption2.Location.X, pbAideOption2.Location.Y - monOffset)
             End If
 
             If String.IsNullOrEmpty(lblOption3.Text) Then
@@ -853,9 +852,9 @@ Public Class ucCarrieresPeriodesElement
                 pnlOption3.Visible = True
                 pnlOption3.Visible = True
                 pbAideOption3.Visible = Not String.IsNullOrEmpty(_aideOption3)
-                lblOption3.Location = New Point(lblOption3.Location.X, lblOption3.Location.Y - monOffset)
-                pnlOption3.Location = New Point(pnlOption3.Location.X, pnlOption3.Location.Y - monOffset)
-                pbAideOption3.Location = New Point(pbAideOption3.Location.X, pbAideOption3.Location.Y - monOffset)
+                lblOption3.Location = New System.Drawing.Point(lblOption3.Location.X, lblOption3.Location.Y - monOffset)
+                pnlOption3.Location = New System.Drawing.Point(pnlOption3.Location.X, pnlOption3.Location.Y - monOffset)
+                pbAideOption3.Location = New System.Drawing.Point(pbAideOption3.Location.X, pbAideOption3.Location.Y - monOffset)
             End If
 
             'Redimensionnement du cadre

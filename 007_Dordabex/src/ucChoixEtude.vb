@@ -1,5 +1,4 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.DorvoTor
 Imports ZendaTro.Welvovo.Core.LoggingManager
 Imports Dordabex.Communs
@@ -199,7 +198,7 @@ Public Class ucChoixEtude
                         pic.Image = My.Resources.picto_genrerrapport
                     End If
                     pic.Size = New Size(95, 150)
-                    pic.Location = New Point(0, 0)
+                    pic.Location = New System.Drawing.Point(0, 0)
                     pic.Visible = True
                     Me.Panel1.Controls.Add(panel)
                     panel.Controls.Add(pic)
@@ -275,43 +274,43 @@ Public Class ucChoixEtude
                     ' match no Case and keep the location a new Panel starts with.
                     Select Case drs.Length
                         Case 1
-                            panel.Location = New Point(((Me.Panel1.Width / 2) - (panel.Width / 2)), (Me.Panel1.Height / 2) - (panel.Height / 2))
+                            panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) - (panel.Width / 2)), (Me.Panel1.Height / 2) - (panel.Height / 2))
                             Me.Label13.Visible = False
                         Case 2
                             Select Case i
                                 Case 0
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) - 75)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) - 75)
                                 Case 1
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) - 75)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) - 75)
                             End Select
                         Case 3
                             Select Case i
                                 Case 0
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) - 160)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) - 160)
                                 Case 1
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) - 160)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) - 160)
                                 Case 2
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) - 180), (Me.Panel1.Height / 2) + 10)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) - 180), (Me.Panel1.Height / 2) + 10)
                             End Select
                         Case 4
                             Select Case i
                                 Case 0
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) - 160)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) - 160)
                                 Case 1
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) - 160)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) - 160)
                                 Case 2
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) + 10)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) - 360), (Me.Panel1.Height / 2) + 10)
                                 Case 3
-                                    panel.Location = New Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) + 10)
+                                    panel.Location = New System.Drawing.Point(((Me.Panel1.Width / 2) + 10), (Me.Panel1.Height / 2) + 10)
                             End Select
                     End Select
                     'particularités
                     '1. Image
-                    pic.Location = New Point(0, 0)
+                    pic.Location = New System.Drawing.Point(0, 0)
                     'label
-                    label.Location = New Point(pic.Location.X + pic.Width + 10, pic.Location.Y)
+                    label.Location = New System.Drawing.Point(pic.Location.X + pic.Width + 10, pic.Location.Y)
                     'descriptif
-                    texte.Location = New Point(label.Location.X + 10, pic.Location.Y + label.Height)
+                    texte.Location = New System.Drawing.Point(label.Location.X + 10, pic.Location.Y + label.Height)
                     ' Only the title is wired to open the study; clicks on the picture or the
                     ' description do nothing.
                     AddHandler label.Click, AddressOf etudeclick

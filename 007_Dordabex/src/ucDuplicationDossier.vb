@@ -101,7 +101,7 @@ Public Class ucDuplicationDossier
             Dim dtReleveCarrieresAImporter As New DataSet
             Dim listeRegimes As ArrayList = Regimes.ListeRegimes(Nothing, Nothing, Nothing, False)
             For Each unRegime As Regimes In listeRegimes
-                Dim dataSet As DataSet = ReleveCarriere.SelectRelevesCarrieres(ClientEnCours.Code, unRegime.Code, -1, -1, -1, -1, -1, ClientEnCours.Bdd, -1, numeroEtudeAImporter, ReleveCarriere.eTypeCarriere.CarrierePassee)
+                Dim dataSet As DataSet = ReleveCarriere.SelectRelevesCarrieres(ClientEnCours.Code, unRegime.Code, -1, -1, -1, -1, -1, ClientEnCours.Bdd, -1, numeroEtudeAImporter, ReleveCarriere.eTypeCarriere.LesDeux)
                 If Not dtReleveCarrieresAImporter Is Nothing Then
                     ' The first regime's empty schema clone creates the merged table, and
                     ' ImportRow then copies the values of each regime's rows into it. For example,

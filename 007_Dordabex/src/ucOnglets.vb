@@ -1,5 +1,4 @@
 Imports ZendaTro
-Imports Point = System.Drawing.Point
 Imports ZendaTro.Welvovo.Core
 Imports ZendaTro.Dordabex.Calculateur
 Imports ZendaTro.Dordabex.FonctionsRetraite
@@ -357,7 +356,7 @@ Public Class ucOnglets
                 FenetrePrincipale.lblFinChargement.Text = "Sauvegardes et calculs liés à vos relevés en cours..."
                 ' Centres the wait panel in the main window. For example, a width of 1000 and a
                 ' panel width of 400 give x = 300. The Double result is converted to Integer.
-                FenetrePrincipale.pnlFinChargement.Location = New Point(CType((FenetrePrincipale.Width - FenetrePrincipale.pnlFinChargement.Width) / 2, Integer), CType((FenetrePrincipale.Height - FenetrePrincipale.pnlFinChargement.Height) / 2, Integer))
+                FenetrePrincipale.pnlFinChargement.Location = New System.Drawing.Point(CType((FenetrePrincipale.Width - FenetrePrincipale.pnlFinChargement.Width) / 2, Integer), CType((FenetrePrincipale.Height - FenetrePrincipale.pnlFinChargement.Height) / 2, Integer))
                 FenetrePrincipale.pnlFinChargement.Visible = True
                 FenetrePrincipale.pnlFinChargement.BringToFront()
                 FenetrePrincipale.BloquerBtnBas(True)
@@ -374,7 +373,7 @@ Public Class ucOnglets
                         uctabsynthese = New ucTableaux
                         uctabsynthese.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
                         uctabsynthese.BackColor = Color.White
-                        uctabsynthese.Location = New Point(8, 45)
+                        uctabsynthese.Location = New System.Drawing.Point(8, 45)
                         uctabsynthese.Name = "uctabsynthese"
                         uctabsynthese.Size = New Size(Me.Width - 18, 470)
                         bypass = True

@@ -363,7 +363,7 @@ INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objet
 VALUES ('Dordabex5', '1', 'Calculateur générique', 'Logiciel', NULL, '2', 0, 'Dordabex5', 0, 'Dordabex5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('Dordabex5', '2', 'Simulation', 'Simulation', '1', '3', 0, 'SIM5', 0, 'SIM5', 0, 0, 0, 0)
+VALUES ('Dordabex5', '2', 'Simulation', 'Simulation', '1', '3', 0, 'SIM5', 0, 'Dordabex5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
 VALUES ('Dordabex5', '3', 'Situation du client', 'Ecran', '2', NULL, 0, 'ECR5', 0, 'ECR5', 0, 0, 0, 0)

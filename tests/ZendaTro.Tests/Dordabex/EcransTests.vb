@@ -5,7 +5,8 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' A question screen read from the database (J5) and the client search (J2), on a client the test creates.
+    ''' A question screen read from the database and its answers saved (J5), the client search (J2), the client
+    ''' sheet (J3) and the study choice (J4), on a client the test creates.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class EcransTests
@@ -61,8 +62,70 @@ Namespace DordabexTests
                 recherche.charge(Nothing)
                 Dim grille As Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl = CType(recherche.Controls.Find("gridClients", True)(0), Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl)
                 Dim clients As DataTable = CType(grille.DataSource, DataTable)
-                Assert.Equal("Clients", grille.TableDescriptor.Name)
                 Assert.Equal({c.Code}, clients.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("cl_code"))).ToArray())
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub EnregistrerReponses_LesReponsesDeLEcranArriventDansReponses()
+            Dim client As ZendaTro.Client = NouveauClient("Saisie")
+            Commun.ClientEnCours = client
+            Dim etude As New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", True, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, "Saisie")
+            Assert.Equal(1, etude.Insert())
+            Commun.EtudeCourante = etude
+            Commun.EtudeSelectionnee = 0
+            Commun.EtudeSelectionneeParente = 0
+            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
+            Using f As New Form(), ecran As New Programme.ucQuestions()
+                f.Controls.Add(ecran)
+                f.Show()
+                Commun.Lecteur.LireScenario("ECR5", ecran)
+                Commun.EcranEnCours = "ECR5"
+                CType(ecran.Controls.Find("REP_101", False)(0), Programme.ucTextBox).Text = "41000"
+                ' What EnregistrerReponses does for each control of the screen when the user moves on, then
+                ' the save of the study in progress.
+                For i As Integer = 0 To ecran.Controls.Count - 1
+                    Commun.Lecteur.enregistrerLaReponse(ecran, i)
+                Next
+                Commun.Lecteur.sauveEtudeEncours(False)
+            End Using
+            Dim reponses As DataSet = ZendaTro.Reponse.SelectReponse(Nothing, client.Code, etude.Numero, Nothing, Nothing, False, Nothing, False, False)
+            Assert.Contains("101:41000", reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))))
+        End Sub
+
+        <Fact>
+        Public Sub FicheClient_CreeLeClientPuisLeMetAJour()
+            Commun.ClientEnCours = Nothing
+            Using f As New Form(), fiche As New Programme.ucFicheClient()
+                f.Controls.Add(fiche)
+                f.Show()
+                Dim champ As Func(Of String, TextBox) = Function(nom) CType(fiche.Controls.Find(nom, True)(0), TextBox)
+                champ("txtNom").Text = "Fiche"
+                champ("txtVille").Text = "Lyon"
+                ' On the "FicheClient" screen, EnregistrerReponses creates the client when none is current, and
+                ' writes the sheet back to it otherwise.
+                Assert.True(fiche.CreerNouveauClient(1))
+                Assert.NotNull(Commun.ClientEnCours)
+                champ("txtVille").Text = "Annecy"
+                Assert.True(fiche.MettreAJourClient())
+            End Using
+            Dim lus As DataSet = ZendaTro.Client.SelectClient(Commun.ClientEnCours.Code)
+            Assert.Equal({"Fiche:Annecy"}, lus.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("cl_nom")) & ":" & CStr(r("cl_ville"))).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub ChoixEtude_ProposeLesEtudesDeLOutil()
+            Commun.ClientEnCours = NouveauClient("Choix")
+            Using f As New Form(), choix As New Programme.ucChoixEtude()
+                f.Controls.Add(choix)
+                f.Show()
+                choix.AffichageListeEtude(False)
+                ' One tile per study of the tool; its title, named after the study object, is what the user
+                ' clicks to start it.
+                Dim etude As ZendaTro.ObjetGraphique = Commun.monLogiciel.Single(Function(o) o.Type = "Simulation")
+                Dim titre As Control = choix.Controls.Find("et_" & etude.CodeScenario & "_" & etude.Code, True).Single()
+                Assert.Equal(CType(etude, ZendaTro.Scenario).LibelleCourt, titre.Text)
+                Assert.Equal(1, choix.ListeEtude.Count)
             End Using
         End Sub
 

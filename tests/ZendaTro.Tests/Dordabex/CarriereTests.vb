@@ -1,0 +1,149 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports UglyToad.PdfPig.Core
+Imports UglyToad.PdfPig.Writer
+Imports Xunit
+Imports Programme = Dordabex
+Imports Commun = Dordabex.Communs.Communs
+
+Namespace DordabexTests
+
+    ''' <summary>
+    ''' The career statement filled from a RIS PDF (J6) and the employment-plus-pension table (J16).
+    ''' </summary>
+    <Collection("Dordabex")>
+    Public Class CarriereTests
+
+        Private ReadOnly _dx As DordabexFixture
+
+        Public Sub New(dx As DordabexFixture)
+            _dx = dx
+        End Sub
+
+        Private Shared Function NouveauClientEtEtude(ByVal nom As String) As ZendaTro.Client
+            Dim client As New ZendaTro.Client() With {.Nom = nom, .DateNaissance = New Date(1980, 5, 1), .DateCreation = Now, .DateModification = Now}
+            Assert.True(client.Insert() >= 0)
+            Dim etude As New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", True, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, nom)
+            Assert.Equal(1, etude.Insert())
+            Commun.ClientEnCours = client
+            Commun.EtudeCourante = etude
+            Commun.EcranEnCours = Nothing
+            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
+            Return client
+        End Function
+
+        ''' <summary>
+        ''' Answers the dialogs that the screen opens: the file dialog gets the file name and is
+        ''' confirmed, a message box is closed.
+        ''' </summary>
+        Private Shared Function RepondreAuxDialogues(ByVal fichier As String) As System.Windows.Forms.Timer
+            Dim minuterie As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler minuterie.Tick, Sub()
+                                           For Each fenetre As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                               If fenetre.GetType().Name.Contains("MessageBox") Then
+                                                   fenetre.Close()
+                                               ElseIf fenetre.GetType().Name = "DialogForm" Then
+                                                   Dim controles As New List(Of Control)
+                                                   Dim aVoir As New Queue(Of Control)({fenetre})
+                                                   While aVoir.Count > 0
+                                                       Dim c As Control = aVoir.Dequeue()
+                                                       controles.Add(c)
+                                                       For Each enfant As Control In c.Controls
+                                                           aVoir.Enqueue(enfant)
+                                                       Next
+                                                   End While
+                                                   controles.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = fichier
+                                                   controles.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                               End If
+                                           Next
+                                       End Sub
+            minuterie.Start()
+            Return minuterie
+        End Function
+
+        <Fact>
+        Public Sub ImporterRIS_LeReleveReprendLesAnneesDuPdf()
+            Dim cultureAvant As CultureInfo = Thread.CurrentThread.CurrentCulture
+            Dim pdf As String = Path.Combine(Path.GetTempPath(), "ris-" & Guid.NewGuid().ToString("N") & ".pdf")
+            Try
+                Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+                ' A statement in the layout FichierRIS reads (the pre-2021 RIS): the base scheme's section, one year
+                ' with its employer, income and quarters; two spaces read as the statement's column breaks.
+                Dim document As New PdfDocumentBuilder()
+                Dim police = document.AddTrueTypeFont(File.ReadAllBytes("/usr/share/fonts/truetype/dejavu/DejaVuSans.ttf"))
+                Dim page = document.AddPage(595, 842)
+                Dim y As Double = 800
+                For Each ligne As String In {"RELEVE DE SITUATION INDIVIDUELLE", "RETRAITE DE BASE DES SALARIÉS DU SECTEUR PRIVÉ",
+                                             "2019  01/01  31/12  l'Assurance retraite  SOCIETE DUPONT  32 000  €  4",
+                                             "Total trimestres régime général", "*****"}
+                    page.AddText(ligne, 9, New PdfPoint(20, y), police)
+                    y -= 14
+                Next
+                File.WriteAllBytes(pdf, document.Build())
+
+                Dim client As ZendaTro.Client = NouveauClientEtEtude("Ris")
+                ' The statement runs from the client's 14th year to the full-rate date the client gave.
+                Commun.monCalculateur.ReponsesAuxQuestions(1243) = New ZendaTro.Reponse("1243", client.Code, Commun.EtudeCourante.Numero, "01/05/2047", "", Now)
+                Using f As New Form(), onglets As New Programme.ucOnglets()
+                    Dim releve As New Programme.UcCarrieresReleves(New ZendaTro.Regimes("RG", "", "Régime général"), client, 800, 600,
+                                                                  Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, "", onglets)
+                    f.Controls.Add(releve)
+                    f.Show()
+                    Using minuterie As System.Windows.Forms.Timer = RepondreAuxDialogues(pdf)
+                        CType(releve.Controls.Find("btnImporterRIS", True)(0), Button).PerformClick()
+                        minuterie.Stop()
+                    End Using
+                    Dim ligne2019 As DataGridViewRow = CType(releve.Controls.Find("DGTableau", True)(0), DataGridView).Rows(2019 - releve.AnneeDebut)
+                    Assert.Equal("32000,00", CStr(ligne2019.Cells("Salaire").Value))
+                End Using
+            Finally
+                Thread.CurrentThread.CurrentCulture = cultureAvant
+                File.Delete(pdf)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub Calculer_DonneLaPreconisationEtLePlafondDuRegimeCumule()
+            NouveauClientEtEtude("Cumul")
+            ' A message (a text donnee) and the rubrique that returns it: the scheme's recommendation; its cap is
+            ' the revenue-plus-savings rubrique 1001, kept in donnee 1095.
+            Dim bd As ZendaTro.GestionBD = ZendaTro.VariablesConstantesOnyx.ObjGestionBD
+            bd.ExecuteRequete("INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valNum, dr_nature) VALUES (1095, 'CER_PLAFOND', 'Plafond du cumul', 0, 1)", "", 30, True)
+            bd.ExecuteRequete("INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valText, dr_valNum, dr_nature) VALUES (2, 'GEN_CUMUL', 'Cumul', 'Cumul intégral possible', 0, 5)", "", 30, True)
+            bd.ExecuteRequete("INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio) VALUES (1007, 'GEN_CUMUL_PRECO', 1, '2', 4, '0', 3, 'Préconisation cumul', 0, 1, 1, 0, 0, 0)", "", 30, True)
+            Commun.monCalculateur.ChargeDonnees()
+            Commun.monCalculateur.ReponsesAuxQuestions(101) = New ZendaTro.Reponse("101", "0", -2, "40000", "", Now)
+            Commun.monCalculateur.ReponsesAuxQuestions(104) = New ZendaTro.Reponse("104", "0", -2, "9000", "", Now)
+
+            Dim cumul As New ZendaTro.Question() With {.CodeQuestion = "105"}
+            Dim regime As New ZendaTro.Regimes("RG", "", "Régime général") With {
+                .QuestionMemeEmployeur = cumul,
+                .RubPreconisation = CType(Commun.monCalculateur.HtRubriques(1007), ZendaTro.DonneesRubriques),
+                .RubLimite = CType(Commun.monCalculateur.HtRubriques(1001), ZendaTro.DonneesRubriques)}
+            Commun.monCalculateur.ArrayListeRegimes.Add(regime)
+            Try
+                Using ecran As New Form()
+                    ' The screen holds the scheme's "same employer" box, ticked, beside the table.
+                    Dim caseCumul As New Programme.UcCaseACocher(cumul, New ZendaTro.ObjetGraphique()) With {.Name = "REP_105"}
+                    ecran.Controls.Add(caseCumul)
+                    Dim tableau As New Programme.ucTabCumulEmploiRetraite(300)
+                    ecran.Controls.Add(tableau)
+                    ecran.Show()
+                    CType(caseCumul.Controls.Find("CheckBox1", True)(0), CheckBox).Checked = True
+                    Assert.NotEmpty(tableau.Controls.Find("lblNom_RG", True))
+
+                    CType(tableau.Controls.Find("BtnCalculer", True)(0), Button).PerformClick()
+
+                    Assert.Equal("Cumul intégral possible", tableau.Controls.Find("lblPreconisation", True)(0).Text)
+                    Assert.Equal("Vos revenus seront limités à 49000 €", tableau.Controls.Find("lblLimites", True)(0).Text)
+                    Assert.Equal(49000.0, CDbl(Commun.monCalculateur.HtDonnees(1095).valeurNumerique))
+                End Using
+            Finally
+                Commun.monCalculateur.ArrayListeRegimes.Remove(regime)
+            End Try
+        End Sub
+
+    End Class
+
+End Namespace

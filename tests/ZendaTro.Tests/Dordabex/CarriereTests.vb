@@ -1,3 +1,8 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Threading
+Imports UglyToad.PdfPig.Core
+Imports UglyToad.PdfPig.Writer
 Imports Xunit
 Imports Programme = Dordabex
 Imports Commun = Dordabex.Communs.Communs
@@ -5,7 +10,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The employment-plus-pension table (J16).
+    ''' The career statement filled from a RIS PDF (J6) and the employment-plus-pension table (J16).
     ''' </summary>
     <Collection("Dordabex")>
     Public Class CarriereTests
@@ -27,6 +32,82 @@ Namespace DordabexTests
             Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
             Return client
         End Function
+
+        ''' <summary>
+        ''' Answers the dialogs that the screen opens: the file dialog gets the file name and is
+        ''' confirmed, a message box is closed.
+        ''' </summary>
+        Private Shared Function RepondreAuxDialogues(ByVal fichier As String) As System.Windows.Forms.Timer
+            Dim minuterie As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler minuterie.Tick, Sub()
+                                           For Each fenetre As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                               If fenetre.GetType().Name.Contains("MessageBox") Then
+                                                   fenetre.Close()
+                                               ElseIf fenetre.GetType().Name = "DialogForm" Then
+                                                   Dim controles As New List(Of Control)
+                                                   Dim aVoir As New Queue(Of Control)({fenetre})
+                                                   While aVoir.Count > 0
+                                                       Dim c As Control = aVoir.Dequeue()
+                                                       controles.Add(c)
+                                                       For Each enfant As Control In c.Controls
+                                                           aVoir.Enqueue(enfant)
+                                                       Next
+                                                   End While
+                                                   controles.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = fichier
+                                                   controles.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                               End If
+                                           Next
+                                       End Sub
+            minuterie.Start()
+            Return minuterie
+        End Function
+
+        <Fact>
+        Public Sub ImporterRIS_LeReleveReprendLesAnneesDuPdf()
+            Dim cultureAvant As CultureInfo = Thread.CurrentThread.CurrentCulture
+            Dim pdf As String = Path.Combine(Path.GetTempPath(), "ris-" & Guid.NewGuid().ToString("N") & ".pdf")
+            Try
+                Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+                ' A statement in the layout FichierRIS reads (the pre-2021 RIS): the base scheme's section, one year
+                ' with its employer, income and quarters; two spaces read as the statement's column breaks.
+                Dim document As New PdfDocumentBuilder()
+                Dim police = document.AddTrueTypeFont(File.ReadAllBytes("/usr/share/fonts/truetype/dejavu/DejaVuSans.ttf"))
+                Dim page = document.AddPage(595, 842)
+                Dim y As Double = 800
+                For Each ligne As String In {"RELEVE DE SITUATION INDIVIDUELLE", "RETRAITE DE BASE DES SALARIÉS DU SECTEUR PRIVÉ",
+                                             "2019  01/01  31/12  l'Assurance retraite  SOCIETE DUPONT  32 000  €  4",
+                                             "Total trimestres régime général", "*****"}
+                    page.AddText(ligne, 9, New PdfPoint(20, y), police)
+                    y -= 14
+                Next
+                File.WriteAllBytes(pdf, document.Build())
+
+                Dim client As ZendaTro.Client = NouveauClientEtEtude("Ris")
+                ' The statement runs from the client's 14th year to the full-rate date the client gave.
+                Commun.monCalculateur.ReponsesAuxQuestions(1243) = New ZendaTro.Reponse("1243", client.Code, Commun.EtudeCourante.Numero, "01/05/2047", "", Now)
+                Using f As New Form(), onglets As New Programme.ucOnglets()
+                    Dim releve As New Programme.UcCarrieresReleves(New ZendaTro.Regimes("RG", "", "Régime général"), client, 800, 600,
+                                                                  Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, "", onglets)
+                    f.Controls.Add(releve)
+                    f.Show()
+                    ' Mono's DataGridView raises CellValueChanged again when a handler writes back an equal value (.NET
+                    ' does not), so the statement's handler, which writes back into its own column, never ends here:
+                    ' the import runs with it detached.
+                    Dim grille As DataGridView = CType(releve.Controls.Find("DGTableau", True)(0), DataGridView)
+                    RemoveHandler grille.CellValueChanged, CType([Delegate].CreateDelegate(GetType(DataGridViewCellEventHandler), releve,
+                        GetType(Programme.UcCarrieresReleves).GetMethod("DGTableau_CellValueChanged", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)), DataGridViewCellEventHandler)
+                    Using minuterie As System.Windows.Forms.Timer = RepondreAuxDialogues(pdf)
+                        CType(releve.Controls.Find("btnImporterRIS", True)(0), Button).PerformClick()
+                        minuterie.Stop()
+                    End Using
+                    Dim ligne2019 As DataGridViewRow = grille.Rows(2019 - releve.AnneeDebut)
+                    Assert.Equal("32000,00", CStr(ligne2019.Cells("Salaire").Value))
+                End Using
+            Finally
+                Thread.CurrentThread.CurrentCulture = cultureAvant
+                File.Delete(pdf)
+            End Try
+        End Sub
 
         <Fact>
         Public Sub Calculer_DonneLaPreconisationEtLePlafondDuRegimeCumule()

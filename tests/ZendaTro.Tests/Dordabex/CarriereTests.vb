@@ -33,35 +33,6 @@ Namespace DordabexTests
             Return client
         End Function
 
-        ''' <summary>
-        ''' Answers the dialogs that the screen opens: the file dialog gets the file name and is
-        ''' confirmed, a message box is closed.
-        ''' </summary>
-        Private Shared Function RepondreAuxDialogues(ByVal fichier As String) As System.Windows.Forms.Timer
-            Dim minuterie As New System.Windows.Forms.Timer With {.Interval = 200}
-            AddHandler minuterie.Tick, Sub()
-                                           For Each fenetre As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                               If fenetre.GetType().Name.Contains("MessageBox") Then
-                                                   fenetre.Close()
-                                               ElseIf fenetre.GetType().Name = "DialogForm" Then
-                                                   Dim controles As New List(Of Control)
-                                                   Dim aVoir As New Queue(Of Control)({fenetre})
-                                                   While aVoir.Count > 0
-                                                       Dim c As Control = aVoir.Dequeue()
-                                                       controles.Add(c)
-                                                       For Each enfant As Control In c.Controls
-                                                           aVoir.Enqueue(enfant)
-                                                       Next
-                                                   End While
-                                                   controles.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = fichier
-                                                   controles.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-                                               End If
-                                           Next
-                                       End Sub
-            minuterie.Start()
-            Return minuterie
-        End Function
-
         <Fact>
         Public Sub ImporterRIS_LeReleveReprendLesAnneesDuPdf()
             Dim cultureAvant As CultureInfo = Thread.CurrentThread.CurrentCulture
@@ -96,7 +67,7 @@ Namespace DordabexTests
                     Dim grille As DataGridView = CType(releve.Controls.Find("DGTableau", True)(0), DataGridView)
                     RemoveHandler grille.CellValueChanged, CType([Delegate].CreateDelegate(GetType(DataGridViewCellEventHandler), releve,
                         GetType(Programme.UcCarrieresReleves).GetMethod("DGTableau_CellValueChanged", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)), DataGridViewCellEventHandler)
-                    Using minuterie As System.Windows.Forms.Timer = RepondreAuxDialogues(pdf)
+                    Using minuterie As System.Windows.Forms.Timer = DordabexFixture.RepondreAuxDialogues(pdf)
                         CType(releve.Controls.Find("btnImporterRIS", True)(0), Button).PerformClick()
                         minuterie.Stop()
                     End Using

@@ -55,6 +55,35 @@ Namespace DordabexTests
             Commun.monCalculateur.ChargeDonnees()
         End Sub
 
+        ''' <summary>
+        ''' Answers the dialogs that a screen opens, as a user would, until the timer is stopped: a message box is
+        ''' closed; with a file name, the file dialog gets it and is confirmed.
+        ''' </summary>
+        Public Shared Function RepondreAuxDialogues(Optional ByVal fichier As String = Nothing) As System.Windows.Forms.Timer
+            Dim minuterie As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler minuterie.Tick, Sub()
+                                           For Each fenetre As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                               If fenetre.GetType().Name.Contains("MessageBox") Then
+                                                   fenetre.Close()
+                                               ElseIf fichier IsNot Nothing AndAlso fenetre.GetType().Name = "DialogForm" Then
+                                                   Dim controles As New List(Of Control)
+                                                   Dim aVoir As New Queue(Of Control)({fenetre})
+                                                   While aVoir.Count > 0
+                                                       Dim c As Control = aVoir.Dequeue()
+                                                       controles.Add(c)
+                                                       For Each enfant As Control In c.Controls
+                                                           aVoir.Enqueue(enfant)
+                                                       Next
+                                                   End While
+                                                   controles.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = fichier
+                                                   controles.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                               End If
+                                           Next
+                                       End Sub
+            minuterie.Start()
+            Return minuterie
+        End Function
+
         Public Sub Dispose() Implements IDisposable.Dispose
             ServeurSql.Arreter(_serveur)
         End Sub

@@ -35,13 +35,7 @@ Namespace DordabexTests
                 f.Show()
                 CType(uc.Controls.Find("txtNomEtudeDupliquer", True)(0), TextBox).Text = "Copie"
                 ' The duplication ends on a message box: it is closed as soon as it opens.
-                Using fermeture As New Timer With {.Interval = 100}
-                    AddHandler fermeture.Tick, Sub()
-                                                   For Each fenetre As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                                       If fenetre.GetType().Name.Contains("MessageBox") Then fenetre.Close()
-                                                   Next
-                                               End Sub
-                    fermeture.Start()
+                Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
                     CType(uc.Controls.Find("btDupliquer", True)(0), Button).PerformClick()
                     fermeture.Stop()
                 End Using

@@ -44,7 +44,7 @@ Namespace DordabexTests
             ' The main window cannot be built under Mono (its synthesis holds WPF charts): the report host that it
             ' holds as UcRapports1 is given to an empty one, which is all the editions read from it.
             Commun.FenetrePrincipale = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Programme.frmPrincipale)), Programme.frmPrincipale)
-            Using f As New Form(), rapports As New Programme.ucRapports(), fermeture As New Timer With {.Interval = 500}
+            Using f As New Form(), rapports As New Programme.ucRapports()
                 GetType(Programme.frmPrincipale).GetProperty("UcRapports1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Commun.FenetrePrincipale, rapports)
                 f.Controls.Add(rapports)
                 f.Show()
@@ -57,9 +57,9 @@ Namespace DordabexTests
                     CType(edition.Controls.Find("chkEdition", True)(0), CheckBox).Checked = True
                 Next
                 ' A generation error ends on a message box: it is closed, and the report is then missing.
-                AddHandler fermeture.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(m) m.GetType().Name.Contains("MessageBox")).ToList().ForEach(Sub(m) m.Close())
-                fermeture.Start()
-                ecran.AfficherEditions(Nothing, EventArgs.Empty)
+                Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
+                    ecran.AfficherEditions(Nothing, EventArgs.Empty)
+                End Using
             End Using
 
             Dim ecrit As Func(Of String, String) = Function(motif) Directory.GetFiles(ZendaTro.DorvoTor.PathRepertoireTemp, motif).Single(Function(fichier) File.GetLastWriteTime(fichier) >= debut)

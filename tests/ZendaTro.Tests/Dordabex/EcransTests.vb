@@ -129,6 +129,29 @@ Namespace DordabexTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub DemarrerEtude_CreeLaLigneEtudesDuClient()
+            Dim client As ZendaTro.Client = NouveauClient("Demarrage")
+            Commun.ClientEnCours = client
+            Commun.EtudeCourante = Nothing
+            Commun.alEtudes = Nothing
+            Commun.alEtudesFinies = Nothing
+            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
+            ' The main window cannot be built under Mono (its synthesis holds WPF charts): a bare one, with only
+            ' its form part made, receives the study that the click on its tile chose, then starts it.
+            Dim fenetre As Programme.frmPrincipale = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Programme.frmPrincipale)), Programme.frmPrincipale)
+            GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(fenetre, Nothing)
+            Dim etude As ZendaTro.Scenario = CType(Commun.monLogiciel.Single(Function(o) o.Type = "Simulation"), ZendaTro.Scenario)
+            fenetre.InitialiserEtude(etude.Code, etude.LibelleCourt)
+            ' The menu and the first screen that follow need the rest of the window; their errors are logged.
+            Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
+                GetType(Programme.frmPrincipale).GetMethod("DemarrerEtude", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fenetre, {False})
+            End Using
+            Dim etudes As ArrayList = ZendaTro.Etude.ListeEtude(client.Code, 0, True, Nothing, Nothing, True, False, False, Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, Nothing)
+            Assert.Equal(1, etudes.Count)
+            Assert.Equal(CType(etudes(0), ZendaTro.Etude).Numero, Commun.EtudeCourante.Numero)
+        End Sub
+
     End Class
 
 End Namespace

@@ -1,4 +1,5 @@
 Imports DevExpress.Xpf.Charts
+Imports DevExpress.XtraCharts
 Imports ZendaTro.Welvovo.Core
 
 ''' <summary>
@@ -284,58 +285,58 @@ Public Class ucGraphCS_PrestationsWPF
     ''' For any argument only one status carries the real value; its twin list gets a 0.0 point.
     ''' This keeps all 16 series the same length and aligned by index.
     ''' </summary>
-    Private listSalarie_RO1 As List(Of SeriesPoint)
-    Private listTNS_RO1 As List(Of SeriesPoint)
+    Private listSalarie_RO1 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO1 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_RO2 As List(Of SeriesPoint)
-    Private listTNS_RO2 As List(Of SeriesPoint)
+    Private listSalarie_RO2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_RO3 As List(Of SeriesPoint)
-    Private listTNS_RO3 As List(Of SeriesPoint)
+    Private listSalarie_RO3 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO3 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_RO4 As List(Of SeriesPoint)
-    Private listTNS_RO4 As List(Of SeriesPoint)
+    Private listSalarie_RO4 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO4 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF1 As List(Of SeriesPoint)
-    Private listTNS_PF1 As List(Of SeriesPoint)
+    Private listSalarie_PF1 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF1 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF2 As List(Of SeriesPoint)
-    Private listTNS_PF2 As List(Of SeriesPoint)
+    Private listSalarie_PF2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF3 As List(Of SeriesPoint)
-    Private listTNS_PF3 As List(Of SeriesPoint)
+    Private listSalarie_PF3 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF3 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF4 As List(Of SeriesPoint)
-    Private listTNS_PF4 As List(Of SeriesPoint)
+    Private listSalarie_PF4 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF4 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
     ''' <summary>
     ''' Recreated by CalculerCourbes but never filled in this class.
     ''' </summary>
-    Private listPrestationsActuelles As List(Of SeriesPoint)
+    Private listPrestationsActuelles As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_RO1_Phase2 As List(Of SeriesPoint)
-    Private listTNS_RO1_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_RO1_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO1_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_RO2_Phase2 As List(Of SeriesPoint)
-    Private listTNS_RO2_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_RO2_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO2_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_RO3_Phase2 As List(Of SeriesPoint)
-    Private listTNS_RO3_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_RO3_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO3_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_RO4_Phase2 As List(Of SeriesPoint)
-    Private listTNS_RO4_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_RO4_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_RO4_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF1_Phase2 As List(Of SeriesPoint)
-    Private listTNS_PF1_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_PF1_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF1_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF2_Phase2 As List(Of SeriesPoint)
-    Private listTNS_PF2_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_PF2_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF2_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF3_Phase2 As List(Of SeriesPoint)
-    Private listTNS_PF3_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_PF3_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF3_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
-    Private listSalarie_PF4_Phase2 As List(Of SeriesPoint)
-    Private listTNS_PF4_Phase2 As List(Of SeriesPoint)
+    Private listSalarie_PF4_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
+    Private listTNS_PF4_Phase2 As List(Of DevExpress.Xpf.Charts.SeriesPoint)
 
     ''' <summary>
     ''' Labels for the secondary X axis, in groups of NbPrestationsAffichees per column. They are
@@ -434,57 +435,57 @@ Public Class ucGraphCS_PrestationsWPF
             listeLibelles.SetValue(ArgumentActuel + " (situation actuelle)", 0)
             listeLibellesAxeSecondaire.SetValue(ArgumentActuel + " (situation actuelle)", 0)
 
-            listSalarie_RO1 = New List(Of SeriesPoint)()
-            listTNS_RO1 = New List(Of SeriesPoint)()
+            listSalarie_RO1 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_RO1 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listSalarie_RO2 = New List(Of SeriesPoint)()
-            listTNS_RO2 = New List(Of SeriesPoint)()
+            listSalarie_RO2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_RO2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listSalarie_RO3 = New List(Of SeriesPoint)()
-            listTNS_RO3 = New List(Of SeriesPoint)()
+            listSalarie_RO3 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_RO3 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listSalarie_RO4 = New List(Of SeriesPoint)()
-            listTNS_RO4 = New List(Of SeriesPoint)()
+            listSalarie_RO4 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_RO4 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listSalarie_PF1 = New List(Of SeriesPoint)()
-            listTNS_PF1 = New List(Of SeriesPoint)()
+            listSalarie_PF1 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_PF1 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listSalarie_PF2 = New List(Of SeriesPoint)()
-            listTNS_PF2 = New List(Of SeriesPoint)()
+            listSalarie_PF2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_PF2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listSalarie_PF3 = New List(Of SeriesPoint)()
-            listTNS_PF3 = New List(Of SeriesPoint)()
+            listSalarie_PF3 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_PF3 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listSalarie_PF4 = New List(Of SeriesPoint)()
-            listTNS_PF4 = New List(Of SeriesPoint)()
+            listSalarie_PF4 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+            listTNS_PF4 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-            listPrestationsActuelles = New List(Of SeriesPoint)()
+            listPrestationsActuelles = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
 
             If GraphiquePhase2 Then
-                listSalarie_RO1_Phase2 = New List(Of SeriesPoint)()
-                listTNS_RO1_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_RO1_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_RO1_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-                listSalarie_RO2_Phase2 = New List(Of SeriesPoint)()
-                listTNS_RO2_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_RO2_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_RO2_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-                listSalarie_RO3_Phase2 = New List(Of SeriesPoint)()
-                listTNS_RO3_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_RO3_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_RO3_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-                listSalarie_RO4_Phase2 = New List(Of SeriesPoint)()
-                listTNS_RO4_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_RO4_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_RO4_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-                listSalarie_PF1_Phase2 = New List(Of SeriesPoint)()
-                listTNS_PF1_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_PF1_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_PF1_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-                listSalarie_PF2_Phase2 = New List(Of SeriesPoint)()
-                listTNS_PF2_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_PF2_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_PF2_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-                listSalarie_PF3_Phase2 = New List(Of SeriesPoint)()
-                listTNS_PF3_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_PF3_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_PF3_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
-                listSalarie_PF4_Phase2 = New List(Of SeriesPoint)()
-                listTNS_PF4_Phase2 = New List(Of SeriesPoint)()
+                listSalarie_PF4_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
+                listTNS_PF4_Phase2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)()
 
             End If
 
@@ -630,45 +631,45 @@ Public Class ucGraphCS_PrestationsWPF
     Private Sub InsererValeursListesTNS(label As String, y_RO1 As Double, y_RO2 As Double, y_RO3 As Double, y_RO4 As Double, y_PF1 As Double, y_PF2 As Double, y_PF3 As Double, y_PF4 As Double,
                                y_RO1_2 As Double, y_RO2_2 As Double, y_RO3_2 As Double, y_RO4_2 As Double, y_PF1_2 As Double, y_PF2_2 As Double, y_PF3_2 As Double, y_PF4_2 As Double)
 
-        listTNS_RO1.Add(New SeriesPoint(label, y_RO1))
-        listTNS_RO2.Add(New SeriesPoint(label, y_RO2))
-        listTNS_RO3.Add(New SeriesPoint(label, y_RO3))
-        listTNS_RO4.Add(New SeriesPoint(label, y_RO4))
-        listTNS_PF1.Add(New SeriesPoint(label, y_PF1))
-        listTNS_PF2.Add(New SeriesPoint(label, y_PF2))
-        listTNS_PF3.Add(New SeriesPoint(label, y_PF3))
-        listTNS_PF4.Add(New SeriesPoint(label, y_PF4))
+        listTNS_RO1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO1))
+        listTNS_RO2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO2))
+        listTNS_RO3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO3))
+        listTNS_RO4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO4))
+        listTNS_PF1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF1))
+        listTNS_PF2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF2))
+        listTNS_PF3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF3))
+        listTNS_PF4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF4))
 
-        listSalarie_RO1.Add(New SeriesPoint(label, 0.0))
-        listSalarie_RO2.Add(New SeriesPoint(label, 0.0))
-        listSalarie_RO3.Add(New SeriesPoint(label, 0.0))
-        listSalarie_RO4.Add(New SeriesPoint(label, 0.0))
-        listSalarie_PF1.Add(New SeriesPoint(label, 0.0))
-        listSalarie_PF2.Add(New SeriesPoint(label, 0.0))
-        listSalarie_PF3.Add(New SeriesPoint(label, 0.0))
-        listSalarie_PF4.Add(New SeriesPoint(label, 0.0))
+        listSalarie_RO1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listSalarie_RO2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listSalarie_RO3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listSalarie_RO4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listSalarie_PF1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listSalarie_PF2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listSalarie_PF3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listSalarie_PF4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
 
         ' The Phase2 lists exist only when CalculerCourbes recreated them under the same flag.
         ' This branch must stay in step with that condition.
         If GraphiquePhase2 Then
 
-            listTNS_RO1_Phase2.Add(New SeriesPoint(label, y_RO1_2))
-            listTNS_RO2_Phase2.Add(New SeriesPoint(label, y_RO2_2))
-            listTNS_RO3_Phase2.Add(New SeriesPoint(label, y_RO3_2))
-            listTNS_RO4_Phase2.Add(New SeriesPoint(label, y_RO4_2))
-            listTNS_PF1_Phase2.Add(New SeriesPoint(label, y_PF1_2))
-            listTNS_PF2_Phase2.Add(New SeriesPoint(label, y_PF2_2))
-            listTNS_PF3_Phase2.Add(New SeriesPoint(label, y_PF3_2))
-            listTNS_PF4_Phase2.Add(New SeriesPoint(label, y_PF4_2))
+            listTNS_RO1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO1_2))
+            listTNS_RO2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO2_2))
+            listTNS_RO3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO3_2))
+            listTNS_RO4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO4_2))
+            listTNS_PF1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF1_2))
+            listTNS_PF2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF2_2))
+            listTNS_PF3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF3_2))
+            listTNS_PF4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF4_2))
 
-            listSalarie_RO1_Phase2.Add(New SeriesPoint(label, 0.0))
-            listSalarie_RO2_Phase2.Add(New SeriesPoint(label, 0.0))
-            listSalarie_RO3_Phase2.Add(New SeriesPoint(label, 0.0))
-            listSalarie_RO4_Phase2.Add(New SeriesPoint(label, 0.0))
-            listSalarie_PF1_Phase2.Add(New SeriesPoint(label, 0.0))
-            listSalarie_PF2_Phase2.Add(New SeriesPoint(label, 0.0))
-            listSalarie_PF3_Phase2.Add(New SeriesPoint(label, 0.0))
-            listSalarie_PF4_Phase2.Add(New SeriesPoint(label, 0.0))
+            listSalarie_RO1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listSalarie_RO2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listSalarie_RO3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listSalarie_RO4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listSalarie_PF1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listSalarie_PF2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listSalarie_PF3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listSalarie_PF4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
 
         End If
     End Sub
@@ -679,45 +680,45 @@ Public Class ucGraphCS_PrestationsWPF
     Private Sub InsererValeursListesSalarie(label As String, y_RO1 As Double, y_RO2 As Double, y_RO3 As Double, y_RO4 As Double, y_PF1 As Double, y_PF2 As Double, y_PF3 As Double, y_PF4 As Double,
                                    y_RO1_2 As Double, y_RO2_2 As Double, y_RO3_2 As Double, y_RO4_2 As Double, y_PF1_2 As Double, y_PF2_2 As Double, y_PF3_2 As Double, y_PF4_2 As Double)
 
-        listSalarie_RO1.Add(New SeriesPoint(label, y_RO1))
-        listSalarie_RO2.Add(New SeriesPoint(label, y_RO2))
-        listSalarie_RO3.Add(New SeriesPoint(label, y_RO3))
-        listSalarie_RO4.Add(New SeriesPoint(label, y_RO4))
+        listSalarie_RO1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO1))
+        listSalarie_RO2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO2))
+        listSalarie_RO3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO3))
+        listSalarie_RO4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO4))
 
-        listSalarie_PF1.Add(New SeriesPoint(label, y_PF1))
-        listSalarie_PF2.Add(New SeriesPoint(label, y_PF2))
-        listSalarie_PF3.Add(New SeriesPoint(label, y_PF3))
-        listSalarie_PF4.Add(New SeriesPoint(label, y_PF4))
+        listSalarie_PF1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF1))
+        listSalarie_PF2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF2))
+        listSalarie_PF3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF3))
+        listSalarie_PF4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF4))
 
-        listTNS_RO1.Add(New SeriesPoint(label, 0.0))
-        listTNS_RO2.Add(New SeriesPoint(label, 0.0))
-        listTNS_RO3.Add(New SeriesPoint(label, 0.0))
-        listTNS_RO4.Add(New SeriesPoint(label, 0.0))
-        listTNS_PF1.Add(New SeriesPoint(label, 0.0))
-        listTNS_PF2.Add(New SeriesPoint(label, 0.0))
-        listTNS_PF3.Add(New SeriesPoint(label, 0.0))
-        listTNS_PF4.Add(New SeriesPoint(label, 0.0))
+        listTNS_RO1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listTNS_RO2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listTNS_RO3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listTNS_RO4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listTNS_PF1.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listTNS_PF2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listTNS_PF3.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+        listTNS_PF4.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
 
         If GraphiquePhase2 Then
-            listSalarie_RO1_Phase2.Add(New SeriesPoint(label, y_RO1_2))
-            listSalarie_RO2_Phase2.Add(New SeriesPoint(label, y_RO2_2))
-            listSalarie_RO3_Phase2.Add(New SeriesPoint(label, y_RO3_2))
-            listSalarie_RO4_Phase2.Add(New SeriesPoint(label, y_RO4_2))
+            listSalarie_RO1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO1_2))
+            listSalarie_RO2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO2_2))
+            listSalarie_RO3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO3_2))
+            listSalarie_RO4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_RO4_2))
 
-            listSalarie_PF1_Phase2.Add(New SeriesPoint(label, y_PF1_2))
-            listSalarie_PF2_Phase2.Add(New SeriesPoint(label, y_PF2_2))
-            listSalarie_PF3_Phase2.Add(New SeriesPoint(label, y_PF3_2))
-            listSalarie_PF4_Phase2.Add(New SeriesPoint(label, y_PF4_2))
+            listSalarie_PF1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF1_2))
+            listSalarie_PF2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF2_2))
+            listSalarie_PF3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF3_2))
+            listSalarie_PF4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, y_PF4_2))
 
-            listTNS_RO1_Phase2.Add(New SeriesPoint(label, 0.0))
-            listTNS_RO2_Phase2.Add(New SeriesPoint(label, 0.0))
-            listTNS_RO3_Phase2.Add(New SeriesPoint(label, 0.0))
-            listTNS_RO4_Phase2.Add(New SeriesPoint(label, 0.0))
+            listTNS_RO1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listTNS_RO2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listTNS_RO3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listTNS_RO4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
 
-            listTNS_PF1_Phase2.Add(New SeriesPoint(label, 0.0))
-            listTNS_PF2_Phase2.Add(New SeriesPoint(label, 0.0))
-            listTNS_PF3_Phase2.Add(New SeriesPoint(label, 0.0))
-            listTNS_PF4_Phase2.Add(New SeriesPoint(label, 0.0))
+            listTNS_PF1_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listTNS_PF2_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listTNS_PF3_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
+            listTNS_PF4_Phase2.Add(New DevExpress.Xpf.Charts.SeriesPoint(label, 0.0))
         End If
 
     End Sub
@@ -1143,7 +1144,7 @@ Public Class ucGraphCS_PrestationsWPF
     ''' Sets each point's label text as it is drawn and, in phase 2, fades column 0. The text
     ''' depends on the control's name and on the 0.01 floor written by CalculerCourbes.
     ''' </summary>
-    Private Sub OnCustomDrawSeriesPoint(sender As Object, e As CustomDrawSeriesPointEventArgs) Handles chartCtrl.CustomDrawSeriesPoint
+    Private Sub OnCustomDrawSeriesPoint(sender As Object, e As DevExpress.Xpf.Charts.CustomDrawSeriesPointEventArgs) Handles chartCtrl.CustomDrawSeriesPoint
         Dim prefAffichage As String = String.Empty
         Dim valeur As Double
         ' The unit follows CoefficientEchelle: 1 gives €, any other value keeps k€.

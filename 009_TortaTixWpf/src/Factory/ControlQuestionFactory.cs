@@ -41,10 +41,10 @@ namespace TortaTix.Wpf.Factory
                 // its own controlQuestion back.
                 switch (mission)
                 {
-                    case EMission.CreationEntreprise:
+                    case EMission.SR:
                         controlQuestion = GetControlSR(_dataService, unEcranQuestion, controlQuestion, question, ordre);
                         break;
-                    case EMission.AutoEntrepreneur:
+                    case EMission.AP:
                         // Argument order differs from the other builders here (question before
                         // screen), matching GetControlAP's signature.
                         controlQuestion = GetControlAP(_dataService, controlQuestion, question, unEcranQuestion, ordre, total);

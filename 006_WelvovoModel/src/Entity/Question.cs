@@ -59,6 +59,7 @@ namespace Welvovo.Model.Entity
             SaisieNombreDecimal = 24,
             TypeDateMontant = 25,
             TypeDateTaux = 26,
+            REEL = 27,
         }
 
         public long Code { get; set; }

@@ -476,11 +476,11 @@ namespace TortaTix.Wpf.Helpers
                         // Plain numeric text answers are shown exactly as stored, with no suffix
                         // added.
                         case Question.ETypeReponse.Nombre:
-                        case Question.ETypeReponse.Numerique:
+                        case Question.ETypeReponse.REEL:
                         case Question.ETypeReponse.Pourcentage:
                             ((QuestionTextBoxSRem) controlQuestion).Result = reponse.Valeur;
                             break;
-                        case Question.ETypeReponse.Montant:
+                        case Question.ETypeReponse.Numerique:
 
                             #region Gérer le controle TextBoxValeurMonetaire dans l'écran StatutRem
                             // Parsed once for every numeric code, including codes that never use

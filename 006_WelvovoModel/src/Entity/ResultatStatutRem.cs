@@ -15,9 +15,6 @@ namespace Welvovo.Model.Entity
             OPTIMISEE,
             COMPAREE,
             COMPAREEOPTIMISEE,
-            CaseNonCoché = 4,
-            OptimisationPriorite = 5,
-            Proposee = 6,
             Salarie = 7,
             Undefined = 8,
         }

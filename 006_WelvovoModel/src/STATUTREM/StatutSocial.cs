@@ -17,6 +17,5 @@ namespace Welvovo.Model.STATUTREM
 
         [Description("TNS")]
         TNS = 2,
-        MANDATAIRE = 3,
     }
 }

@@ -118,14 +118,14 @@ namespace TortaTix.Wpf.Helpers
 
                         break;
                     // SASU gets the same treatment on question 472, but with the status
-                    // MANDATAIRE.
+                    // Salarie (assimilated employee).
                     case EFORME_JURIDIQUE.SASU:
                         if (questionPourcentageParts != null)
                         {
                             questionPourcentageParts.Result = "100%";
                             questionPourcentageParts.EnErreur = false;
                             int value = 100;
-                            situationEnCours.StatutSocialChoisi = StatutSocial.MANDATAIRE;
+                            situationEnCours.StatutSocialChoisi = StatutSocial.Salarie;
                             situationEnCours.PoucentagePartsDetenues = "100%";
                             SaveReponseInSituation(472, value.ToString("0\\%"), situationEnCours);
                         }
@@ -192,7 +192,7 @@ namespace TortaTix.Wpf.Helpers
                                 }
                             }
 
-                            situationEnCours.StatutSocialChoisi = StatutSocial.MANDATAIRE;
+                            situationEnCours.StatutSocialChoisi = StatutSocial.Salarie;
                             situationEnCours.PoucentagePartsDetenues = pourcentagePartsDetenues.ToString("0\\%");
                             SaveReponseInSituation(472, pourcentagePartsDetenues.ToString("0\\%"), situationEnCours);
 
@@ -218,9 +218,9 @@ namespace TortaTix.Wpf.Helpers
 
                         break;
                     // SARL and SELARL use the same parsing and 1 to 99 range check, and then the
-                    // share decides the status. At 50 or less the status is MANDATAIRE and the
+                    // share decides the status. At 50 or less the status is Salarie and the
                     // share goes to answer 474; above 50 it is TNS and goes to answer 473. For
-                    // example 50 gives MANDATAIRE with 474 = "50", and 51 gives TNS with 473 =
+                    // example 50 gives Salarie with 474 = "50", and 51 gives TNS with 473 =
                     // "51". Only one of 473 and 474 is written per call; the other keeps its
                     // earlier value.
                     case EFORME_JURIDIQUE.SARL:
@@ -278,7 +278,7 @@ namespace TortaTix.Wpf.Helpers
 
                             if (pourcentagePartsDetenuesSarl <= 50)
                             {
-                                situationEnCours.StatutSocialChoisi = StatutSocial.MANDATAIRE;
+                                situationEnCours.StatutSocialChoisi = StatutSocial.Salarie;
 
                                 SaveReponseInSituation(474, pourcentagePartsDetenuesSarl.ToString("0\\%"), situationEnCours);
                             }

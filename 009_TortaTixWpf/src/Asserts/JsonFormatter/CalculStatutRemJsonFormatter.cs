@@ -99,7 +99,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                 var jsonSituationComparee = new JsonSituation();
                 var situationComparee = etude.SituationComparee;
                 jsonSituationComparee.FormeJuridiqueEtFiscalText = situationComparee.FormeJuridiqueEtFiscalText;
-                jsonSituationComparee.TypeSituation = ResultatStatutRem.ETypesSituation.Proposee;
+                jsonSituationComparee.TypeSituation = ResultatStatutRem.ETypesSituation.COMPAREE;
                 jsonSituationComparee.LesReponses = ObtenirReponsesDepuisSituation(client, situationComparee, etude, dataService);
                 jsonSituations.Add(jsonSituationComparee);
             }

@@ -124,7 +124,7 @@ namespace TortaTix.Wpf.Services.Implementations
                             case ETypesSituation.ACTUELLE:
                                 etude.SituationActuelle = situation;
                                 break;
-                            case ETypesSituation.OptimisationPriorite:
+                            case ETypesSituation.OPTIMISEE:
                                 etude.SituationOptimisee = situation;
                                 break;
                             case ETypesSituation.COMPAREE:
@@ -460,7 +460,7 @@ namespace TortaTix.Wpf.Services.Implementations
                                 case ETypesSituation.ACTUELLE:
                                     etude.SituationActuelle = situation;
                                     break;
-                                case ETypesSituation.OptimisationPriorite:
+                                case ETypesSituation.OPTIMISEE:
                                     etude.SituationOptimisee = situation;
                                     break;
                                 case ETypesSituation.COMPAREE:

@@ -242,7 +242,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // default branch, any other type keeps the situation set by an earlier call.
             switch (hypotheseEnCours.TypeSituation)
             {
-                case ETypesSituation.CaseNonCoché:
+                case ETypesSituation.ACTUELLE:
                     situationEnCours = statutRem.SituationActuelle;
                     TextSituation = "actuel non optimisé";
                     break;

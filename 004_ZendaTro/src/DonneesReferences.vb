@@ -60,6 +60,7 @@ Public Class DonneesReferences
         FinImpossible = 9
         Information = 10
         Tronc = 11
+        MEMO = 12
     End Enum
 
     Dim _valeursNumeriques As Dictionary(Of String, Double)

@@ -699,7 +699,6 @@ Public Class Scenario
         IMPORT_DONNEES = 11
         PAGECLIENT = 12
         WIDGET = 13
-        eScenarioPrevisionnel = 14
     End Enum
 
     Public Enum eTypePicto

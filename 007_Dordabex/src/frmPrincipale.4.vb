@@ -70,7 +70,7 @@ Partial Public Class frmPrincipale
                                         ' cette opération n'avait pas le même comportement que la ligen 771 lors de la création de l'arbre
                                         Dim menu As System.Windows.Forms.Label = Nothing
                                         Select Case montype
-                                            Case Scenario.eTypeScenario.eScenarioPrevisionnel
+                                            Case Scenario.eTypeScenario.SolEcranPermanent
                                                 ' The tag joins prefix, code, chapter and title. For
                                                 ' example, code X1 and text Charges give "ECR_X1-
                                                 ' Données Permanentes > Charges".
@@ -105,7 +105,7 @@ Partial Public Class frmPrincipale
                             If Communs.Lecteur.calculer(CType(objMenu, EcranDordabexClient).conditionAffichage, False, False, False) Then
                                 ' Tabs are listed only for permanent scenarios. Annual lists skip
                                 ' them.
-                                If montype = Scenario.eTypeScenario.eScenarioPrevisionnel Then
+                                If montype = Scenario.eTypeScenario.SolEcranPermanent Then
                                     Dim menuOnglet As System.Windows.Forms.Label = Nothing
                                     menuOnglet = AjoutMenu(y, CType(objMenu, Onglets).Texte, "ONG_" & CType(objMenu, Onglets).Code & "- Données Permanentes > ", iEcran, 3, True)
                                     EcranDuChapitreChef = True

@@ -192,7 +192,7 @@ Module Fonctions
                                 Else
                                     ValeurATransmettre = "Non"
                                 End If
-                            Case ZendaTro.DonneesReferences.eNatureDonnee.Texte
+                            Case ZendaTro.DonneesReferences.eNatureDonnee.MEMO
                                 ' MEMO values drop their decimal part without rounding, so "7,9"
                                 ' becomes 7.
                                 If ValeurATransmettre.Contains(",") Then

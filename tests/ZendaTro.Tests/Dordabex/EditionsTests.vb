@@ -76,6 +76,31 @@ Namespace DordabexTests
             End Using
         End Sub
 
+        ''' <summary>
+        ''' A report field naming a text rubrique gets its comment whole; a MEMO rubrique's result loses its decimals.
+        ''' </summary>
+        <Fact>
+        Public Sub RenvoiValeur_RendLeTexteDUneRubriqueTexteEntier()
+            Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
+            Dim rubrique As ZendaTro.DonneesRubriqueCalcul = Commun.monCalculateur.renvoiRubrique(1002)
+            Dim nature As ZendaTro.DonneesReferences.eNatureDonnee = rubrique.typeresultat
+            Dim commentaire As String = rubrique.commentaire
+            Dim resultat As String = rubrique.resultat
+            Dim renvoiValeur As Reflection.MethodInfo = GetType(Programme.Start).Assembly.GetType("Dordabex.Communs.Fonctions").GetMethod("RenvoiValeur")
+            Try
+                rubrique.typeresultat = ZendaTro.DonneesReferences.eNatureDonnee.Texte
+                rubrique.commentaire = "Oui, avec conjoint"
+                Assert.Equal("Oui, avec conjoint", renvoiValeur.Invoke(Nothing, {"GEN_DEPASSE_PLAFOND", True, Nothing}))
+                rubrique.typeresultat = ZendaTro.DonneesReferences.eNatureDonnee.MEMO
+                rubrique.resultat = "7,9"
+                Assert.Equal("7", CStr(renvoiValeur.Invoke(Nothing, {"GEN_DEPASSE_PLAFOND", True, Nothing})).Trim())
+            Finally
+                rubrique.typeresultat = nature
+                rubrique.commentaire = commentaire
+                rubrique.resultat = resultat
+            End Try
+        End Sub
+
     End Class
 
 End Namespace

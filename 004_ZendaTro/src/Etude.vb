@@ -223,7 +223,6 @@ Public Class Etude
         XPEO = 1
         DORDABEX = 2
         GC = 3
-        EtudeTypique = 4
         Origine = 5
         Tous = 0
     End Enum

@@ -157,7 +157,7 @@ Public Class UCRecherche
                 ' The cast fails when the current element is not a GridNestedTable; the Catch
                 ' below then shows a message and logs the exception.
                 Dim numEtudesel As Integer = CInt(CType(gridClients.Table.CurrentElement, GridNestedTable).ChildTable.ParentTable.CurrentRecord("et_numero"))
-                Dim listeEtudes As ArrayList = Etude.ListeEtude(strCodeClient, numEtudesel, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.EtudeTypique, Nothing)
+                Dim listeEtudes As ArrayList = Etude.ListeEtude(strCodeClient, numEtudesel, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
 
                 If listeEtudes IsNot Nothing AndAlso listeEtudes.Count > 0 Then
                     ' SelectionClient reads EtudeCourante.Numero when it saves career periods, so
@@ -406,7 +406,7 @@ Public Class UCRecherche
         Dim lstClients As List(Of Client) = New List(Of Client)(Client.ListeClient(Nothing, 0, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True).ToArray().Cast(Of Client)())
 
         For Each objClient As Client In lstClients
-            Dim dtEtudes As DataSet = Etude.SelectEtude(objClient.Code, 0, False, Nothing, Nothing, True, False, False, Nothing, Etude.eTypeEtude.EtudeTypique, Nothing)
+            Dim dtEtudes As DataSet = Etude.SelectEtude(objClient.Code, 0, False, Nothing, Nothing, True, False, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
             ' The Logiciel column is added before the merge, so the merged study table carries it
             ' for the grid's Logiciel column.
             dtEtudes.Tables(0).Columns.Add("Logiciel", GetType(String))
@@ -544,7 +544,7 @@ Public Class UCRecherche
                 If gridClients.Table.CurrentElement IsNot Nothing Then
                     Dim strCodeClient As String = gridClients.Table.CurrentElement.ParentRecord("cl_code").ToString
                     Dim numEtudesel As Integer = CInt(CType(gridClients.Table.CurrentElement, GridNestedTable).ChildTable.ParentTable.CurrentRecord("et_numero"))
-                    Dim listeEtudes As ArrayList = Etude.ListeEtude(strCodeClient, numEtudesel, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.EtudeTypique, Nothing)
+                    Dim listeEtudes As ArrayList = Etude.ListeEtude(strCodeClient, numEtudesel, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
 
                     If listeEtudes IsNot Nothing AndAlso listeEtudes.Count > 0 Then
                         communs.EtudeCourante = listeEtudes.ToArray().First()
@@ -755,7 +755,7 @@ Public Class UCRecherche
                 Dim numeroEtude As Integer = CInt(CType(gridClients.Table.CurrentElement, GridNestedTable).ChildTable.ParentTable.CurrentRecord("et_numero"))
 
                 Dim objClient As Client = CType(Client.ListeClient(Me.gridClients.Table.CurrentElement.ParentRecord("cl_code").ToString, -1, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)(0), Client)
-                Dim listeEtudes As ArrayList = Etude.ListeEtude(objClient.Code, numeroEtude, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.EtudeTypique, Nothing)
+                Dim listeEtudes As ArrayList = Etude.ListeEtude(objClient.Code, numeroEtude, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
                 If listeEtudes IsNot Nothing AndAlso listeEtudes.Count > 0 Then
                     objEtude = listeEtudes(0)
                 End If
@@ -856,7 +856,7 @@ Public Class UCRecherche
             gridClients.TableDescriptor.Relations(0).ChildTableDescriptor.AllowEdit = False
 
             ' Récupération de l'étude dont on a changé de libellé
-            Dim listeEtudes As ArrayList = Etude.ListeEtude(gridClients.Table.CurrentElement.ParentRecord("cl_code").ToString, numEtudeSelectionnee, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.EtudeTypique, Nothing)
+            Dim listeEtudes As ArrayList = Etude.ListeEtude(gridClients.Table.CurrentElement.ParentRecord("cl_code").ToString, numEtudeSelectionnee, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
             If Not listeEtudes Is Nothing AndAlso listeEtudes.Count > 0 Then
                 Dim objEtude As Etude = CType(listeEtudes(0), Etude)
                 objEtude.Libelle = e.Inner.Control.Text ' récup du nouveau libellé de l'étude

@@ -55,6 +55,7 @@ Namespace DordabexTests
         <Fact>
         Public Sub Recherche_ListeLesClientsTrouves()
             Dim c As ZendaTro.Client = NouveauClient("Recherche")
+            Assert.Equal(1, New ZendaTro.Etude(c.Code, 0, Now, "", DordabexFixture.Login, "", True, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, "").Insert())
             Using f As New Form(), recherche As New Programme.UCRecherche()
                 f.Controls.Add(recherche)
                 f.Show()
@@ -63,6 +64,8 @@ Namespace DordabexTests
                 Dim grille As Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl = CType(recherche.Controls.Find("gridClients", True)(0), Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl)
                 Dim clients As DataTable = CType(grille.DataSource, DataTable)
                 Assert.Equal({c.Code}, clients.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("cl_code"))).ToArray())
+                ' Under each client, the studies that the program wrote for it.
+                Assert.Single(clients.DataSet.Tables("Etudes").Rows.Cast(Of DataRow)().Where(Function(r) CStr(r("et_codeClient")) = c.Code))
             End Using
         End Sub
 

@@ -49,7 +49,6 @@ namespace Welvovo.Model.Entity
         [Display(Description = "Veuf(ve)")]
         Veuf = 5,
         Concubin = 6,
-        VIE_MARITALE_OU_MARIE_OU_PACSE = 7,
     }
 
     public enum ELogiciel

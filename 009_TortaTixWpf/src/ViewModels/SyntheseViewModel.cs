@@ -2070,7 +2070,7 @@ namespace TortaTix.Wpf.ViewModels
         /// </summary>
         private void TraiterAffichagePensionReversion(double montantReversion)
         {
-            if (Item.IdClientNavigation.SituationMatrimoniale == ESituationMatrimoniale.VIE_MARITALE_OU_MARIE_OU_PACSE && montantReversion > 0)
+            if ((Item.IdClientNavigation.SituationMatrimoniale == ESituationMatrimoniale.Marié || Item.IdClientNavigation.SituationMatrimoniale == ESituationMatrimoniale.Pacsé || Item.IdClientNavigation.SituationMatrimoniale == ESituationMatrimoniale.Concubin) && montantReversion > 0)
             {
                 MontantTotalNetPensionsReversion = string.Format("{0:C0}", montantReversion);
                 VisibilityReversion = Visibility.Visible;

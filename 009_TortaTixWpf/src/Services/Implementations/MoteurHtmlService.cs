@@ -8,13 +8,13 @@
  * remove the element themselves. Display conditions also write the adviser's choices back into the
  * shared rubrique list.
  */
-using Welvovo.Model.Extensions;
 using System;
 using System.Linq;
 using HtmlAgilityPack;
 using TortaTix.Wpf.Helpers;
 using TortaTix.Wpf.Helpers.STATUTREM;
 using TortaTix.Wpf.Services.Interfaces;
+using Welvovo.Controls.Base.Extensions;
 using Welvovo.Model.Entity;
 using TortaTix.Wpf.ViewModels;
 using Welvovo.Model.STATUTREM;
@@ -2403,7 +2403,7 @@ namespace TortaTix.Wpf.Services.Implementations
             int nbrValeurCondAffichage = 0;
             if (!string.IsNullOrEmpty(rubrique.Valeur))
             {
-                nbrValeurCondAffichage = rubrique.Valeur.ConvertStringToInt();
+                nbrValeurCondAffichage = ConversionHelper.ConvertStringToInt(rubrique.Valeur);
             }
 
             // Example: a value of 2 keeps the node; 0 or an empty value removes it.

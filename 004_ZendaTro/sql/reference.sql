@@ -348,8 +348,9 @@ GO
 INSERT INTO ParametresDordabex (ps_code, ps_versionWelvovo) VALUES (1, '5.0')
 GO
 
--- Tool Dordabex5: the tool object (scenario type 10, OBJET), its simulation (9, a tab set) and one question
--- screen (6, SolEcranAnnuel).
+-- Tool Dordabex5: the tool object (scenario type 10, OBJET), its simulation (9, a tab set) and its question
+-- screens (6, SolEcranAnnuel): each belongs to the simulation (og_codeSousScenario SIM5), where the program looks
+-- for the screens of the chosen study, and the objects follow each other (og_objetSuivant) up to the results.
 INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
 VALUES ('Dordabex5', 'Calculateur générique', 1, 10, 0, '20240105 09:00:00', 'admin')
 GO
@@ -366,7 +367,7 @@ INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objet
 VALUES ('Dordabex5', '2', 'Simulation', 'Simulation', '1', '3', 0, 'SIM5', 0, 'Dordabex5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('Dordabex5', '3', 'Situation du client', 'Ecran', '2', NULL, 0, 'ECR5', 0, 'ECR5', 0, 0, 0, 0)
+VALUES ('Dordabex5', '3', 'Situation du client', 'Ecran', '2', '5', 0, 'ECR5', 0, 'SIM5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiquesScenario (ogs_codeOnglet, ogs_codeOngletScenario, ogs_codeEcran, ogs_ordre) VALUES ('2', 'Dordabex5', 'ECR5', 1)
 GO
@@ -395,7 +396,7 @@ INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_es
 VALUES ('RES5', 'Résultats', 1, 8, 0, '20240105 09:00:00', 'admin')
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_noteInterne, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('Dordabex5', '4', 'Résultats', 'Editions', '3', NULL, 0, 'RES5', 0, 'EDITIONS', 'SIM5', 0, 0, 0, 0)
+VALUES ('Dordabex5', '4', 'Résultats', 'Editions', '5', NULL, 0, 'RES5', 0, 'EDITIONS', 'SIM5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
 VALUES ('RES5', '20', 'Rapport d''étude (Word)', 'Edition', 1, 0, 20, 40, 60, 400)
@@ -481,4 +482,45 @@ VALUES (1, 1, 1, 'Revenu annuel', 'Montant', 1, 1, 30, 10, 1, NULL, '101', 0, 0,
 GO
 INSERT INTO SaisieCellule (sac_IDTableau, sac_NoLigne, sac_NoColonne, sac_TitreX, sac_Titrey, sac_TitreXVisible, sac_TitreYVisible, sac_TailleX, sac_TailleY, sac_Type, sac_IDDonnee, sac_IDQuestion, sac_AfficheLibelle, sac_AfficheAide, sac_estGroupe)
 VALUES (1, 2, 1, 'Épargne annuelle', 'Montant', 1, 1, 30, 10, 1, NULL, '104', 0, 0, 0)
+GO
+
+-- The schemes the code reads by key. LURA (the aligned schemes' single settlement): saving an answer compares its
+-- question with LURA's SAM synthesis question (106, filled by the career statement, on no screen). RG (the general
+-- scheme) heads the career statement and is the cumulating scheme of the cumul screen: its "same employer" question
+-- (105), its recommendation rubrique (1007: the message of donnee 2) and its cap rubrique (1001, revenue + savings),
+-- which the cumul keeps in donnee 1095.
+INSERT INTO Questions (qu_code, qu_libelle, qu_annulation, qu_typeReponse, qu_reponseObligatoire, qu_codeListe, qu_visible, qu_famille, qu_codeWelvovo, qu_dateCreation, qu_utilCreation)
+VALUES ('105', 'Reprise d''activité chez le même employeur', 0, 10, 0, 0, 1, 'C', 'CER_MEME_EMPLOYEUR', '20240105 09:00:00', 'admin')
+GO
+INSERT INTO Questions (qu_code, qu_libelle, qu_annulation, qu_typeReponse, qu_reponseObligatoire, qu_codeListe, qu_visible, qu_famille, qu_codeWelvovo, qu_dateCreation, qu_utilCreation)
+VALUES ('106', 'Salaire annuel moyen', 0, 4, 0, 0, 1, 'C', 'LURA_SAM', '20240105 09:00:00', 'admin')
+GO
+INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valText, dr_valNum, dr_nature, dr_datemodif)
+VALUES (2, 'CER_MESSAGE', 'Message du cumul', 'Cumul intégral possible', 0, 5, '20240105 09:00:00')
+GO
+INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valNum, dr_nature, dr_datemodif)
+VALUES (1095, 'CER_PLAFOND', 'Plafond du cumul', 0, 1, '20240105 09:00:00')
+GO
+INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
+VALUES (1007, 'CER_PRECONISATION', 1, '2', 4, '0', 3, 'Préconisation du cumul', 0, 1, 1, 0, 0, 0, '20240105 09:00:00')
+GO
+INSERT INTO Regimes (reg_codeRegime, reg_Libelle, reg_Ordre, reg_QRegimeMemeEmployeur, reg_RubPreconisation, reg_RubLimite)
+VALUES ('RG', 'Régime général', 1, '105', '1007', '1001')
+GO
+INSERT INTO Regimes (reg_codeRegime, reg_Libelle, reg_Ordre, reg_QSAMSynthese)
+VALUES ('LURA', 'Régimes alignés (LURA)', 2, '106')
+GO
+
+-- The cumul screen (6, SolEcranAnnuel), the study's second screen: the table of the schemes, which lays each scheme's
+-- questions on its row (RG's "same employer" box); 436 high with its two rows.
+INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
+VALUES ('CER5', 'Cumul emploi-retraite', 1, 6, 0, '20240105 09:00:00', 'admin')
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('Dordabex5', '5', 'Cumul emploi-retraite', 'Ecran', '3', '4', 0, 'CER5', 0, 'SIM5', 0, 0, 0, 0)
+GO
+INSERT INTO ObjGraphiquesScenario (ogs_codeOnglet, ogs_codeOngletScenario, ogs_codeEcran, ogs_ordre) VALUES ('2', 'Dordabex5', 'CER5', 2)
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('CER5', '30', 'Cumul emploi-retraite', 'CumulEmploiRetraite', 0, 0, 20, 20, 436, 680)
 GO

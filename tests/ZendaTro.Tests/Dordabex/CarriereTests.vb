@@ -57,7 +57,7 @@ Namespace DordabexTests
                 ' The statement runs from the client's 14th year to the full-rate date the client gave.
                 Commun.monCalculateur.ReponsesAuxQuestions(1243) = New ZendaTro.Reponse("1243", client.Code, Commun.EtudeCourante.Numero, "01/05/2047", "", Now)
                 Using f As New Form(), onglets As New Programme.ucOnglets()
-                    Dim releve As New Programme.UcCarrieresReleves(New ZendaTro.Regimes("RG", "", "Régime général"), client, 800, 600,
+                    Dim releve As New Programme.UcCarrieresReleves(CType(Commun.monCalculateur.HtListeRegimes("RG"), ZendaTro.Regimes), client, 800, 600,
                                                                   Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, "", onglets)
                     f.Controls.Add(releve)
                     f.Show()
@@ -82,43 +82,26 @@ Namespace DordabexTests
 
         <Fact>
         Public Sub Calculer_DonneLaPreconisationEtLePlafondDuRegimeCumule()
-            NouveauClientEtEtude("Cumul")
-            ' A message (a text donnee) and the rubrique that returns it: the scheme's recommendation; its cap is
-            ' the revenue-plus-savings rubrique 1001, kept in donnee 1095.
-            Dim bd As ZendaTro.GestionBD = ZendaTro.VariablesConstantesOnyx.ObjGestionBD
-            bd.ExecuteRequete("INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valNum, dr_nature) VALUES (1095, 'CER_PLAFOND', 'Plafond du cumul', 0, 1)", "", 30, True)
-            bd.ExecuteRequete("INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valText, dr_valNum, dr_nature) VALUES (2, 'GEN_CUMUL', 'Cumul', 'Cumul intégral possible', 0, 5)", "", 30, True)
-            bd.ExecuteRequete("INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio) VALUES (1007, 'GEN_CUMUL_PRECO', 1, '2', 4, '0', 3, 'Préconisation cumul', 0, 1, 1, 0, 0, 0)", "", 30, True)
-            Commun.monCalculateur.ChargeDonnees()
-            Commun.monCalculateur.ReponsesAuxQuestions(101) = New ZendaTro.Reponse("101", "0", -2, "40000", "", Now)
-            Commun.monCalculateur.ReponsesAuxQuestions(104) = New ZendaTro.Reponse("104", "0", -2, "9000", "", Now)
+            Dim client As ZendaTro.Client = NouveauClientEtEtude("Cumul")
+            Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
+            ' The study's revenue and savings, whose total is the general scheme's cap.
+            Commun.monCalculateur.ReponsesAuxQuestions(101) = New ZendaTro.Reponse("101", client.Code, Commun.EtudeCourante.Numero, "40000", "", Now)
+            Commun.monCalculateur.ReponsesAuxQuestions(104) = New ZendaTro.Reponse("104", client.Code, Commun.EtudeCourante.Numero, "9000", "", Now)
+            Using f As New Form(), ecran As New Programme.ucQuestions()
+                f.Controls.Add(ecran)
+                f.Show()
+                EcransTests.FenetreNue(ecran)
+                Commun.Lecteur.LireScenario("CER5", ecran)
+                Commun.EcranEnCours = "CER5"
+                ' The user ticks the general scheme's "same employer" box, then asks for the calculation.
+                CType(ecran.Controls.Find("REP_105", False)(0).Controls.Find("CheckBox1", True)(0), CheckBox).Checked = True
+                Dim tableau As Programme.ucTabCumulEmploiRetraite = ecran.Controls.OfType(Of Programme.ucTabCumulEmploiRetraite)().Single()
+                CType(tableau.Controls.Find("BtnCalculer", True)(0), Button).PerformClick()
 
-            Dim cumul As New ZendaTro.Question() With {.CodeQuestion = "105"}
-            Dim regime As New ZendaTro.Regimes("RG", "", "Régime général") With {
-                .QuestionMemeEmployeur = cumul,
-                .RubPreconisation = CType(Commun.monCalculateur.HtRubriques(1007), ZendaTro.DonneesRubriques),
-                .RubLimite = CType(Commun.monCalculateur.HtRubriques(1001), ZendaTro.DonneesRubriques)}
-            Commun.monCalculateur.ArrayListeRegimes.Add(regime)
-            Try
-                Using ecran As New Form()
-                    ' The screen holds the scheme's "same employer" box, ticked, beside the table.
-                    Dim caseCumul As New Programme.UcCaseACocher(cumul, New ZendaTro.ObjetGraphique()) With {.Name = "REP_105"}
-                    ecran.Controls.Add(caseCumul)
-                    Dim tableau As New Programme.ucTabCumulEmploiRetraite(300)
-                    ecran.Controls.Add(tableau)
-                    ecran.Show()
-                    CType(caseCumul.Controls.Find("CheckBox1", True)(0), CheckBox).Checked = True
-                    Assert.NotEmpty(tableau.Controls.Find("lblNom_RG", True))
-
-                    CType(tableau.Controls.Find("BtnCalculer", True)(0), Button).PerformClick()
-
-                    Assert.Equal("Cumul intégral possible", tableau.Controls.Find("lblPreconisation", True)(0).Text)
-                    Assert.Equal("Vos revenus seront limités à 49000 €", tableau.Controls.Find("lblLimites", True)(0).Text)
-                    Assert.Equal(49000.0, CDbl(Commun.monCalculateur.HtDonnees(1095).valeurNumerique))
-                End Using
-            Finally
-                Commun.monCalculateur.ArrayListeRegimes.Remove(regime)
-            End Try
+                Assert.Equal("Cumul intégral possible", tableau.Controls.Find("lblPreconisation", True)(0).Text)
+                Assert.Equal("Vos revenus seront limités à 49000 €", tableau.Controls.Find("lblLimites", True)(0).Text)
+                Assert.Equal(49000.0, CDbl(Commun.monCalculateur.HtDonnees(1095).valeurNumerique))
+            End Using
         End Sub
 
     End Class

@@ -30,6 +30,18 @@ Namespace DordabexTests
             Return c
         End Function
 
+        ''' <summary>
+        ''' The main window cannot be built under Mono (its synthesis holds WPF charts): a bare one, with only its form
+        ''' part made and ecran as the panel it shows screens in, becomes the program's main window (FenetrePrincipale).
+        ''' </summary>
+        Friend Shared Function FenetreNue(ByVal ecran As Programme.ucQuestions) As Programme.frmPrincipale
+            Dim fenetre As Programme.frmPrincipale = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Programme.frmPrincipale)), Programme.frmPrincipale)
+            GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(fenetre, Nothing)
+            GetType(Programme.frmPrincipale).GetProperty("UcQuestions1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(fenetre, ecran)
+            Commun.FenetrePrincipale = fenetre
+            Return fenetre
+        End Function
+
         <Fact>
         Public Sub LireScenario_ConstruitLesQuestionsDeLEcran()
             Commun.ClientEnCours = NouveauClient("Ecran")
@@ -76,24 +88,25 @@ Namespace DordabexTests
             Dim etude As New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", True, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, "Saisie")
             Assert.Equal(1, etude.Insert())
             Commun.EtudeCourante = etude
-            Commun.EtudeSelectionnee = 0
+            ' The tool's study is the one chosen: its screens are found among the simulation's.
+            Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
             Commun.EtudeSelectionneeParente = 0
             Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
             Using f As New Form(), ecran As New Programme.ucQuestions()
                 f.Controls.Add(ecran)
                 f.Show()
+                FenetreNue(ecran)
                 Commun.Lecteur.LireScenario("ECR5", ecran)
                 Commun.EcranEnCours = "ECR5"
                 CType(ecran.Controls.Find("REP_101", False)(0), Programme.ucTextBox).Text = "41000"
-                ' What EnregistrerReponses does for each control of the screen when the user moves on, then
-                ' the save of the study in progress.
-                For i As Integer = 0 To ecran.Controls.Count - 1
-                    Commun.Lecteur.enregistrerLaReponse(ecran, i)
-                Next
+                CType(ecran.Controls.Find("REP_104", False)(0), Programme.ucTextBox).Text = "9000"
+                ' What the main window does when the user moves on: the screen's answers saved (False keeps the
+                ' user on the screen), then the study in progress.
+                Assert.True(Commun.Lecteur.EnregistrerReponses(Commun.EcranEnCours, Commun.ecranModifie))
                 Commun.Lecteur.sauveEtudeEncours(False)
             End Using
             Dim reponses As DataSet = ZendaTro.Reponse.SelectReponse(Nothing, client.Code, etude.Numero, Nothing, Nothing, False, Nothing, False, False)
-            Assert.Contains("101:41000", reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))))
+            Assert.Superset(New HashSet(Of String)({"101:41000", "104:9000"}), reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))).ToHashSet())
         End Sub
 
         <Fact>
@@ -140,10 +153,8 @@ Namespace DordabexTests
             Commun.alEtudes = Nothing
             Commun.alEtudesFinies = Nothing
             Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
-            ' The main window cannot be built under Mono (its synthesis holds WPF charts): a bare one, with only
-            ' its form part made, receives the study that the click on its tile chose, then starts it.
-            Dim fenetre As Programme.frmPrincipale = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Programme.frmPrincipale)), Programme.frmPrincipale)
-            GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(fenetre, Nothing)
+            ' A bare main window receives the study that the click on its tile chose, then starts it.
+            Dim fenetre As Programme.frmPrincipale = FenetreNue(Nothing)
             Dim etude As ZendaTro.Scenario = CType(Commun.monLogiciel.Single(Function(o) o.Type = "Simulation"), ZendaTro.Scenario)
             fenetre.InitialiserEtude(etude.Code, etude.LibelleCourt)
             ' The menu and the first screen that follow need the rest of the window; their errors are logged.

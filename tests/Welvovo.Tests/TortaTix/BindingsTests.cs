@@ -10,7 +10,8 @@ using Xunit;
 
 namespace Welvovo.Tests.TortaTix
 {
-    // Each {Binding} of a WPF program's XAML names a member of its DataContext's type. The DataContext comes from
+    // Each {Binding} of a WPF program's XAML names a member of its DataContext's type, and each further segment of its path
+    // a member of the type before it. The DataContext comes from
     // DataContext="{x:Static ...}" / "{Binding X}", d:DataContext="{d:DesignInstance ...}", a DataTemplate's DataType,
     // or the item type of the ItemsSource / Content a template shows; bindings whose source can't be told are skipped.
     // Types are read from the built assembly's metadata (WPF does not load here).
@@ -119,10 +120,9 @@ namespace Welvovo.Tests.TortaTix
                 var chemin = parties.Select(p => p.Trim()).FirstOrDefault(p => !p.Contains('=') || p.StartsWith("Path="));
                 if (chemin == null || ctx == null) return;
                 chemin = chemin.StartsWith("Path=") ? chemin.Substring(5) : chemin;
-                var premier = Regex.Match(chemin, @"^[A-Za-z_][A-Za-z0-9_]*").Value;
-                if (premier == "" || Membre(ctx, premier) != null) return;
-                var erreur = $"{Fichier}:{((IXmlLineInfo)e).LineNumber}: {premier} n'est pas un membre de {ctx.Name}";
-                if (!Erreurs.Contains(erreur)) Erreurs.Add(erreur);
+                Suivre(ctx, chemin, out var manque);
+                var erreur = $"{Fichier}:{((IXmlLineInfo)e).LineNumber}: {manque}";
+                if (manque != null && !Erreurs.Contains(erreur)) Erreurs.Add(erreur);
             }
 
             // the arguments of a markup extension, split on the commas outside braces
@@ -160,11 +160,24 @@ namespace Welvovo.Tests.TortaTix
                 if (parties.Any(p => Regex.IsMatch(p, @"^\s*(ElementName|RelativeSource|Source|Converter)\s*="))) return null;
                 var chemin = parties.Select(p => p.Trim()).FirstOrDefault(p => !p.Contains('=') || p.StartsWith("Path="));
                 if (chemin == null) return ctx;
+                return Suivre(ctx, chemin.StartsWith("Path=") ? chemin.Substring(5) : chemin, out _);
+            }
+
+            // the type a path leads to from ctx, segment by segment (an indexer gives the item type), or null where it can't
+            // be told: an attached property "(...)", or a segment typed object or interface (its runtime type decides)
+            private static Type Suivre(Type ctx, string chemin, out string manque)
+            {
+                manque = null;
                 var type = ctx;
-                foreach (var seg in (chemin.StartsWith("Path=") ? chemin.Substring(5) : chemin).Split('.'))
+                foreach (Match seg in Regex.Matches(chemin, @"\w+|\[[^\]]*\]|[^.\s]"))
                 {
-                    if (type == null || !Regex.IsMatch(seg, @"^\w+$")) return null;
-                    type = TypeMembre(Membre(type, seg));
+                    if (type == null || (type != ctx && (type.FullName == "System.Object" || type.IsInterface))) return null;
+                    if (seg.Value.StartsWith("[")) type = type.GetProperties().FirstOrDefault(p => p.GetIndexParameters().Length > 0)?.PropertyType ?? TypeElement(type);
+                    else if (!Regex.IsMatch(seg.Value, @"^\w+$")) return null;
+                    else if (Membre(type, seg.Value) == null) { manque = $"{seg.Value} n'est pas un membre de {type.Name}"; return null; }
+                    else type = TypeMembre(Membre(type, seg.Value));
+                    // WPF reads a Nullable<T> boxed: as its T
+                    type = type != null && type.IsGenericType && type.GetGenericTypeDefinition().FullName == "System.Nullable`1" ? type.GetGenericArguments()[0] : type;
                 }
                 return type;
             }

@@ -211,11 +211,6 @@ Public Module Communs
 
             ' Connexion à la base de données client
             If DorvoTor.ObjFichierConfig.BDPilote = VariablesConstantesOnyx.etypeBaseDonnees.SqlServer Then
-                ' On SQL Server, the configured server value is first resolved through
-                ' RenvoiCheminBase before connecting. The common base (BDServeur2) goes through
-                ' the same step further down.
-                DorvoTor.ObjFichierConfig.BDServeur = DorvoTor.RenvoiCheminBase(DorvoTor.ObjFichierConfig.BDServeur)
-
                 If Not DorvoTor.ConnexionBD() Then
                     ' Application.Exit only asks the message loops to close and does not stop this
                     ' method, so the explicit Return False is what tells the caller to abort
@@ -230,8 +225,6 @@ Public Module Communs
 
                     'Connection à la base COMMUNE
                     '-----------------------------
-                    DorvoTor.ObjFichierConfig.BDServeur2 = DorvoTor.RenvoiCheminBase(DorvoTor.ObjFichierConfig.BDServeur2)
-
                     ' The common base is opened only on the SQL Server path and only after the
                     ' client base is connected. Failure there also ends start-up.
                     If Not DorvoTor.ConnexionBD2() Then

@@ -17,14 +17,14 @@ Namespace DordabexTests
         End Sub
 
         <Fact>
-        Public Sub Demarrage_ConnecteTrouveLUtilisateurEtChargeLOutil()
-            Assert.True(_dx.InitOk)
-            Assert.Equal(1, _dx.Utilisateurs.Count)
-            Assert.True(_dx.LogicielCharge)
+        Public Sub Demarrage_TrouveLUtilisateurEtChargeLOutil()
+            Assert.Equal(DordabexFixture.Login, ZendaTro.DorvoTor.UtilisateurCourant.Login)
+            Assert.Equal(DordabexFixture.Outil, Commun.CodeOutilEnCours)
             Dim logiciel As List(Of ZendaTro.ObjetGraphique) = Commun.monLogiciel
             Assert.Contains(logiciel, Function(o) o.Type = "Simulation")
             Assert.Contains(logiciel, Function(o) o.Type = "Ecran")
-            Assert.False(String.IsNullOrEmpty(Commun.Lecteur.retourneObjet(logiciel(0).Code).Texte))
+            ' The tool's name, which Start.Main gives just before it builds the main window.
+            Assert.Equal(Commun.Lecteur.retourneObjet(logiciel(0).Code).Texte, Commun.NomLogicielEnCours)
         End Sub
 
         <Fact>

@@ -10,9 +10,8 @@ Namespace DordabexTests
 
     ''' <summary>
     ''' Registers the Office stand-in as installed, starts the SQL Server stand-in on new copies of the client and reference databases (the scripts
-    ''' of 004_ZendaTro/sql), writes Dordabex's Parametres.xml pointing at it in a new folder, points Dordabex's PathParametres
-    ''' setting at its folder and runs Dordabex's own start for tool Dordabex5 and user "conseil":
-    ''' InitDordabex, MiseAJourBaseClient, the user lookup and ChargeLogicielV2.
+    ''' of 004_ZendaTro/sql), writes Dordabex's shipped Parametres.xml with the test server's port in a new folder, points Dordabex's
+    ''' PathParametres setting at its folder and runs the README's start from the repository root: Start.Main for tool Dordabex5 and user "conseil".
     ''' </summary>
     Public Class DordabexFixture
         Implements IDisposable
@@ -20,37 +19,26 @@ Namespace DordabexTests
         Public Const Port As Integer = 14338
         Public Const Outil As String = "Dordabex5"
         Public Const Login As String = "conseil"
-        Public ReadOnly Dossier As String
-        Public ReadOnly InitOk As Boolean
-        Public ReadOnly Utilisateurs As ArrayList
-        Public ReadOnly LogicielCharge As Boolean
         Private ReadOnly _serveur As Process
 
         Public Sub New()
             ' The Office install step of the README's start: Word, Excel and PowerPoint registered as installed.
             Microsoft.Office.Interop.Installation.Main()
-            Dossier = ServeurSql.NouveauDossier("dordabex-")
-            ' Dordabex's own Parametres.xml: PathApplicationData stays empty, since InitDordabex puts it in
-            ' front of the server name.
-            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "007_Dordabex", "config", "Parametres.xml"), Dossier, Port,
-                {"BDServeur", "BDServeur2"}, {"PathApplicationExe", "PathApplicationMaj", "PathUserData"})
-            _serveur = ServeurSql.Demarrer(Port, Dossier)
+            Dim dossier As String = ServeurSql.NouveauDossier("dordabex-")
+            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "007_Dordabex", "config", "Parametres.xml"), dossier, Port, {"BDServeur", "BDServeur2"}, {})
+            _serveur = ServeurSql.Demarrer(Port, dossier)
 
             ' PathParametres is an application setting of Dordabex (read-only for its code): the test
             ' puts the folder in the settings object, as the program's .config file does.
             Dim reglages As Object = GetType(Programme.Start).Assembly.GetType("Dordabex.My.MySettings").GetProperty("Default").GetValue(Nothing)
-            CType(reglages, System.Configuration.ApplicationSettingsBase)("PathParametres") = Dossier & Path.DirectorySeparatorChar
+            CType(reglages, System.Configuration.ApplicationSettingsBase)("PathParametres") = dossier & Path.DirectorySeparatorChar
 
-            ' What Start.Main does for "1 Dordabex5 conseil <mot de passe>", up to the main window.
-            Commun.TypeLogiciel = Commun.ETypeLogiciel.Dordabex
-            Commun.CodeOutilEnCours = Outil
-            Commun.monCalculateur = New ZendaTro.Dordabex.CalculateurGenerique(False, Outil)
-            InitOk = Commun.InitDordabex()
-            ZendaTro.DorvoTor.MiseAJourBaseClient()
-            Utilisateurs = ZendaTro.Utilisateur.ListeUtilisateur(Login, Nothing, Nothing, Nothing, False, Nothing, Nothing, ZendaTro.DorvoTor.ObjGestionBDClient)
-            If Utilisateurs.Count > 0 Then ZendaTro.DorvoTor.UtilisateurCourant = CType(Utilisateurs(0), ZendaTro.Utilisateur)
-            Commun.Lecteur = New Programme.LecteurScenario
-            LogicielCharge = Commun.Lecteur.ChargeLogicielV2({"1", Outil, Login, "secret"})
+            ' "1 Dordabex5 conseil secret" from the repository root, whose paths the shipped Parametres.xml names: the start ends
+            ' on its message that the main window cannot be built (WPF), which the timer closes.
+            Directory.SetCurrentDirectory(ServeurSql.Racine())
+            Using fermeture As System.Windows.Forms.Timer = RepondreAuxDialogues()
+                Programme.Start.Main({"1", Outil, Login, "secret"})
+            End Using
             ' The main window's Load then loads the calculator's reference data (questions, rubriques).
             Commun.monCalculateur.ChargeDonnees()
         End Sub

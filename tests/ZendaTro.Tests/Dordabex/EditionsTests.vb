@@ -36,9 +36,6 @@ Namespace DordabexTests
             Using calcul As New Programme.ucCalcul()
                 Assert.True(calcul.LancerLesCalculsDesRubriques())
             End Using
-            ' The data folder holds Dordabex\Donnees\ (the templates): the repository, as when Dordabex starts from it.
-            ZendaTro.DorvoTor.PathApplicationData = ZendaTro.Tests.Database.ServeurSql.Racine() & Path.DirectorySeparatorChar
-            ZendaTro.DorvoTor.PathUserData = _dx.Dossier & Path.DirectorySeparatorChar
             Dim debut As Date = Now.AddSeconds(-1)
 
             ' The main window cannot be built under Mono (its synthesis holds WPF charts): the report host that it

@@ -446,28 +446,35 @@ namespace Welvovo.Model.Entity
         NumeriqueEntier = 23,
     }
 
+    /// <summary>
+    /// Etude and Hypothese are the discriminator of Reponse and ReponseHypothese, and EF maps no other number.
+    /// A member that is set on an answer or selects answers carries the number of the kind it stands on (a
+    /// study's Reponse: Etude; a ReponseHypothese: Hypothese), so its answers are read back and its filters
+    /// select them. The members used as list positions keep numbers of their own, and so does DateClient: the
+    /// SREM calculation leaves DateClient answers out of a study's answers, and at Etude it would leave them all out.
+    /// </summary>
     public enum ETypeReponse : int
     {
         Etude = 1,
         Hypothese = 2,
-        AvecCouple = 3,
-        Booleen = 4,
-        CHARGEMENT_HYPO = 5,
+        AvecCouple = Etude,
+        Booleen = Hypothese,
+        CHARGEMENT_HYPO = Hypothese,
         CSPNRAC_NON = 6,
-        Client = 7,
+        Client = Etude,
         DateClient = 8,
         ERP_NO = 9,
-        Financiere = 10,
-        Liste = 11,
-        Modifiee = 12,
-        MontantReponseSansReferentielValeurReel = 13,
+        Financiere = Etude,
+        Liste = Hypothese,
+        Modifiee = Etude,
+        MontantReponseSansReferentielValeurReel = Hypothese,
         NE_SAIS_PAS = 14,
-        Problematique = 15,
-        QuestionPourSimulation = 16,
+        Problematique = Etude,
+        QuestionPourSimulation = Hypothese,
         RAC_NO = 17,
         REGIME_BASE_PRIVE = 18,
-        Reponses = 19,
-        test = 22,
+        Reponses = Etude,
+        test = Etude,
     }
 
     public enum EMission : short

@@ -1,7 +1,9 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using Microsoft.EntityFrameworkCore;
+using TortaTix.Wpf.Datas;
 using Welvovo.Model.Entity;
 using Xunit;
 
@@ -50,6 +52,61 @@ namespace Welvovo.Tests.Model
             finally
             {
                 File.Delete(dbPath);
+            }
+        }
+
+        // Rachat calculation: the hypothesis answer RachatCalculViewModel adds (Liste) is saved, read back as
+        // DataService.GetHypotheses reads it, and saved again.
+        [Fact]
+        public void RachatHypothesisAnswerKeptThroughSaveReadAndSaveAgain()
+        {
+            string dbPath = Path.Combine(Path.GetTempPath(), "welvovo-" + Guid.NewGuid().ToString("N") + ".sqlite");
+            try
+            {
+                var hypothese = new Hypothese();
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                {
+                    db.Database.EnsureCreated();
+                    db.Question.Add(new Question { Code = 1811 });
+                    var etude = new Etude { IdClientNavigation = new Client { Nom = "Martin", DateDeNaissance = new DateTime(1965, 3, 14) } };
+                    db.Etude.Add(etude);
+                    db.SaveChanges();
+                    hypothese.IdClient = etude.IdClient;
+                    hypothese.IdEtude = etude.Id;
+                }
+                hypothese.Reponses.Add(new ReponseHypothese { CodeQuestion = 1811, TypeReponse = ETypeReponse.Liste, Valeur = "0" });
+
+                SauvegarderHypothese(dbPath, hypothese);
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                    Assert.Equal("0", new ReponseRepository(db).GetReponsesHypothese(hypothese.IdClient, hypothese.Id).Single().Valeur);
+                SauvegarderHypothese(dbPath, hypothese);
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                    Assert.Equal(1811, new ReponseRepository(db).GetReponsesHypothese(hypothese.IdClient, hypothese.Id).Single().CodeQuestion);
+            }
+            finally
+            {
+                File.Delete(dbPath);
+            }
+        }
+
+        // The hypothesis part of DataService.SauvegarderEtude on a unit of work's context: the hypothesis saved alone,
+        // then each of its answers linked to it and saved through the answer repository.
+        static void SauvegarderHypothese(string dbPath, Hypothese hypothese)
+        {
+            using (var db = new BaseWelvovoContext(dbPath, ""))
+            {
+                var reponses = new List<ReponseHypothese>(hypothese.Reponses);
+                hypothese.Reponses.Clear();
+                new HypotheseRepository(db).AddOrUpdate(hypothese);
+                db.SaveChanges();
+                foreach (var reponse in reponses)
+                {
+                    reponse.IdEtude = hypothese.IdEtude;
+                    reponse.IdClient = hypothese.IdClient;
+                    reponse.IdHypothese = hypothese.Id;
+                    new ReponseRepository(db).AddOrUpdate(reponse);
+                    db.SaveChanges();
+                }
             }
         }
     }

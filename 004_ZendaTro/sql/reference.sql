@@ -488,7 +488,7 @@ GO
 -- question with LURA's SAM synthesis question (106, filled by the career statement, on no screen). RG (the general
 -- scheme) heads the career statement and is the cumulating scheme of the cumul screen: its "same employer" question
 -- (105), its recommendation rubrique (1007: the message of donnee 2) and its cap rubrique (1001, revenue + savings),
--- which the cumul keeps in donnee 1095.
+-- which the cumul keeps in donnee 1095; its career statement keeps its total of quarters in donnee 3.
 INSERT INTO Questions (qu_code, qu_libelle, qu_annulation, qu_typeReponse, qu_reponseObligatoire, qu_codeListe, qu_visible, qu_famille, qu_codeWelvovo, qu_dateCreation, qu_utilCreation)
 VALUES ('105', 'Reprise d''activité chez le même employeur', 0, 10, 0, 0, 1, 'C', 'CER_MEME_EMPLOYEUR', '20240105 09:00:00', 'admin')
 GO
@@ -501,14 +501,30 @@ GO
 INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valNum, dr_nature, dr_datemodif)
 VALUES (1095, 'CER_PLAFOND', 'Plafond du cumul', 0, 1, '20240105 09:00:00')
 GO
+INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valNum, dr_nature, dr_datemodif)
+VALUES (3, 'RG_TRIMESTRES', 'Trimestres validés au régime général', 0, 3, '20240105 09:00:00')
+GO
 INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
 VALUES (1007, 'CER_PRECONISATION', 1, '2', 4, '0', 3, 'Préconisation du cumul', 0, 1, 1, 0, 0, 0, '20240105 09:00:00')
 GO
-INSERT INTO Regimes (reg_codeRegime, reg_Libelle, reg_Ordre, reg_QRegimeMemeEmployeur, reg_RubPreconisation, reg_RubLimite)
-VALUES ('RG', 'Régime général', 1, '105', '1007', '1001')
+INSERT INTO Regimes (reg_codeRegime, reg_Libelle, reg_Ordre, reg_QRegimeMemeEmployeur, reg_RubPreconisation, reg_RubLimite, reg_DonneeTrimestresValides)
+VALUES ('RG', 'Régime général', 1, '105', '1007', '1001', '3')
 GO
 INSERT INTO Regimes (reg_codeRegime, reg_Libelle, reg_Ordre, reg_QSAMSynthese)
 VALUES ('LURA', 'Régimes alignés (LURA)', 2, '106')
+GO
+
+-- The yearly tables of the career statement (RV_Valeur1 the year, RV_Valeur the value, in the program's French number
+-- format): the revaluation coefficient of a year's salary (15: 1, the salary as earned), the year's social security
+-- ceiling (16) and the salary that validates one quarter (30: 150 hours at the minimum wage).
+INSERT INTO RechercheEntete (RE_code, RE_libelle) VALUES ('15', 'Coefficient de revalorisation'), ('16', 'Plafond annuel de la sécurité sociale'), ('30', 'Salaire validant un trimestre')
+GO
+INSERT INTO RechercheValeurs (RV_code, RV_Valeur1, RV_Valeur) VALUES ('15', '2014', '1'), ('15', '2015', '1'), ('15', '2016', '1'), ('15', '2017', '1'),
+('15', '2018', '1'), ('15', '2019', '1'), ('15', '2020', '1'), ('15', '2021', '1'), ('15', '2022', '1'), ('15', '2023', '1'), ('15', '2024', '1'), ('15', '2025', '1'),
+('16', '2014', '37548'), ('16', '2015', '38040'), ('16', '2016', '38616'), ('16', '2017', '39228'), ('16', '2018', '39732'), ('16', '2019', '40524'),
+('16', '2020', '41136'), ('16', '2021', '41136'), ('16', '2022', '41136'), ('16', '2023', '43992'), ('16', '2024', '46368'), ('16', '2025', '47100'),
+('30', '2014', '1429,5'), ('30', '2015', '1441,5'), ('30', '2016', '1450,5'), ('30', '2017', '1464'), ('30', '2018', '1482'), ('30', '2019', '1504,5'),
+('30', '2020', '1522,5'), ('30', '2021', '1537,5'), ('30', '2022', '1585,5'), ('30', '2023', '1690,5'), ('30', '2024', '1747,5'), ('30', '2025', '1782')
 GO
 
 -- The cumul screen (6, SolEcranAnnuel), the study's second screen: the table of the schemes, which lays each scheme's

@@ -88,8 +88,8 @@ Public Module Communs
 
     Public CouleurOutil As Color
     Public EtudeFlashCourante As String
-    Public alEtudes As ArrayList
-    Public alEtudesFinies As ArrayList
+    Public alEtudes As New ArrayList
+    Public alEtudesFinies As New ArrayList
 
     Public DateDepartRetraiteModifiee As Boolean
 

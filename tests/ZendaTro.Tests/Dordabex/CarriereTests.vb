@@ -73,6 +73,9 @@ Namespace DordabexTests
                     End Using
                     Dim ligne2019 As DataGridViewRow = grille.Rows(2019 - releve.AnneeDebut)
                     Assert.Equal("32000,00", CStr(ligne2019.Cells("Salaire").Value))
+                    ' The statement's total of quarters, shown and handed to the calculator in the scheme's donnee.
+                    Assert.Equal("4", releve.Controls.Find("tbNbTrimestres", True)(0).Text)
+                    Assert.Equal(4.0, CDbl(Commun.monCalculateur.HtDonnees(releve.Regime.DonneeNbTrimestres.codeDonnee).valeurNumerique))
                 End Using
             Finally
                 Thread.CurrentThread.CurrentCulture = cultureAvant

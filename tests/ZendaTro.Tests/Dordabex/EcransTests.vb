@@ -104,6 +104,8 @@ Namespace DordabexTests
                 ' user on the screen), then the study in progress.
                 Assert.True(Commun.Lecteur.EnregistrerReponses(Commun.EcranEnCours, Commun.ecranModifie))
                 Commun.Lecteur.sauveEtudeEncours(False)
+                ' The saved study goes to the finished ones: none is in progress any more.
+                Assert.Null(Commun.EtudeCourante)
             End Using
             Dim reponses As DataSet = ZendaTro.Reponse.SelectReponse(Nothing, client.Code, etude.Numero, Nothing, Nothing, False, Nothing, False, False)
             Assert.Superset(New HashSet(Of String)({"101:41000", "104:9000"}), reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))).ToHashSet())
@@ -150,8 +152,8 @@ Namespace DordabexTests
             Dim client As ZendaTro.Client = NouveauClient("Demarrage")
             Commun.ClientEnCours = client
             Commun.EtudeCourante = Nothing
-            Commun.alEtudes = Nothing
-            Commun.alEtudesFinies = Nothing
+            Commun.alEtudes = New ArrayList
+            Commun.alEtudesFinies = New ArrayList
             Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
             ' A bare main window receives the study that the click on its tile chose, then starts it.
             Dim fenetre As Programme.frmPrincipale = FenetreNue(Nothing)

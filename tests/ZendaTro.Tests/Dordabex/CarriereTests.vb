@@ -21,7 +21,7 @@ Namespace DordabexTests
             _dx = dx
         End Sub
 
-        Private Shared Function NouveauClientEtEtude(ByVal nom As String) As ZendaTro.Client
+        Friend Shared Function NouveauClientEtEtude(ByVal nom As String) As ZendaTro.Client
             Dim client As New ZendaTro.Client() With {.Nom = nom, .DateNaissance = New Date(1980, 5, 1), .DateCreation = Now, .DateModification = Now}
             Assert.True(client.Insert() >= 0)
             Dim etude As New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", True, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, nom)

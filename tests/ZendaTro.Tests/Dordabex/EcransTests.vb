@@ -83,15 +83,11 @@ Namespace DordabexTests
 
         <Fact>
         Public Sub EnregistrerReponses_LesReponsesDeLEcranArriventDansReponses()
-            Dim client As ZendaTro.Client = NouveauClient("Saisie")
-            Commun.ClientEnCours = client
-            Dim etude As New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", True, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, "Saisie")
-            Assert.Equal(1, etude.Insert())
-            Commun.EtudeCourante = etude
+            Dim client As ZendaTro.Client = CarriereTests.NouveauClientEtEtude("Saisie")
+            Dim etude As ZendaTro.Etude = Commun.EtudeCourante
             ' The tool's study is the one chosen: its screens are found among the simulation's.
             Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
             Commun.EtudeSelectionneeParente = 0
-            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
             Using f As New Form(), ecran As New Programme.ucQuestions()
                 f.Controls.Add(ecran)
                 f.Show()

@@ -722,7 +722,7 @@ using TortaTix.Wpf.Properties;
             var filesClient = listType.FirstOrDefault();
             if (File.Exists(filesClient))
             {
-                var serializer = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.None };
+                var serializer = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.Auto };
                 string contenu = File.ReadAllText(filesClient);
                 var newClient = JsonConvert.DeserializeObject<Client>(contenu, serializer);
                 var question = true;

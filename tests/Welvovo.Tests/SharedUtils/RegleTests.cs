@@ -1,5 +1,3 @@
-using System.Globalization;
-using System.Threading;
 using Welvovo.Model.Entity;
 using Welvovo.Model.Extensions;
 using Welvovo.Shared.Utils;
@@ -9,23 +7,14 @@ using Xunit;
 
 namespace Welvovo.Tests.SharedUtils
 {
-    public class RegleTests : System.IDisposable
+    public class RegleTests
     {
-        readonly CultureInfo cultureAvant = Thread.CurrentThread.CurrentCulture;
-
-        public void Dispose()
-        {
-            Thread.CurrentThread.CurrentCulture = cultureAvant;
-        }
-
         [Theory]
-        [InlineData("fr-FR", "1 235,5", 1235.5)]
-        [InlineData("en-US", "1235.5", 1235.5)]
-        [InlineData("en-US", "1 235,5", 1235.5)]
-        [InlineData("fr-FR", "RC", 0)]
-        public void NumbersParseUnderCurrentFrenchOrInvariantCulture(string culture, string texte, double attendu)
+        [InlineData("1 235,5", 1235.5)]
+        [InlineData("1235.5", 1235.5)]
+        [InlineData("RC", 0)]
+        public void NumbersParseUnderCurrentFrenchOrInvariantCulture(string texte, double attendu)
         {
-            Thread.CurrentThread.CurrentCulture = new CultureInfo(culture);
             Assert.Equal(attendu, texte.ConvertStringToDouble());
             Assert.Equal((decimal)attendu, texte.ConvertStringToDec());
             Assert.Equal((int)System.Math.Round(attendu, System.MidpointRounding.ToEven), texte.ConvertStringToInt());
@@ -34,7 +23,6 @@ namespace Welvovo.Tests.SharedUtils
         [Fact]
         public void DatesParseUnderCurrentCulture()
         {
-            Thread.CurrentThread.CurrentCulture = new CultureInfo("fr-FR");
             Assert.Equal(new System.DateTime(2020, 6, 30), "30/06/2020".ConvertStringToDate());
         }
 

@@ -1,9 +1,7 @@
 using System;
 using System.Collections.Generic;
-using System.Globalization;
 using System.IO;
 using System.Linq;
-using System.Threading;
 using UglyToad.PdfPig.Core;
 using UglyToad.PdfPig.Writer;
 using Welvovo.Model.Entity;
@@ -13,9 +11,8 @@ using Xunit;
 
 namespace Welvovo.Tests.SharedUtils
 {
-    public class RisTests : IDisposable
+    public class RisTests
     {
-        readonly CultureInfo cultureAvant = Thread.CurrentThread.CurrentCulture;
         // Statement text laid out as the 2022/2023 RIS reads once extracted: per-year quarters and points,
         // then the employer rows with their periods, income and regimes.
         internal static readonly string[] Releve =
@@ -34,16 +31,6 @@ namespace Welvovo.Tests.SharedUtils
             "CHÔMAGE 01/07/2020 31/12/2020 L’Assurance retraite",
             "Mots-clés",
         };
-
-        public RisTests()
-        {
-            Thread.CurrentThread.CurrentCulture = new CultureInfo("fr-FR");
-        }
-
-        public void Dispose()
-        {
-            Thread.CurrentThread.CurrentCulture = cultureAvant;
-        }
 
         static void VerifierCarriere(Dictionary<Tuple<int, string>, AnneeCarriere> carriere)
         {

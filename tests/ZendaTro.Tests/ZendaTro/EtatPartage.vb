@@ -14,7 +14,6 @@ Namespace Bibliotheque
         Private ReadOnly _fichierConfig As ZendaTro.FichierConfigWelvovo = DT.ObjFichierConfig
         Private ReadOnly _cheminParametres As String = DT.PathParametres
         Private ReadOnly _chemins As String() = {DT.PathApplicationExe, DT.PathApplicationData, DT.PathApplicationMaj, CheminUtilisateur()}
-        Private ReadOnly _culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Private ReadOnly _repertoireCourant As String = Environment.CurrentDirectory
 
         Public ReadOnly Property Dossier As String = Path.Combine(Path.GetTempPath(), "zendatro-tests-" & Guid.NewGuid().ToString("N"))
@@ -40,7 +39,6 @@ Namespace Bibliotheque
             DT.PathApplicationData = _chemins(1)
             DT.PathApplicationMaj = _chemins(2)
             DT.PathUserData = _chemins(3)
-            Threading.Thread.CurrentThread.CurrentCulture = _culture
             Environment.CurrentDirectory = _repertoireCourant
             Try
                 Directory.Delete(Dossier, True)

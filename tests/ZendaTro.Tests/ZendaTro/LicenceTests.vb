@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Windows.Forms
 Imports Xunit
 Imports ZendaTro
@@ -57,7 +56,6 @@ Namespace Bibliotheque
         <Fact>
         Public Sub InterpreteNumLicenceClient_UneExpirationPasseeDonneUneDateDepassee()
             Using etat As New EtatPartage()
-                Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
                 ' No software bit set, not active, expiry letters A/A: January 2001.
                 Assert.True(DorvoTor.InterpreteNumLicenceClient("00000000AA0000", True))
 

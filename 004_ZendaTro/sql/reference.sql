@@ -433,9 +433,10 @@ INSERT INTO TypeReponseListes (rl_codeListe, rl_code, rl_libelleListe, rl_libell
 GO
 
 -- A constant, a lookup table and the formulas that compute from the answers
--- (operands: 1 question, 2 rubrique, 3 value, 4 donnee, 5 lookup; operators: 1 +, 3 x, 5 >, 13 if):
+-- (operands: 1 question, 2 rubrique, 3 value, 4 donnee, 5 lookup; operators: 1 +, 3 x, 5 >, 13 if, 14 result):
 -- 1001 = revenu (101) + epargne (104);
--- 1002 = if 1001 > the ceiling (donnee 1) then 1 (1005) else 0 (1006), through its condition 1004;
+-- 1002 = the result of its if 1008: if 1001 > the ceiling (donnee 1) then 1 (1005) else 0 (1006), through its condition 1004
+-- (the calculator keeps the result of a result rubrique, not that of an if);
 -- 1003 = the rate looked up by age (102) x 1.
 INSERT INTO DonneesReference (dr_code, dr_codewelvovo, dr_libelle, dr_valNum, dr_nature, dr_datemodif)
 VALUES (1, 'GEN_PLAFOND', 'Plafond annuel', 46368, 1, '20240105 09:00:00')
@@ -452,23 +453,28 @@ INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_c
 VALUES (1001, 'GEN_TOTAL', 1, '101', 1, '104', 1, 'Revenu et épargne', 0, 1, 1, 0, 0, 0, '20240105 09:00:00')
 GO
 INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
-VALUES (1002, 'GEN_DEPASSE_PLAFOND', 2, NULL, 7, NULL, 7, 'Total au-dessus du plafond', 0, 13, 3, 0, 0, 0, '20240105 09:00:00')
+VALUES (1002, 'GEN_DEPASSE_PLAFOND', 2, NULL, 7, NULL, 7, 'Total au-dessus du plafond', 0, 14, 3, 0, 0, 0, '20240105 09:00:00')
+GO
+INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
+VALUES (1008, 'GEN_DEPASSE_TEST', 1, NULL, 7, NULL, 7, 'Si total > plafond', 0, 13, 3, 1002, 0, 0, '20240105 09:00:00')
 GO
 INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
 VALUES (1003, 'GEN_TAUX', 1, '1', 5, NULL, 3, 'Taux selon l''âge', 1, 3, 4, 0, 0, 0, '20240105 09:00:00')
 GO
 INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
-VALUES (1004, 'GEN_DEPASSE_SI', 1, '1001', 2, '1', 4, 'Total > plafond', 0, 5, 3, 1002, 0, 0, '20240105 09:00:00')
+VALUES (1004, 'GEN_DEPASSE_SI', 1, '1001', 2, '1', 4, 'Total > plafond', 0, 5, 3, 1008, 0, 0, '20240105 09:00:00')
 GO
 INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
 VALUES (1005, 'GEN_DEPASSE_OUI', 1, '1', 3, NULL, 3, 'Oui', 0, 1, 3, 1004, 0, 0, '20240105 09:00:00')
 GO
 INSERT INTO DonneesRubriques (dru_code, dru_codeWelvovo, dru_typeRubrique, dru_codeChp1, dru_typeChp1, dru_codeChp2, dru_typeChp2, dru_libelle, dru_valeurbrute, dru_operateur, dru_typeresultat, dru_codeParent, dru_natureresultat, dru_visio, dru_datemodif)
-VALUES (1006, 'GEN_DEPASSE_SINON', 1, '0', 3, NULL, 3, 'Sinon', 0, 1, 3, 1002, 0, 0, '20240105 09:00:00')
+VALUES (1006, 'GEN_DEPASSE_SINON', 1, '0', 3, NULL, 3, 'Sinon', 0, 1, 3, 1008, 0, 0, '20240105 09:00:00')
 GO
-INSERT INTO DonneesRubriqueListe (drl_codedruenfant, drl_codedruparent, drl_codeFormule, drl_ordre) VALUES (1004, 1002, 1002, 1)
+INSERT INTO DonneesRubriqueListe (drl_codedruenfant, drl_codedruparent, drl_codeFormule, drl_ordre) VALUES (1008, 1002, 1002, 1)
 GO
-INSERT INTO DonneesRubriqueListe (drl_codedruenfant, drl_codedruparent, drl_codeFormule, drl_ordre) VALUES (1006, 1002, 1002, 2)
+INSERT INTO DonneesRubriqueListe (drl_codedruenfant, drl_codedruparent, drl_codeFormule, drl_ordre) VALUES (1004, 1008, 1002, 1)
+GO
+INSERT INTO DonneesRubriqueListe (drl_codedruenfant, drl_codedruparent, drl_codeFormule, drl_ordre) VALUES (1006, 1008, 1002, 2)
 GO
 INSERT INTO DonneesRubriqueListe (drl_codedruenfant, drl_codedruparent, drl_codeFormule, drl_ordre) VALUES (1005, 1004, 1002, 1)
 GO

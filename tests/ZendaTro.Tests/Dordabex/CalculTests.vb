@@ -21,21 +21,37 @@ Namespace DordabexTests
         End Sub
 
         <Fact>
-        Public Sub LancerLesCalculsDesRubriques_CalculeLesRubriquesDesReponses()
-            ' The study of the tool (its Simulation object) is the one being computed.
+        Public Sub LancerLesCalculsDesRubriques_CalculeLesRubriquesDesReponsesDeLEcran()
+            CarriereTests.NouveauClientEtEtude("Calcul")
             Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
-            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
-            Repondre(101, "40000")
-            Repondre(104, "9000")
-            Repondre(102, "45")
+            Commun.EtudeSelectionneeParente = 0
+            Using f As New Form(), ecran As New Programme.ucQuestions(), calcul As New Programme.ucCalcul()
+                f.Controls.Add(ecran)
+                f.Show()
+                EcransTests.FenetreNue(ecran)
+                Commun.Lecteur.LireScenario("ECR5", ecran)
+                Commun.EcranEnCours = "ECR5"
+                CType(ecran.Controls.Find("REP_102", False)(0), Programme.ucTextBox).Text = "45"
+                ' The user types the revenue and savings on the study's first screen and moves on (the window keeps the
+                ' screen's answers); the calculation screen clears the previous results (LancerCalculs), then computes.
+                Dim calculer As Action(Of String, String) =
+                    Sub(revenu, epargne)
+                        CType(ecran.Controls.Find("REP_101", False)(0), Programme.ucTextBox).Text = revenu
+                        CType(ecran.Controls.Find("REP_104", False)(0), Programme.ucTextBox).Text = epargne
+                        Assert.True(Commun.Lecteur.EnregistrerReponses(Commun.EcranEnCours, Commun.ecranModifie))
+                        Commun.monCalculateur.ReInitialiserResultatsHtRubriques()
+                        Assert.True(calcul.LancerLesCalculsDesRubriques())
+                    End Sub
 
-            Using calcul As New Programme.ucCalcul()
-                Assert.True(calcul.LancerLesCalculsDesRubriques())
+                ' By hand: 15000 + 4200 = 19200, below the ceiling (donnee 1: 46368), so the IF gives its "Sinon", 0.
+                calculer("15000", "4200")
+                Assert.Equal("0", Commun.monCalculateur.renvoiRubrique(1002).resultat)
+                ' 40000 + 9000 = 49000, above the ceiling: 1; at 45 the rate of the age table is 2.5.
+                calculer("40000", "9000")
+                Assert.Equal("1", Commun.monCalculateur.renvoiRubrique(1002).resultat)
+                Assert.Equal(49000.0, CDbl(Commun.monCalculateur.renvoiRubrique(1001).resultat))
+                Assert.Equal(2.5, CDbl(Commun.monCalculateur.renvoiRubrique(1003).resultat), 6)
             End Using
-
-            ' By hand: revenue + savings = 40000 + 9000; at 45 the rate of the age table is 2.5.
-            Assert.Equal(49000.0, CDbl(Commun.monCalculateur.renvoiRubrique(1001).resultat))
-            Assert.Equal(2.5, CDbl(Commun.monCalculateur.renvoiRubrique(1003).resultat), 6)
         End Sub
 
     End Class

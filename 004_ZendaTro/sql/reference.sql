@@ -396,7 +396,7 @@ INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_es
 VALUES ('RES5', 'Résultats', 1, 8, 0, '20240105 09:00:00', 'admin')
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_noteInterne, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('Dordabex5', '4', 'Résultats', 'Editions', '5', NULL, 0, 'RES5', 0, 'EDITIONS', 'SIM5', 0, 0, 0, 0)
+VALUES ('Dordabex5', '4', 'Résultats', 'Editions', '6', NULL, 0, 'RES5', 0, 'EDITIONS', 'SIM5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
 VALUES ('RES5', '20', 'Rapport d''étude (Word)', 'Edition', 1, 0, 20, 40, 60, 400)
@@ -533,10 +533,36 @@ INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_es
 VALUES ('CER5', 'Cumul emploi-retraite', 1, 6, 0, '20240105 09:00:00', 'admin')
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('Dordabex5', '5', 'Cumul emploi-retraite', 'Ecran', '3', '4', 0, 'CER5', 0, 'SIM5', 0, 0, 0, 0)
+VALUES ('Dordabex5', '5', 'Cumul emploi-retraite', 'Ecran', '3', '6', 0, 'CER5', 0, 'SIM5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiquesScenario (ogs_codeOnglet, ogs_codeOngletScenario, ogs_codeEcran, ogs_ordre) VALUES ('2', 'Dordabex5', 'CER5', 2)
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
 VALUES ('CER5', '30', 'Cumul emploi-retraite', 'CumulEmploiRetraite', 0, 0, 20, 20, 436, 680)
+GO
+
+-- The full-rate date (question 1243, a date), asked on the study's first screen: the career statement runs up to its year.
+INSERT INTO Questions (qu_code, qu_libelle, qu_annulation, qu_typeReponse, qu_reponseObligatoire, qu_codeListe, qu_visible, qu_famille, qu_codeWelvovo, qu_dateCreation, qu_utilCreation)
+VALUES ('1243', 'Date de départ à taux plein', 0, 5, 0, 0, 1, 'C', 'DATE_TAUX_PLEIN', '20240105 09:00:00', 'admin')
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_codeQuestion, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('ECR5', '14', '1243', 'Date de départ à taux plein', 'QuestionValeur', 0, 0, 20, 140, 20, 300)
+GO
+
+-- The career tab set (an Onglet, listed with the permanent data of the study's menu), chained after the cumul screen:
+-- its one tab shows the screen REL5 (9, SolEcranOnglets), which holds the general scheme's career statement.
+-- REL5 is also one of the tool's screens (object 7, off the chain), where the screen reader finds it by its code.
+INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
+VALUES ('REL5', 'Relevé de carrière', 1, 9, 0, '20240105 09:00:00', 'admin')
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('Dordabex5', '6', 'Carrière', 'Onglet', '5', '4', 0, 0, 'SIM5', 0, 0, 0, 0)
+GO
+INSERT INTO ObjGraphiquesScenario (ogs_codeOnglet, ogs_codeOngletScenario, ogs_codeEcran, ogs_ordre) VALUES ('6', 'Dordabex5', 'REL5', 1)
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('Dordabex5', '7', 'Relevé de carrière', 'Ecran', 0, 'REL5', 0, 'SIM5', 0, 0, 0, 0)
+GO
+INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_typeInfo, og_visibiliteFicheDordabexn, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
+VALUES ('REL5', '40', 'RG', 'ReleveCarrieres', 0, 0, 0, 0, 564, 818)
 GO

@@ -1,5 +1,6 @@
 // Stand-in for Infragistics Windows Forms (UltraWinTabControl, UltraWinMaskedEdit, Appearance):
-// plain WinForms controls (TabControl, TextBox) with the members Dordabex calls.
+// plain WinForms controls (TabControl, TextBox) with the members Dordabex calls. The tab control raises its tab-change
+// events when the user or the code moves from one tab to another, not when its first tab is added.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -126,6 +127,9 @@ namespace Infragistics.Win.UltraWinTabControl
         {
             base.OnSelectedIndexChanged(e);
             var tab = SelectedTab;
+            // The first tab added becomes the active one without an event, as with the real control: Dordabex adds a
+            // tab, then gives it its Tag and page, and its handlers read the tab left.
+            if (previous == null) { previous = tab; return; }
             ActiveTabChanged?.Invoke(this, new ActiveTabChangedEventArgs(tab, previous));
             SelectedTabChanged?.Invoke(this, new SelectedTabChangedEventArgs(tab, previous));
             previous = tab;

@@ -40,9 +40,10 @@ Namespace Database
             Assert.Equal("Martin", CType(utilisateurs(0), Utilisateur).Nom)
             Assert.Equal(0, Utilisateur.ListeUtilisateur("inconnu", Nothing, Nothing, Nothing, False, Nothing, Nothing, DorvoTor.ObjGestionBDClient).Count)
 
-            ' The tool's objects (tool, simulation, screen, results, cumul screen) and the question screen's scenario.
+            ' The tool's objects (tool, simulation, screen, results, cumul screen, career tab set, the career tab's screen)
+            ' and the question screen's scenario.
             Dim objets As List(Of ObjetGraphique) = ObjetGraphique.ListeObjetGraphique(0, "Dordabex5")
-            Assert.Equal({"Logiciel", "Simulation", "Ecran", "Editions", "Ecran"}, objets.Select(Function(o) o.Type).ToArray())
+            Assert.Equal({"Logiciel", "Simulation", "Ecran", "Editions", "Ecran", "Onglet", "Ecran"}, objets.Select(Function(o) o.Type).ToArray())
             Assert.Equal(1, Scenario.ListeScenario("Dordabex5", Scenario.eTypeScenario.OBJET).Count)
             Dim ecrans As ArrayList = Scenario.ListeScenario("ECR5", Scenario.eTypeScenario.SolEcranAnnuel)
             Assert.Equal(1, ecrans.Count)

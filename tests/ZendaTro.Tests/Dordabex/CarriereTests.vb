@@ -1,6 +1,4 @@
-Imports System.Globalization
 Imports System.IO
-Imports System.Threading
 Imports UglyToad.PdfPig.Core
 Imports UglyToad.PdfPig.Writer
 Imports Xunit
@@ -10,7 +8,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The career statement filled from a RIS PDF (J6) and the employment-plus-pension table (J16).
+    ''' The career statement of the study's career tab filled from a RIS PDF (J6) and the employment-plus-pension table (J16).
     ''' </summary>
     <Collection("Dordabex")>
     Public Class CarriereTests
@@ -34,51 +32,83 @@ Namespace DordabexTests
         End Function
 
         <Fact>
-        Public Sub ImporterRIS_LeReleveReprendLesAnneesDuPdf()
-            Dim cultureAvant As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Public Sub ImporterRIS_LOngletCarriereDeLEtudeReprendLesAnneesDuPdf()
             Dim pdf As String = Path.Combine(Path.GetTempPath(), "ris-" & Guid.NewGuid().ToString("N") & ".pdf")
             Try
-                Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
-                ' A statement in the layout FichierRIS reads (the pre-2021 RIS): the base scheme's section, one year
-                ' with its employer, income and quarters; two spaces read as the statement's column breaks.
+                ' A statement in the layout FichierRIS reads (the pre-2021 RIS): the base scheme's section, three years
+                ' with their employer, income and quarters; two spaces read as the statement's column breaks.
                 Dim document As New PdfDocumentBuilder()
                 Dim police = document.AddTrueTypeFont(File.ReadAllBytes("/usr/share/fonts/truetype/dejavu/DejaVuSans.ttf"))
                 Dim page = document.AddPage(595, 842)
                 Dim y As Double = 800
                 For Each ligne As String In {"RELEVE DE SITUATION INDIVIDUELLE", "RETRAITE DE BASE DES SALARIÉS DU SECTEUR PRIVÉ",
+                                             "2016  01/01  31/12  l'Assurance retraite  SOCIETE DUPONT  5 000  €  3",
                                              "2019  01/01  31/12  l'Assurance retraite  SOCIETE DUPONT  32 000  €  4",
+                                             "2020  01/01  31/12  l'Assurance retraite  SOCIETE DUPONT  3 500  €  2",
                                              "Total trimestres régime général", "*****"}
                     page.AddText(ligne, 9, New PdfPoint(20, y), police)
                     y -= 14
                 Next
                 File.WriteAllBytes(pdf, document.Build())
 
-                Dim client As ZendaTro.Client = NouveauClientEtEtude("Ris")
-                ' The statement runs from the client's 14th year to the full-rate date the client gave.
-                Commun.monCalculateur.ReponsesAuxQuestions(1243) = New ZendaTro.Reponse("1243", client.Code, Commun.EtudeCourante.Numero, "01/05/2047", "", Now)
-                Using f As New Form(), onglets As New Programme.ucOnglets()
-                    Dim releve As New Programme.UcCarrieresReleves(CType(Commun.monCalculateur.HtListeRegimes("RG"), ZendaTro.Regimes), client, 800, 600,
-                                                                  Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, Drawing.Color.Empty, "", onglets)
-                    f.Controls.Add(releve)
+                NouveauClientEtEtude("Ris")
+                Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
+                Using f As New Form(), ecran As New Programme.ucQuestions()
+                    f.Controls.Add(ecran)
                     f.Show()
+                    Dim fenetre As Programme.frmPrincipale = EcransTests.FenetreNue(ecran)
+                    ' The study's first screen asks the full-rate date, up to which the statement runs: the user types
+                    ' it, then moves on, and the window saves the screen's answers.
+                    Commun.Lecteur.LireScenario("ECR5", ecran)
+                    Commun.EcranEnCours = "ECR5"
+                    ecran.Controls.Find("REP_1243", False)(0).Controls.Find("txtdate", True)(0).Text = "01/05/2047"
+                    Commun.Lecteur.EnregistrerReponses(Commun.EcranEnCours, Commun.ecranModifie)
+
+                    ' The study's menu, as ChargeMenu has the window build it (its panel, its list of entries and the
+                    ' study's screens to visit): the permanent data list the career tab set.
+                    Dim prive As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                    Dim menu As New Panel
+                    GetType(Programme.frmPrincipale).GetProperty("pnlEcrans", prive).SetValue(fenetre, menu)
+                    GetType(Programme.frmPrincipale).GetField("_listeEcrans", prive).SetValue(fenetre, New ArrayList)
+                    Commun.Lecteur.ecranAvisiter = New Dictionary(Of Integer, Hashtable) From {{Commun.EtudeSelectionnee, New Hashtable}}
+                    Assert.True(CBool(GetType(Programme.frmPrincipale).GetMethod("CreerListeEcran", prive).Invoke(fenetre,
+                        {0, Commun.Lecteur.RetourneEtude(Commun.EtudeSelectionnee).CodeScenario, ZendaTro.Scenario.eTypeScenario.SolEcranPermanent, Nothing, False})))
+                    Dim entree As Label = menu.Controls.OfType(Of Label)().Single()
+
+                    ' Its click opens the tab set as the window's Menu_Click does (ONG_, which needs the whole window): the
+                    ' tab set read from the tool by its code, in place of the screen, one tab per screen of the set, each
+                    ' screen read onto its tab's page.
+                    Dim onglet As ZendaTro.Onglets = CType(ZendaTro.ObjetGraphique.ListeObjetGraphique(CInt(CStr(entree.Tag).Split("-"c)(0).Replace("ONG_", "")), DordabexFixture.Outil)(0), ZendaTro.Onglets)
+                    onglet.ObtenirListeEcrans()
+                    Dim ecranCarriere As ZendaTro.Dordabex.EcranDordabexClient = onglet.ListeEcrans.Cast(Of ZendaTro.Dordabex.EcranDordabexClient)().Single()
+                    Dim onglets As New Programme.ucOnglets()
+                    ecran.Controls.Clear()
+                    ecran.Controls.Add(onglets)
+                    onglets.AjouterOnglet(ecranCarriere.LibelleCourt, Drawing.Color.Empty, False, ecranCarriere.CodeScenario)
+                    Dim pageOnglet As Programme.ucQuestions = CType(onglets.maListeUcQuestions(0), Programme.ucQuestions)
+                    Commun.Lecteur.LireScenario(ecranCarriere.CodeScenario, pageOnglet)
+                    ' The tab's page holds the general scheme's career statement.
+                    Dim releve As Programme.UcCarrieresReleves = pageOnglet.Controls.OfType(Of Programme.UcCarrieresReleves)().Single()
+                    Assert.Equal("RG", releve.Regime.Code)
+
                     ' Mono's DataGridView raises CellValueChanged again when a handler writes back an equal value (.NET
                     ' does not), so the statement's handler, which writes back into its own column, never ends here:
                     ' the import runs with it detached.
                     Dim grille As DataGridView = CType(releve.Controls.Find("DGTableau", True)(0), DataGridView)
                     RemoveHandler grille.CellValueChanged, CType([Delegate].CreateDelegate(GetType(DataGridViewCellEventHandler), releve,
-                        GetType(Programme.UcCarrieresReleves).GetMethod("DGTableau_CellValueChanged", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)), DataGridViewCellEventHandler)
+                        GetType(Programme.UcCarrieresReleves).GetMethod("DGTableau_CellValueChanged", prive)), DataGridViewCellEventHandler)
                     Using minuterie As System.Windows.Forms.Timer = DordabexFixture.RepondreAuxDialogues(pdf)
                         CType(releve.Controls.Find("btnImporterRIS", True)(0), Button).PerformClick()
                         minuterie.Stop()
                     End Using
-                    Dim ligne2019 As DataGridViewRow = grille.Rows(2019 - releve.AnneeDebut)
-                    Assert.Equal("32000,00", CStr(ligne2019.Cells("Salaire").Value))
+                    ' Each year's quarters: its income over the salary that validates one quarter that year (table 30),
+                    ' at most 4: 5000 / 1450,5, 32000 / 1504,5 and 3500 / 1522,5.
+                    Assert.Equal({3, 4, 2}, {2016, 2019, 2020}.Select(Function(annee) CInt(grille.Rows(annee - releve.AnneeDebut).Cells("TrimTotaux").Value)).ToArray())
                     ' The statement's total of quarters, shown and handed to the calculator in the scheme's donnee.
-                    Assert.Equal("4", releve.Controls.Find("tbNbTrimestres", True)(0).Text)
-                    Assert.Equal(4.0, CDbl(Commun.monCalculateur.HtDonnees(releve.Regime.DonneeNbTrimestres.codeDonnee).valeurNumerique))
+                    Assert.Equal("9", releve.Controls.Find("tbNbTrimestres", True)(0).Text)
+                    Assert.Equal(9.0, CDbl(Commun.monCalculateur.HtDonnees(releve.Regime.DonneeNbTrimestres.codeDonnee).valeurNumerique))
                 End Using
             Finally
-                Thread.CurrentThread.CurrentCulture = cultureAvant
                 File.Delete(pdf)
             End Try
         End Sub

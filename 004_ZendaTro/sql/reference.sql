@@ -349,7 +349,7 @@ INSERT INTO ParametresDordabex (ps_code, ps_versionWelvovo) VALUES (1, '5.0')
 GO
 
 -- Tool Dordabex5: the tool object (scenario type 10, OBJET), its simulation (9, a tab set) and its question
--- screens (6, SolEcranAnnuel): each belongs to the simulation (og_codeSousScenario SIM5), where the program looks
+-- screens (5, SolEcranPermanent, listed first in the study's menu; 6, SolEcranAnnuel, after them): each belongs to the simulation (og_codeSousScenario SIM5), where the program looks
 -- for the screens of the chosen study, and the objects follow each other (og_objetSuivant) up to the results.
 INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
 VALUES ('Dordabex5', 'Calculateur générique', 1, 10, 0, '20240105 09:00:00', 'admin')
@@ -358,7 +358,7 @@ INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_es
 VALUES ('SIM5', 'Simulation', 1, 9, 0, '20240105 09:00:00', 'admin')
 GO
 INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
-VALUES ('ECR5', 'Situation du client', 1, 6, 0, '20240105 09:00:00', 'admin')
+VALUES ('ECR5', 'Situation du client', 1, 5, 0, '20240105 09:00:00', 'admin')
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
 VALUES ('Dordabex5', '1', 'Calculateur générique', 'Logiciel', NULL, '2', 0, 'Dordabex5', 0, 'Dordabex5', 0, 0, 0, 0)

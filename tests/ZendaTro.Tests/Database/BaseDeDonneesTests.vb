@@ -45,7 +45,7 @@ Namespace Database
             Dim objets As List(Of ObjetGraphique) = ObjetGraphique.ListeObjetGraphique(0, "Dordabex5")
             Assert.Equal({"Logiciel", "Simulation", "Ecran", "Editions", "Ecran", "Onglet", "Ecran"}, objets.Select(Function(o) o.Type).ToArray())
             Assert.Equal(1, Scenario.ListeScenario("Dordabex5", Scenario.eTypeScenario.OBJET).Count)
-            Dim ecrans As ArrayList = Scenario.ListeScenario("ECR5", Scenario.eTypeScenario.SolEcranAnnuel)
+            Dim ecrans As ArrayList = Scenario.ListeScenario("ECR5", Scenario.eTypeScenario.SolEcranPermanent)
             Assert.Equal(1, ecrans.Count)
             Assert.Equal("Situation du client", CType(ecrans(0), Scenario).LibelleCourt)
         End Sub

@@ -52,43 +52,37 @@ Namespace DordabexTests
                 File.WriteAllBytes(pdf, document.Build())
 
                 NouveauClientEtEtude("Ris")
-                Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
+                Dim etude As ZendaTro.Scenario = CType(Commun.monLogiciel.Single(Function(o) o.Type = "Simulation"), ZendaTro.Scenario)
                 Using f As New Form(), ecran As New Programme.ucQuestions()
                     f.Controls.Add(ecran)
                     f.Show()
+                    ' The bare main window with its menu's labels, buttons, panels and pictures (the plain WinForms part of its
+                    ' designer) and the start's arguments, its menu made as its Load makes it. Its screens are not all made:
+                    ' ChargeFenetre, which shows one, fails on the WPF synthesis and logs it, so the click on the study's tile
+                    ' is followed by what ChargeFenetre runs for it, DemarrerEtude: the study's menu, then its first screen.
                     Dim fenetre As Programme.frmPrincipale = EcransTests.FenetreNue(ecran)
-                    ' The study's first screen asks the full-rate date, up to which the statement runs: the user types
-                    ' it, then moves on, and the window saves the screen's answers.
-                    Commun.Lecteur.LireScenario("ECR5", ecran)
-                    Commun.EcranEnCours = "ECR5"
-                    ecran.Controls.Find("REP_1243", False)(0).Controls.Find("txtdate", True)(0).Text = "01/05/2047"
-                    Commun.Lecteur.EnregistrerReponses(Commun.EcranEnCours, Commun.ecranModifie)
-
-                    ' The study's menu, as ChargeMenu has the window build it (its panel, its list of entries and the
-                    ' study's screens to visit): the permanent data list the career tab set.
                     Dim prive As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                    Dim menu As New Panel
-                    GetType(Programme.frmPrincipale).GetProperty("pnlEcrans", prive).SetValue(fenetre, menu)
-                    GetType(Programme.frmPrincipale).GetField("_listeEcrans", prive).SetValue(fenetre, New ArrayList)
-                    Commun.Lecteur.ecranAvisiter = New Dictionary(Of Integer, Hashtable) From {{Commun.EtudeSelectionnee, New Hashtable}}
-                    Assert.True(CBool(GetType(Programme.frmPrincipale).GetMethod("CreerListeEcran", prive).Invoke(fenetre,
-                        {0, Commun.Lecteur.RetourneEtude(Commun.EtudeSelectionnee).CodeScenario, ZendaTro.Scenario.eTypeScenario.SolEcranPermanent, Nothing, False})))
-                    Dim entree As Label = menu.Controls.OfType(Of Label)().Single()
-
-                    ' Its click opens the tab set as the window's Menu_Click does (ONG_, which needs the whole window): the
-                    ' tab set read from the tool by its code, in place of the screen, one tab per screen of the set, each
-                    ' screen read onto its tab's page.
-                    Dim onglet As ZendaTro.Onglets = CType(ZendaTro.ObjetGraphique.ListeObjetGraphique(CInt(CStr(entree.Tag).Split("-"c)(0).Replace("ONG_", "")), DordabexFixture.Outil)(0), ZendaTro.Onglets)
-                    onglet.ObtenirListeEcrans()
-                    Dim ecranCarriere As ZendaTro.Dordabex.EcranDordabexClient = onglet.ListeEcrans.Cast(Of ZendaTro.Dordabex.EcranDordabexClient)().Single()
-                    Dim onglets As New Programme.ucOnglets()
-                    ecran.Controls.Clear()
-                    ecran.Controls.Add(onglets)
-                    onglets.AjouterOnglet(ecranCarriere.LibelleCourt, Drawing.Color.Empty, False, ecranCarriere.CodeScenario)
-                    Dim pageOnglet As Programme.ucQuestions = CType(onglets.maListeUcQuestions(0), Programme.ucQuestions)
-                    Commun.Lecteur.LireScenario(ecranCarriere.CodeScenario, pageOnglet)
-                    ' The tab's page holds the general scheme's career statement.
-                    Dim releve As Programme.UcCarrieresReleves = pageOnglet.Controls.OfType(Of Programme.UcCarrieresReleves)().Single()
+                    For Each partie As Reflection.PropertyInfo In GetType(Programme.frmPrincipale).GetProperties(prive).Where(Function(p) {GetType(Label), GetType(Button), GetType(Panel), GetType(PictureBox)}.Contains(p.PropertyType))
+                        partie.SetValue(fenetre, Activator.CreateInstance(partie.PropertyType))
+                    Next
+                    GetType(Programme.frmPrincipale).GetField("_cmdArgs", prive).SetValue(fenetre, New String() {"1", DordabexFixture.Outil, DordabexFixture.Login, "secret"})
+                    Dim cliquer As Action(Of Control) = Sub(c) GetType(Control).GetMethod("OnClick", prive).Invoke(c, {EventArgs.Empty})
+                    fenetre.InitMenu(True)
+                    cliquer(CType(GetType(Programme.frmPrincipale).GetProperty("lblChoixScenario", prive).GetValue(fenetre), Label))
+                    fenetre.InitialiserEtude(etude.Code, etude.LibelleCourt)
+                    Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
+                        GetType(Programme.frmPrincipale).GetMethod("DemarrerEtude", prive).Invoke(fenetre, {False})
+                    End Using
+                    Assert.Equal("ECR5", Commun.EcranEnCours)
+                    ' The user answers the first screen, the full-rate date up to which the statement runs among its
+                    ' answers, then moves on: the window keeps the screen's answers and shows the next entry of the study's
+                    ' menu, its career tab set, whose tab holds the general scheme's statement.
+                    CType(ecran.Controls.Find("REP_101", False)(0), Programme.ucTextBox).Text = "40000"
+                    CType(ecran.Controls.Find("REP_102", False)(0), Programme.ucTextBox).Text = "45"
+                    ecran.Controls.Find("REP_1243", False)(0).Controls.Find("txtdate", True)(0).Text = "01/05/2047"
+                    cliquer(CType(GetType(Programme.frmPrincipale).GetProperty("bsuivant", prive).GetValue(fenetre), Button))
+                    Dim onglets As Programme.ucOnglets = ecran.Controls.OfType(Of Programme.ucOnglets)().Single()
+                    Dim releve As Programme.UcCarrieresReleves = CType(onglets.maListeUcQuestions(0), Programme.ucQuestions).Controls.OfType(Of Programme.UcCarrieresReleves)().Single()
                     Assert.Equal("RG", releve.Regime.Code)
 
                     ' Mono's DataGridView raises CellValueChanged again when a handler writes back an equal value (.NET
@@ -98,7 +92,7 @@ Namespace DordabexTests
                     RemoveHandler grille.CellValueChanged, CType([Delegate].CreateDelegate(GetType(DataGridViewCellEventHandler), releve,
                         GetType(Programme.UcCarrieresReleves).GetMethod("DGTableau_CellValueChanged", prive)), DataGridViewCellEventHandler)
                     Using minuterie As System.Windows.Forms.Timer = DordabexFixture.RepondreAuxDialogues(pdf)
-                        CType(releve.Controls.Find("btnImporterRIS", True)(0), Button).PerformClick()
+                        cliquer(releve.Controls.Find("btnImporterRIS", True)(0))
                         minuterie.Stop()
                     End Using
                     ' Each year's quarters: its income over the salary that validates one quarter that year (table 30),

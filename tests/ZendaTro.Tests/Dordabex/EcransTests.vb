@@ -53,13 +53,13 @@ Namespace DordabexTests
                 f.Controls.Add(ecran)
                 f.Show()
                 Commun.Lecteur.LireScenario("ECR5", ecran)
-                ' Each question object of the screen gives the control of its type: QuestionValeur a ucTextBox,
-                ' QuestionListe a ucComboBox, each bound to the object's question.
+                ' Each question object of the screen gives the control of its type: QuestionValeur a ucTextBox (a
+                ' ucTextBoxDate for a date question), QuestionListe a ucComboBox, each bound to the object's question.
                 Dim ds As New DataSet
                 Assert.True(ZendaTro.VariablesConstantesOnyx.ObjGestionBD.ExecuteSelect("SELECT og_codeQuestion, og_type FROM ObjGraphiques WHERE og_codeScenario = 'ECR5'", ds, "O"))
                 Dim attendus As Func(Of String, String()) = Function(type) ds.Tables("O").Rows.Cast(Of DataRow)().Where(Function(r) CStr(r("og_type")) = type).Select(Function(r) CStr(r("og_codeQuestion"))).OrderBy(Function(x) x).ToArray()
                 Assert.NotEmpty(attendus("QuestionValeur").Concat(attendus("QuestionListe")))
-                Assert.Equal(attendus("QuestionValeur"), ecran.Controls.OfType(Of Programme.ucTextBox)().Select(Function(t) t.saquestion.CodeQuestion).OrderBy(Function(x) x).ToArray())
+                Assert.Equal(attendus("QuestionValeur"), ecran.Controls.OfType(Of Programme.ucTextBox)().Select(Function(t) t.saquestion.CodeQuestion).Concat(ecran.Controls.OfType(Of Programme.ucTextBoxDate)().Select(Function(t) t.saquestion.CodeQuestion)).OrderBy(Function(x) x).ToArray())
                 Assert.Equal(attendus("QuestionListe"), ecran.Controls.OfType(Of Programme.ucComboBox)().Select(Function(t) t.saquestion.CodeQuestion).OrderBy(Function(x) x).ToArray())
             End Using
         End Sub
@@ -148,8 +148,6 @@ Namespace DordabexTests
             Dim client As ZendaTro.Client = NouveauClient("Demarrage")
             Commun.ClientEnCours = client
             Commun.EtudeCourante = Nothing
-            Commun.alEtudes = New ArrayList
-            Commun.alEtudesFinies = New ArrayList
             Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
             ' A bare main window receives the study that the click on its tile chose, then starts it.
             Dim fenetre As Programme.frmPrincipale = FenetreNue(Nothing)

@@ -533,8 +533,8 @@ INSERT INTO RechercheValeurs (RV_code, RV_Valeur1, RV_Valeur) VALUES ('15', '201
 ('30', '2020', '1522,5'), ('30', '2021', '1537,5'), ('30', '2022', '1585,5'), ('30', '2023', '1690,5'), ('30', '2024', '1747,5'), ('30', '2025', '1782')
 GO
 
--- The cumul screen (6, SolEcranAnnuel), the study's second screen: the table of the schemes, which lays each scheme's
--- questions on its row (RG's "same employer" box); 436 high with its two rows.
+-- The cumul screen (6, SolEcranAnnuel), listed after the study's permanent data (ECR5, the career tab set): the table
+-- of the schemes, which lays each scheme's questions on its row (RG's "same employer" box); 436 high with its two rows.
 INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
 VALUES ('CER5', 'Cumul emploi-retraite', 1, 6, 0, '20240105 09:00:00', 'admin')
 GO
@@ -555,7 +555,7 @@ INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_codeQuestion, og_texte, 
 VALUES ('ECR5', '14', '1243', 'Date de départ à taux plein', 'QuestionValeur', 0, 0, 20, 140, 20, 300)
 GO
 
--- The career tab set (an Onglet, listed with the permanent data of the study's menu), chained after the cumul screen:
+-- The career tab set (an Onglet, chained after the cumul screen; the menu lists it with the permanent data, after ECR5):
 -- its one tab shows the screen REL5 (9, SolEcranOnglets), which holds the general scheme's career statement.
 -- REL5 is also one of the tool's screens (object 7, off the chain), where the screen reader finds it by its code.
 INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)

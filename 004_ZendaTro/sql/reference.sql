@@ -535,11 +535,12 @@ GO
 
 -- The cumul screen (6, SolEcranAnnuel), listed after the study's permanent data (ECR5, the career tab set): the table
 -- of the schemes, which lays each scheme's questions on its row (RG's "same employer" box); 436 high with its two rows.
+-- The study's object 5 gives the menu entry's Tag its text, which Menu_Click splits on "-": that text holds no hyphen.
 INSERT INTO Scenarii (sc_code, sc_libelleCourt, sc_actif, sc_typescenario, sc_estDynamique, sc_dateCreation, sc_utilCreation)
 VALUES ('CER5', 'Cumul emploi-retraite', 1, 6, 0, '20240105 09:00:00', 'admin')
 GO
 INSERT INTO ObjGraphiques (og_codeScenario, og_code, og_texte, og_type, og_objetPrecedent, og_objetSuivant, og_typeInfo, og_codeFiches, og_visibiliteFicheDordabexn, og_codeSousScenario, og_poshorizontal, og_posvertical, og_sizeheight, og_sizewidth)
-VALUES ('Dordabex5', '5', 'Cumul emploi-retraite', 'Ecran', '3', '6', 0, 'CER5', 0, 'SIM5', 0, 0, 0, 0)
+VALUES ('Dordabex5', '5', 'Cumul emploi retraite', 'Ecran', '3', '6', 0, 'CER5', 0, 'SIM5', 0, 0, 0, 0)
 GO
 INSERT INTO ObjGraphiquesScenario (ogs_codeOnglet, ogs_codeOngletScenario, ogs_codeEcran, ogs_ordre) VALUES ('2', 'Dordabex5', 'CER5', 2)
 GO

@@ -31,6 +31,45 @@ Namespace DordabexTests
             Return client
         End Function
 
+        Private Const Prive As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+
+        ''' <summary>
+        ''' Opens the current study on the tool's main window as the user does, and leaves it on the study's first screen, ECR5.
+        ''' The window is bare (EcransTests.FenetreNue) with its menu's labels, buttons, panels and pictures (the plain WinForms
+        ''' part of its designer) and the start's arguments, its menu made as its Load makes it. Its screens are not all made:
+        ''' ChargeFenetre, which shows one, fails on the WPF synthesis and logs it, so the click on the study's tile is followed
+        ''' by what ChargeFenetre runs for it, DemarrerEtude: the study's menu, then its first screen.
+        ''' </summary>
+        Private Shared Function OuvrirLEtude(ByVal ecran As Programme.ucQuestions) As Programme.frmPrincipale
+            Dim etude As ZendaTro.Scenario = CType(Commun.monLogiciel.Single(Function(o) o.Type = "Simulation"), ZendaTro.Scenario)
+            Dim fenetre As Programme.frmPrincipale = EcransTests.FenetreNue(ecran)
+            For Each partie As Reflection.PropertyInfo In GetType(Programme.frmPrincipale).GetProperties(Prive).Where(Function(p) {GetType(Label), GetType(Button), GetType(Panel), GetType(PictureBox)}.Contains(p.PropertyType))
+                partie.SetValue(fenetre, Activator.CreateInstance(partie.PropertyType))
+            Next
+            GetType(Programme.frmPrincipale).GetField("_cmdArgs", Prive).SetValue(fenetre, New String() {"1", DordabexFixture.Outil, DordabexFixture.Login, "secret"})
+            fenetre.InitMenu(True)
+            Cliquer(CType(GetType(Programme.frmPrincipale).GetProperty("lblChoixScenario", Prive).GetValue(fenetre), Label))
+            fenetre.InitialiserEtude(etude.Code, etude.LibelleCourt)
+            Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
+                GetType(Programme.frmPrincipale).GetMethod("DemarrerEtude", Prive).Invoke(fenetre, {False})
+            End Using
+            Assert.Equal("ECR5", Commun.EcranEnCours)
+            Return fenetre
+        End Function
+
+        ''' <summary>
+        ''' A click on a control through its OnClick: under Mono the question panel stays hidden (ChargeFenetre fails before
+        ''' it shows it), and PerformClick does nothing on a hidden button.
+        ''' </summary>
+        Private Shared Sub Cliquer(ByVal controle As Control)
+            GetType(Control).GetMethod("OnClick", Prive).Invoke(controle, {EventArgs.Empty})
+        End Sub
+
+        ''' <summary>The window's Next button: the screen's answers kept, then the next entry of the study's menu.</summary>
+        Private Shared Sub Suivant(ByVal fenetre As Programme.frmPrincipale)
+            Cliquer(CType(GetType(Programme.frmPrincipale).GetProperty("bsuivant", Prive).GetValue(fenetre), Button))
+        End Sub
+
         <Fact>
         Public Sub ImporterRIS_LOngletCarriereDeLEtudeReprendLesAnneesDuPdf()
             Dim pdf As String = Path.Combine(Path.GetTempPath(), "ris-" & Guid.NewGuid().ToString("N") & ".pdf")
@@ -52,35 +91,17 @@ Namespace DordabexTests
                 File.WriteAllBytes(pdf, document.Build())
 
                 NouveauClientEtEtude("Ris")
-                Dim etude As ZendaTro.Scenario = CType(Commun.monLogiciel.Single(Function(o) o.Type = "Simulation"), ZendaTro.Scenario)
                 Using f As New Form(), ecran As New Programme.ucQuestions()
                     f.Controls.Add(ecran)
                     f.Show()
-                    ' The bare main window with its menu's labels, buttons, panels and pictures (the plain WinForms part of its
-                    ' designer) and the start's arguments, its menu made as its Load makes it. Its screens are not all made:
-                    ' ChargeFenetre, which shows one, fails on the WPF synthesis and logs it, so the click on the study's tile
-                    ' is followed by what ChargeFenetre runs for it, DemarrerEtude: the study's menu, then its first screen.
-                    Dim fenetre As Programme.frmPrincipale = EcransTests.FenetreNue(ecran)
-                    Dim prive As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                    For Each partie As Reflection.PropertyInfo In GetType(Programme.frmPrincipale).GetProperties(prive).Where(Function(p) {GetType(Label), GetType(Button), GetType(Panel), GetType(PictureBox)}.Contains(p.PropertyType))
-                        partie.SetValue(fenetre, Activator.CreateInstance(partie.PropertyType))
-                    Next
-                    GetType(Programme.frmPrincipale).GetField("_cmdArgs", prive).SetValue(fenetre, New String() {"1", DordabexFixture.Outil, DordabexFixture.Login, "secret"})
-                    Dim cliquer As Action(Of Control) = Sub(c) GetType(Control).GetMethod("OnClick", prive).Invoke(c, {EventArgs.Empty})
-                    fenetre.InitMenu(True)
-                    cliquer(CType(GetType(Programme.frmPrincipale).GetProperty("lblChoixScenario", prive).GetValue(fenetre), Label))
-                    fenetre.InitialiserEtude(etude.Code, etude.LibelleCourt)
-                    Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
-                        GetType(Programme.frmPrincipale).GetMethod("DemarrerEtude", prive).Invoke(fenetre, {False})
-                    End Using
-                    Assert.Equal("ECR5", Commun.EcranEnCours)
+                    Dim fenetre As Programme.frmPrincipale = OuvrirLEtude(ecran)
                     ' The user answers the first screen, the full-rate date up to which the statement runs among its
                     ' answers, then moves on: the window keeps the screen's answers and shows the next entry of the study's
                     ' menu, its career tab set, whose tab holds the general scheme's statement.
                     CType(ecran.Controls.Find("REP_101", False)(0), Programme.ucTextBox).Text = "40000"
                     CType(ecran.Controls.Find("REP_102", False)(0), Programme.ucTextBox).Text = "45"
                     ecran.Controls.Find("REP_1243", False)(0).Controls.Find("txtdate", True)(0).Text = "01/05/2047"
-                    cliquer(CType(GetType(Programme.frmPrincipale).GetProperty("bsuivant", prive).GetValue(fenetre), Button))
+                    Suivant(fenetre)
                     Dim onglets As Programme.ucOnglets = ecran.Controls.OfType(Of Programme.ucOnglets)().Single()
                     Dim releve As Programme.UcCarrieresReleves = CType(onglets.maListeUcQuestions(0), Programme.ucQuestions).Controls.OfType(Of Programme.UcCarrieresReleves)().Single()
                     Assert.Equal("RG", releve.Regime.Code)
@@ -90,9 +111,9 @@ Namespace DordabexTests
                     ' the import runs with it detached.
                     Dim grille As DataGridView = CType(releve.Controls.Find("DGTableau", True)(0), DataGridView)
                     RemoveHandler grille.CellValueChanged, CType([Delegate].CreateDelegate(GetType(DataGridViewCellEventHandler), releve,
-                        GetType(Programme.UcCarrieresReleves).GetMethod("DGTableau_CellValueChanged", prive)), DataGridViewCellEventHandler)
+                        GetType(Programme.UcCarrieresReleves).GetMethod("DGTableau_CellValueChanged", Prive)), DataGridViewCellEventHandler)
                     Using minuterie As System.Windows.Forms.Timer = DordabexFixture.RepondreAuxDialogues(pdf)
-                        cliquer(releve.Controls.Find("btnImporterRIS", True)(0))
+                        Cliquer(releve.Controls.Find("btnImporterRIS", True)(0))
                         minuterie.Stop()
                     End Using
                     ' Each year's quarters: its income over the salary that validates one quarter that year (table 30),
@@ -109,21 +130,22 @@ Namespace DordabexTests
 
         <Fact>
         Public Sub Calculer_DonneLaPreconisationEtLePlafondDuRegimeCumule()
-            Dim client As ZendaTro.Client = NouveauClientEtEtude("Cumul")
-            Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
-            ' The study's revenue and savings, whose total is the general scheme's cap.
-            Commun.monCalculateur.ReponsesAuxQuestions(101) = New ZendaTro.Reponse("101", client.Code, Commun.EtudeCourante.Numero, "40000", "", Now)
-            Commun.monCalculateur.ReponsesAuxQuestions(104) = New ZendaTro.Reponse("104", client.Code, Commun.EtudeCourante.Numero, "9000", "", Now)
+            NouveauClientEtEtude("Cumul")
             Using f As New Form(), ecran As New Programme.ucQuestions()
                 f.Controls.Add(ecran)
                 f.Show()
-                EcransTests.FenetreNue(ecran)
-                Commun.Lecteur.LireScenario("CER5", ecran)
-                Commun.EcranEnCours = "CER5"
+                Dim fenetre As Programme.frmPrincipale = OuvrirLEtude(ecran)
+                ' The study's revenue and savings, whose total is the general scheme's cap, typed on its first screen; Next
+                ' leads to the career tab set, then to the cumul screen, the next entries of the study's menu.
+                CType(ecran.Controls.Find("REP_101", False)(0), Programme.ucTextBox).Text = "40000"
+                CType(ecran.Controls.Find("REP_104", False)(0), Programme.ucTextBox).Text = "9000"
+                Suivant(fenetre)
+                Suivant(fenetre)
+                Assert.Equal("CER5", Commun.EcranEnCours)
                 ' The user ticks the general scheme's "same employer" box, then asks for the calculation.
                 CType(ecran.Controls.Find("REP_105", False)(0).Controls.Find("CheckBox1", True)(0), CheckBox).Checked = True
                 Dim tableau As Programme.ucTabCumulEmploiRetraite = ecran.Controls.OfType(Of Programme.ucTabCumulEmploiRetraite)().Single()
-                CType(tableau.Controls.Find("BtnCalculer", True)(0), Button).PerformClick()
+                Cliquer(tableau.Controls.Find("BtnCalculer", True)(0))
 
                 Assert.Equal("Cumul intégral possible", tableau.Controls.Find("lblPreconisation", True)(0).Text)
                 Assert.Equal("Vos revenus seront limités à 49000 €", tableau.Controls.Find("lblLimites", True)(0).Text)

@@ -39,6 +39,9 @@ Namespace DordabexTests
             Using fermeture As System.Windows.Forms.Timer = RepondreAuxDialogues()
                 Programme.Start.Main({"1", Outil, Login, "secret"})
             End Using
+            ' The start ends with Application.Exit, whose quit message stays in the thread's queue under Mono and would close
+            ' the next dialog a test opens at once (the RIS import's file dialog when its test runs alone): it is taken here.
+            Application.DoEvents()
             ' The main window's Load then loads the calculator's reference data (questions, rubriques).
             Commun.monCalculateur.ChargeDonnees()
         End Sub

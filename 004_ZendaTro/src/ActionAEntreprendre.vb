@@ -306,13 +306,14 @@ Public Class ActionAEntreprendre
 
     Public Sub New()
         ' Every field is empty, zero or False, and the type is 0, which the TypeFiche setter turns
-        ' into Aucun. ListeAction builds each row's object from this constructor.
+        ' into Aucun.
         Me.New(Nothing, Nothing, 0, Nothing, 0, Nothing, #12:00:00 AM#, Nothing, Nothing, 0, Nothing, False)
     End Sub
 
     Public Sub New(ByVal bdd As GestionBD)
         ' Same empty state as the parameterless constructor, but bound to the given database (or
-        ' ObjGestionBDClient if it is Nothing).
+        ' ObjGestionBDClient if it is Nothing). ListeAction builds each row's object from this
+        ' constructor.
         Me.New(Nothing, Nothing, 0, Nothing, 0, Nothing, #12:00:00 AM#, Nothing, Nothing, 0, Nothing, False, False, bdd)
     End Sub
 
@@ -655,9 +656,9 @@ Public Class ActionAEntreprendre
             ' When SelectAction returns an empty DataSet, Tables("Actions") is Nothing. The
             ' resulting exception ends in the Catch, which returns an empty list.
             For intCpt = 0 To rows.Tables("Actions").Rows.Count - 1
-                ' Built through the parameterless constructor, so each object's Bdd is
-                ' ObjGestionBDClient whatever bdd was passed here.
-                objAction = New ActionAEntreprendre()
+                ' Built with the bdd passed here, so each object's Bdd is that database, or
+                ' ObjGestionBDClient when bdd is Nothing.
+                objAction = New ActionAEntreprendre(bdd)
                 ' Nullable columns are read only when not DBNull, so absent values keep the
                 ' constructor defaults: the zero-tick date, 0 or False.
                 If (IsDBNull(rows.Tables(0).Rows(intCpt)("ac_dateCreation")) = False) Then

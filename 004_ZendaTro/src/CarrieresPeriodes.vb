@@ -965,9 +965,11 @@ Public Class CarrieresPeriodes
                     End If
                     ' The key is client:::scheme code:::start year:::study, for example
                     ' "C1:::R:::2015:::2". Two periods of one scheme starting in the same year
-                    ' give the same key, so Hashtable.Add throws and the catch returns an empty
-                    ' Hashtable.
-                    maListe.Add(CarrierePeriode.ClientID & ":::" & CarrierePeriode.LeRegime.Code & ":::" & CarrierePeriode.DateDebut.Year & ":::" & CarrierePeriode.NumEtude, CarrierePeriode)
+                    ' give the same key, so only the first of them is kept.
+                    Dim cle As String = CarrierePeriode.ClientID & ":::" & CarrierePeriode.LeRegime.Code & ":::" & CarrierePeriode.DateDebut.Year & ":::" & CarrierePeriode.NumEtude
+                    If Not maListe.ContainsKey(cle) Then
+                        maListe.Add(cle, CarrierePeriode)
+                    End If
                 End If
             Next
 
@@ -1131,6 +1133,18 @@ Public Class CarrieresPeriodes
 
             ' Each query begins its WHERE with an IS NOT NULL test, so the filters below attach
             ' with AND. The result is a plain SUM; nothing divides it.
+            Case eTypeResultat.TrimCotises
+
+                maRequete = "SELECT SUM(cp_TrimCotises) AS Valeur FROM CarrieresPeriodes WHERE cp_TrimCotises IS NOT NULL"
+
+            Case eTypeResultat.TrimAssimiles
+
+                maRequete = "SELECT SUM(cp_TrimAssimiles) AS Valeur FROM CarrieresPeriodes WHERE cp_TrimAssimiles IS NOT NULL"
+
+            Case eTypeResultat.TrimEquivalents
+
+                maRequete = "SELECT SUM(cp_TrimEquivalents) AS Valeur FROM CarrieresPeriodes WHERE cp_TrimEquivalents IS NOT NULL"
+
             Case eTypeResultat.NbTrimestres
 
                 maRequete = "SELECT SUM(cp_NbTrimestres) AS Valeur FROM CarrieresPeriodes WHERE cp_NbTrimestres IS NOT NULL"
@@ -1263,11 +1277,12 @@ Public Class CarrieresPeriodes
     ''' </summary>
     ''' <returns>True si tout s'est bien passé, sinon False</returns>
     Public Shared Function mettreAJour(ByRef maHashTable As Hashtable, ByVal leCodeClient As String, numEtude As Integer) As Boolean
-        ' DeleteCarrieresPeriodes logs its own errors and returns -1, so a failed delete does not
-        ' stop the inserts that follow.
+        ' DeleteCarrieresPeriodes logs its own errors and returns -1, and a failed delete returns
+        ' False before any insert.
         Try
             ' Supprimer l'ensemble des carrières du client
-            DeleteCarrieresPeriodes(leCodeClient, numEtude, Nothing, eTypeCarrieres.TOUS, Nothing)
+            If DeleteCarrieresPeriodes(leCodeClient, numEtude, Nothing, eTypeCarrieres.TOUS, Nothing) < 0 Then Return False
+            Dim toutOk As Boolean = True
             ' Insérer l'ensemble des carrières de la hashtable
             Dim CarrierePeriode As CarrieresPeriodes
             ' Only entries whose ClientID and NumEtude match are reinserted; all other entries in
@@ -1276,12 +1291,12 @@ Public Class CarrieresPeriodes
             For Each Cle As String In maHashTable.Keys
                 CarrierePeriode = CType(maHashTable(Cle), CarrieresPeriodes)
                 If (CarrierePeriode.ClientID = leCodeClient And CarrierePeriode.NumEtude = numEtude) Then
-                    ' Each insert uses the object's own GestionBD or the default one. Its result
-                    ' is not checked, so True means only that no exception escaped.
-                    CarrierePeriode.InsertCarrieresPeriodes()
+                    ' Each insert uses the object's own GestionBD or the default one. A failed
+                    ' insert makes the result False.
+                    If CarrierePeriode.InsertCarrieresPeriodes() < 0 Then toutOk = False
                 End If
             Next
-            Return True
+            Return toutOk
         Catch ex As Exception
             LoggingManager.LogException(ex, "CarrieresPeriodes.mettreAJour -> Impossible de mettre à jour les carrières.", LoggingManager.eTypeLogApplication.Log_Seul)
             Return False
@@ -1353,8 +1368,8 @@ Public Class CarrieresPeriodes
         If Not rep146 Is Nothing AndAlso rep146.Libelle <> "MSA (Exploitant agricole)" AndAlso typeCarriere = DorvoTor.etypeCarriere.Future Then
             ' Above 9 removes 1 quarter, 7 to 9 removes 2, 4 to 6 removes 3, and 3 or less removes
             ' 4. For a future period from 2030 to 2031 with 2 assimilated quarters: 8 - 2 = 6,
-            ' then answer 5 gives 3. There is no floor, so a remainder of 0 with a deduction of 4
-            ' gives -4.
+            ' then answer 5 gives 3. The result is floored at 0, so a remainder of 0 with a
+            ' deduction of 4 gives 0.
             If (dureeMaxTrimCot > 9) Then
                 TrimCotises -= 1
             ElseIf (dureeMaxTrimCot > 6) Then
@@ -1364,6 +1379,7 @@ Public Class CarrieresPeriodes
             Else
                 TrimCotises -= 4
             End If
+            If TrimCotises < 0 Then TrimCotises = 0
         End If
 
     End Sub

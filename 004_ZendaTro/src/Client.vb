@@ -754,9 +754,9 @@ Public Class Client
                 result = _bdd.ExecuteRequete(strRequeteSQL)
             End If
 
-            ' When ExecuteRequete gives back a value, that value is kept for the return and the
-            ' new client is then linked to the logged-in user.
-            If Not result Is Nothing Then
+            ' When ExecuteRequete gives back a non-negative value, that value is kept for the
+            ' return and the new client is then linked to the logged-in user.
+            If Not result Is Nothing AndAlso CInt(result) > -1 Then
                 ' The creator becomes one of the client's advisors, so searches filtered by
                 ' advisor login find the new client.
                 strRequeteSQL = "INSERT INTO ClientsUtilisateurs ("
@@ -1269,8 +1269,8 @@ Public Class Client
         'On crée un tableau List pour partager les valeurs
         Dim collClient As New System.Collections.ArrayList
         Try
-            ' bdd chooses the database searched. The Client objects created below still get the
-            ' shared handle.
+            ' bdd chooses the database searched. The Client objects created below get the same
+            ' handle.
             Dim DS = SelectClient(code,
                               champsARechercher,
                               nom,
@@ -1291,9 +1291,9 @@ Public Class Client
             ' One Client is built per row, in the ORDER BY cl_nom, cl_prenom order of the query.
             For i As Integer = 0 To DS.Tables("Clients").Rows.Count - 1
 
-                ' The parameterless constructor binds each Client to
-                ' DorvoTor.ObjGestionBDClient, even when bdd names another database.
-                maClient = New Client
+                ' Each Client is bound to bdd, or to DorvoTor.ObjGestionBDClient when bdd is
+                ' Nothing.
+                maClient = New Client(bdd)
                 'Récupère les valeurs issues de la BD
                 If Not IsDBNull(DS.Tables(0).Rows(i).Item("cl_dateCreation")) Then
                     maClient.DateCreation = Convert.ToDateTime(DS.Tables(0).Rows(i).Item("cl_dateCreation"))
@@ -1432,7 +1432,7 @@ Public Class Client
             If CreerConjoint Then
                 ' The spouse is loaded the same way as in ListeClient: one level deep, from the
                 ' shared database, and cancelled spouses are not found.
-                If Not IsDBNull(dr.Item("cl_conjoint")) Then
+                If Not IsDBNull(dr.Item("cl_conjoint")) AndAlso CStr(dr.Item("cl_conjoint")) <> String.Empty Then
                     Dim collconj = ListeClient(CStr(dr.Item("cl_conjoint")), CreerConjoint:=False)
                     If collconj.Count > 0 AndAlso collconj.Item(0) IsNot Nothing Then
                         monClient.Conjoint = CType(collconj.Item(0), Client)

@@ -20,7 +20,10 @@ Public Module CustomFont
             Dim pFMem As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocCoTaskMem(My.Resources.Bauhaus_Md_BT_Medium.Length)
             System.Runtime.InteropServices.Marshal.Copy(My.Resources.Bauhaus_Md_BT_Medium, 0, pFMem, My.Resources.Bauhaus_Md_BT_Medium.Length)
             _pfc.AddMemoryFont(pFMem, My.Resources.Bauhaus_Md_BT_Medium.Length)
-            System.Runtime.InteropServices.Marshal.FreeCoTaskMem(pFMem)
+            AddHandler System.AppDomain.CurrentDomain.ProcessExit, Sub(sender As Object, e As System.EventArgs)
+                                                                       _pfc.Dispose()
+                                                                       System.Runtime.InteropServices.Marshal.FreeCoTaskMem(pFMem)
+                                                                   End Sub
         Catch ex As Exception
             'Do nothing...
         End Try

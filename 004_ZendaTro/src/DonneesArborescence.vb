@@ -106,9 +106,8 @@ Public Class DonneesArborescence
                 Me.libelle = String.Empty
             End If
 
-            ' parent has no DBNull check: CInt on DBNull throws, the empty catch absorbs it, and
-            ' fichier and ordre are then left unset.
-            If Not parentarbo Is Nothing Then
+            ' parent falls back to 0 when it is Nothing or DBNull.
+            If Not parentarbo Is Nothing AndAlso Not IsDBNull(parentarbo) Then
                 _parent = CInt(parentarbo)
             Else
                 _parent = 0
@@ -148,6 +147,7 @@ Public Class DonneesArborescence
             sql = sql & " WHERE da_code=" & Me.codeArborescence
             Return VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(sql, "Données non mises à jour", 30, True)
         Catch ex As Exception
+            LoggingManager.LogException(ex, "DonneesArborescence.updatebd", LoggingManager.eTypeLogApplication.Log_Seul)
 
         End Try
 
@@ -174,6 +174,7 @@ Public Class DonneesArborescence
             retour = VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(sql, "Donnée non créé", 30, True)
 
         Catch ex As Exception
+            LoggingManager.LogException(ex, "DonneesArborescence.insertArborescence", LoggingManager.eTypeLogApplication.Log_Seul)
 
         End Try
 
@@ -210,9 +211,9 @@ Public Class DonneesArborescence
             Requete = Requete & " AND da_numeroarbo=" & niveau
         End If
         'Correctif 3.7 : Systeme : en cas de regroupement, sous SQLSERVER, message toujours 'Connection impossible'car le Datatable est déjà pris'
-        If VariablesConstantesOnyx.ObjGestionBD.TypeBaseDeDonnees = VariablesConstantesOnyx.etypeBaseDonnees.SQLSERVER Then
-            ' The sort is added only when the shared ObjGestionBD is SQL Server, whatever base
-            ' mabase names; otherwise rows come in database order.
+        If baseUtilisee.TypeBaseDeDonnees = VariablesConstantesOnyx.etypeBaseDonnees.SQLSERVER Then
+            ' The sort is added only when the base actually queried is SQL Server; otherwise
+            ' rows come in database order.
             Requete = Requete & " ORDER BY da_libelle"
         End If
 

@@ -307,8 +307,8 @@ Public Class DonneesReferences
             Cnx = bdd
         End If
 
-        ' On any exception the Catch is empty and the function falls through, so it returns 0, the
-        ' default Integer value. Otherwise it returns what ExecuteRequete returns.
+        ' On any exception the Catch logs the error and the function falls through, so it returns
+        ' 0, the default Integer value. Otherwise it returns what ExecuteRequete returns.
         Try
             Requete = "UPDATE DonneesReference SET "
             Requete += " dr_codewelvovo=" + Communs.DoubleLesQuotes(codeWelvovo)
@@ -333,6 +333,7 @@ Public Class DonneesReferences
             Requete += " WHERE dr_code=" + CStr(codeDonnee)
             Return Cnx.ExecuteRequete(Requete, "Données non mises à jour", 30, True)
         Catch ex As Exception
+            LoggingManager.LogException(ex, "DonneesReference.updatebd : " + Requete, LoggingManager.eTypeLogApplication.Log_Seul)
         End Try
 
     End Function
@@ -380,6 +381,7 @@ Public Class DonneesReferences
             codeDonnee = CInt(bdd.ExecuteRequeteScalar(Requete, "Donnée non créée", 30))
             Return codeDonnee
         Catch ex As Exception
+            LoggingManager.LogException(ex, "DonneesReference.insertdonnee", LoggingManager.eTypeLogApplication.Log_Seul)
 
         End Try
     End Function
@@ -441,11 +443,12 @@ Public Class DonneesReferences
             spSql = spSql + " AND dr_code = " + CStr(Val(codeDon))
         End If
         If strRecherche IsNot Nothing AndAlso codeDon Is Nothing AndAlso codefacto Is Nothing Then
-            ' A numeric search string is taken as a key. Any other string is matched as a
+            ' An integer search string is taken as a key. Any other string is matched as a
             ' substring of the code or the label; for example, "tva" becomes LIKE '%tva%' on both
             ' columns.
-            If IsNumeric(strRecherche) Then
-                spSql = spSql + " AND dr_code = " + strRecherche
+            Dim codeRecherche As Integer
+            If Integer.TryParse(strRecherche, codeRecherche) Then
+                spSql = spSql + " AND dr_code = " + CStr(codeRecherche)
             Else
                 spSql = spSql + " AND (dr_codewelvovo LIKE " + Cnx.DoubleLesQuotes("%" + strRecherche + "%") + " OR dr_libelle LIKE " + Cnx.DoubleLesQuotes("%" + strRecherche + "%") + ")"
             End If
@@ -480,13 +483,13 @@ Public Class DonneesReferences
         ' Date.MinValue, the default of the argument, means "no filter on the reminder date". Any
         ' other date must match dr_dateRappel exactly.
         If dateRappel <> DateTime.MinValue Then
-            spSql = spSql + " AND dr_dateRappel=" + VariablesConstantesOnyx.ObjGestionBD.FormatDate(dateRappel, GestionBD.eFormatageDate.DATE_SEULE)
+            spSql = spSql + " AND dr_dateRappel=" + Cnx.FormatDate(dateRappel, GestionBD.eFormatageDate.DATE_SEULE)
         End If
         ' Keeps reminders that are set, later than six months ago, no later than tomorrow, and
         ' later than the last modification. For example, a reminder two weeks ago on an item last
         ' saved a month ago is kept. If the item has been saved since the reminder, it is dropped.
         If dateRappelDepassee6DerniersMois Then
-            spSql = spSql + $" AND (dr_dateRappel IS NOT NULL AND dr_dateRappel > {VariablesConstantesOnyx.ObjGestionBD.FormatDate(DateTime.Now.AddMonths(-6), GestionBD.eFormatageDate.DATE_SEULE)} AND dr_dateRappel <= {VariablesConstantesOnyx.ObjGestionBD.FormatDate(DateTime.Now.AddDays(1), GestionBD.eFormatageDate.DATE_SEULE)} AND dr_dateRappel > dr_datemodif)"
+            spSql = spSql + $" AND (dr_dateRappel IS NOT NULL AND dr_dateRappel > {Cnx.FormatDate(DateTime.Now.AddMonths(-6), GestionBD.eFormatageDate.DATE_SEULE)} AND dr_dateRappel <= {Cnx.FormatDate(DateTime.Now.AddDays(1), GestionBD.eFormatageDate.DATE_SEULE)} AND dr_dateRappel > dr_datemodif)"
         End If
         ' The sort is added only for SQL Server connections. For other database types, the row
         ' order is whatever the database returns.

@@ -419,17 +419,18 @@ Public Class DonneesRubriques
             ' A visio rubrique first removes its own child rubriques and its single SolFormule
             ' scenario through deleteDordabexRubrique, before its row is removed.
             If Me._isvisio Then
-                Me.deleteDordabexRubrique()
+                If Not Me.deleteDordabexRubrique() Then Return False
             End If
             Dim strSQL As String = Nothing
             Try
                 strSQL = "DELETE from DonneesRubriques WHERE dru_code=" & codeRubrique.ToString
-                VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(strSQL, "")
+                If VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(strSQL, "") < 0 Then Return False
             Catch ex As Exception
                 LoggingManager.LogException(ex, "DonneesRubrique.deletedonnee : " & strSQL, LoggingManager.eTypeLogApplication.Log_Seul)
+                Return False
             End Try
-            ' True is returned once the deletion has been attempted, even when the DELETE throws
-            ' and is only logged. False only means estUtilisee reported a usage.
+            ' True is returned once the DELETE has run without error. False means estUtilisee
+            ' reported a usage or the deletion failed.
             deleteRubrique = True
         Else
             Return False
@@ -438,7 +439,7 @@ Public Class DonneesRubriques
 
     ''' <summary>
     ''' Cascades the removal of a visio rubrique: its formula links and child rubriques go first,
-    ''' then its scenario. Any exception gives False, but deleteRubrique ignores this result.
+    ''' then its scenario. Any failure gives False, and deleteRubrique then keeps the row.
     ''' </summary>
     Public Function deleteDordabexRubrique() As Boolean
         Dim lstretour As ArrayList
@@ -446,7 +447,7 @@ Public Class DonneesRubriques
             ' The rubrique's own code is used as the formula/scenario code. The links whose
             ' drl_codeFormule equals it are deleted, then every rubrique whose codeParent equals
             ' it is force-deleted. A visio child recurses back into this method for its own code.
-            supprimerlesrubriqueformule(Me.codeRubrique)
+            If supprimerlesrubriqueformule(Me.codeRubrique) < 0 Then Return False
             lstretour = Scenario.ListeScenario(Me.codeRubrique.ToString, Scenario.eTypeScenario.SolFormule)
             ' The scenario is deleted only when exactly one SolFormule scenario matches. When none
             ' or several match, nothing is deleted and the method still returns True.
@@ -455,6 +456,7 @@ Public Class DonneesRubriques
             End If
             Return True
         Catch ex As Exception
+            LoggingManager.LogException(ex, "DonneesRubrique.deleteDordabexRubrique", LoggingManager.eTypeLogApplication.Log_Seul)
             Return False
         End Try
 
@@ -607,8 +609,7 @@ Public Class DonneesRubriques
     ''' <summary>
     ''' Builds a single SELECT from whichever optional filters are set and returns a DataSet whose
     ''' table is named DonneesRubriques, or an empty DataSet with no tables when the query fails or
-    ''' throws. bdd selects the connection, but the database type and the date formatting always
-    ''' come from the shared ObjGestionBD.
+    ''' throws. bdd selects the connection, the database type and the date formatting.
     ''' </summary>
     Public Shared Function SelectRubrique(Optional codeRub As String = Nothing, Optional strRecherche As String = Nothing, Optional codeTorveren As String = Nothing, Optional typedonnee As Integer = -1, Optional arbo3 As String = Nothing, Optional arbo2 As String = Nothing, Optional arbo1 As String = Nothing, Optional type As String = Nothing, Optional moncodechp1 As Integer = 0, Optional moncodechp2 As Integer = 0, Optional tchp1 As eTypeChoix = eTypeChoix.Rubrique, Optional tchp2 As eTypeChoix = eTypeChoix.Rubrique, Optional notlike As String = Nothing, Optional strict As Boolean = False, Optional codeParentRubrique As Integer = -1, Optional dateRappel As Date = #12:00:00 AM#, Optional dateRappelDepassee6DerniersMois As Boolean = False, Optional bdd As GestionBD = Nothing) As DataSet
         Dim objBdd As GestionBD
@@ -639,10 +640,11 @@ Public Class DonneesRubriques
             strsql += " AND dru_code = " & Val(codeRub)
         End If
         If strRecherche IsNot Nothing AndAlso codeRub Is Nothing AndAlso codeTorveren Is Nothing Then
-            ' A numeric search is treated as a rubrique code: "42" gives dru_code=42. Any other
+            ' An integer search is treated as a rubrique code: "42" gives dru_code=42. Any other
             ' text searches on the factorial code.
-            If IsNumeric(strRecherche) Then
-                strsql += " AND (dru_code=" & strRecherche & ")"
+            Dim codeRecherche As Integer
+            If Integer.TryParse(strRecherche, codeRecherche) Then
+                strsql += " AND (dru_code=" & codeRecherche & ")"
             Else
                 ' With strict, only an exact factorial code matches. Otherwise "TX" matches any
                 ' code or label containing TX, and rows whose code is NULL or empty are excluded
@@ -713,7 +715,7 @@ Public Class DonneesRubriques
         ' Comparing against Nothing tests for the Date default value, so the default argument adds
         ' no reminder filter and any other date requires an exact reminder date.
         If dateRappel <> Nothing Then
-            strsql += " AND dru_dateRappel=" & VariablesConstantesOnyx.ObjGestionBD.FormatDate(dateRappel, GestionBD.eFormatageDate.DATE_SEULE)
+            strsql += " AND dru_dateRappel=" & objBdd.FormatDate(dateRappel, GestionBD.eFormatageDate.DATE_SEULE)
         End If
         If dateRappelDepassee6DerniersMois Then
             ' Keeps reminders that are later than six months ago, no later than tomorrow, and
@@ -721,12 +723,12 @@ Public Class DonneesRubriques
             ' so a reminder dated today or earlier leaves this list once the rubrique is saved
             ' again.
             strsql += String.Format(" AND (dru_dateRappel IS NOT NULL AND dru_dateRappel > {0} AND dru_dateRappel <= {1} AND dru_dateRappel > dru_datemodif)",
-                                    VariablesConstantesOnyx.ObjGestionBD.FormatDate(Date.Now.AddMonths(-6), GestionBD.eFormatageDate.DATE_SEULE),
-                                    VariablesConstantesOnyx.ObjGestionBD.FormatDate(Date.Now.AddDays(1), GestionBD.eFormatageDate.DATE_SEULE))
+                                    objBdd.FormatDate(Date.Now.AddMonths(-6), GestionBD.eFormatageDate.DATE_SEULE),
+                                    objBdd.FormatDate(Date.Now.AddDays(1), GestionBD.eFormatageDate.DATE_SEULE))
         End If
         ' Rows are sorted by factorial code only on SQL Server; other database types return them
         ' in the order the database chooses.
-        If VariablesConstantesOnyx.ObjGestionBD.TypeBaseDeDonnees = VariablesConstantesOnyx.etypeBaseDonnees.SQLSERVER Then
+        If objBdd.TypeBaseDeDonnees = VariablesConstantesOnyx.etypeBaseDonnees.SQLSERVER Then
             strsql += " ORDER BY dru_codewelvovo "
         End If
         Try
@@ -1146,6 +1148,8 @@ Public Class DonneesRubriques
                 Return DonneesRubriques.eTypeOperateur.oui_non
             Case Is = "non"
                 Return DonneesRubriques.eTypeOperateur.oui_non
+            Case Is = "oui_non"
+                Return DonneesRubriques.eTypeOperateur.oui_non
             Case Is = "E²"
                 Return DonneesRubriques.eTypeOperateur.exposant
             Case Else
@@ -1227,7 +1231,8 @@ Public Class DonneesRubriques
 
     ''' <summary>
     ''' Clears a formula: first its link rows, then every rubrique whose codeParent is that formula
-    ''' code, deleted without usage checks or messages. Returns 1, or -1 if an exception escapes.
+    ''' code, deleted without usage checks or messages. Returns 1, or -1 if an exception escapes
+    ''' or a child rubrique cannot be deleted.
     ''' Because ListeRubrique returns an empty list on errors, a failed lookup still returns 1 with
     ''' nothing deleted.
     ''' </summary>
@@ -1237,7 +1242,7 @@ Public Class DonneesRubriques
             supprimeliaisonformule(codescenario)
             lstret = ListeRubrique(codeParentRubrique:=codescenario)
             For i As Integer = 0 To lstret.Count - 1
-                CType(lstret(i), DonneesRubriques).deleteRubrique(True)
+                If Not CType(lstret(i), DonneesRubriques).deleteRubrique(True) Then Return -1
             Next
             Return 1
         Catch ex As Exception

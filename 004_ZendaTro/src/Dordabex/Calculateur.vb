@@ -1055,7 +1055,7 @@ Public MustInherit Class Calculateur
                                     '*** Lancer le calcul de la rubrique sans retrouver toutes les rubriques enfants
                                     CalculRubrique(code, AutresResultats, codeformuleencours,, False)
                                 ElseIf Not rub.natureresultat = 0 AndAlso rub.natureresultat = DonneesRubriques.eTypeChoix.Rubrique Then
-                                    CalculRubrique(code, String.Empty, code,, False)
+                                    CalculRubrique(code, AutresResultats, code,, False)
                                 Else
 
                                     CalculRubrique(code, AutresResultats, code,, False)

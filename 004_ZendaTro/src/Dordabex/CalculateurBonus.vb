@@ -342,6 +342,7 @@ Public Class CalculateurBonus
             If CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE")) > 0 AndAlso CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE")) < 100 Then
                 valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE") = CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE")) + CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE"))
                 valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE") = 0
+                CalculerBonusCoutEntreprise = cpt
                 Exit Try
             ElseIf CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE")) > 0 AndAlso CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE")) < 100 Then
                 valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE") = CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE")) + CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE"))
@@ -469,6 +470,7 @@ Public Class CalculateurBonus
             If CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR")) > 0 AndAlso CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR")) < 100 Then
                 valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR") = CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR")) + CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR"))
                 valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR") = 0
+                CalculerBonusDirigeant = cpt
                 Exit Try
             ElseIf CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR")) > 0 AndAlso CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR")) < 100 Then
                 valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR") = CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR")) + CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR"))
@@ -562,6 +564,7 @@ Public Class CalculateurBonus
             ' the target. With start 0, pas 2000 and target 100000, it tries 0, 2000, 4000 and so
             ' on.
             TempReponsesAuxQuestions(666).Libelle = CStr(montantBonusARepartirEnDivi) 'bonus
+            _htBonusDivTemp = New Dictionary(Of Integer, Integer)
             ' A salary bonus already refined reuses its stored dividend, so its scan is skipped.
             If Not _htBonusOptDivTemp.ContainsKey(montantBonusARepartirEnDivi) Then
                 bonusDividendeCourant = valDepartDiv
@@ -1171,7 +1174,7 @@ Public Class CalculateurBonus
 
                 frmCalcul.Invoke(New affDelegate(AddressOf Me.Affiche), alLabels(4), Nothing)
                 Tp5 = Now
-                affinageEncours = False
+                affinageEncours = True
             End If
         End If
 

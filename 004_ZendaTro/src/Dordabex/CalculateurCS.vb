@@ -100,11 +100,14 @@ Public Class CalculateurCS
                                    listeQuestionsPrestationsFacultatives As List(Of Integer),
                                    suffixeEtape As String)
 
-        ' Originals of answers 36, 146 and 668, kept so the replay below can overwrite them and
-        ' they can be restored afterwards.
+        ' Originals of answers 36, 146, 668, 1429 and the flat-tax option, kept so the replay below
+        ' can overwrite them and they can be restored afterwards.
         Dim typeDAffaires As String = String.Empty
         Dim formeJuridiqueProspect As String = String.Empty
         Dim typeIntervenant As String = String.Empty
+        Dim regimeFiscal As String = String.Empty
+        Dim reponseOptionPFU As String = String.Empty
+        Dim reponsesMemorisees As Boolean = False
 
         ' Cleared first so an early exit leaves no stale status or label from a previous run.
         StatutActuel = String.Empty
@@ -122,8 +125,11 @@ Public Class CalculateurCS
             If Me.TempReponsesAuxQuestions.ContainsKey(146) Then typeDAffaires = Me.TempReponsesAuxQuestions(146).Libelle
             'Récupère la forme juridique du prospect
             If Me.TempReponsesAuxQuestions.ContainsKey(668) Then formeJuridiqueProspect = Me.TempReponsesAuxQuestions(668).Libelle
+            If Me.TempReponsesAuxQuestions.ContainsKey(1429) Then regimeFiscal = Me.TempReponsesAuxQuestions(1429).Libelle
+            If Me.TempReponsesAuxQuestions.ContainsKey(NumeroQuestionOptionPFU) Then reponseOptionPFU = Me.TempReponsesAuxQuestions(NumeroQuestionOptionPFU).Libelle
 
             If Me.TempReponsesAuxQuestions.ContainsKey(145) Then StatutActuel = Me.TempReponsesAuxQuestions(145).Libelle
+            reponsesMemorisees = True
             ' The answer to question 36 is what gets mapped to a form label here: status "TNS"
             ' with "EURL à l'IR" gives "EI", and an unmapped answer gives an empty label.
             LabelCalculSituationActuelle = ObtenirLabelCalculChoixStatutSituationActuelle(StatutActuel, typeIntervenant)
@@ -190,6 +196,7 @@ Public Class CalculateurCS
             If Me.TempReponsesAuxQuestions.ContainsKey(146) Then Me.TempReponsesAuxQuestions(146).Libelle = typeDAffaires
             If Me.TempReponsesAuxQuestions.ContainsKey(668) Then Me.TempReponsesAuxQuestions(668).Libelle = formeJuridiqueProspect
             If Me.TempReponsesAuxQuestions.ContainsKey(145) Then Me.TempReponsesAuxQuestions(145).Libelle = Me.StatutActuel
+            If Me.TempReponsesAuxQuestions.ContainsKey(1429) Then Me.TempReponsesAuxQuestions(1429).Libelle = regimeFiscal
 
             'On relance le calcul de la situation actuelle pour avoir les bonnes valeurs dans les rubriques après le calcul du choix du statut
             ReinitDatatableRubrique()
@@ -204,6 +211,15 @@ Public Class CalculateurCS
 
         Catch ex As Exception
             LoggingManager.LogException(ex, "Calculateur.CalculChoixDuStatut", LoggingManager.eTypeLogApplication.Log_Seul)
+            If reponsesMemorisees Then
+                If Me.TempReponsesAuxQuestions.ContainsKey(36) Then Me.TempReponsesAuxQuestions(36).Libelle = typeIntervenant
+                If Me.TempReponsesAuxQuestions.ContainsKey(146) Then Me.TempReponsesAuxQuestions(146).Libelle = typeDAffaires
+                If Me.TempReponsesAuxQuestions.ContainsKey(668) Then Me.TempReponsesAuxQuestions(668).Libelle = formeJuridiqueProspect
+                If Me.TempReponsesAuxQuestions.ContainsKey(145) Then Me.TempReponsesAuxQuestions(145).Libelle = Me.StatutActuel
+                If Me.TempReponsesAuxQuestions.ContainsKey(1429) Then Me.TempReponsesAuxQuestions(1429).Libelle = regimeFiscal
+                If Me.TempReponsesAuxQuestions.ContainsKey(NumeroQuestionOptionPFU) Then Me.TempReponsesAuxQuestions(NumeroQuestionOptionPFU).Libelle = reponseOptionPFU
+            End If
+            Throw
         End Try
     End Sub
 
@@ -336,7 +352,7 @@ Public Class CalculateurCS
                     'N'est plus autorisé à effectuer un choix de statut depuis l'instruction N°277-32 de 2018
                     calculSituationActuelle = String.Empty
                 Case "EIRL à l'IS"
-                    calculSituationActuelle = "EIRL"
+                    calculSituationActuelle = "EIRLIS"
                 Case "SCEA à l'IS", "EARL à l'IS", "GAEC à l'IS"
                     calculSituationActuelle = "EARLIS"
                 Case "SCEA à l'IR", "EARL à l'IR"

@@ -196,9 +196,9 @@ Public Class CalculateurOptimum
                 codeQuestion = renvoiRubrique("OPTIMUM_Pas").codeRubrique
                 Dim sDValeur As String = String.Empty
                 CalculRubrique(codeQuestion, sDValeur, codeQuestion, "", False)
-                ' sDValeur starts as String.Empty, so the fallback step applies only if
-                ' CalculRubrique sets it to Nothing. An empty result is stored as it is.
-                If Not sDValeur Is Nothing Then
+                ' sDValeur starts as String.Empty, so the fallback step applies when
+                ' CalculRubrique leaves it empty or sets it to Nothing.
+                If Not String.IsNullOrEmpty(sDValeur) Then
                     dictresultat.Item("pas") = sDValeur
                 Else
                     dictresultat.Item("pas") = "3000"

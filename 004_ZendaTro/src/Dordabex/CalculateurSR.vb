@@ -142,9 +142,12 @@ Namespace Dordabex
         ''' <remarks></remarks>
         Public Sub CalculDiagnosticRetraite(ByRef MonClient As Client, ByVal codeEtude As Integer, ByVal nbAnneesPensions As Integer, ByVal listeQuestionsPrestationsFacultatives As List(Of Integer), ByVal suffixeEtape As String)
 
-            ' Every step below sits in one handler that logs and does not rethrow, so a failure
-            ' midway keeps the snapshots saved so far and the caller carries on as if the call had
-            ' completed.
+            ' Every step below sits in one handler that logs, puts the client's careers back and
+            ' rethrows, so a failure midway keeps the snapshots saved so far and the caller sees
+            ' the failure.
+            Dim htCarrieresSauvegardee As Hashtable = Nothing
+            Dim tableIndexCarrieresSauvegardee As DataTable = Nothing
+            Dim clientSauvegarde As Client = MonClient
             Try
                 ' Prepares the calculator for the study and clears rubric results before the first
                 ' calculation, so values from an earlier run do not mix into this diagnostic.
@@ -200,9 +203,9 @@ Namespace Dordabex
                 ' These are reference copies; the swap below assigns other objects to the fields
                 ' instead of changing these ones, so assigning them back restores the client's
                 ' careers.
-                Dim htCarrieresSauvegardee As Hashtable = htCarrieres
-                Dim tableIndexCarrieresSauvegardee As DataTable = tableIndexCarrieres
-                Dim clientSauvegarde As Client = MonClient
+                htCarrieresSauvegardee = htCarrieres
+                tableIndexCarrieresSauvegardee = tableIndexCarrieres
+                clientSauvegarde = MonClient
 
                 'Calculer le diagnostic pour le conjoint si il existe
                 If MonClient.Conjoint IsNot Nothing Then
@@ -284,6 +287,12 @@ Namespace Dordabex
 
             Catch ex As Exception
                 LoggingManager.LogException(ex, "CalculateurSR.CalculDiagnosticRetraite", LoggingManager.eTypeLogApplication.Log_Seul)
+                If MonClient IsNot clientSauvegarde Then
+                    htCarrieres = htCarrieresSauvegardee
+                    tableIndexCarrieres = tableIndexCarrieresSauvegardee
+                    MonClient = clientSauvegarde
+                End If
+                Throw
             End Try
         End Sub
 

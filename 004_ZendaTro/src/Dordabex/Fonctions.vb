@@ -49,7 +49,7 @@ Public Module Fonctions
         ' least three digits (42 gives "042", 1405 stays "1405").
         If (ht.ContainsKey(codeQuestion) AndAlso Integer.TryParse(ht(codeQuestion).Libelle, valeurInitiale)) Then
             ht(codeQuestion).Libelle = CStr(valeurInitiale + nombreAAjouter)
-        ElseIf creerReponseSiInexistante Then
+        ElseIf creerReponseSiInexistante AndAlso Not ht.ContainsKey(codeQuestion) Then
             ht.Add(codeQuestion, New Reponse(codeQuestion.ToString("000"), codeClient, numeroEtude, nombreAAjouter.ToString, "", Now, "Admin", False, Nothing))
         End If
         ' modifie is set whenever the key is present after the step, whether the answer was

@@ -133,13 +133,14 @@ Public Class Recherche
         _rechercheValeurs.Columns.Add("val9")
         _rechercheValeurs.Columns.Add("val10")
         _rechercheValeurs.Columns.Add("valeur")
-        ' The whole loop shares one Try. Any failure, such as a value row whose code has no header
-        ' (Select returns an empty array and indexing it throws), is logged and ends loading,
-        ' keeping only the rows already added.
+        ' Each row has its own Try. A failure on one row, such as a value row whose code has no
+        ' header (Select returns an empty array and indexing it throws), is logged and only that
+        ' row is skipped.
         Try
 
             Dim datalistevaleur As DataTable = listeValeurs()
             For Each unval As DataRow In datalistevaleur.Rows
+                Try
                 Dim idrecherche As Integer = unval("RV_code")
                 Dim leentete As DataRow = _rechercheEntete.Select("re_code='" & idrecherche & "'")(0)
                 Dim nouvelleligne As DataRow = _rechercheValeurs.NewRow
@@ -227,6 +228,9 @@ Public Class Recherche
                 ' The result column is copied as read, without normalisation.
                 nouvelleligne("valeur") = unval("RV_Valeur")
                 _rechercheValeurs.Rows.Add(nouvelleligne)
+                Catch exLigne As Exception
+                    LoggingManager.LogException(exLigne, "Recherche --> new()", LoggingManager.eTypeLogApplication.Log_Seul)
+                End Try
             Next
         Catch ex As Exception
             LoggingManager.LogException(ex, "Recherche --> new()", LoggingManager.eTypeLogApplication.Log_Seul)
@@ -507,7 +511,7 @@ Public Class Recherche
             ' Text values and the literal "NULL" are compared as quoted strings, such as
             ' val2='ABC'.
             If estunstring OrElse valeurref = "NULL" Then
-                laValeurFormatee = champs & operateur & "'" & valeurref & "'"
+                laValeurFormatee = champs & operateur & "'" & valeurref.Replace("'", "''") & "'"
             Else
                 ' An empty numeric value leaves laValeurFormatee empty, which falls through to the
                 ' NULL-only filter below.
@@ -626,6 +630,7 @@ Public Class Recherche
     Public Function DeleteRechercheValeurs(Optional ByVal Code As String = Nothing, Optional ByVal c1 As String = Nothing, Optional ByVal c2 As String = Nothing, Optional ByVal c3 As String = Nothing, Optional ByVal c4 As String = Nothing, Optional ByVal c5 As String = Nothing, Optional ByVal c6 As String = Nothing, Optional ByVal c7 As String = Nothing, Optional ByVal c8 As String = Nothing, Optional ByVal c9 As String = Nothing, Optional ByVal c10 As String = Nothing, Optional Transaction As Boolean = True) As Integer
         Dim requete As String
         Dim ret As Integer
+        Dim transactionOuverte As Boolean = False
 
         Try
             If Code IsNot Nothing Then
@@ -701,6 +706,7 @@ Public Class Recherche
             ' UpdateRechercheValeurs.
             If Transaction Then
                 Bdd.DebutTransaction()
+                transactionOuverte = True
             End If
             Dim resultat As Integer = Bdd.ExecuteRequete(requete, "", 30, True)
             ' Commits only when ExecuteRequete returns 1; any other result rolls back.
@@ -718,6 +724,9 @@ Public Class Recherche
             ret = resultat
         Catch ex As Exception
             LoggingManager.LogException(ex, "Recherche.DeleteRechercheValeurs", LoggingManager.eTypeLogApplication.Log_Seul)
+            If transactionOuverte Then
+                Bdd.AnnuleTransaction()
+            End If
         End Try
         Return ret
     End Function
@@ -755,6 +764,7 @@ Public Class Recherche
                 sqlStr &= " WHERE "
             End If
             sqlStr &= "RE_code" + "=" & Communs.DoubleLesQuotes(codeRecherche)
+            whereAjoute = True
 
 
         ElseIf uncode <> 0 Then
@@ -762,6 +772,7 @@ Public Class Recherche
                 sqlStr &= " WHERE "
             End If
             sqlStr &= "RE_code" + "=" & uncode.ToString
+            whereAjoute = True
         End If
         If unlibelle IsNot Nothing Then
             If Not whereAjoute Then
@@ -1034,7 +1045,7 @@ Public Class Recherche
     ''' the only constructor that loads _rechercheEntete.
     ''' </summary>
     Public Function rechercheEntete(ByVal code As String) As DataRow()
-        Return _rechercheEntete.Select("RE_Libelle like '%" & code & "%'")
+        Return _rechercheEntete.Select("RE_Libelle like '%" & Replace(code, "'", "''") & "%'")
     End Function
     ''' <summary>
     ''' Adds one item per header: the label, padded with spaces to 1000 characters, then the code.

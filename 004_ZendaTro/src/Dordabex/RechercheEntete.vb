@@ -1115,8 +1115,8 @@ Namespace Dordabex
 
                     ' Only slot 10 is guarded. Changing it first asks the user, then blanks column
                     ' Rv_valeur10 of the RechercheValeurs rows for the old code. If the user
-                    ' declines, or no row was updated, the flag turns False and the whole UPDATE
-                    ' is skipped, including the label and the other slots.
+                    ' declines, or the blanking request fails, the flag turns False and the whole
+                    ' UPDATE is skipped, including the label and the other slots.
                     If UpdateColonneRechercheValeurs(essaiVieux.Code, CStr(10)) Then ' si la verif est Ok
                         ReqUPDATE &= " , Re_typeref10 = " & Communs.DoubleLesQuotes(CStr(_typeref10)) & ","
                         ReqUPDATE &= "Re_ref10 =" & Communs.DoubleLesQuotes(_ref10)
@@ -1157,8 +1157,8 @@ Namespace Dordabex
         ''' <summary>
         ''' Asks the user, then blanks one value column of RechercheValeurs for every row with this
         ''' code. The column name is Rv_valeur followed by val, so "10" targets Rv_valeur10 and the
-        ''' default "" targets Rv_valeur. True needs both a Yes answer and at least one updated row,
-        ''' so a header with no RechercheValeurs rows gets False even after Yes.
+        ''' default "" targets Rv_valeur. True needs both a Yes answer and a request that did not
+        ''' fail, so a header with no RechercheValeurs rows still gets True after Yes.
         ''' </summary>
         Public Shared Function UpdateColonneRechercheValeurs(code As String, Optional val As String = "") As Boolean
             Try
@@ -1169,7 +1169,7 @@ Namespace Dordabex
                     rqtVid &= "where RV_code = " & Communs.DoubleLesQuotes(code)
 
                     Dim objgestionbd As GestionBD = VariablesConstantesOnyx.ObjGestionBD
-                    If objgestionbd.ExecuteRequete(rqtVid, "", 30, True) > 0 Then
+                    If objgestionbd.ExecuteRequete(rqtVid, "", 30, True) >= 0 Then
                         Return True
                     Else
                         Return False

@@ -335,6 +335,8 @@ Namespace Dordabex
 				Return VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(MaRequete, "", 30, True)
 
 			Catch ex As Exception
+				LoggingManager.LogException(ex, "SaisieCellule.DeleteSaisieCellules", LoggingManager.eTypeLogApplication.Log_Seul)
+				Return -1
 			End Try
 
 		End Function

@@ -281,6 +281,10 @@ Public Class SaisieTableau
             End If
 
         Catch ex As Exception
+            LoggingManager.LogException(ex, "SaisieTableau.DeleteTableau : " & requete,
+                                        LoggingManager.eTypeLogApplication.Log_Seul)
+            VariablesConstantesOnyx.ObjGestionBD.AnnuleTransaction()
+            Return -1
         End Try
 
     End Function
@@ -292,6 +296,9 @@ Public Class SaisieTableau
             ' The identifier is always regenerated here, so any Code set by the caller is
             ' replaced. With a current maximum of 7, the new grid gets 8.
             _Code = RenvoiProchainCode()
+            If _Code = -1 Then
+                Return -1
+            End If
             'etape 1
             requete = "INSERT Into SaisieTableau ( "
             requete += " sat_Identifiant, "
@@ -335,6 +342,7 @@ Public Class SaisieTableau
         Catch ex As Exception
             LoggingManager.LogException(ex, "SaisieTableau.insertTableau : " & requete,
                                         LoggingManager.eTypeLogApplication.Log_Seul)
+            VariablesConstantesOnyx.ObjGestionBD.AnnuleTransaction()
             Return -1
         End Try
     End Function
@@ -410,11 +418,11 @@ Public Class SaisieTableau
             requete += " where sat_identifiant = " & essaiVieux.Code
             VariablesConstantesOnyx.ObjGestionBD.DebutTransaction()
             ' After the grid row is updated, its cells are replaced wholesale: every cell under
-            ' the current code is deleted, then each cell in ListeCellules is inserted again with
-            ' that code.
+            ' the old code is deleted, then each cell in ListeCellules is inserted again with
+            ' the current code.
             If VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(requete, "", 30, True) <> -1 Then
                 'Mise à jour du tableau OK
-                If SaisieCellule.DeleteSaisieCellules(_Code, -1, -1) <> -1 Then
+                If SaisieCellule.DeleteSaisieCellules(essaiVieux.Code, -1, -1) <> -1 Then
                     ' Any failed cell insert cancels the transaction, undoing both the row update
                     ' and the cell deletion. Success commits everything and returns 1.
                     For Each SaisieCel As SaisieCellule In ListeCellules
@@ -436,6 +444,7 @@ Public Class SaisieTableau
         Catch ex As Exception
             LoggingManager.LogException(ex, "SaisieTableau.UpdateSaisieTableau : " & requete,
                                         LoggingManager.eTypeLogApplication.Log_Seul)
+            VariablesConstantesOnyx.ObjGestionBD.AnnuleTransaction()
             Return -1
         End Try
     End Function

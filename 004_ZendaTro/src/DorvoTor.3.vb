@@ -383,20 +383,23 @@ Partial Public Class DorvoTor
                       OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
             For Each skname In subkey.GetSubKeyNames
                 If skname.StartsWith("v") Then
-                    Dim sk As RegistryKey = subkey.OpenSubKey(skname)
+                    Using sk As RegistryKey = subkey.OpenSubKey(skname)
                     Dim tmp As String = CType(sk.GetValue("Version", ""), String)
                     If Not String.IsNullOrEmpty(tmp) Then
                         test = New Version(tmp)
                         If test > output Then output = test
                     Else
                         For Each n In sk.GetSubKeyNames
-                            tmp = CType(sk.OpenSubKey(n).GetValue("Version", ""), String)
+                            Using ck As RegistryKey = sk.OpenSubKey(n)
+                                tmp = CType(ck.GetValue("Version", ""), String)
+                            End Using
                             If Not String.IsNullOrEmpty(tmp) Then
                                 test = New Version(tmp)
                                 If test > output Then output = test
                             End If
                         Next
                     End If
+                    End Using
                 End If
             Next
         End Using

@@ -598,9 +598,10 @@ Public Class Etude
             ' After a failed search the DataSet has no Etudes table, so this lookup throws and the
             ' Catch returns an empty list.
             For i = 0 To grisData.Tables("Etudes").Rows.Count - 1
-                ' Built with the parameterless constructor, so each result uses the shared client
-                ' connection even when a bdd argument was given.
+                ' Built with the parameterless constructor, then given the bdd argument when one
+                ' was passed, so each result uses the connection it was read from.
                 uneEtude = New Etude
+                If bdd IsNot Nothing Then uneEtude.Bdd = bdd
 
                 If Not IsDBNull(grisData.Tables(0).Rows(i)("et_date")) Then
                     uneEtude.DateEtude = Convert.ToDateTime(grisData.Tables(0).Rows(i)("et_date"))

@@ -155,9 +155,9 @@ Public Class EtudeScenarii
             strRequete &=
              " es_codeScenario"
             strRequete &= ") VALUES ("
-            strRequete &= Bdd.DoubleLesQuotes(_codeClient) & ", "
+            strRequete &= bddUtilise.DoubleLesQuotes(_codeClient) & ", "
             strRequete &= _numero & ", "
-            strRequete &= Bdd.DoubleLesQuotes(_codeScenario)
+            strRequete &= bddUtilise.DoubleLesQuotes(_codeScenario)
             strRequete &= ")"
 
             ' The value returned by ExecuteRequete is converted to Integer and returned; Nothing
@@ -292,9 +292,9 @@ Public Class EtudeScenarii
             dsData = SelectEtudeScenarii(codeScenario, codeClient, numeroEtude, champRecherche, strRecherche, bdd)
 
             For intI As Integer = 0 To dsData.Tables("EtudeScenarii").Rows.Count - 1
-                ' The parameterless constructor gives each object the default connection, not the
-                ' bdd argument used for the query.
-                etude = New EtudeScenarii
+                ' Each object gets the bdd argument used for the query, or the default connection
+                ' when it is Nothing.
+                etude = New EtudeScenarii(bdd)
                 ' Values pass through the setters, so they are trimmed and cut to 20 and 10
                 ' characters; a DBNull code becomes an empty string through ToString.
                 etude.CodeClient = dsData.Tables(0).Rows(intI).Item("es_codeClient").ToString

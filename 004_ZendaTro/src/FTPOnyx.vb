@@ -129,11 +129,19 @@ Public Class FTPOnyx
             If nbTentatives > -1 AndAlso nbTentatives < 1 Then
                 Try
                     Me._connexion.Timeout += 60000
+                    Dim typeTransfert As FtpTransferType = Me._connexion.TransferType
+                    Dim modePassif As Boolean = Me._connexion.Passive
+                    Dim repertoireCourant As String = Me.PWD
                     ' Disconnecting first makes CONNECT open a fresh session, because CONNECT
-                    ' returns at once while the state is still Connected. The new session is back
-                    ' in ASCII and active mode.
+                    ' returns at once while the state is still Connected. The transfer type, mode
+                    ' and directory of the previous session are restored on the new one.
                     Me.QUIT()
                     If Me.CONNECT(_url, _login, _pwd, _port) Then
+                        Me._connexion.SetTransferType(typeTransfert)
+                        Me._connexion.Passive = modePassif
+                        If repertoireCourant <> "" Then
+                            Me.CWD(repertoireCourant)
+                        End If
                         Return Me.STOR(nomFichierLocal, nomFichierFTP, nbTentatives + 1)
                     End If
                 Catch ex As Exception
@@ -161,7 +169,7 @@ Public Class FTPOnyx
                     ' An empty file gets a Maximum of 1 so the bar still has a non-zero range; a
                     ' 10000-byte file gets a Maximum of 10000.
                     If Not Me._myProgressBar Is Nothing And Me._tailleFichierTransfere > 0 Then
-                        Me._myProgressBar.Maximum = Me._tailleFichierTransfere
+                        Me._myProgressBar.Maximum = CInt(Math.Min(Me._tailleFichierTransfere, Integer.MaxValue))
                     ElseIf Not Me._myProgressBar Is Nothing Then
                         Me._myProgressBar.Maximum = 1
                     End If
@@ -234,7 +242,7 @@ Public Class FTPOnyx
                 Me._dateDebutTransfert = Now
                 If Me._tailleFichierTransfere <> -1 Then
                     If Not Me._myProgressBar Is Nothing And Me._tailleFichierTransfere > 0 Then
-                        Me._myProgressBar.Maximum = Me._tailleFichierTransfere
+                        Me._myProgressBar.Maximum = CInt(Math.Min(Me._tailleFichierTransfere, Integer.MaxValue))
                     End If
                     ' As with BeginSTOR, the handle must be completed by EndRETR on the same
                     ' instance.
@@ -279,7 +287,11 @@ Public Class FTPOnyx
     Public Sub TransferProgress(ByVal sender As Object, ByVal e As FtpTransferProgressEventArgs) Handles _connexion.TransferProgress
         Try
             If Not Me._myProgressBar Is Nothing Then
-                Me._myProgressBar.Value = e.BytesTransfered
+                If Me._tailleFichierTransfere > Integer.MaxValue Then
+                    Me._myProgressBar.Value = CInt(e.BytesTransfered * CDbl(Integer.MaxValue) / Me._tailleFichierTransfere)
+                Else
+                    Me._myProgressBar.Value = e.BytesTransfered
+                End If
             End If
             If Not Me._myLabelAffichagePourcentage Is Nothing Then
                 ' The division gives a Double, which is rounded when stored in the Integer: 2500
@@ -288,10 +300,10 @@ Public Class FTPOnyx
                 Me._myLabelAffichagePourcentage.Text = pourcentage.ToString & "%"
             End If
             If Not Me._myLabelAffichageTauxTransfert Is Nothing Then
-                ' Converts day of month, hour, minute and second into a count of seconds so the
+                ' Converts the full date and time into a count of seconds so the
                 ' start time can be subtracted from it.
-                Dim idebut As Long = (Now.Day * 86400) + (Now.Hour * 3600) + (Now.Minute * 60) + Now.Second
-                Dim idebutTotal As Long = (Me._dateDebutTransfert.Day * 86400) + (Me._dateDebutTransfert.Hour * 3600) + (Me._dateDebutTransfert.Minute * 60) + Me._dateDebutTransfert.Second
+                Dim idebut As Long = Now.Ticks \ TimeSpan.TicksPerSecond
+                Dim idebutTotal As Long = Me._dateDebutTransfert.Ticks \ TimeSpan.TicksPerSecond
                 Dim tauxTransfert As Integer
                 If (idebut - idebutTotal) <> 0 Then
                     ' Average rate since the start, in kilobytes per second: 512000 bytes after 10
@@ -553,13 +565,18 @@ Public Class FTPOnyx
                     If reponseConnexion.IndexOf("220 ") <> -1 Then
                         Dim reponseLogin As String = Me._connexion.Login(user, password)
                         ' Every new session starts in ASCII type and active mode, so callers that
-                        ' need binary or passive mode must call TYPE or PASV after CONNECT, and
-                        ' again after any reconnection by STOR.
+                        ' need binary or passive mode must call TYPE or PASV after CONNECT; a
+                        ' reconnection by STOR keeps the previous settings.
                         Me._connexion.SetTransferType(FtpTransferType.Ascii)
                         Me._connexion.Passive = False
-                        ' Login succeeds when the reply contains code 230.
-                        Return (reponseLogin.IndexOf("230 ") <> -1)
+                        ' Login succeeds when the reply contains code 230; otherwise the session is closed.
+                        If reponseLogin.IndexOf("230 ") <> -1 Then
+                            Return True
+                        End If
+                        Me.QUIT()
+                        Return False
                     Else
+                        Me.QUIT()
                         Return False
                     End If
                 Else
@@ -569,6 +586,7 @@ Public Class FTPOnyx
                 Return False
             End If
         Catch ex As Exception
+            Me.QUIT()
             Return False
         End Try
     End Function

@@ -553,7 +553,11 @@ Public Class Fiche
 
 		' Duplicate check on the code and type pair; SelectFiche with default arguments leaves out
 		' cancelled sheets, so only a live sheet with the same code and type blocks the insert.
-		If SelectFiche(_code, _type).Tables(0).Rows.Count <= 0 Then
+		Dim dsDoublon As DataSet = SelectFiche(_code, _type)
+		If dsDoublon.Tables.Count = 0 Then
+			Return -1
+		End If
+		If dsDoublon.Tables(0).Rows.Count <= 0 Then
 			Try
 				requete = String.Empty
 				requete &= "INSERT INTO Fiches ("
@@ -617,9 +621,9 @@ Public Class Fiche
 	''' </summary>
 	Public Function UpdateFiche() As Integer
 
-		' Only Aucun falls back to the current type; any other value, including the 0 an untouched
-		' field holds, is used as it stands to locate the row.
-		If _typePrecedent = eTypeFiche.Aucun Then
+		' Aucun and the 0 an untouched field holds both fall back to the current type; any other
+		' value is used as it stands to locate the row.
+		If _typePrecedent = eTypeFiche.Aucun OrElse _typePrecedent = 0 Then
 			_typePrecedent = _type
 		End If
 
@@ -1047,10 +1051,7 @@ Public Class Fiche
 			End If
 
 			'-- créer (si necessaire) le repertoire ou seront copiées les fiches Actions
-			If Directory.Exists(repFichesActions) Then
-				Directory.Delete(repFichesActions, True)
-				Directory.CreateDirectory(repFichesActions)
-			Else
+			If Not Directory.Exists(repFichesActions) Then
 				Directory.CreateDirectory(repFichesActions)
 			End If
 
@@ -1425,6 +1426,8 @@ Public Class Fiche
 			fic = New StreamReader(File.OpenRead(DorvoTor.PathRepertoireTemp & "tempWord." & formatdesortie), System.Text.Encoding.GetEncoding("ISO-8859-1"), True)
 			texteSortie = fic.ReadToEnd
 			fic.Close()
+		Else
+			LObjWord.FermerWord(False)
 		End If
 		Return texteSortie
 	End Function

@@ -504,8 +504,14 @@ Public Class FichierConfigWelvovo
             End If
 
             If Not IsDBNull(objParametres.Tables(0).Rows(0)("Debug")) Then
-                ' Follows the same Boolean.Parse rule as dev; a null entry leaves _debug False.
-                _debug = Boolean.Parse(CStr(objParametres.Tables(0).Rows(0)("Debug")))
+                ' CBool accepts "True" or "False" in any case and numeric text such as "1". Other
+                ' text such as "OUI" is logged and gives False, and the later entries are still
+                ' read. A null entry leaves _debug False.
+                Try
+                    _debug = CBool(objParametres.Tables(0).Rows(0)("Debug"))
+                Catch ex As InvalidCastException
+                    LogException(ex, "FichierConfigWelvovo : la valeur de Debug du fichier parametres.xml n'est pas correcte.", eTypeLogApplication.Log_Seul)
+                End Try
             End If
 
             If Not IsDBNull(objParametres.Tables(0).Rows(0)("TypeGestionDoc")) Then

@@ -45,9 +45,9 @@ Public Module FileHelper
 
     Public Sub DeepCopy(source As IO.DirectoryInfo, target As IO.DirectoryInfo, onEcrase As Boolean)
 
-        ' This is a plain substring test on full paths. A target such as C:\a\b inside the source
+        ' This is a substring test on full paths ending with a separator. A target such as C:\a\b inside the source
         ' C:\a is refused, because the recursion would otherwise copy into itself.
-        If target.FullName.Contains(source.FullName) Then
+        If (target.FullName.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar).Contains(source.FullName.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar) Then
             Throw New Exception("La copie du répertoire n'est pas possible, car un conflit d'arborescence a été détecté.")
         End If
         ' copie récursive de l'arborescence

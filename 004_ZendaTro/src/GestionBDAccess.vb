@@ -383,22 +383,22 @@ Public Class GestionBDAccess
             If DateTime.Parse(dateAFormater.Date.ToShortDateString) < #1/1/1900# Then
                 ' In this format pattern, 01 and 1900 are literal text. Only the time comes from
                 ' the value, for example #01/01/1900 14:30:00#.
-                Return "#" & dateAFormater.ToString("01/01/1900 HH:mm:ss") & "#"
+                Return "#" & dateAFormater.ToString("01/01/1900 HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
             Else
                 Select Case formatage
                     ' Date et heure:
                     Case GestionBD.eFormatageDate.LES_DEUX
                         ' For example, 5 March 2021 at 14:30 gives #03/05/2021 14:30:00#, month
-                        ' first. Each / is the current culture's date separator.
-                        Return "#" & dateAFormater.ToString("MM/dd/yyyy HH:mm:ss") & "#"
+                        ' first. Each / is written as a slash whatever the culture.
+                        Return "#" & dateAFormater.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                         ' Date seule
                     Case GestionBD.eFormatageDate.DATE_SEULE
-                        Return "#" & dateAFormater.ToString("MM/dd/yyyy") & "#"
+                        Return "#" & dateAFormater.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                         ' Heure seule
                     Case GestionBD.eFormatageDate.HEURE_SEULE
-                        Return "#" & dateAFormater.ToString("HH:mm:ss") & "#"
+                        Return "#" & dateAFormater.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
 
                     Case Else
                         ' A formatage value outside the enum yields the unquoted NULL keyword.
@@ -467,6 +467,11 @@ Public Class GestionBDAccess
             _objetTransaction = Nothing
             Return True
         Catch ex As Exception
+            Try
+                _objetTransaction.Rollback()
+            Catch
+            End Try
+            _objetTransaction = Nothing
             Return False
         Finally
             ' Releases the wait taken in DebutTransaction, whether or not the commit succeeded.

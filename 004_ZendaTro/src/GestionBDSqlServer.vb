@@ -168,7 +168,6 @@ Public Class GestionBDSqlServer
         Finally
             ' Statistics are updated on failure too, so NbreRequete counts attempts rather than
             ' successes.
-            ObjMutex.ReleaseMutex()
             If adapteur IsNot Nothing Then
                 adapteur.Dispose()
             End If
@@ -176,6 +175,7 @@ Public Class GestionBDSqlServer
             NbreRequete += 1
             DureeExecutionDerniereRequete = (Date.Now - start).TotalMilliseconds
             DerniereRequete = reqSQL
+            ObjMutex.ReleaseMutex()
         End Try
     End Function
 
@@ -201,10 +201,10 @@ Public Class GestionBDSqlServer
             If afficherErreur Then Welvovo.Core.LoggingManager.LogException(ex, "GestionBDSqlServer.ExecuteRequete -> " & reqSQL, Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
             Return -1
         Finally
-            ObjMutex.ReleaseMutex()
             NbreRequete += 1
             DureeExecutionDerniereRequete = (Date.Now - start).TotalMilliseconds
             DerniereRequete = reqSQL
+            ObjMutex.ReleaseMutex()
         End Try
     End Function
 
@@ -227,10 +227,10 @@ Public Class GestionBDSqlServer
             Welvovo.Core.LoggingManager.LogException(ex, "GestionBDSqlServer.ExecuteRequeteScalar -> " & reqSQL, Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
             Return Nothing
         Finally
-            ObjMutex.ReleaseMutex()
             NbreRequete += 1
             DureeExecutionDerniereRequete = (Date.Now - start).TotalMilliseconds
             DerniereRequete = reqSQL
+            ObjMutex.ReleaseMutex()
         End Try
 
     End Function
@@ -253,10 +253,10 @@ Public Class GestionBDSqlServer
             Welvovo.Core.LoggingManager.LogException(ex, "GestionBDSqlServer.ExecuteReader -> " & reqSQL, Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
             Return -1
         Finally
-            ObjMutex.ReleaseMutex()
             NbreRequete += 1
             DureeExecutionDerniereRequete = (Date.Now - start).TotalMilliseconds
             DerniereRequete = reqSQL
+            ObjMutex.ReleaseMutex()
         End Try
     End Function
 
@@ -410,7 +410,7 @@ Public Class GestionBDSqlServer
 
     ''' <summary>
     ''' Commits the open transaction and releases the lock taken by DebutTransaction. If Commit
-    ''' throws, _objetTransaction stays set and TransactionEnCours still reports True.
+    ''' throws, the transaction is rolled back and cleared, and TransactionEnCours reports False.
     ''' </summary>
     Public Overrides Function ValideTransaction() As Boolean
         Try
@@ -420,6 +420,11 @@ Public Class GestionBDSqlServer
             _objetTransaction = Nothing
             Return True
         Catch ex As Exception
+            Try
+                _objetTransaction.Rollback()
+            Catch
+            End Try
+            _objetTransaction = Nothing
             Return False
         Finally
             ObjMutex.ReleaseMutex()
@@ -428,8 +433,7 @@ Public Class GestionBDSqlServer
     End Function
 
     ''' <summary>
-    ''' Rolls back the open transaction and releases the lock in every case. It has the same failure
-    ''' behaviour as ValideTransaction.
+    ''' Rolls back the open transaction and releases the lock in every case.
     ''' </summary>
     Public Overrides Function AnnuleTransaction() As Boolean
         Try

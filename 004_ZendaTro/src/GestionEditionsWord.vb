@@ -79,27 +79,33 @@ Partial Public Class GestionEditionsWord
 					extensionOriginale = filename.Substring(filename.LastIndexOf(Chr(46)) + 1)
 				End If
 
-				' String.EndsWith is case-sensitive and ignores Option Compare Text, so only a
-				' lowercase "pdf" ending takes the PDF path.
-				If filename.EndsWith("pdf") Then
-					rep = filename.Replace(".pdf", "." & extensionOriginale)
+				' String.EndsWith ignores Option Compare Text, so it is given a case-insensitive
+				' comparison and both "pdf" and "PDF" endings take the PDF path.
+				If filename.EndsWith("pdf", StringComparison.OrdinalIgnoreCase) Then
+					rep = Path.ChangeExtension(filename, extensionOriginale)
 				Else
 					rep = filename
 				End If
 
 				' Select Case does follow Option Compare Text, so "DOCX" and "docx" both match.
-				' Any other extension, including "pdf" itself, gets no native copy here.
+				' A "pdf" extension gets no native copy here, and any other extension is saved
+				' in the document's current format.
 				Select Case extensionOriginale
 					Case "docx"
 						_objDoc.SaveAs(rep, Word.WdSaveFormat.wdFormatXMLDocument)
 
 					Case "doc"
 						_objDoc.SaveAs(rep, Word.WdSaveFormat.wdFormatDocument)
+
+					Case "pdf"
+
+					Case Else
+						_objDoc.SaveAs(rep)
 				End Select
 
 				' The PDF export runs after the native save. If the export throws, the DOCX or DOC
 				' is already on disk, yet the method still returns False through the Catch.
-				If filename.EndsWith("pdf") Then
+				If filename.EndsWith("pdf", StringComparison.OrdinalIgnoreCase) Then
 					_objDoc.SaveAs(filename, Word.WdSaveFormat.wdFormatPDF)
 				End If
 			Else
@@ -210,18 +216,19 @@ Partial Public Class GestionEditionsWord
 					' application exits.
 					Clipboard.SetDataObject(New DataObject(DataFormats.Bitmap, image), False)
 					If _appWord.Selection IsNot Nothing Then CType(_appWord.Selection, Word.Selection).GoTo(What:=Word.WdGoToItem.wdGoToBookmark, Name:=NomSignet)
+					Dim debutCollage As Integer = If(_appWord.Selection IsNot Nothing, _appWord.Selection.Start, 0)
 					If _appWord.Selection IsNot Nothing Then _appWord.Selection.PasteAndFormat(Word.WdRecoveryType.wdPasteDefault)
 
 					' For example, pourcentage 50 on a shape 300 points wide sets the width to
 					' 150, and the locked aspect ratio scales the height to match. The shape
-					' resized is the first inline shape of the section that holds the selection.
+					' resized is the first inline shape of the range just pasted.
 					If pourcentage <> 100 Then
 
 						Dim debut As Integer = _appWord.Selection.Start
 						Dim fin As Integer = _appWord.Selection.Start + 1
 						CType(_objDoc, Word.Document).Range(debut, fin).Select()
-						_appWord.Selection.Sections(1).Range.InlineShapes(1).LockAspectRatio = Core.MsoTriState.msoCTrue
-						_appWord.Selection.Sections(1).Range.InlineShapes(1).Width = _appWord.Selection.Sections(1).Range.InlineShapes(1).Width * pourcentage / 100
+						_objDoc.Range(debutCollage, debut).InlineShapes(1).LockAspectRatio = Core.MsoTriState.msoCTrue
+						_objDoc.Range(debutCollage, debut).InlineShapes(1).Width = _objDoc.Range(debutCollage, debut).InlineShapes(1).Width * pourcentage / 100
 
 					End If
 				End If
@@ -835,7 +842,7 @@ Partial Public Class GestionEditionsWord
 
 			_objDoc.Application.Selection.Find.ClearFormatting()
 			With _objDoc.Application.Selection.Find
-				.Text = "aussi"
+				.Text = ceTexte
 				.Replacement.Text = String.Empty
 				.Forward = True
 				.Wrap = WdFindWrap.wdFindStop
@@ -850,7 +857,7 @@ Partial Public Class GestionEditionsWord
 				.MatchSoundsLike = False
 				.MatchAllWordForms = False
 			End With
-			_objDoc.Application.Selection.Find.Execute()
+			Return _objDoc.Application.Selection.Find.Execute()
 
 		Catch ex As Exception
 			Welvovo.Core.LoggingManager.LogException(ex, "GestionEditionsWord.cherchertexte", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
@@ -905,12 +912,16 @@ Partial Public Class GestionEditionsWord
 
 		Try
 			If Not (_objDoc Is Nothing) Then
-				_objDoc.AttachedTemplate.Saved = True
-				_objDoc.Close(Save, missing, missing)
+				Try
+					_objDoc.AttachedTemplate.Saved = True
+					_objDoc.Close(Save, missing, missing)
+				Catch exFermeture As Exception
+					Welvovo.Core.LoggingManager.LogException(exFermeture, "GestionEditionsWord.FermerWord (Erreur lors de la fermeture du document)", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
+				End Try
 			End If
 			If Not (_appWord Is Nothing) Then _appWord.Quit(Save, missing, missing)
-			' The fields are cleared only when Close and Quit both succeed. If either throws, they
-			' keep their old references.
+			' The fields are cleared only when Quit succeeds. If it throws, they keep their old
+			' references.
 			_objDoc = Nothing
 			_appWord = Nothing
 		Catch ex As Exception
@@ -931,6 +942,7 @@ Partial Public Class GestionEditionsWord
 		Try
 			Dim RKey As Microsoft.Win32.RegistryKey
 			RKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("Word.Application")
+			If RKey IsNot Nothing Then RKey.Close()
 			Return (Not (RKey Is Nothing))
 		Catch ex As Exception
 			Welvovo.Core.LoggingManager.LogException(ex, "Erreur lors de la vérification de la présence de Word : ", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
@@ -1054,7 +1066,7 @@ Partial Public Class GestionEditionsWord
 	''' message and returns False.
 	''' </summary>
 	Public Function RemplacerLien(ByVal nomFichier As String) As Boolean
-		Dim docTemporaire As New Word.Document
+		Dim docTemporaire As Word.Document = Nothing
 		Dim lien As Hyperlink
 		Dim maDataRef As DonneesReferences
 		Dim maDataRubriqueCalcul As DonneesRubriqueCalcul
@@ -1669,6 +1681,13 @@ FinTest:
 					Dim NbSheet As Integer = classeur.Worksheets.Count
 				Catch ex As Exception
 					Welvovo.Core.LoggingManager.LogException(ex, "Editions.GenerationGraphiqueXLSRetraite : Impossible d'ouvrir le document", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
+					If app IsNot Nothing Then
+						Try
+							app.Quit()
+						Catch exQuit As Exception
+						End Try
+						app = Nothing
+					End If
 					Return False
 				End Try
 
@@ -1779,7 +1798,7 @@ FinTest:
 			' already closed them or never opened them.
 			Welvovo.Core.LoggingManager.LogException(ex, "Editions.GenerationGraphiqueXLSRetraite", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
 			If classeur IsNot Nothing Then
-				classeur.Close()
+				classeur.Close(False)
 				classeur = Nothing
 			End If
 			If app IsNot Nothing Then

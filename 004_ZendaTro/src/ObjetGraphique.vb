@@ -830,7 +830,8 @@ Public Class ObjetGraphique
 
 #Region "select ObjetGraphique"
     ''' <summary>
-    ''' Returns ObjGraphiques rows filtered by the given arguments. When ds is supplied, rows are
+    ''' Returns ObjGraphiques rows filtered by the given arguments. When ds is supplied and no
+    ''' condition, default-answer or tab-screen filter is given, rows are
     ''' first looked up in memory in ds.Tables(0), and the database is queried only when that finds
     ''' nothing. String filters use VB's "&lt;&gt; Nothing" test, so Nothing and empty strings both
     ''' mean "no filter", except where IsNot Nothing or IsNullOrEmpty is used.
@@ -855,7 +856,10 @@ Public Class ObjetGraphique
         Dim ligneDs() As DataRow = Nothing
         Dim ds2 As DataSet = Nothing
 
-        If Not ds Is Nothing Then
+        If Not ds Is Nothing AndAlso conditionAffichage Is Nothing AndAlso conditionValidation Is Nothing _
+            AndAlso reponseParDefaut Is Nothing AndAlso TypereponseParDefaut = eTypeReponseDefaut.Tous _
+            AndAlso ReponseParDefautPrioritaire = VariablesConstantesOnyx.eValeurBoolean.LES_DEUX _
+            AndAlso Not RechercherSiCodeFicheEstEcranDUnOnglet Then
 
             ' Always-true base clause, so every later criterion can start with AND. Only code,
             ' scenario, question, type, previous element, fiche code, text and next element are
@@ -1073,15 +1077,16 @@ Public Class ObjetGraphique
         'objet graphique avec code fiche
         If codeFiches <> Nothing Then
             If maRequete.IndexOf("WHERE") > 0 Then
-                maRequete &= " AND og_codeFiches=" & Communs.DoubleLesQuotes(codeFiches)
+                maRequete &= " AND (og_codeFiches=" & Communs.DoubleLesQuotes(codeFiches)
             Else
-                maRequete &= " WHERE og_codeFiches=" & Communs.DoubleLesQuotes(codeFiches)
+                maRequete &= " WHERE (og_codeFiches=" & Communs.DoubleLesQuotes(codeFiches)
             End If
             ' Matches elements whose fiche is the screen of a tab, through the
             ' ObjGraphiquesScenario join opened under this same flag.
             If RechercherSiCodeFicheEstEcranDUnOnglet Then
                 maRequete += " or ogs_codeEcran= " & Communs.DoubleLesQuotes(codeFiches.ToString)
             End If
+            maRequete &= ")"
         End If
 
         'critere sur le texte à rechercher
@@ -1238,6 +1243,8 @@ Public Class ObjetGraphique
                             monObjetGraphique._texte = dsObjets.Tables(0).Rows(Ind)("og_texte").ToString
 
                         Case ""
+                            monObjetGraphique = New ObjetGraphique()
+                            monObjetGraphique._texte = dsObjets.Tables(0).Rows(Ind)("og_texte").ToString
                         ' Edition blocks stay plain ObjetGraphique instances. og_typeInfo is
                         ' parsed from its text form, so values like "True" or "False" convert.
                         Case "Edition", "Preconisation"
@@ -1257,6 +1264,7 @@ Public Class ObjetGraphique
 
                         Case "ReleveCarrieres"
                             Dim regime As ArrayList
+                            monObjetGraphique = Nothing
                             ' og_texte holds a regime label. An object is built only when
                             ' Regimes.ListeRegimes returns exactly one match, whose Code is passed
                             ' to ReleveCarriere.
@@ -1268,6 +1276,7 @@ Public Class ObjetGraphique
                                     monObjetGraphique.Texte = dsObjets.Tables(0).Rows(Ind)("og_texte").ToString
                                 End If
                             End If
+                            If monObjetGraphique Is Nothing Then Continue For
 
                         Case "CarrierePasseeFuture"
                             ' A career-period element needs a non-empty og_texte. Its note and
@@ -1278,6 +1287,8 @@ Public Class ObjetGraphique
                                 monObjetGraphique.Texte = dsObjets.Tables(0).Rows(Ind)("og_texte").ToString
                                 monObjetGraphique.NoteInterne = dsObjets.Tables(0).Rows(Ind)("og_noteinterne").ToString()
                                 monObjetGraphique.TexteResume = dsObjets.Tables(0).Rows(Ind)("og_resume").ToString()
+                            Else
+                                Continue For
                             End If
 
                         Case Else

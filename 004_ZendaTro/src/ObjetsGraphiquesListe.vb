@@ -184,10 +184,10 @@ Public Class ObjetsGraphiquesListe
   Public Function ObtenirSimulationMere(ByVal ObjetCourant As ObjetGraphique) As ObjetGraphique
     ObjetCourant = ObtenirObjetGraphiquePrecedentHorsFleches(ObjetCourant)
     If ObjetCourant IsNot Nothing Then
-      Do Until ObjetCourant.Type = "Simulation" OrElse ObjetCourant.Type = "Logiciel"
+      Do Until ObjetCourant Is Nothing OrElse ObjetCourant.Type = "Simulation" OrElse ObjetCourant.Type = "Logiciel"
         ObjetCourant = ObtenirObjetGraphiquePrecedentHorsFleches(ObjetCourant)
       Loop
-      If ObjetCourant.Type = "Simulation" Then
+      If ObjetCourant IsNot Nothing AndAlso ObjetCourant.Type = "Simulation" Then
         Return ObjetCourant
       Else
         Return Nothing
@@ -423,6 +423,34 @@ Public Class ObjetsGraphiquesListe
         End Try
 
       Next
+
+      Try
+        If itemObjGraph.Type = "Onglet" Then
+          Dim Onglet As Onglets = CType(itemObjGraph, Onglets)
+          Dim numOrdre As Integer = 0
+          For Each ecran As Scenario In Onglet.ListeEcrans
+            maRequete = String.Empty
+            maRequete += "INSERT INTO ObjGraphiquesScenario ("
+            maRequete += "ogs_codeOnglet, "
+            maRequete += "ogs_codeOngletScenario, "
+            maRequete += "ogs_codeEcran, "
+            maRequete += "ogs_ordre"
+            maRequete += ") VALUES ("
+            maRequete += Communs.DoubleLesQuotes(Onglet.Code) & ", "
+            maRequete += Communs.DoubleLesQuotes(Onglet.CodeScenario) & ", "
+            maRequete += Communs.DoubleLesQuotes(ecran.CodeScenario) & ", "
+            maRequete += CStr(numOrdre)
+            maRequete += ")"
+            If VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(maRequete, "", 30, True) = -1 Then
+              Return False
+            End If
+            numOrdre += 1
+          Next
+        End If
+      Catch ex As Exception
+        LoggingManager.LogException(ex, $"ObjetGraphiquesListe.Update(ObjGraphiquesScenario) : {maRequete}", LoggingManager.eTypeLogApplication.Log_Seul)
+        Return False
+      End Try
 
       Do While dict.MoveNext
         itemObjGraph = dict.Value

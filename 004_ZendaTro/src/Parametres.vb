@@ -319,11 +319,11 @@ Public Class Parametres
             params.CheminFichesResumes = dt.Tables(0).Rows(0).Item("p_cheminFichesResumes").ToString()
             params.RepertoireMAJ = dt.Tables(0).Rows(0).Item("p_repertoireMAJ").ToString()
             params.VersionBase = dt.Tables(0).Rows(0).Item("p_versionBase").ToString()
-            ' Built by plain concatenation, so CheminPrincipal needs a trailing backslash:
-            ' "D:\App\" gives "D:\App\Fiches\EditionDordabex\", while "D:\App" gives
-            ' "D:\AppFiches\EditionDordabex\". When CheminPrincipal is empty, the result is a path
+            ' Built with Path.Combine, so CheminPrincipal works with or without a trailing backslash:
+            ' "D:\App\" and "D:\App" both give "D:\App\Fiches\EditionDordabex\". When
+            ' CheminPrincipal is empty, the result is a path
             ' relative to the current working directory.
-            params.CheminEditionDordabex = params.CheminPrincipal & "Fiches\EditionDordabex\"
+            params.CheminEditionDordabex = Path.Combine(params.CheminPrincipal, "Fiches\EditionDordabex\")
             ' CreateDirectory also creates missing parents such as Fiches; if it throws, the
             ' values already read are discarded and the catch block returns a blank instance.
             If Not Directory.Exists(params.CheminEditionDordabex) Then

@@ -325,9 +325,9 @@ Public Class Point
             ' After a failed select the DataSet has no "Points" table, so Tables("Points") gives
             ' Nothing. The access then throws and the Catch returns an empty list.
             For Ix As Integer = 0 To ds.Tables("Points").Rows.Count - 1
-                ' The parameterless constructor gives each point the client database as Bdd,
-                ' whatever bdd was passed to this method.
-                objPoint = New Point
+                ' Each point gets the bdd passed to this method, or the client database when it
+                ' is Nothing.
+                objPoint = New Point(bdd)
                 ' Goes through the setter, so the code is trimmed and capped; a DBNull becomes an
                 ' empty string.
                 objPoint.CodeClient = ds.Tables(0).Rows(Ix)("pt_codeClient").ToString

@@ -427,8 +427,8 @@ Public Class Profil
 
     ''' <summary>
     ''' Runs SelectProfil with the same filters and converts each row into a Profil, returning them
-    ''' in row order. Each object comes from the parameterless constructor, so its Bdd is the shared
-    ''' client connection even when another bdd was used for the query.
+    ''' in row order. Each object is built with the bdd used for the query, or the shared client
+    ''' connection when bdd is Nothing.
     ''' </summary>
     Public Shared Function ListeProfils(Optional ByVal role As DorvoTor.eRole = DorvoTor.eRole.Inconnu, Optional ByVal annulation As Boolean = False,
                                         Optional ByVal champRecherche As String = Nothing,
@@ -442,9 +442,9 @@ Public Class Profil
             ' When SelectProfil returned an empty DataSet, Tables("Profils") is Nothing. The
             ' resulting exception lands in the Catch, which returns an empty list.
             For i As Integer = 0 To ds.Tables("Profils").Rows.Count - 1
-                monProfil = New Profil
-                ' NULL columns are skipped, so those fields keep the defaults of the parameterless
-                ' constructor: MinValue dates, role Inconnu and False flags.
+                monProfil = New Profil(DorvoTor.eRole.Inconnu, Nothing, Nothing, Nothing, Nothing, False, bdd)
+                ' NULL columns are skipped, so those fields keep the defaults that the constructor
+                ' above gives: MinValue dates, role Inconnu and False flags.
                 If Not IsDBNull(ds.Tables(0).Rows(i)("pr_dateCreation")) Then
                     monProfil.DateCreation = Convert.ToDateTime(ds.Tables(0).Rows(i)("pr_dateCreation"))
                 End If
@@ -511,10 +511,19 @@ Public Class Profil
             ' Cas de l'administrateur
             If role = DorvoTor.eRole.Inconnu Then
                 ' With Inconnu, ListeProfils returns every active profile, and the entry is chosen
-                ' by position: index RoleParDefaut minus 1. For example, a default role whose
-                ' value is 1 reads the first row of the list.
-                Dim monProfil As Profil = CType(listeProfil(CInt(DorvoTor.UtilisateurCourant.RoleParDefaut) - 1), Profil)
-                ' An Administrateur profile at that position is returned as is. Otherwise a new
+                ' by its role: the profile whose role equals RoleParDefaut, or an empty profile when
+                ' none matches.
+                Dim monProfil As Profil = Nothing
+                For Each p As Profil In listeProfil
+                    If CInt(p.Role) = CInt(DorvoTor.UtilisateurCourant.RoleParDefaut) Then
+                        monProfil = p
+                        Exit For
+                    End If
+                Next
+                If monProfil Is Nothing Then
+                    Return New Profil
+                End If
+                ' An Administrateur profile found this way is returned as is. Otherwise a new
                 ' Inconnu profile is built with every permission False, keeping only
                 ' DroitVoirTousLesClients from the row found.
                 If monProfil.Role = DorvoTor.eRole.Administrateur Then
@@ -531,8 +540,7 @@ Public Class Profil
             End If
             Return New Profil
         Catch ex As Exception
-            ' Any failure, including an index past the end of the list in the Inconnu case, ends
-            ' here and yields the empty profile.
+            ' Any failure ends here and yields the empty profile.
             Call Welvovo.Core.LoggingManager.LogException(ex, "Profil.ListeProfils", Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)
             Return New Profil
         End Try

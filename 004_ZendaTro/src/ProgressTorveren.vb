@@ -75,8 +75,17 @@ Public Class ProgressTorveren
             indexImageCourante += 1
         End If
 
+        Dim ancienneImage As Image = Me.BackgroundImage
         Me.BackgroundImage = My.Resources.ResourceManager.GetObject("telechargement" & indexImageCourante.ToString("00"))
+        If ancienneImage IsNot Nothing Then ancienneImage.Dispose()
 
+    End Sub
+
+    Private Sub ProgressTorveren_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If Not cycle Is Nothing Then
+            cycle.Stop()
+            cycle.Dispose()
+        End If
     End Sub
 
     ''' <summary>
@@ -84,6 +93,7 @@ Public Class ProgressTorveren
     ''' so re-enabling resumes from where the animation stopped.
     ''' </summary>
     Protected Overrides Sub OnEnabledChanged(e As System.EventArgs)
+        MyBase.OnEnabledChanged(e)
 
         If Not Me.Enabled Then
             Me.BackgroundImage = My.Resources.ResourceManager.GetObject("telechargement" & _IndexImageDepart.ToString("00"))

@@ -441,11 +441,10 @@ Public Class Question
 
         Try
             If VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(requete) <> -1 Then
-                If VariablesConstantesOnyx.ObjGestionBD.TypeBaseDeDonnees = VariablesConstantesOnyx.etypeBaseDonnees.SQLSERVER Then
-                    requete = "DELETE FROM Questions WHERE qu_code = " & DoubleLesQuotes(CodeQuestion)
-                    Return VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(requete)
-                End If
+                requete = "DELETE FROM Questions WHERE qu_code = " & DoubleLesQuotes(CodeQuestion)
+                Return VariablesConstantesOnyx.ObjGestionBD.ExecuteRequete(requete)
             End If
+            Return -1
 
         Catch ex As Exception
             LoggingManager.LogException(ex, "Question.DeleteQuestion : " & requete, LoggingManager.eTypeLogApplication.Log_Seul)
@@ -484,15 +483,15 @@ Public Class Question
 
             Dim spamilles As String() = mafamille.Split(New Char() {"|"c})
             If spamilles.Length > 0 Then
-                requete &= " AND ("
+                Dim conditionFamille As String = String.Empty
                 For i As Integer = 0 To spamilles.Length - 1
                     'ne pas tenir compte des chaines vides
                     If spamilles(i) <> Nothing Then
-                        If i <> 0 Then requete &= " OR "
-                        requete &= "qu_famille = " & DoubleLesQuotes(spamilles(i))
+                        If conditionFamille <> String.Empty Then conditionFamille &= " OR "
+                        conditionFamille &= "qu_famille = " & DoubleLesQuotes(spamilles(i))
                     End If
                 Next
-                requete &= ") "
+                If conditionFamille <> String.Empty Then requete &= " AND (" & conditionFamille & ") "
             End If
 
         End If

@@ -618,10 +618,9 @@ Public Class ReleveCarriere
             Dim laBDr As GestionBD = If(Not laBD Is Nothing, laBD, ObjGestionBDClient)
 
             'On détruit dans tous les cas les releves Carrières
-            If DeleteReleveCarriere(CodeRegime, CodeClient, _annee, Nothing, _numEtude) = -1 Then Return -1
+            If DeleteReleveCarriere(CodeRegime, CodeClient, _annee, laBDr, _numEtude) = -1 Then Return -1
 
-            ' The delete above receives Nothing as database, so it runs on the shared client
-            ' database even when laBD is given.
+            ' The delete above runs on the same database as the insert below.
             mareq = String.Empty
             ' The column list and the VALUES list below must stay in the same order, one value per
             ' column.
@@ -697,7 +696,7 @@ Public Class ReleveCarriere
         mareq = mareq & " cr_TrimAssimiles = " & _trimAssimiles & ","
         mareq = mareq & " cr_TrimEquivalents = " & _trimEquivalents & ","
         mareq = mareq & " cr_TrimTotaux = " & _trimTotaux & ","
-        mareq = mareq & " cr_StatutCadre = " & _statutCadre & ","
+        mareq = mareq & " cr_StatutCadre = " & RenvoiBoolean(_statutCadre) & ","
         mareq = mareq & " cr_PointsArrcoTA = " & Replace(_pointsArrcoTA, ",", ".") & ","
         mareq = mareq & " cr_PointsArrcoT2 = " & Replace(_pointsArrcoT2, ",", ".") & ","
         mareq = mareq & " cr_PointsAgircTB = " & Replace(_pointsAgircTB, ",", ".") & ","

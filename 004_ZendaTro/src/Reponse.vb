@@ -350,9 +350,9 @@ Public Class Reponse
             ' follows lands in the Catch, which also returns an empty list.
             For i = 0 To dataset.Tables("Reponses").Rows.Count - 1
 
-                ' Every object is built with the parameterless constructor, so its Bdd is
-                ' ObjGestionBDClient whatever bdd was used to read the rows.
-                reponse = New Reponse()
+                ' Each answer gets the bdd used to read the rows, or ObjGestionBDClient when it is
+                ' Nothing.
+                reponse = New Reponse(bdd)
 
                 ' A null date, study number or print flag leaves the property at its default:
                 ' MinValue, 0 or False. The text columns go through ToString, so a null becomes an
@@ -417,7 +417,7 @@ Public Class Reponse
     End Function
 
     ''' <summary>
-    ''' Saves the flagged answers in one transaction on ObjGestionBD. The value -2 for
+    ''' Saves the flagged answers in one transaction on ObjGestionBDClient. The value -2 for
     ''' numeroEtudeCourant and Nothing for numeroClientCourant switch the two consistency checks
     ''' off. The method returns True only when the transaction is committed.
     ''' </summary>
@@ -434,7 +434,7 @@ Public Class Reponse
 
             ' The transaction has to be open before any Update or Insert, so that a failure
             ' part-way through can undo every earlier write in the loop.
-            ObjGestionBD.DebutTransaction()
+            ObjGestionBDClient.DebutTransaction()
 
             For Each idx As Integer In dicoReponses.Keys
 
@@ -479,10 +479,10 @@ Public Class Reponse
         End Try
 
         If ok Then
-            ObjGestionBD.ValideTransaction()
+            ObjGestionBDClient.ValideTransaction()
             Return True
         Else
-            ObjGestionBD.AnnuleTransaction()
+            ObjGestionBDClient.AnnuleTransaction()
             Return False
         End If
 

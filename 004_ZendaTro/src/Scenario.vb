@@ -358,7 +358,8 @@ Public Class Scenario
 
                     Case eTypeScenario.SolEcranPermanent,
                          eTypeScenario.SolEcranAnnuel,
-                         eTypeScenario.SolEcranPreliminaire
+                         eTypeScenario.SolEcranPreliminaire,
+                         eTypeScenario.SolEcranOnglets
                         requete = requete & "'Ecran'"
 
                     Case Else
@@ -534,6 +535,7 @@ Public Class Scenario
         requete = requete & "left join ObjGraphiques on (ScenarioSousTranches.ss_codeScenario = ObjGraphiques.og_codeScenario ) )"
 
         requete = requete & " WHERE ScenarioSousTranches.ss_codeScenario = ObjGraphiques.og_codeSousScenario AND ObjGraphiques.og_type = 'Scenario'"
+        requete = requete & " AND ScenarioSousTranches.ss_codeScenario <> 'Z999'"
         requete = requete & " AND ScenarioSousTranches.ss_codeSousTranche = " & codeSousTranche
         If actif Then
             requete = requete & " AND Scenarii.sc_actif = " & Communs.RenvoiBoolean(True)

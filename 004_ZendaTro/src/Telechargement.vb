@@ -181,8 +181,10 @@ Public Class Telechargement
         If CmdArgs2 <> Nothing Then
 
             'Mise à jour du fichier INI
-            DorvoTor.ObjParametresClient.DateDerniereConnexionOK = Now()
-            DorvoTor.ObjParametresClient.UpdateParametresClient(False)
+            If Not DorvoTor.ObjParametresClient Is Nothing Then
+                DorvoTor.ObjParametresClient.DateDerniereConnexionOK = Now()
+                DorvoTor.ObjParametresClient.UpdateParametresClient(False)
+            End If
 
             If IsNumeric(CmdArgs2) Then
                 If Not DorvoTor.ObjParametresClient Is Nothing Then
@@ -222,7 +224,7 @@ Public Class Telechargement
                 DorvoTor.ObjParametresClient.ReferentMajLocales AndAlso Not _majEnCours) Then
 
                 Dim resultInfoClient As String = RecupereInfoCompteClient(DorvoTor.ObjFichierConfig.TestProduction)
-                If resultInfoClient = "OK" Then
+                If resultInfoClient = "OK" AndAlso Not DorvoTor.ObjParametresClient Is Nothing Then
                     MAJInfoInstallClient(DorvoTor.ObjParametresClient.CodeClient)
 
                     If RecupFichierXML Then
@@ -614,7 +616,11 @@ Public Class Telechargement
                 Windows.Forms.Application.DoEvents()
 
                 For Each fichierExecuted As String In fichiersAExecuter
-                    System.Diagnostics.Process.Start(_repertoireTemp & "\maj\" & fichierExecuted).WaitForExit()
+                    Try
+                        System.Diagnostics.Process.Start(_repertoireTemp & "\maj\" & fichierExecuted).WaitForExit()
+                    Catch ex As Exception
+                        LoggingManager.LogException(ex, "lancement du fichier " & fichierExecuted, LoggingManager.eTypeLogApplication.Log_Seul)
+                    End Try
                 Next
 
                 _majEnCours = False
@@ -1332,9 +1338,8 @@ Public Class Telechargement
                         resultat = _myFTPOnyx.STOR(_repertoireTemp & "\" & _fichiersATelecharger(0).ToString, Path.GetFileName(_fichiersATelecharger(0).ToString), 0)
                         If Not resultat Then ' probleme au telechargement
                             LoggingManager.LogException(Nothing, "Probleme lors de l'upload " & _fichiersATelecharger(0).ToString, LoggingManager.eTypeLogApplication.Log_Seul)
-                            File.Delete(_repertoireTemp & "\" & _fichiersATelecharger(0).ToString.Replace("/", "\"))
-                            DeConnexion()
                         End If
+                        DeConnexion()
                     Else
                         UploadEtape1()
                     End If
@@ -1546,7 +1551,7 @@ Public Class Telechargement
                 End If
                 Windows.Forms.Application.DoEvents()
 
-                If File.Exists(_repMAJ & _fichiersResteATelecharger(0).ToString) Then
+                If File.Exists(_repMAJ & Path.GetFileName((_fichiersResteATelecharger(0).ToString))) Then
                     If _fichiersResteATelecharger.Count <= _fichiersATelecharger.Count Then
                         If Not DorvoTor.ObjParametresClient Is Nothing AndAlso _
                             ((DorvoTor.ObjParametresClient.MajLocales AndAlso Not DorvoTor.ObjFichierConfig.PosteReferent) OrElse _
@@ -1641,7 +1646,7 @@ Public Class Telechargement
                         pbInstall.Value = 0
                         pbTelechargement.Value = 0
                         lblTelechPourc.Text = String.Empty
-                        lvInfo.Clear()
+                        lvInfo.Items.Clear()
                         _majEnCours = False
                         DorvoTor.thrMAJ.Abort()
                         DorvoTor.thrMAJ.Join()
@@ -1885,7 +1890,9 @@ Public Class Telechargement
 
                         txtTaille = Format(taille / 1000, "0")
 
-                        lvInfo.Items(lvInfo.Items.Count - 1).SubItems(2).Text = txtTaille
+                        If Not lvInfo Is Nothing Then
+                            lvInfo.Items(lvInfo.Items.Count - 1).SubItems(2).Text = txtTaille
+                        End If
 
                     End If
 

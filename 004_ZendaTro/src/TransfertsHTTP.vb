@@ -146,6 +146,7 @@ Public Class TransfertsHTTP
 			Catch ex As Exception
 				AbortMAJ = True
 				LogException(ex, "ZendaTro.Telechargement.TransfertsHTTP.BeginDownloadHTTP (ReqHttp.GetResponse)", eTypeLogApplication.Log_Seul)
+				Exit Sub
 			End Try
 			Try
 				responseStream = webResponse.GetResponseStream()
@@ -154,7 +155,7 @@ Public Class TransfertsHTTP
 				LogException(ex, "ZendaTro.Telechargement.TransfertsHTTP.BeginDownloadHTTP (ReponseReq.GetResponseStream)", eTypeLogApplication.Log_Seul)
 			End Try
 			Try
-				fileLength = Long.Parse(webResponse.Headers("Content-Length"))
+				fileLength = webResponse.ContentLength
 			Catch ex As Exception
 				AbortMAJ = True
 				LogException(ex, "ZendaTro.Telechargement.TransfertsHTTP.BeginDownloadHTTP (ReponseReq.Headers('Content-Length'))", eTypeLogApplication.Log_Seul)
@@ -168,7 +169,7 @@ Public Class TransfertsHTTP
 				AbortMAJ = True
 				LogException(ex, "ZendaTro.Telechargement.TransfertsHTTP.BeginDownloadHTTP (ShowProgress) : FileLength = " & fileLength, eTypeLogApplication.Log_Seul)
 			End Try
-			Do Until destinationStream.Length >= fileLength
+			Do Until fileLength >= 0 AndAlso destinationStream.Length >= fileLength
 				Dim buffer As Byte() = Nothing
 				Try
 					buffer = reader.ReadBytes(CInt(TransfertsHTTP.CHUNK_SIZE))
@@ -176,7 +177,9 @@ Public Class TransfertsHTTP
 					LogException(ex, "BeginDownloadHTTP (reader.ReadBytes) : FileLength = " & fileLength & " destinationStream.Length = " & destinationStream.Length, eTypeLogApplication.Log_Seul)
 				End Try
 				If buffer Is Nothing OrElse buffer.Length = 0 Then
-					AbortMAJ = True
+					If buffer Is Nothing OrElse fileLength >= 0 Then
+						AbortMAJ = True
+					End If
 					Exit Do
 				End If
 				Try
@@ -186,7 +189,7 @@ Public Class TransfertsHTTP
 					LogException(ex, "BeginDownloadHTTP ( writer.Write(buffer)) : FileLength = " & fileLength & " destinationStream.Length = " & destinationStream.Length, eTypeLogApplication.Log_Seul)
 				End Try
 				Try
-					ShowProgress(destinationStream.Length, fileLength, _PbTelechargement, _LblTelechPourc)
+					If fileLength > 0 Then ShowProgress(destinationStream.Length, fileLength, _PbTelechargement, _LblTelechPourc)
 				Catch ex As Exception
 					LogException(ex, "BeginDownloadHTTP (update progress) : FileLength = " & fileLength & " destinationStream.Length = " & destinationStream.Length, eTypeLogApplication.Log_Seul)
 				End Try
@@ -197,6 +200,10 @@ Public Class TransfertsHTTP
 		Catch ex As Exception
 			AbortMAJ = True
 			LogException(ex, "ZendaTro.Telechargement.TransfertsHTTP.BeginDownloadHTTP", eTypeLogApplication.Log_Seul)
+		Finally
+			If responseStream IsNot Nothing Then responseStream.Close()
+			If destinationStream IsNot Nothing Then destinationStream.Close()
+			If webResponse IsNot Nothing Then webResponse.Close()
 		End Try
 	End Sub
 	''' <summary>
@@ -249,6 +256,7 @@ Public Class TransfertsHTTP
 				LogNoInternet = 0
 				Return True
 			Else
+				ReponseReq.Close()
 				ReqHttp = WebRequest.Create("http://telechargements.editeur.example/infocompte.asp")
 				myproxy = Proxy.CreerProxy(False, Nothing)
 				If Not myproxy Is Nothing Then
@@ -347,6 +355,7 @@ Public Class TransfertsHTTP
 			LogException(ex, "ZendaTro.Telechargement.TransfertsHTTP.RecupeValeurWeb", eTypeLogApplication.Log_Seul)
 			Return ""
 		Finally
+			If resWeb IsNot Nothing Then resWeb.Close()
 			resWeb = Nothing
 		End Try
 	End Function

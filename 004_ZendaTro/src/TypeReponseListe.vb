@@ -478,6 +478,7 @@ Public Class TypeReponseListe
 		cb.Items.Clear()
 		Dim ds As DataSet
 		ds = SelectTypeReponseListe(codelist)
+		If ds.Tables.Count = 0 Then Exit Sub
 		For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
 			' Each item is the label padded with spaces to 1000 characters, followed by the
 			' code, so "Oui" with code 2 becomes "Oui", 997 spaces, then "2". The code always

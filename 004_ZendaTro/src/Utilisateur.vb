@@ -1377,7 +1377,7 @@ Public Class Utilisateur
         Me.Nom = nom
         Me.Prenom = prenom
         Me.Mdp = mdp
-        _cabinet = cabinet
+        Me.Cabinet = cabinet
         Me.Logo = logo
         Me.Signature = signature
         Me.RoleParDefaut = roleParDefaut
@@ -1957,6 +1957,7 @@ Public Class Utilisateur
             For index = 0 To lDs.Tables("Utilisateurs").Rows.Count - 1
 
                 ligneDSalimenterEnObjet = New Utilisateur
+                If bdd IsNot Nothing Then ligneDSalimenterEnObjet.Bdd = bdd
 
                 If Not IsDBNull(lDs.Tables(0).Rows(index)("ut_dateCreation")) Then
                     ligneDSalimenterEnObjet.DateCreation = Convert.ToDateTime(lDs.Tables(0).Rows(index)("ut_dateCreation"))
@@ -2757,7 +2758,7 @@ Public Class Utilisateur
 
             lSql = "SELECT cu_role FROM ClientsUtilisateurs WHERE cu_codeClient = " & Communs.DoubleLesQuotes(codeClient) & " AND cu_loginUtilisateur = " & Communs.DoubleLesQuotes(Login)
 
-            If DorvoTor.ObjGestionBDClient.ExecuteSelect(lSql, lDs, "ClientsUtilisateurs", "", 30) = False Then lDs = New DataSet
+            If Me.Bdd.ExecuteSelect(lSql, lDs, "ClientsUtilisateurs", "", 30) = False Then lDs = New DataSet
 
             If lDs.Tables("ClientsUtilisateurs").Rows.Count > 0 Then
                 iReturnValue = CType(lDs.Tables(0).Rows(0)("cu_role"), DorvoTor.eRole)

@@ -39,8 +39,13 @@ Public Class ZipUnzip
 		' Ouvrir le fichier à zipper
 		oFileStream = New FileStream(strFileToZip, FileMode.Open, FileAccess.Read)
 		' Créer le fichier de sortie
-		oFileOut = File.Create(strZippedFile)
-		oZipOut = New ZipOutputStream(oFileOut)
+		Try
+			oFileOut = File.Create(strZippedFile)
+			oZipOut = New ZipOutputStream(oFileOut)
+		Catch
+			oFileStream.Close()
+			Throw
+		End Try
 		'Gestion du mot de passe
 		If (Not String.IsNullOrEmpty(mdp)) Then oZipOut.Password = mdp
 
@@ -77,6 +82,8 @@ Public Class ZipUnzip
 			' Only errors in the remaining reads and writes are caught here; errors from opening
 			' the files or copying the first block go to the caller.
 			LoggingManager.LogException(ex, "ZendaTro.ZipFile : ", LoggingManager.eTypeLogApplication.Log_Seul)
+			oFileOut.Close()
+			oFileStream.Close()
 			Return False
 		End Try
 		' Finish completes the archive before the output is closed; the source stream is closed
@@ -96,9 +103,9 @@ Public Class ZipUnzip
 	''' <returns>True si dézippage OK, False sinon</returns>
 	''' <remarks></remarks>
 	Public Shared Function UnzipFile(ByVal fichier As String, ByVal destination As String, Optional ByVal mdp As String = "") As Boolean
-		Dim inputStream As ZipInputStream
+		Dim inputStream As ZipInputStream = Nothing
 		Dim StrPathTempo As String
-		Dim OstreamC As Stream
+		Dim OstreamC As Stream = Nothing
 
 		Try
 			' All of the work is inside Try, so a failure of any kind is logged and returns False.
@@ -178,6 +185,8 @@ Public Class ZipUnzip
 
 		Catch ex As Exception
 			LoggingManager.LogException(ex, "ZendaTro.UnzipFile : ", LoggingManager.eTypeLogApplication.Log_Seul)
+			If OstreamC IsNot Nothing Then OstreamC.Close()
+			If inputStream IsNot Nothing Then inputStream.Close()
 			Return False
 		End Try
 		Return True
@@ -319,7 +328,7 @@ Public Class ZipUnzip
 	Friend Shared Function ZipContentsCount(ByVal zipfile As String, ByVal password As String) As Integer
 		' The stream is opened outside any Try, so an exception here reaches the caller, which is
 		' UnZipDirectory's Catch.
-		Dim ZInputStream As New ZipInputStream(File.OpenRead(zipfile))
+		Using ZInputStream As New ZipInputStream(File.OpenRead(zipfile))
 		'Gestion du mot de passe
 		If (Not String.IsNullOrEmpty(password)) Then ZInputStream.Password = password
 		Dim zipEntry As ZipEntry = ZInputStream.GetNextEntry()
@@ -330,9 +339,9 @@ Public Class ZipUnzip
 			count = count + 1
 			zipEntry = ZInputStream.GetNextEntry()
 		End While
-		ZInputStream.Close()
 
 		Return count
+		End Using
 	End Function
 
 	''' <summary>

@@ -117,8 +117,13 @@ Public Class frmTestConnexion
         If String.IsNullOrEmpty(txtPort.Text.Trim()) Then
             port = 0
         Else
-            ' Non-numeric text throws here, before anything is saved or the form closes.
-            port = CType(txtPort.Text.Trim(), Integer)
+            ' Non-numeric text is reported here, before anything is saved or the form closes.
+            Try
+                port = CType(txtPort.Text.Trim(), Integer)
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, "Port invalide", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End Try
         End If
         ' The values are saved through MajParametresProxy and also copied into the in-memory
         ' properties, whether or not a test was run.
@@ -139,6 +144,11 @@ Public Class frmTestConnexion
         End If
         Me.Close()
 
+    End Sub
+
+    Private Sub Zones_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtProxy.TextChanged, txtPort.TextChanged, txtLoginProxy.TextChanged, txtMdpProxy.TextChanged, txtDomaine.TextChanged
+        ' Any edit after a test requires a new test before saving can return OK.
+        Me._resultat = String.Empty
     End Sub
 
     Private Sub frmTestConnexion_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

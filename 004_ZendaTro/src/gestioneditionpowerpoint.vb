@@ -72,6 +72,7 @@ Public Class GestionEditionPowerPoint
             Dim registryKey As Microsoft.Win32.RegistryKey
             registryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("PowerPoint.Application")
             VerifierPowerPoint = registryKey IsNot Nothing
+            If registryKey IsNot Nothing Then registryKey.Close()
         Catch ex As Exception
             LoggingManager.LogException(ex, "Erreur lors de la vérification de la présence de PowerPoint", Log_Seul)
         End Try
@@ -106,10 +107,9 @@ Public Class GestionEditionPowerPoint
             Dim forme As Microsoft.Office.Interop.PowerPoint.Shape
             forme = _presPwpt.Slides.Item(page).Shapes.Item(_presPwpt.Slides.Item(page).Shapes.Count)
 
-            ' The aspect ratio is unlocked only when both width and height are given, so that each
-            ' can be set on its own. If only one is given, the lock stays as PowerPoint set it,
-            ' and a later size assignment can resize the other side.
-            If largeur <> -999 And hauteur <> -999 Then forme.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoFalse
+            ' The aspect ratio is unlocked, because width and height are always both set below
+            ' and each must be set on its own.
+            forme.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoFalse
 
             If Not gauche = -999 Then
                 forme.Left = gauche
@@ -273,7 +273,7 @@ Public Class GestionEditionPowerPoint
             Dim masterBg As Microsoft.Office.Interop.PowerPoint.ShapeRange
 
             If _presPwpt.HasTitleMaster = Microsoft.Office.Core.MsoTriState.msoTrue Then
-                If _presPwpt.TitleMaster.Background Is Nothing Then
+                If _presPwpt.TitleMaster.Background IsNot Nothing Then
                     _presPwpt.TitleMaster.Background.Delete()
                 End If
             End If
@@ -551,6 +551,7 @@ Public Class GestionEditionPowerPoint
                     End If
                 Next
             Next
+            InsererRubriquesRapport = True
         Catch ex As Exception
             LoggingManager.LogException(ex, "GestionEditionsPowerPoint.InsererRubriquesRapport", Log_Seul)
         Finally

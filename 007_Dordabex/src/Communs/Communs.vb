@@ -288,8 +288,8 @@ Public Module Communs
         Try
 
             ' The gradient is drawn only when the rectangle has some size. A rectangle with zero
-            ' height and zero width skips painting entirely.
-            If (rect.Height > 0 OrElse rect.Width > 0) Then
+            ' height or zero width skips painting entirely.
+            If (rect.Height > 0 AndAlso rect.Width > 0) Then
                 ' At 270 degrees the brush runs vertically, going from the light green RGB(224,
                 ' 236, 185) at one edge to white at the opposite edge, across the whole rectangle.
                 Dim gBrush As System.Drawing.Drawing2D.LinearGradientBrush = Nothing

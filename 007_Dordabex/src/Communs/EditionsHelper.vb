@@ -25,14 +25,16 @@ Module EditionsHelper
         ' The Excel instance is declared outside the Try so that the Finally block can still reach
         ' it and shut it down when opening or saving fails.
         Dim app As Microsoft.Office.Interop.Excel.Application = Nothing
+        Dim classeurs As Microsoft.Office.Interop.Excel.Workbooks = Nothing
+        Dim classeur As Microsoft.Office.Interop.Excel.Workbook = Nothing
         Dim cheminXLSX As String = String.Empty
 
         Try
 
-            ' The output path comes from text replacement, e.g. C:\x\report.html becomes
+            ' The output path comes from changing the extension, e.g. C:\x\report.html becomes
             ' C:\x\report.xlsx. Any file already at that path is deleted first, so SaveAs never
             ' meets an existing file.
-            cheminXLSX = cheminFichierHTML.Replace(".html", ".xlsx")
+            cheminXLSX = Path.ChangeExtension(cheminFichierHTML, ".xlsx")
             If File.Exists(cheminXLSX) Then
                 File.Delete(cheminXLSX)
             End If
@@ -40,20 +42,33 @@ Module EditionsHelper
             app = New Microsoft.Office.Interop.Excel.Application
 
             ' Excel opens the HTML file and saves it again as an Open XML workbook. The workbook
-            ' is never held in a variable, so it is released only by Workbooks.Close below.
-            app.Workbooks.Open(cheminFichierHTML). _
-                    SaveAs(cheminXLSX, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
+            ' collection and the workbook are held in variables so that Finally can release them.
+            classeurs = app.Workbooks
+            classeur = classeurs.Open(cheminFichierHTML)
+            classeur.SaveAs(cheminXLSX, Microsoft.Office.Interop.Excel.XlFileFormat.xlOpenXMLWorkbook)
 
         Catch ex As Exception
             LoggingManager.LogException(ex, "EditionsHelper.ConvertirHTMLenXL", LoggingManager.eTypeLogApplication.All)
+            cheminXLSX = String.Empty
         Finally
             If app IsNot Nothing Then
-                app.Workbooks.Close()
+                If classeurs IsNot Nothing Then
+                    classeurs.Close()
+                End If
                 app.Quit()
+            End If
+            If classeur IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(classeur) Then
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(classeur)
+            End If
+            If classeurs IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(classeurs) Then
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(classeurs)
+            End If
+            If app IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(app) Then
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
             End If
         End Try
 
-        ' The derived path is returned even when the conversion threw and was only logged.
+        ' The derived path is returned only when the conversion succeeded; otherwise an empty string.
         Return cheminXLSX
 
     End Function

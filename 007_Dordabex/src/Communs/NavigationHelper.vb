@@ -2,15 +2,15 @@ Namespace Communs
 Module NavigationHelper
 
     ''' <summary>
-    ''' Returns the first tag, in key order, whose entry for the selected study passes the IsNot
-    ''' "Vu" test. Returns an empty string when no entry passes or there is no reader or list.
+    ''' Returns the first tag, in key order, whose entry for the selected study is not equal to
+    ''' "Vu". Returns an empty string when no entry passes or there is no reader or list.
     ''' </summary>
     Public Function RenvoyerEcranNonVu() As String
         Dim tag As String
         If Lecteur IsNot Nothing Then
             If Lecteur.ecranAvisiter(EtudeSelectionnee) IsNot Nothing Then
                 For Each tag In Lecteur.ecranAvisiter(EtudeSelectionnee).Keys
-                    If Lecteur.ecranAvisiter(EtudeSelectionnee)(tag) IsNot "Vu" Then
+                    If Not Object.Equals(Lecteur.ecranAvisiter(EtudeSelectionnee)(tag), "Vu") Then
                         Return tag
                     End If
                 Next

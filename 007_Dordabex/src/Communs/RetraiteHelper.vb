@@ -275,7 +275,7 @@ Namespace Communs
         End Function
 
         ''' <summary>
-        ''' Walks every year from anneeDebut to at least anneeFinReleve. For each year it adds that
+        ''' Walks every year from anneeDebut to anneeFin, at most to anneeFinReleve. For each year it adds that
         ''' year's quarters to the ByRef totals and puts that year's revalued salary into
         ''' listeSalairesAnnuels. The totals are increased and never reset here, so a caller that
         ''' reuses the same variables accumulates across calls.
@@ -293,10 +293,9 @@ Namespace Communs
             If listeSalairesAnnuels Is Nothing Then listeSalairesAnnuels = New Dictionary(Of Integer, Double)
 
             Try
-                ' The loop always reaches the end of the career record even when the requested end
-                ' year is earlier, e.g. anneeFin 2025 with a record ending in 2030 scans up to
-                ' 2030.
-                If anneeFinReleve > anneeFin Then anneeFin = anneeFinReleve
+                ' The loop never goes past the end of the career record, e.g. anneeFin 2035 with a
+                ' record ending in 2030 scans up to 2030.
+                If anneeFinReleve < anneeFin Then anneeFin = anneeFinReleve
 
                 valeursCotisationParAnnee = ObtenirValeursRechercheParAnnee("16")
                 tauxRevalorisation = ObtenirValeursRechercheParAnnee("15")
@@ -359,7 +358,7 @@ Namespace Communs
 
                         ' salaireAnnuel already includes the other regimes' salaries, added
                         ' through the ByRef argument above.
-                        trimestresTotaux = CalculerTrimestresTotauxLURA(Année, salaireAnnuel, trimestresEquivalents, montantSal1Trim, anneeFinReleve, nbTrimestresCotisesMaxDernieresAnnees)
+                        If montantSal1Trim > 0 Then trimestresTotaux = CalculerTrimestresTotauxLURA(Année, salaireAnnuel, trimestresEquivalents, montantSal1Trim, anneeFinReleve, nbTrimestresCotisesMaxDernieresAnnees)
                     End If
 
 

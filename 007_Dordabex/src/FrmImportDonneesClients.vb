@@ -136,9 +136,11 @@ Public Class FrmImportDonneesClients
                 MessageBoxONYX("Erreur lors de l'initialisation, l'opération est annulée et sera reprise au prochain démarrage", "", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Catch ex As Exception
-            ' Exceptions are only logged; the user gets no message, but Finally still restores the
+            ' Exceptions are logged and reported to the user, and Finally still restores the
             ' window.
             LoggingManager.LogException(ex, "frmImportDonneesClients.executer")
+            Me.txtDéroulement.Text &= Chr(13) & Chr(10) & "Erreur pendant le traitement"
+            MessageBoxONYX("Erreur pendant le traitement, l'opération est annulée", "", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Application.DoEvents()
             Me.Cursor = Cursors.Default

@@ -128,7 +128,16 @@ Partial Public Class frmPrincipale
             ' Zero height and Clear drop every dynamic label left by a previous ChargeMenu,
             ' Quitter included, so the panel is rebuilt from scratch.
             pnlEcrans.Height = 0
+            Dim controlesDynamiques As New List(Of Control)
+            For Each controle As Control In pnlEcrans.Controls
+                If controle IsNot lblQuitter AndAlso controle IsNot pbQuitter Then
+                    controlesDynamiques.Add(controle)
+                End If
+            Next
             pnlEcrans.Controls.Clear()
+            For Each controle As Control In controlesDynamiques
+                controle.Dispose()
+            Next
             _listeEcrans = New ArrayList
             'initialisation des tag pris en compte de la bdd
             lblPreparer.Tag = "lblPreparer" & "-" & "Préparation Etude" & "-0"

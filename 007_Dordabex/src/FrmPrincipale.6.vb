@@ -553,6 +553,7 @@ Partial Public Class frmPrincipale
             ' fail on a duplicate key.
             If rep Is Nothing OrElse String.IsNullOrEmpty(rep.Libelle) Then
                 rep = New Reponse("711", ClientEnCours.Code, -1, CStr(ClientEnCours.DateNaissance.Year), "", Now())
+                monCalculateur.ReponsesAuxQuestions.Remove(711)
             Else
                 rep.Libelle = CStr(ClientEnCours.DateNaissance.Year)
                 monCalculateur.ReponsesAuxQuestions.Remove(711)
@@ -566,6 +567,7 @@ Partial Public Class frmPrincipale
             End If
             If rep Is Nothing OrElse String.IsNullOrEmpty(rep.Libelle) Then
                 rep = New Reponse("710", ClientEnCours.Code, -1, CStr(ClientEnCours.DateNaissance.Month), "", Now())
+                monCalculateur.ReponsesAuxQuestions.Remove(710)
             Else
                 rep.Libelle = CStr(ClientEnCours.DateNaissance.Month)
                 monCalculateur.ReponsesAuxQuestions.Remove(710)

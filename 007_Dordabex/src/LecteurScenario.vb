@@ -1245,9 +1245,12 @@ Public Class LecteurScenario
                         ' memoriserTrimestresAssimiles True.
                         For j As Integer = 0 To CType(c, ucOnglets).maListeEcrans.Count - 1
 
-                            Me.EnregistrerReponses(CType(CType(c, ucOnglets).maListeEcrans(j), ZendaTro.Dordabex.EcranDordabexClient).CodeScenario, False, -1, _
+                            If Not Me.EnregistrerReponses(CType(CType(c, ucOnglets).maListeEcrans(j), ZendaTro.Dordabex.EcranDordabexClient).CodeScenario, False, -1, _
                                               CType(CType(c, ucOnglets).maListeUcQuestions(j), Dordabex.ucQuestions), _
-                                              monTooltip, True, True)
+                                              monTooltip, True, True) Then
+                                Dordabex.Communs.Communs.FenetrePrincipale.Cursor = Cursors.Default
+                                Return False
+                            End If
 
                         Next
 
@@ -1494,7 +1497,10 @@ Public Class LecteurScenario
 
             'Pour vérifier la saisie d'une SAM dans le cadre des régimes LURA
             'Nous avons besoin de mémoriser le fait qu'une saisie ait un sens pour les clients non bi-pensionnable
-            If codeQuestion = CInt(CType(CType(monCalculateur.HtListeRegimes("LURA"), ZendaTro.Regimes).QuestionSAMSynthese, ZendaTro.ObjetGraphique).CodeQuestion) Then
+            Dim regimeLURA As ZendaTro.Regimes = CType(monCalculateur.HtListeRegimes("LURA"), ZendaTro.Regimes)
+            If Not regimeLURA Is Nothing AndAlso Not regimeLURA.QuestionSAMSynthese Is Nothing _
+                AndAlso codeQuestion = CInt(CType(regimeLURA.QuestionSAMSynthese, ZendaTro.ObjetGraphique).CodeQuestion) _
+                AndAlso IsNumeric(libelleReponse) Then
                 RetraiteHelper.MemoriserSAMLURA(monCalculateur, ClientEnCours.Code, numeroEtude, CDbl(libelleReponse))
             End If
 
@@ -2539,6 +2545,7 @@ Public Class LecteurScenario
                 ' A missing or empty 765 answer is created new. An existing one is updated in
                 ' place, then removed and added back so Add never meets a duplicate key.
                 TROUVEDate765 = New Reponse("765", ClientEnCours.Code, -1, CStr(ANNEE987), "", Now, "", False)
+                monCalculateur.ReponsesAuxQuestions.Remove(765)
             Else
                 TROUVEDate765.Libelle = CStr(ANNEE987)
                 monCalculateur.ReponsesAuxQuestions.Remove(765)
@@ -2549,6 +2556,7 @@ Public Class LecteurScenario
 
             If TROUVEDate764 Is Nothing OrElse String.IsNullOrEmpty(TROUVEDate764.Libelle) Then
                 TROUVEDate764 = New Reponse("764", ClientEnCours.Code, -1, CStr(MOIS987), "", Now, "", False)
+                monCalculateur.ReponsesAuxQuestions.Remove(764)
             Else
                 TROUVEDate764.Libelle = CStr(MOIS987)
                 monCalculateur.ReponsesAuxQuestions.Remove(764)
@@ -2659,6 +2667,7 @@ Public Class LecteurScenario
 
         If r Is Nothing OrElse String.IsNullOrEmpty(r.Libelle) Then
             r = New Reponse("1243", ClientEnCours.Code, -1, dateTauxPlein.ToShortDateString, "", Now, "", False)
+            monCalculateur.ReponsesAuxQuestions.Remove(1243)
         Else
             r.Libelle = dateTauxPlein.ToShortDateString
             monCalculateur.ReponsesAuxQuestions.Remove(1243)

@@ -19,7 +19,7 @@ Public Class Start
             Application.DoEvents()
 
             Dim mauvaisParametres As Boolean = False
-            If CmdArgs.Length > 1 Then
+            If CmdArgs.Length > 2 Then
                 If CmdArgs(0) = "1" Then
                     Communs.Communs.TypeLogiciel = Communs.Communs.ETypeLogiciel.Dordabex
                     Communs.Communs.CodeOutilEnCours = CmdArgs(1)

@@ -36,6 +36,11 @@ Public Class UCRecherche
     ''' </summary>
     Private numEtudeSelectionnee As Integer = -1
     ''' <summary>
+    ''' Study chosen by a double-click on a study row; SelectionClient makes it current once the
+    ''' switch is confirmed and the running study has been saved.
+    ''' </summary>
+    Private _etudeSelectionnee As Etude = Nothing
+    ''' <summary>
     ''' Client table returned by Client.SelectClient, with every client's study rows merged in and
     ''' the Clients_To_Etudes relation added; bound to the grid. FillDatas replaces it on every
     ''' reload.
@@ -121,6 +126,10 @@ Public Class UCRecherche
                     monCalculateur.htCarrieres = Nothing
                 End If
 
+                If _etudeSelectionnee IsNot Nothing Then
+                    communs.EtudeCourante = _etudeSelectionnee
+                End If
+
                 If Nouveau Then
                     ClientEnCours = Nothing
                     FenetrePrincipale.Menu_Click(FenetrePrincipale.lblcreationclient, Nothing)
@@ -139,8 +148,8 @@ Public Class UCRecherche
 
     ''' <summary>
     ''' The table descriptor name tells which level was double-clicked: a client row opens that
-    ''' client; a study row first loads the study into EtudeCourante and then opens its parent
-    ''' client.
+    ''' client; a study row loads the study and opens its parent client, which makes it
+    ''' EtudeCourante.
     ''' </summary>
     Private Sub gridClients_TableControlCellDoubleClick(sender As Object, e As Syncfusion.Windows.Forms.Grid.Grouping.GridTableControlCellClickEventArgs) _
       Handles gridClients.TableControlCellDoubleClick
@@ -160,13 +169,14 @@ Public Class UCRecherche
                 Dim listeEtudes As ArrayList = Etude.ListeEtude(strCodeClient, numEtudesel, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
 
                 If listeEtudes IsNot Nothing AndAlso listeEtudes.Count > 0 Then
-                    ' SelectionClient reads EtudeCourante.Numero when it saves career periods, so
-                    ' it already sees the study set here; an empty list leaves the previous
-                    ' EtudeCourante in place.
-                    communs.EtudeCourante = listeEtudes.ToArray().First()
+                    ' SelectionClient makes this study current only after saving the running
+                    ' study and career periods, and only on confirmation; an empty list leaves
+                    ' the previous EtudeCourante in place.
+                    _etudeSelectionnee = CType(listeEtudes(0), Etude)
                 End If
 
                 SelectionClient(strCodeClient, False)
+                _etudeSelectionnee = Nothing
 
             End If
         Catch ex As Exception
@@ -426,8 +436,10 @@ Public Class UCRecherche
         Next
 
         'Remplissage du datagrid
-        dsResult.Relations.Add("Clients_To_Etudes", dsResult.Tables("Clients").Columns("cl_code"), dsResult.Tables("Etudes").Columns("et_codeClient"), False)
-        dsResult.Relations(0).Nested = True
+        If dsResult.Tables("Etudes") IsNot Nothing Then
+            dsResult.Relations.Add("Clients_To_Etudes", dsResult.Tables("Clients").Columns("cl_code"), dsResult.Tables("Etudes").Columns("et_codeClient"), False)
+            dsResult.Relations(0).Nested = True
+        End If
         dsResult.DataSetName = "Liste des Clients avec leurs Etudes"
 
         ' Binding the Clients table lets the grid show the related study rows as the nested
@@ -547,10 +559,11 @@ Public Class UCRecherche
                     Dim listeEtudes As ArrayList = Etude.ListeEtude(strCodeClient, numEtudesel, False, Nothing, Nothing, True, True, False, Nothing, Etude.eTypeEtude.DORDABEX, Nothing)
 
                     If listeEtudes IsNot Nothing AndAlso listeEtudes.Count > 0 Then
-                        communs.EtudeCourante = listeEtudes.ToArray().First()
+                        _etudeSelectionnee = CType(listeEtudes(0), Etude)
                     End If
 
                     SelectionClient(strCodeClient, False)
+                    _etudeSelectionnee = Nothing
                 End If
             End If
 
@@ -668,16 +681,18 @@ Public Class UCRecherche
             Me.Cursor = Cursors.Default
 
         End If
+        frmImport.Dispose()
 
     End Sub
 
     ''' <summary>
-    ''' Any click that leaves a current element, client or study, enables Modify and Delete; this
-    ''' handler never disables them.
+    ''' Any click that leaves a current element, client or study, enables Modify and Delete unless
+    ''' the profile is restricted; this handler never disables them.
     ''' </summary>
     Private Sub gridClients_TableControlCellClick(sender As Object, e As Syncfusion.Windows.Forms.Grid.Grouping.GridTableControlCellClickEventArgs) Handles gridClients.TableControlCellClick
         Try
-            If gridClients.Table.CurrentElement IsNot Nothing Then
+            If gridClients.Table.CurrentElement IsNot Nothing AndAlso Not (ObjParametresClient.VisibiliteFicheClient AndAlso ProfilCourant IsNot Nothing _
+            AndAlso Not ProfilCourant.DroitAdmin AndAlso Not ProfilCourant.DroitVoirTousLesClients) Then
                 bModifierClient.Enabled = True
                 bSupprimerClient.Enabled = True
             End If
@@ -733,6 +748,7 @@ Public Class UCRecherche
                     Application.DoEvents()
                     Me.Cursor = Cursors.Default
                 End If
+                frmDuplication.Dispose()
 
             End If
         Catch ex As Exception
@@ -853,6 +869,7 @@ Public Class UCRecherche
     Private Sub gridClients_TableControlCurrentCellControlLostFocus(sender As Object, e As Syncfusion.Windows.Forms.Grid.Grouping.GridTableControlControlEventArgs) _
     Handles gridClients.TableControlCurrentCellControlLostFocus
         If isLibelleEtudeModifie Then
+            isLibelleEtudeModifie = False
             gridClients.TableDescriptor.Relations(0).ChildTableDescriptor.AllowEdit = False
 
             ' Récupération de l'étude dont on a changé de libellé

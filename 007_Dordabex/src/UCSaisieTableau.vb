@@ -317,7 +317,7 @@ Partial Public Class UCSaisieTableau
             ' With no later group, the toggled block runs to the bottom of the table.
             CType(Conteneur, ucQuestions).VerticalScroll.Value = 0
             ' Recuperation de la position du tableau
-            FinTable = Me.Height + Me.Location.Y
+            FinTable = Me.Height - Math.Abs(cumul) + Me.Location.Y
             NoLigneMonoGroupe = _NombreLignes
         End If
 

@@ -231,7 +231,7 @@ Public Class UcCarrieresReleves
     ''' CalculerEtAfficherTrimestresTotaux subtracts it from the other-quarters total before adding
     ''' the row's current value.
     ''' </summary>
-    Private Property TrimestresEquivalentsPrecedents As Integer
+    Private Property TrimestresEquivalentsPrecedents As Integer = -1
 
     ''' <summary>
     ''' Sum of TrimTotaux over the displayed rows, kept up to date by differences rather than by
@@ -562,14 +562,15 @@ Public Class UcCarrieresReleves
                         Dim minimumTrimestre As Double
 
                         ' When no minimum is known for the year, the user is told and the LURA
-                        ' quarters are computed with a minimum of 0.
+                        ' quarters stay those of the record.
                         If Not ValidationsTrimestres.ContainsKey(monReleveCarriere.Annee) Then
                             MsgBox("Le salaire minimum pour valider un trimestre n'est pas référencé pour l'année " & monReleveCarriere.Annee)
                         Else
                             minimumTrimestre = ValidationsTrimestres(monReleveCarriere.Annee)
                         End If
 
-                        Dim trimestresTotaux As Integer = RetraiteHelper.CalculerTrimestresTotauxLURA(monReleveCarriere.Annee, salaireAnnuel, trimestresAssimiles, minimumTrimestre, AnneeFin, NbTrimestresMaxDerniereAnnee)
+                        Dim trimestresTotaux As Integer = monReleveCarriere.TrimTotaux
+                        If minimumTrimestre > 0 Then trimestresTotaux = RetraiteHelper.CalculerTrimestresTotauxLURA(monReleveCarriere.Annee, salaireAnnuel, trimestresAssimiles, minimumTrimestre, AnneeFin, NbTrimestresMaxDerniereAnnee)
                         MemoriserTrimestresLURA(monReleveCarriere.Annee, trimestresTotaux, trimestresEquivalents)
                         ListeSalairesAnnuelsLURA = RetraiteHelper.TrierSalaireRevalorises(monReleveCarriere.Annee, salaireAnnuelRevaloriseLURA, trimestresTotaux, ListeSalairesAnnuelsLURA)
                     End If
@@ -595,7 +596,7 @@ Public Class UcCarrieresReleves
 
                 ' Rows from the current year onward are shaded only when the grid stops at the
                 ' full-rate year.
-                If Not FonctionsRetraite.EstVieux(monCalculateur) AndAlso Not FonctionsRetraite.EstTropJeune(monCalculateur) Then
+                If Not FonctionsRetraite.EstOuSeraVieux(monCalculateur) AndAlso Not FonctionsRetraite.EstTropJeune(monCalculateur) Then
                     ' With NbAnnees = full-rate year − start year, this reduces to "row year ≥
                     ' current year". For example, start 1980, full rate 2042 and current year 2024
                     ' give the threshold 62 − 19 = 43, so rows 44 to 62 (2024 to 2042) are shaded.
@@ -746,10 +747,13 @@ Public Class UcCarrieresReleves
                 NbTrimestresTotal += nbMaxTrimestres
 
                 ' The subtracted value is the one captured by CellBeginEdit for a TrimEquivalents
-                ' cell, not this row's own previous value.
-                NbTrimestresAutresTotal -= TrimestresEquivalentsPrecedents
-                NbTrimestresAutresTotal += CInt(DGTableau.Rows(indexLigne).Cells("TrimEquivalents").Value)
+                ' cell; it is used once, for the row being edited, and then cleared.
+                If TrimestresEquivalentsPrecedents >= 0 Then
+                    NbTrimestresAutresTotal -= TrimestresEquivalentsPrecedents
+                    NbTrimestresAutresTotal += CInt(DGTableau.Rows(indexLigne).Cells("TrimEquivalents").Value)
+                End If
             End If
+            TrimestresEquivalentsPrecedents = -1
 
             Return nbMaxTrimestres
         Catch ex As Exception
@@ -774,9 +778,12 @@ Public Class UcCarrieresReleves
                 montantMinimumTrimestre = ValidationsTrimestres(AnneeDebut + indexLigne)
             End If
             ' The helper derives contributed quarters from the income and the year's minimum, with
-            ' the last year capped by NbTrimestresMaxDerniereAnnee.
-            Dim resultatTrimestresCotises As Integer = RetraiteHelper.CalculerTrimestresCotises(salaireAnnuel, (AnneeDebut + indexLigne), montantMinimumTrimestre, Me.AnneeFin, NbTrimestresMaxDerniereAnnee)
-            DGTableau.Rows(indexLigne).Cells("TrimCotises").Value = resultatTrimestresCotises
+            ' the last year capped by NbTrimestresMaxDerniereAnnee; with no minimum the cell keeps
+            ' its quarters.
+            If montantMinimumTrimestre > 0 Then
+                Dim resultatTrimestresCotises As Integer = RetraiteHelper.CalculerTrimestresCotises(salaireAnnuel, (AnneeDebut + indexLigne), montantMinimumTrimestre, Me.AnneeFin, NbTrimestresMaxDerniereAnnee)
+                DGTableau.Rows(indexLigne).Cells("TrimCotises").Value = resultatTrimestresCotises
+            End If
 
             ' Filled by reference by CalculerSalaireAnnuelRevalorise, and only for LURA clients;
             ' otherwise they stay 0.
@@ -796,7 +803,8 @@ Public Class UcCarrieresReleves
                 ' LURA revaluation call returned through these variables.
                 trimestresAssimilesLURA += CInt(DGTableau.Rows(indexLigne).Cells("TrimAssimiles").Value)
                 trimestresEquivalentsLURA += CInt(DGTableau.Rows(indexLigne).Cells("TrimEquivalents").Value)
-                Dim trimestresTotauxLURA As Integer = RetraiteHelper.CalculerTrimestresTotauxLURA(AnneeDebut + indexLigne, salaireAnnuelLURA, trimestresAssimilesLURA, montantMinimumTrimestre, Me.AnneeFin, NbTrimestresMaxDerniereAnnee)
+                Dim trimestresTotauxLURA As Integer = trimestresTotaux
+                If montantMinimumTrimestre > 0 Then trimestresTotauxLURA = RetraiteHelper.CalculerTrimestresTotauxLURA(AnneeDebut + indexLigne, salaireAnnuelLURA, trimestresAssimilesLURA, montantMinimumTrimestre, Me.AnneeFin, NbTrimestresMaxDerniereAnnee)
                 MemoriserTrimestresLURA(AnneeDebut + indexLigne, trimestresTotauxLURA, trimestresEquivalentsLURA)
                 ListeSalairesAnnuelsLURA = RetraiteHelper.TrierSalaireRevalorises(AnneeDebut + indexLigne, salaireAnnuelRevaloriseLURA, trimestresTotauxLURA, ListeSalairesAnnuelsLURA)
 
@@ -1325,6 +1333,14 @@ Public Class UcCarrieresReleves
                                 carrieresTemp.TrimAssimiles = relevecarriereClePourCarrieres.TrimAssimiles
                                 carrieresTemp.TrimEquivalents = relevecarriereClePourCarrieres.TrimEquivalents
                                 carrieresTemp.NumEtude = numeroEtude.Value
+                                If _regime.Code = "RG" Then
+                                    carrieresTemp.PointsArrcoTA = relevecarriereClePourCarrieres.PointsArrcoTA
+                                    carrieresTemp.PointsArrcoT2 = relevecarriereClePourCarrieres.PointsArrcoT2
+                                    carrieresTemp.PointsAgircTB = relevecarriereClePourCarrieres.PointsAgircTB
+                                    carrieresTemp.PointsAgircTC = relevecarriereClePourCarrieres.PointsAgircTC
+                                    carrieresTemp.TotalPointsArrco = relevecarriereClePourCarrieres.TotalPointsArrco
+                                    carrieresTemp.TotalPointsAgirc = relevecarriereClePourCarrieres.TotalPointsAgirc
+                                End If
                             End If
                         End If
                     ElseIf relevecarriereClePourCarrieres Is Nothing OrElse (relevecarriereClePourCarrieres.TrimTotaux = 0 AndAlso relevecarriereClePourCarrieres.SalaireRevalorise = 0 AndAlso relevecarriereClePourCarrieres.TrimEquivalents = 0) Then
@@ -1751,7 +1767,7 @@ Public Class UcCarrieresReleves
     ''' <summary>
     ''' Clicking a CalculAuto cell from row 1 up to the year 2000 shows a notice about manual point
     ''' entry. Clicking the header instead toggles the check box on every row from the year 2000 to
-    ''' the last row.
+    ''' the year 2018.
     ''' </summary>
     Private Sub DGTableau_CellContentClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGTableau.CellContentClick
         Dim messageAvertissementPoints As String = "Avant 1999, l'Arrco était organisé en 44 régimes, chacun disposant de ses propres valeurs de points et de ses salaires de référence." & Environment.NewLine & _
@@ -1764,8 +1780,8 @@ Public Class UcCarrieresReleves
                 Cursor.Current = Cursors.WaitCursor
                 ' définition de l'état
                 Dim etat As Boolean = Not CBool(Me.DGTableau(e.ColumnIndex, _indexAnnee2000).Value)
-                ' on passe l'état à toutes les lignes à partir de 2000
-                For i As Integer = Me._indexAnnee2000 To Me.NbAnnees
+                ' on passe l'état à toutes les lignes de 2000 à 2018
+                For i As Integer = Me._indexAnnee2000 To Math.Min(Me._indexAnnee2018, Me.NbAnnees)
                     ' Each assignment fires CellValueChanged, which recomputes that row's points.
                     Me.DGTableau.Rows(i).Cells(e.ColumnIndex).Value = etat
                 Next

@@ -108,7 +108,7 @@ Public Class UcCaseACocher : Inherits Windows.Forms.UserControl
 
                 End If
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -185,6 +185,7 @@ Public Class UcCaseACocher : Inherits Windows.Forms.UserControl
             frm.aide = Me.saquestion.Aide
             frm.titre = Me.saquestion.Libelle
             frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 

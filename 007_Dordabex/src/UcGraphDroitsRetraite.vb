@@ -116,14 +116,14 @@ Public Class UcGraphDroitsRetraite
 
 
             'On calcule le ratio entre la hauteur de l'image du tableau et le montant max
-            If droitretraitedefacto > DRACTUEL + valeurDRRC Or DRACTUEL + valeurDRRC = 0 Then
+            If (droitretraitedefacto > DRACTUEL + valeurDRRC Or DRACTUEL + valeurDRRC = 0) AndAlso droitretraitedefacto <> 0 Then
                 ' The tallest column must be exactly 250 px above the baseline at y 490, so the
                 ' ratio is taken against the larger of declared income and base plus optional. A
-                ' zero total also takes this branch. Example: income 50000, base 30000 and
+                ' zero total with a non-zero income also takes this branch. Example: income 50000, base 30000 and
                 ' optional 10000 give 250/50000 = 0.005 px per euro, so income is 250 px tall and
                 ' the stacked rights 200 px.
                 ratio = 250 / droitretraitedefacto
-            Else
+            ElseIf DRACTUEL + valeurDRRC <> 0 Then
                 ' Rights exceed or equal income here. Example: income 30000 with rights totalling
                 ' 40000 gives 250/40000 = 0.00625, so the stacked column reaches y 240 and the
                 ' income column is about 188 px tall.
@@ -249,6 +249,7 @@ Public Class UcGraphDroitsRetraite
             ' disturbing the loop.
             For Each cont As Control In aSupprimer
                 Controls.Remove(cont)
+                cont.Dispose()
             Next
 
         Catch ex As Exception
@@ -822,8 +823,9 @@ Public Class UcGraphDroitsRetraite
             Dim y As Integer = conteneur.Height
             Dim clear As Color = System.Drawing.Color.White
             Dim colorized As Color = conteneur.BackColor
-            Dim linearGB As New System.Drawing.Drawing2D.LinearGradientBrush(New Point(p2, p1), New Point(p2, p1 + y), colorized, clear)
-            e.Graphics.FillRectangle(linearGB, p2, p1, x, y)
+            Using linearGB As New System.Drawing.Drawing2D.LinearGradientBrush(New Point(p2, p1), New Point(p2, p1 + y), colorized, clear)
+                e.Graphics.FillRectangle(linearGB, p2, p1, x, y)
+            End Using
         Catch ex As Exception
             ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "ucGraphDR.Panel1_Paint")
         End Try
@@ -845,8 +847,9 @@ Public Class UcGraphDroitsRetraite
             Dim y As Integer = conteneur.Height
             Dim clear As Color = System.Drawing.Color.Black
             Dim colorized As Color = conteneur.BackColor
-            Dim linearGB As New System.Drawing.Drawing2D.LinearGradientBrush(New Point(p2, p1), New Point(p2, p1 + y), colorized, clear)
-            e.Graphics.FillRectangle(linearGB, p2, p1, x, y)
+            Using linearGB As New System.Drawing.Drawing2D.LinearGradientBrush(New Point(p2, p1), New Point(p2, p1 + y), colorized, clear)
+                e.Graphics.FillRectangle(linearGB, p2, p1, x, y)
+            End Using
         Catch ex As Exception
             ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "ucGraphDR.Panel1_Paint")
         End Try

@@ -125,7 +125,7 @@ Public Class UcOuiNon
                         ' departure date when Oui is checked, the normal one otherwise. If that
                         ' control is absent from the question panel, answering Yes changes
                         ' nothing.
-                        If CType(saquestion, ZendaTro.ObjetGraphique).CodeQuestion = "1132" Then
+                        If saquestion IsNot Nothing AndAlso CType(saquestion, ZendaTro.ObjetGraphique).CodeQuestion = "1132" Then
                             Dim controlRGPD As ucTextBoxDate
                             controlRGPD = Nothing
                             If Communs.Communs.FenetrePrincipale.UcQuestions1.Controls.ContainsKey("REP_987") Then
@@ -156,7 +156,7 @@ Public Class UcOuiNon
                     ' The answer is saved by this control's index in the main question panel, or
                     ' else in a parent recognised by the type name "Dordabex.ucQuestions"; the
                     ' visibility of sibling controls is then refreshed. Any exception in the block
-                    ' is discarded, so a failed save or recalculation shows nothing.
+                    ' is shown to the user with its message.
                     If Communs.Communs.FenetrePrincipale.UcQuestions1.Controls.IndexOf(Me) <> -1 Then
                         Communs.Communs.Lecteur.EnregistrerReponses(Communs.Communs.EcranEnCours, Communs.Communs.ecranModifie, Communs.Communs.FenetrePrincipale.UcQuestions1.Controls.IndexOf(Me), Nothing, Nothing, False, False) 'pour les controles dans le ucquestion
                         Communs.Communs.Lecteur.affichemasquecontroles(Communs.Communs.FenetrePrincipale.UcQuestions1, False)
@@ -165,7 +165,7 @@ Public Class UcOuiNon
                         Communs.Communs.Lecteur.affichemasquecontroles(Me.Parent, False)
                     End If
                 Catch ex As Exception
-
+                    MessageBoxONYX(ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
             End If
             ' A difference from the last programmatic value means the user changed the answer, so
@@ -235,6 +235,7 @@ Public Class UcOuiNon
             aide.aide = saquestion.Aide
             aide.titre = saquestion.Libelle
             aide.ShowDialog()
+            aide.Dispose()
         End If
     End Sub
 

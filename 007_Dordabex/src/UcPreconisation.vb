@@ -151,9 +151,9 @@ Public Class ucPreconisation
                     Lecteur.calculer(Me.sonobjet.conditionAffichage, True, False, True)
                     strDescription = CType(monCalculateur.renvoiRubrique(Me.sonobjet.conditionAffichage.codeRubrique), DonneesRubriques).commentaire
                     If Not String.IsNullOrEmpty(strDescription) Then
-                        ' If $MSG_ appears anywhere in the text, the first five characters are
+                        ' If the text begins with $MSG_, the first five characters are
                         ' cut. This removes only a leading marker, so "$MSG_Texte" gives "Texte".
-                        If strDescription.Contains("$MSG_") Then
+                        If strDescription.StartsWith("$MSG_") Then
                             strDescription = strDescription.Substring(5)
                         End If
                         ' This branch never clears the fields, so an empty comment leaves whatever
@@ -170,6 +170,7 @@ Public Class ucPreconisation
         Catch ex As Exception
             ' The exception is logged and not rethrown, so the control keeps its current content.
             ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "ucPreconisation.AfficherDonnees")
+            Cursor = Cursors.Default
         End Try
     End Sub
 

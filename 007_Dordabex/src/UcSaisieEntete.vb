@@ -79,12 +79,13 @@ Public Class UcSaisieEntete
     ''' -----------------------------------------------------------------------------
     Public Property Masquer() As Boolean
         Get
-            ' Masquer has no state of its own: it reads and writes the title label's visibility,
-            ' which estCaseACocher also writes. A checkbox header therefore reports Masquer as
+            ' Masquer keeps the title label's visibility setting, which estCaseACocher also
+            ' writes. A checkbox header therefore reports Masquer as
             ' True, and whichever of the two was set last wins.
-            Return Not lblTitre.Visible
+            Return _Masquer
         End Get
         Set(ByVal Value As Boolean)
+            _Masquer = Value
             lblTitre.Visible = Not Value
         End Set
     End Property
@@ -143,6 +144,7 @@ Public Class UcSaisieEntete
             _estCaseACocher = Value
             ' The title and the checkbox both fill the panel, and this setter shows exactly one of
             ' them. The icons are not touched, so a group icon can still appear over the checkbox.
+            _Masquer = _estCaseACocher
             lblTitre.Visible = Not _estCaseACocher
             chkCheckAll.Visible = _estCaseACocher
         End Set

@@ -186,14 +186,16 @@ Public Class frmChoixCollaborateur
     End Sub
 
     ''' <summary>
-    ''' Return and Space accept like a double-click; arrow keys reapply the stripe colour through
-    ''' the click handler, which ignores its arguments.
+    ''' Return and Space accept like a double-click once a user is selected; arrow keys reapply the
+    ''' stripe colour through the click handler, which ignores its arguments.
     ''' </summary>
     Private Sub lvUtilisateur_KeyUp(sender As Object, e As KeyEventArgs) Handles lvUtilisateur.KeyUp
 
         Select Case e.KeyCode
             Case Keys.Return, Keys.Space
-                Call lvUtilisateur_DoubleClick(Nothing, Nothing)
+                If _userSelected IsNot Nothing Then
+                    Call lvUtilisateur_DoubleClick(Nothing, Nothing)
+                End If
                 Exit Sub
             Case Keys.Up, Keys.Down
                 Call lvUtilisateur_Click(Nothing, Nothing)

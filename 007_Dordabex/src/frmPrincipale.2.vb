@@ -62,6 +62,7 @@ Partial Public Class frmPrincipale
     '               : de la fenêtre de choix client sous Officer.
     '---------------------------------------------------------------------------------------
     Private a As Thread
+    Private _tps4Fixe As New ManualResetEvent(False)
 
     Private avecGestionConditionAffEcran As Boolean = False
 
@@ -83,6 +84,7 @@ Partial Public Class frmPrincipale
             ' form instance even if loading runs again.
             If VariablesConstantesOnyx.ModeDeveloppementOnyx AndAlso Not AffichageInfo Then
                 AffichageInfo = True
+                _tps4Fixe.WaitOne()
                 ' Total adds only the three shown intervals: with Début 2s, ChargeLogiciel 3s and
                 ' Fin 1s it reads 6s, and neither the time between tps3 and tps31 nor the
                 ' calculator time is included.
@@ -198,12 +200,14 @@ Partial Public Class frmPrincipale
             FenetreChargement.Texte = "Chargement terminé"
             ' tps4 is the end point of the Fin interval shown in the developer timing message.
             tps4 = Now
+            _tps4Fixe.Set()
             FenetreChargement.Hide()
 
         Catch ex As Exception
             ' On failure the loading window is hidden anyway so it does not remain over the main
             ' form.
             FenetreChargement.Hide()
+            _tps4Fixe.Set()
             Application.DoEvents()
             LoggingManager.LogException(ex, "frmPrincipale.load", CType(0, LoggingManager.eTypeLogApplication))
         End Try

@@ -45,11 +45,12 @@ Partial Public Class frmPrincipale
 
             Dim EcranDuChapitreChef As Boolean = False
 
-            ' Only an "Editions" object ends the walk. The first pass loads the study root, and
+            ' An "Editions" object or the end of the chain ends the walk. The first pass loads the study root, and
             ' each later pass handles the current object and then moves to its ObjetSuivant.
             While Not bTerminer
                 If objMenu Is Nothing Then
                     objMenu = Communs.Lecteur.RetourneEtude(0, 0, monetude)
+                    If objMenu Is Nothing Then bTerminer = True
                 Else
                     Select Case objMenu.Type
 
@@ -118,6 +119,9 @@ Partial Public Class frmPrincipale
 
                     If Not objMenu.ObjetSuivant Is Nothing Then
                         objMenu = Communs.Lecteur.retourneObjet(objMenu.ObjetSuivant.Code)
+                        If objMenu Is Nothing Then bTerminer = True
+                    Else
+                        bTerminer = True
                     End If
                 End If
             End While

@@ -533,8 +533,8 @@ accespave:
 
                                     MessageBox.Show("Vous n'avez pas le droit de réaliser d'étude", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     ' The pointer had already been set to the target position, so
-                                    ' it is stepped back by one.
-                                    _pointeurEcrans -= 1
+                                    ' the position from before this click is restored.
+                                    _pointeurEcrans = pointeurecransave
                                     Exit Sub
                                 End If
 

@@ -97,6 +97,7 @@ Partial Public Class frmPrincipale
 
             If lReponseFinActivite Is Nothing OrElse String.IsNullOrEmpty(lReponseFinActivite.Libelle) Then
                 lReponseFinActivite = New Reponse("765", ClientEnCours.Code, -1, CStr(lAnneeDepart), "", Now, "", False, Nothing)
+                If monCalculateur.ReponsesAuxQuestions.ContainsKey(765) Then monCalculateur.ReponsesAuxQuestions.Remove(765)
             Else
                 lReponseFinActivite.Libelle = CStr(lAnneeDepart)
                 ' The entry is removed so that the Add below does not fail on an existing key.
@@ -117,6 +118,7 @@ Partial Public Class frmPrincipale
 
             If lReponseFinActivite Is Nothing OrElse String.IsNullOrEmpty(lReponseFinActivite.Libelle) Then
                 lReponseFinActivite = New Reponse("764", ClientEnCours.Code, -1, CStr(lMoisDepart), "", Now, "", False, Nothing)
+                If monCalculateur.ReponsesAuxQuestions.ContainsKey(764) Then monCalculateur.ReponsesAuxQuestions.Remove(764)
             Else
                 lReponseFinActivite.Libelle = CStr(lMoisDepart)
                 monCalculateur.ReponsesAuxQuestions.Remove(764)

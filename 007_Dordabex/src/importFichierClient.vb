@@ -270,7 +270,7 @@ Public Class importFichierClient
             Application.DoEvents()
             monClient = Nothing
             ' Return codes: 1 new client, 2 existing client, 3 row without a name; 0 comes back
-            ' when CLIENTEXISTANTSUNIQUEMENT finds no match.
+            ' when the insert fails or CLIENTEXISTANTSUNIQUEMENT finds no match.
             Dim retourCreationClient As Integer = Me.nouveauClient(j, monClient)
 
             ' Existing clients get answers too, except in FICHECLIENTUNIQUEMENT mode; for example,
@@ -663,8 +663,9 @@ Public Class importFichierClient
                         End If
 
 
+                        Return 1
                     End If
-                    Return 1
+                    Return 0
                 End If
             End If
 
@@ -714,8 +715,10 @@ Public Class importFichierClient
             Dim lesCorrespondances As ArrayList = Me.rechercheCorrespondance(pIndiceColonne)
             Dim maquestion As Question
             Dim importReponse As Boolean
+            Dim codeEtudeLigne As Integer = pCodeEtudeCourante
             For i As Integer = 0 To lesCorrespondances.Count - 1
                 importReponse = True
+                pCodeEtudeCourante = codeEtudeLigne
                 Dim w_codeTorverenQuestion As String = CStr(lesCorrespondances(i))
                 ' Mapping codes unknown to the calculator are skipped.
                 maquestion = CMI_Communs.monCalculateur.renvoiQuestion(w_codeTorverenQuestion)
@@ -816,7 +819,7 @@ Public Class importFichierClient
                             maNouvelleReponse145.modifie = True
 
                             ' Question 145 gets its own preliminary check, which can switch the
-                            ' study to -1 for it and for the answers still to come in this call.
+                            ' study to -1 for it.
                             etudePreliminaire = Me.estPreliminaire("145")
                             If etudePreliminaire = -1 Then
                                 pCodeEtudeCourante = etudePreliminaire
@@ -1159,13 +1162,19 @@ Public Class importFichierClient
             ' succeeded.
             feuilleDestination = Nothing
 
-            classeurDestination.Close(MissingConst, MissingConst, MissingConst)
+            If Not classeurDestination Is Nothing Then
+                classeurDestination.Close(MissingConst, MissingConst, MissingConst)
+            End If
             classeurDestination = Nothing
 
-            classeurOriginal.Close(MissingConst, MissingConst, MissingConst)
+            If Not classeurOriginal Is Nothing Then
+                classeurOriginal.Close(MissingConst, MissingConst, MissingConst)
+            End If
             classeurOriginal = Nothing
 
-            nfXls.Quit()
+            If Not nfXls Is Nothing Then
+                nfXls.Quit()
+            End If
             nfXls = Nothing
 
 

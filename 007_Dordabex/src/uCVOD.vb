@@ -50,10 +50,10 @@ Public Class UcVOD
     End Sub
 
     Private Sub lblTitre_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblTitre.MouseUp, pbLecture.MouseUp
-        ' Label and icon clicks both land here. Any chooser already in the parent, matched by the
-        ' type name that ToString returns, is disposed so that a fresh one replaces it.
+        ' Label and icon clicks both land here. Any chooser already in the parent, matched by its
+        ' type, is disposed so that a fresh one replaces it.
         For Each cntl As Control In Me.Parent.Controls
-            If cntl.ToString = "Dordabex.UcChoixDebitVOD" Then
+            If TypeOf cntl Is ucChoixDebitVOD Then
                 cntl.Dispose()
             End If
         Next

@@ -373,6 +373,7 @@ Partial Public Class ucCalcul
 
         Catch ex As Exception
             LogException(ex, "CalculerRenteViagereConstitutionDuCapital")
+            Throw
         End Try
     End Sub
 

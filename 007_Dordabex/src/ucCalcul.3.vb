@@ -145,8 +145,9 @@ Partial Public Class ucCalcul
             monCalculateur.LancerTousLesCalculs()
         Catch ex As Exception
             ' Any exception stops all remaining steps, including the restoring of question 711,
-            ' and is logged under the method name. Nothing is reported to the caller.
+            ' and is logged under the method name, then passed on to the caller.
             LoggingManager.LogException(ex, "CalculerRenteViagereLx")
+            Throw
         End Try
     End Sub
 
@@ -433,6 +434,7 @@ Partial Public Class ucCalcul
                 aucuneDonnee = AjouterUnPoint(codeRubrique, UcGraph.CouverturesIdeales, aucuneDonnee)
 
                 If numeroEtape = 2 Then
+                    CodeRubrique4 = 0
                     If LstStrListeRub_AP_DeboAgeAPAietlogxSO.Count > ind Then
                         CodeRubrique4 = LstStrListeRub_AP_DeboAgeAPAietlogxSO.Item(ind)
                     End If
@@ -447,6 +449,7 @@ Partial Public Class ucCalcul
             aucuneDonnee = True
             ' The first series of the funeral chart gets six zeros. The other series are filled
             ' from the lists, with a leading zero, as in the incapacity chart.
+            FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.ListeDePoints.Clear()
             FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.ListeDePoints.AddRange(New List(Of Double)(New Double() {0, 0, 0, 0, 0, 0}))
             aucuneDonnee = RemplirListePoints(listeRubs_AP_FG_col2, FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.ListeDePoints2, aucuneDonnee, True)
             aucuneDonnee = RemplirListePoints(listeRubs_AP_FG_col3, FenetrePrincipale.ucSyntheseGraphAP1.UcGraphWPF_Histo_AP_FG.ListeDePoints3, aucuneDonnee, True)

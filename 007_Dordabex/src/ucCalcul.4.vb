@@ -322,7 +322,7 @@ Partial Public Class ucCalcul
                     ' Returning False here skips the timing label, the charts and DoEvents. The
                     ' label keeps its start text.
                     Return False
-                ElseIf brce_anticipe_avant_60.resultat IsNot Nothing AndAlso brce_anticipe_avant_60.resultat = "0" Then
+                ElseIf brce_anticipe_avant_60 IsNot Nothing AndAlso brce_anticipe_avant_60.resultat IsNot Nothing AndAlso brce_anticipe_avant_60.resultat = "0" Then
                     If brce_anticipe_avant_60.commentaire.StartsWith("$IMP_") Then
                         ZendaTro.Communs.MessageBoxONYX(brce_anticipe_avant_60.commentaire.Substring(5), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
@@ -347,7 +347,7 @@ Partial Public Class ucCalcul
                         ZendaTro.Communs.MessageBoxONYX(brce_anticipe_avant_60.commentaire, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                     Return False
-                ElseIf brce_anticipe_avant_60.resultat IsNot Nothing AndAlso brce_anticipe_avant_60.resultat = "0" Then
+                ElseIf brce_anticipe_avant_60 IsNot Nothing AndAlso brce_anticipe_avant_60.resultat IsNot Nothing AndAlso brce_anticipe_avant_60.resultat = "0" Then
                     If brce_anticipe_avant_60.commentaire.StartsWith("$IMP_") Then
                         ZendaTro.Communs.MessageBoxONYX(brce_anticipe_avant_60.commentaire.Substring(5), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else

@@ -319,11 +319,13 @@ Partial Public Class ucCalcul
                     If Not ZendaTro.Reponse.mettreAjour(Communs.monCalculateur.ReponsesAuxQuestions, Communs.EtudeCourante.Numero, Communs.ClientEnCours.Code) Then
                         Label1.Text = "Erreur lors de la mise à jours des réponses"
                         ZendaTro.Welvovo.Core.LoggingManager.LogException(Nothing, "Dordabex -> Calculs -> Mise à jour des résultats")
+                        RetablirBoutonCalcul()
                         Exit Sub
                     End If
                 Catch ex As Exception
                     Label1.Text = "Erreur lors de la mise à jours des réponses"
                     ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "Dordabex -> Calculs -> Mise à jour des résultats")
+                    RetablirBoutonCalcul()
                     Exit Sub
                 End Try
 
@@ -340,12 +342,14 @@ Partial Public Class ucCalcul
                             If Not ZendaTro.CarrieresPeriodes.mettreAJour(Communs.monCalculateur.htCarrieres, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero) Then
                                 Label1.Text = "Erreur lors de la mise à jours des carrières"
                                 ZendaTro.Welvovo.Core.LoggingManager.LogException(Nothing, "Dordabex -> Calculs -> Mise à jour des carrières")
+                                RetablirBoutonCalcul()
                                 Exit Sub
                             End If
                         End If
                     Catch ex As Exception
                         Label1.Text = "Erreur lors de la mise à jours des carrières"
                         ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "Dordabex -> Calculs -> Mise à jour des carrières")
+                        RetablirBoutonCalcul()
                         Exit Sub
                     End Try
                 End If
@@ -357,6 +361,7 @@ Partial Public Class ucCalcul
                 If Communs.monCalculateur.ReponsesAuxQuestions Is Nothing OrElse Communs.monCalculateur.ReponsesAuxQuestions.Count = 0 Then
                     Label1.Text = "Erreur dans les données"
                     ZendaTro.Welvovo.Core.LoggingManager.LogException(Nothing, "Dordabex -> Calculs -> Aucune réponses trouvées pour le calcul")
+                    RetablirBoutonCalcul()
                     Exit Sub
                 End If
 
@@ -393,10 +398,12 @@ Partial Public Class ucCalcul
                 End If
 
             Catch ex As Exception
-                ' Unlike the early exits above, an exception here is only logged, and execution
-                ' continues to start the calculation thread.
+                ' Like the early exits above, an exception here is logged and the run stops before
+                ' the calculation thread starts.
                 Label1.Text = "Erreur lors des calculs"
                 ZendaTro.Welvovo.Core.LoggingManager.LogException(ex, "Dordabex -> Calculs -> Préparation du calculateur")
+                RetablirBoutonCalcul()
+                Exit Sub
             End Try
 
             ' The lower buttons and, below, the menu panel are locked before the thread starts;
@@ -462,6 +469,13 @@ Partial Public Class ucCalcul
             Communs.monCalculateur.ReponsesAuxQuestions(964).Libelle = "Non"
             MsgBox("Aucun conjoint n'est associé à votre client. Le calcul ne pourra donc pas prendre en compte de conjoint.")
         End If
+    End Sub
+
+    Private Sub RetablirBoutonCalcul()
+        bLancerCalcul.Visible = True
+        pbarTorveren.Enabled = False
+        CycleBandeau.Enabled = False
+        Cursor = System.Windows.Forms.Cursors.Default
     End Sub
 
 

@@ -183,10 +183,11 @@ Partial Public Class ucCalcul
         FenetrePrincipale.UcSyntheseCS1.UcGraphCS1.StatutActuel = statutActuel
         FenetrePrincipale.UcSyntheseCS1.UcGraphCS2.StatutActuel = statutActuel
 
-        ' Only the list chosen by the suffix is cleared here, because AlimenterPointsCS appends
+        ' Only the lists chosen by the suffix are cleared here, because AlimenterPointsCS appends
         ' values rather than replacing them.
         If String.IsNullOrEmpty(suffixeEtape) Then
             FenetrePrincipale.UcSyntheseCS1.UcGraphCS1.ListeDePoints_RO1.Clear()
+            FenetrePrincipale.UcSyntheseCS1.UcGraphCS2.ListeDePoints_RO1.Clear()
         Else
             FenetrePrincipale.UcSyntheseCS1.UcGraphCS2.ListeDePoints_RO1_Phase2.Clear()
         End If

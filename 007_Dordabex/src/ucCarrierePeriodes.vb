@@ -79,6 +79,15 @@ Public Class ucCarrierePeriodes
     ''' </summary>
     Private _monEcran As Control
     ''' <summary>
+    ''' True once a future career without stored period has dropped the band kept below the rows
+    ''' for the add button.
+    ''' </summary>
+    Private _sansBandeBouton As Boolean
+    ''' <summary>
+    ''' Equivalent quarters this control last loaded or wrote into the scheme's equivalent answer.
+    ''' </summary>
+    Private _trimEquivalentsEnregistres As Integer
+    ''' <summary>
     ''' Help texts are copied into each row when it is created; rows already on screen keep the text
     ''' they were given.
     ''' </summary>
@@ -459,6 +468,7 @@ Public Class ucCarrierePeriodes
                 UnElement.TrimCotises = UneCarriere.TrimCotises
                 UnElement.TrimAssimiles = UneCarriere.TrimAssimiles
                 UnElement.TrimEquivalents = UneCarriere.TrimEquivalents
+                _trimEquivalentsEnregistres += UneCarriere.TrimEquivalents
                 ' The stored total is assigned as it is and is not recomputed here from the three
                 ' quarter counts.
                 UnElement.NbTrimestres = UneCarriere.NbTrimestres
@@ -497,6 +507,7 @@ Public Class ucCarrierePeriodes
             Me.btnAjouterPeriode.Visible = False
             ' Removes the 30 pixels the restack keeps below the rows for the add button, since the
             ' button is hidden.
+            _sansBandeBouton = True
             Me.Height = Me.Height - 30
 
         End If
@@ -638,10 +649,11 @@ Public Class ucCarrierePeriodes
                     UneCarriere.NumEtude = NumEtude
 
                     ' The key is client:::scheme:::start year:::study, e.g. a period starting in
-                    ' 2010 ends its key with :::2010: followed by the study number. Hashtable.Add
-                    ' throws on an existing key, so two rows with the same start year land in the
-                    ' Catch below, and every later step is skipped.
-                    maHashTable.Add(UneCarriere.ClientID & ":::" & UneCarriere.LeRegime.Code & ":::" & UneCarriere.DateDebut.Year & ":::" & UneCarriere.NumEtude, UneCarriere)
+                    ' 2010 ends its key with :::2010: followed by the study number. Two rows with
+                    ' the same start year give the same key, so only the first of them is kept.
+                    Dim cle As String = UneCarriere.ClientID & ":::" & UneCarriere.LeRegime.Code & ":::" & UneCarriere.DateDebut.Year & ":::" & UneCarriere.NumEtude
+                    If maHashTable.ContainsKey(cle) Then Continue For
+                    maHashTable.Add(cle, UneCarriere)
 
 
                     ' Example: acquired rows of 20 quarters with 4 equivalent and 8 quarters with
@@ -671,7 +683,7 @@ Public Class ucCarrierePeriodes
             If Not _leRegime.QuestionTrimAcquisSynthese Is Nothing AndAlso _typeCarriere = DorvoTor.etypeCarriere.Passée Then
 
                 ' The answer value is the acquired total computed above, for the current study.
-                MaReponse = New Reponse(_leRegime.QuestionTrimAcquisSynthese.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, ValeurTrimestresAcquis, "", Now, "", False, Nothing)
+                MaReponse = New Reponse(_leRegime.QuestionTrimAcquisSynthese.CodeQuestion, Communs.ClientEnCours.Code, NumEtude, ValeurTrimestresAcquis, "", Now, "", False, Nothing)
                 MaReponse.modifie = True
 
                 ' An existing answer is replaced only when ListeRelevesCarrieres returns a
@@ -680,7 +692,7 @@ Public Class ucCarrierePeriodes
                 If Not monCalculateur.ReponsesAuxQuestions.ContainsKey(_leRegime.QuestionTrimAcquisSynthese.CodeQuestion) Then
                     monCalculateur.ReponsesAuxQuestions.Add(_leRegime.QuestionTrimAcquisSynthese.CodeQuestion, MaReponse)
                 Else
-                    Dim ListersRegime As IDictionary(Of String, ReleveCarriere) = Global.ZendaTro.ReleveCarriere.ListeRelevesCarrieres(Dordabex.Communs.ClientEnCours.Code, LeRegime.Code, 2, EtudeCourante.Numero)
+                    Dim ListersRegime As IDictionary(Of String, ReleveCarriere) = Global.ZendaTro.ReleveCarriere.ListeRelevesCarrieres(Dordabex.Communs.ClientEnCours.Code, LeRegime.Code, 2, NumEtude)
 
                     If ListersRegime IsNot Nothing AndAlso ListersRegime.Count < 1 Then
                         monCalculateur.ReponsesAuxQuestions.Remove(_leRegime.QuestionTrimAcquisSynthese.CodeQuestion)
@@ -692,14 +704,14 @@ Public Class ucCarrierePeriodes
             ' Same rule for the future-quarters answer, using ValeurTrimestresAAcquerir.
             If Not _leRegime.QuestionTrimAAcquerirSynthese Is Nothing AndAlso _typeCarriere = DorvoTor.etypeCarriere.Future Then
 
-                MaReponse = New Reponse(_leRegime.QuestionTrimAAcquerirSynthese.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, ValeurTrimestresAAcquerir, "", Now, "", False, Nothing)
+                MaReponse = New Reponse(_leRegime.QuestionTrimAAcquerirSynthese.CodeQuestion, Communs.ClientEnCours.Code, NumEtude, ValeurTrimestresAAcquerir, "", Now, "", False, Nothing)
 
                 MaReponse.modifie = True
 
                 If Not monCalculateur.ReponsesAuxQuestions.ContainsKey(_leRegime.QuestionTrimAAcquerirSynthese.CodeQuestion) Then
                     monCalculateur.ReponsesAuxQuestions.Add(_leRegime.QuestionTrimAAcquerirSynthese.CodeQuestion, MaReponse)
                 Else
-                    Dim ListersRegime As IDictionary(Of String, ReleveCarriere) = Global.ZendaTro.ReleveCarriere.ListeRelevesCarrieres(Dordabex.Communs.ClientEnCours.Code, LeRegime.Code, 2, EtudeCourante.Numero)
+                    Dim ListersRegime As IDictionary(Of String, ReleveCarriere) = Global.ZendaTro.ReleveCarriere.ListeRelevesCarrieres(Dordabex.Communs.ClientEnCours.Code, LeRegime.Code, 2, NumEtude)
 
                     If ListersRegime IsNot Nothing AndAlso ListersRegime.Count < 1 Then
                         monCalculateur.ReponsesAuxQuestions.Remove(_leRegime.QuestionTrimAAcquerirSynthese.CodeQuestion)
@@ -712,24 +724,25 @@ Public Class ucCarrierePeriodes
             ' handles one career type.
             If Not _leRegime.QuestionTrimEquivalents Is Nothing Then
 
-                MaReponse = New Reponse(_leRegime.QuestionTrimEquivalents.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, ValeurTrimestresEquivalentsPasses + ValeurTrimestresEquivalentsFuturs, "", Now, "", False, Nothing)
+                MaReponse = New Reponse(_leRegime.QuestionTrimEquivalents.CodeQuestion, Communs.ClientEnCours.Code, NumEtude, ValeurTrimestresEquivalentsPasses + ValeurTrimestresEquivalentsFuturs, "", Now, "", False, Nothing)
                 MaReponse.modifie = True
 
                 If Not monCalculateur.ReponsesAuxQuestions.ContainsKey(_leRegime.QuestionTrimEquivalents.CodeQuestion) Then
                     monCalculateur.ReponsesAuxQuestions.Add(_leRegime.QuestionTrimEquivalents.CodeQuestion, MaReponse)
                 ElseIf IsNumeric(monCalculateur.ReponsesAuxQuestions(_leRegime.QuestionTrimEquivalents.CodeQuestion).Libelle) Then
                     Dim trimestresExistant As Integer = monCalculateur.ReponsesAuxQuestions(_leRegime.QuestionTrimEquivalents.CodeQuestion).Libelle
-                    MaReponse.Libelle = trimestresExistant + CInt(MaReponse.Libelle)
+                    MaReponse.Libelle = trimestresExistant - _trimEquivalentsEnregistres + CInt(MaReponse.Libelle)
                     monCalculateur.ReponsesAuxQuestions.Remove(_leRegime.QuestionTrimEquivalents.CodeQuestion)
                     monCalculateur.ReponsesAuxQuestions.Add(_leRegime.QuestionTrimEquivalents.CodeQuestion, MaReponse)
                 End If
+                _trimEquivalentsEnregistres = ValeurTrimestresEquivalentsPasses + ValeurTrimestresEquivalentsFuturs
             End If
 
             ' The SAM answer is written only for future careers, from the average income.
             If _typeCarriere = DorvoTor.etypeCarriere.Future AndAlso Not _leRegime.QuestionSAMSynthese Is Nothing Then
                 If Me.LeRegime.Code = "MSA" Then
                     ' For scheme MSA, answer 787 is also set to "0".
-                    Call ZendaTro.Dordabex.Fonctions.AffecterValeurAUneReponse(monCalculateur, 787, "0", False, Dordabex.Communs.ClientEnCours.Code, Dordabex.Communs.EtudeCourante.Numero, False)
+                    Call ZendaTro.Dordabex.Fonctions.AffecterValeurAUneReponse(monCalculateur, 787, "0", False, Dordabex.Communs.ClientEnCours.Code, NumEtude, False)
                 End If
                 ' si l'exception la=hors champ ne sert pas vu la reponse vous n'êtes pas dans le champ d'application
                 Dim idQuestionSAMRegime As Integer
@@ -751,7 +764,7 @@ Public Class ucCarrierePeriodes
 
                 ' The average is stored as text with two decimals, e.g. 35000 becomes 35000.00,
                 ' written with the current culture's decimal separator.
-                MaReponse = New Reponse(idQuestionSAMRegime.ToString, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, revenus.ToString("0.00"), "", Now, "", False, Nothing)
+                MaReponse = New Reponse(idQuestionSAMRegime.ToString, Communs.ClientEnCours.Code, NumEtude, revenus.ToString("0.00"), "", Now, "", False, Nothing)
 
                 MaReponse.modifie = True
 
@@ -811,7 +824,7 @@ Public Class ucCarrierePeriodes
                         ' sum even when that sum is 0.
                         monCalculateur.ReponsesAuxQuestions.Remove(MonGroupe.QuestionTrimAcquisSynthese.CodeQuestion)
                     End If
-                    MaReponse = New Reponse(MonGroupe.QuestionTrimAcquisSynthese.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, GroupeTrimAcquis, "", Now, "", False, Nothing)
+                    MaReponse = New Reponse(MonGroupe.QuestionTrimAcquisSynthese.CodeQuestion, Communs.ClientEnCours.Code, NumEtude, GroupeTrimAcquis, "", Now, "", False, Nothing)
                     MaReponse.modifie = True
                     monCalculateur.ReponsesAuxQuestions.Add(MonGroupe.QuestionTrimAcquisSynthese.CodeQuestion, MaReponse)
 
@@ -845,7 +858,7 @@ Public Class ucCarrierePeriodes
                     If monCalculateur.ReponsesAuxQuestions.ContainsKey(MonGroupe.QuestionTrimAAcquerirSynthese.CodeQuestion) Then
                         monCalculateur.ReponsesAuxQuestions.Remove(MonGroupe.QuestionTrimAAcquerirSynthese.CodeQuestion)
                     End If
-                    MaReponse = New Reponse(MonGroupe.QuestionTrimAAcquerirSynthese.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, GroupeTrimAAcquerir, "", Now, "", False, Nothing)
+                    MaReponse = New Reponse(MonGroupe.QuestionTrimAAcquerirSynthese.CodeQuestion, Communs.ClientEnCours.Code, NumEtude, GroupeTrimAAcquerir, "", Now, "", False, Nothing)
                     MaReponse.modifie = True
                     monCalculateur.ReponsesAuxQuestions.Add(MonGroupe.QuestionTrimAAcquerirSynthese.CodeQuestion, MaReponse)
 
@@ -885,7 +898,7 @@ Public Class ucCarrierePeriodes
                     If monCalculateur.ReponsesAuxQuestions.ContainsKey(MonGroupe.QuestionTrimEquivalents.CodeQuestion) Then
                         monCalculateur.ReponsesAuxQuestions.Remove(MonGroupe.QuestionTrimEquivalents.CodeQuestion)
                     End If
-                    MaReponse = New Reponse(MonGroupe.QuestionTrimEquivalents.CodeQuestion, Communs.ClientEnCours.Code, Communs.EtudeCourante.Numero, GroupeTrimEquivalents, "", Now, "", False, Nothing)
+                    MaReponse = New Reponse(MonGroupe.QuestionTrimEquivalents.CodeQuestion, Communs.ClientEnCours.Code, NumEtude, GroupeTrimEquivalents, "", Now, "", False, Nothing)
                     MaReponse.modifie = True
                     monCalculateur.ReponsesAuxQuestions.Add(MonGroupe.QuestionTrimEquivalents.CodeQuestion, MaReponse)
                 End If
@@ -897,14 +910,14 @@ Public Class ucCarrierePeriodes
                     'Seul les groupes génériques sont concerné
                     'Le groupe SSI est rempli avec le groupe RSI
                     If MonGroupe.Code = "Reg_PL" Then
-                        ZendaTro.Dordabex.Fonctions.AjouteEntierAUneReponse(Dordabex.Communs.monCalculateur, 1491, TrimestresAssimiles, False, Dordabex.Communs.ClientEnCours.Code, Dordabex.Communs.EtudeCourante.Numero, True) ' enregistrement trimestres équivalents retroactifs du RSI
+                        ZendaTro.Dordabex.Fonctions.AjouteEntierAUneReponse(Dordabex.Communs.monCalculateur, 1491, TrimestresAssimiles, False, Dordabex.Communs.ClientEnCours.Code, NumEtude, True) ' enregistrement trimestres équivalents retroactifs du RSI
 
                     ElseIf MonGroupe.Code = "Reg_Aligné" Then
-                        ZendaTro.Dordabex.Fonctions.AjouteEntierAUneReponse(Dordabex.Communs.monCalculateur, 1490, TrimestresAssimiles, False, Dordabex.Communs.ClientEnCours.Code, Dordabex.Communs.EtudeCourante.Numero, True) ' enregistrement trimestres équivalents retroactifs du ERAGT
+                        ZendaTro.Dordabex.Fonctions.AjouteEntierAUneReponse(Dordabex.Communs.monCalculateur, 1490, TrimestresAssimiles, False, Dordabex.Communs.ClientEnCours.Code, NumEtude, True) ' enregistrement trimestres équivalents retroactifs du ERAGT
 
                     ElseIf MonGroupe.Code = "Reg_MSA" Then
 
-                        ZendaTro.Dordabex.Fonctions.AjouteEntierAUneReponse(Dordabex.Communs.monCalculateur, 1492, TrimestresAssimiles, False, Dordabex.Communs.ClientEnCours.Code, Dordabex.Communs.EtudeCourante.Numero, True) ' enregistrement trimestres équivalents retroactifs du REC MSA victime du proportionnel
+                        ZendaTro.Dordabex.Fonctions.AjouteEntierAUneReponse(Dordabex.Communs.monCalculateur, 1492, TrimestresAssimiles, False, Dordabex.Communs.ClientEnCours.Code, NumEtude, True) ' enregistrement trimestres équivalents retroactifs du REC MSA victime du proportionnel
                     End If
 
                 End If
@@ -990,9 +1003,9 @@ Public Class ucCarrierePeriodes
         ' The height before resizing is kept so RedimmensionnerEcran can move the screen by the
         ' difference.
         Dim HauteurEnregistree As Integer = Me.Size.Height
-        ' 30 pixels below the rows leave room for the add button, e.g. three rows of 40 pixels
-        ' give a height of 150.
-        Me.Size = New Size(Me.Width, LocY + 30)
+        ' 30 pixels below the rows leave room for the add button, unless a future career without
+        ' stored period dropped that band, e.g. three rows of 40 pixels give a height of 150.
+        Me.Size = New Size(Me.Width, LocY + If(_sansBandeBouton, 0, 30))
 
         ' The panel sits at (1,1) and is 2 pixels smaller, leaving a 1-pixel margin on every side.
         pnlConteneur.Size = New Size(Me.Width - 2, Me.Height - 2)
@@ -1112,7 +1125,7 @@ Public Class ucCarrierePeriodes
             ' their rows but have every field emptied.
             If Me.TypeCarriere = ZendaTro.DorvoTor.etypeCarriere.Passée Then
 
-                For Each MonControl As Control In pnlConteneur.Controls
+                For Each MonControl As Control In New ArrayList(pnlConteneur.Controls)
                     ' Rows are recognised by their full type name, so other panel controls, such
                     ' as the add button, are skipped.
                     If MonControl.GetType.ToString = "Dordabex.ucCarrieresPeriodesElement" Then

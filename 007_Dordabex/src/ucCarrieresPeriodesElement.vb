@@ -830,12 +830,12 @@ Public Class ucCarrieresPeriodesElement
             ' The second and third rows follow the same hide-or-shift rule as the first, using the
             ' offset built up by the rows above.
             If String.IsNullOrEmpty(lblOption2.Text) Then
-                pnlOption2.Visible = False
+                lblOption2.Visible = False
                 pnlOption2.Visible = False
                 pbAideOption2.Visible = False
                 monOffset += 26
             Else
-                pnlOption2.Visible = True
+                lblOption2.Visible = True
                 pnlOption2.Visible = True
                 pbAideOption2.Visible = Not String.IsNullOrEmpty(_aideOption2)
                 lblOption2.Location = New System.Drawing.Point(lblOption2.Location.X, lblOption2.Location.Y - monOffset)
@@ -844,12 +844,12 @@ Public Class ucCarrieresPeriodesElement
             End If
 
             If String.IsNullOrEmpty(lblOption3.Text) Then
-                pnlOption3.Visible = False
+                lblOption3.Visible = False
                 pnlOption3.Visible = False
                 pbAideOption3.Visible = False
                 monOffset += 26
             Else
-                pnlOption3.Visible = True
+                lblOption3.Visible = True
                 pnlOption3.Visible = True
                 pbAideOption3.Visible = Not String.IsNullOrEmpty(_aideOption3)
                 lblOption3.Location = New System.Drawing.Point(lblOption3.Location.X, lblOption3.Location.Y - monOffset)
@@ -1023,7 +1023,7 @@ Public Class ucCarrieresPeriodesElement
             ' contributed becomes 20 - 6 - 4 = 10 and the total 6 + 10 = 16.
             If IsNumeric(tbDate1.Text) AndAlso IsNumeric(tbDate2.Text) AndAlso CInt(tbDate1.Text) > 1900 AndAlso CInt(tbDate2.Text) > 1900 Then
                 ' Assimilated quarters are capped at the whole span first, then equivalents at
-                ' what remains, so contributed can never go negative.
+                ' what remains, so contributed cannot go negative before the final-year deduction.
                 If TrimAssimiles > ((DateFin - DateDebut) + 1) * 4 Then
                     TrimAssimiles = ((DateFin - DateDebut) + 1) * 4
                 End If
@@ -1032,7 +1032,7 @@ Public Class ucCarrieresPeriodesElement
                 End If
                 ' DateFin here is the last accepted end year held in _dateFin, not the raw text of
                 ' the end box.
-                TrimCotises = (((DateFin - DateDebut) + 1) * 4) - TrimAssimiles - TrimEquivalents
+                TrimCotises = RecalculerTrimestresCotises(DateDebut, DateFin, TrimAssimiles + TrimEquivalents, _moisDepartRetraite, TypeCarriere)
                 NbTrimestres = TrimAssimiles + TrimCotises
                 _Conteneur.Modifié = True
             Else
@@ -1223,6 +1223,7 @@ Public Class ucCarrieresPeriodesElement
                 Else
                     monTrimestreCotise -= 1
                 End If
+                If monTrimestreCotise < 0 Then monTrimestreCotise = 0
             End If
         End If
         Return monTrimestreCotise
@@ -1336,7 +1337,7 @@ Public Class ucCarrieresPeriodesElement
         ' (Exploitant agricole)", the limit is cut by the retirement month of answer 987: after
         ' September 1, after June 2, after March 3, otherwise 4. Example: 2025 to 2030 with an
         ' August date gives 24 - 2 = 22.
-        If TypeCarriere = etypeCarriere.Future AndAlso monCalculateur.ReponsesAuxQuestions.ContainsKey(987) AndAlso monCalculateur.ReponsesAuxQuestions(146).Libelle <> "MSA (Exploitant agricole)" Then
+        If TypeCarriere = etypeCarriere.Future AndAlso monCalculateur.ReponsesAuxQuestions.ContainsKey(987) AndAlso monCalculateur.ReponsesAuxQuestions.ContainsKey(146) AndAlso monCalculateur.ReponsesAuxQuestions(146).Libelle <> "MSA (Exploitant agricole)" Then
             Dim maReponse As Reponse = monCalculateur.ReponsesAuxQuestions(987)
             If IsDate(maReponse.Libelle) Then
                 Dim maDateDepartRetraite As Date = CDate(maReponse.Libelle)
@@ -1503,6 +1504,7 @@ Public Class ucCarrieresPeriodesElement
         ' visible when the help text is set.
         Dim maFormAide As New frmAide() With {.aide = _aideTrimCotises, .titre = "Aide des trimestres cotisés"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
     ''' <summary>
@@ -1514,6 +1516,7 @@ Public Class ucCarrieresPeriodesElement
     Private Sub pbAideAssimiles_Click(sender As Object, e As EventArgs) Handles pbAideAssimiles.Click
         Dim maFormAide As New frmAide() With {.aide = _aideTrimAssimiles, .titre = "Aide des trimestres assimilés"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
     ''' <summary>
@@ -1525,6 +1528,7 @@ Public Class ucCarrieresPeriodesElement
     Private Sub pbAideEquivalents_Click(sender As Object, e As EventArgs) Handles pbAideEquivalents.Click
         Dim maFormAide As New frmAide() With {.aide = _aideTrimEquivalents, .titre = "Aide des trimestres équivalents"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
     ''' <summary>
@@ -1537,6 +1541,7 @@ Public Class ucCarrieresPeriodesElement
         ' The total-quarters help uses its own title but works like the other help icons.
         Dim maFormAide As New frmAide() With {.aide = _aideTrimTotaux, .titre = "Aide des trimestres validés"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
     ''' <summary>
@@ -1550,6 +1555,7 @@ Public Class ucCarrieresPeriodesElement
         ' careers with help text.
         Dim maFormAide As New frmAide() With {.aide = _aideRevenus, .titre = "Aide des revenus moyens"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
     ''' <summary>
@@ -1563,6 +1569,7 @@ Public Class ucCarrieresPeriodesElement
         ' one regime to another.
         Dim maFormAide As New frmAide() With {.aide = _aideOption1, .titre = "Aide"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
     ''' <summary>
@@ -1574,6 +1581,7 @@ Public Class ucCarrieresPeriodesElement
     Private Sub pbAideOption2_Click(sender As Object, e As EventArgs) Handles pbAideOption2.Click
         Dim maFormAide As New frmAide() With {.aide = _aideOption2, .titre = "Aide"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
     ''' <summary>
@@ -1585,6 +1593,7 @@ Public Class ucCarrieresPeriodesElement
     Private Sub pbAideOption3_Click(sender As Object, e As EventArgs) Handles pbAideOption3.Click
         Dim maFormAide As New frmAide() With {.aide = _aideOption3, .titre = "Aide"}
         maFormAide.ShowDialog()
+        maFormAide.Dispose()
     End Sub
 
 #End Region

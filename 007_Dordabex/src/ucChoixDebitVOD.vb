@@ -50,6 +50,7 @@ Public Class ucChoixDebitVOD
                 ' low quality handler.
                 Dim r As New frmAffichageVOD(_urlVideo + "&debit=haut")
                 r.ShowDialog()
+                r.Dispose()
             End If
             ' Runs after the modal window closes, or right after launching the local executable,
             ' so the choice panel does not stay open after a choice.
@@ -83,6 +84,7 @@ Public Class ucChoixDebitVOD
                 r.ShowDialog()
 
                 r.Focus()
+                r.Dispose()
             End If
             Me.Dispose()
 

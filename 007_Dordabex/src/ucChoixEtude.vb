@@ -54,6 +54,7 @@ Public Class ucChoixEtude
         ' be traced back to its object after sorting.
         Dim positionListenull As Integer = 0
         ' Clearing first means a repeated call replaces the tiles instead of adding a second set.
+        LibererTuiles()
         Me.Panel1.Controls.Clear()
         _listeEtude = New ArrayList()
         Try
@@ -320,6 +321,22 @@ Public Class ucChoixEtude
             ' The tag "listeEtude" identifies this method in the log.
             LogException(ex, "listeEtude")
         End Try
+    End Sub
+    Private Sub LibererTuiles()
+        Dim anciens As New ArrayList()
+        For Each ctrl As Control In Me.Panel1.Controls
+            If ctrl.Name.StartsWith("pnl_et") Then anciens.Add(ctrl)
+        Next
+        For Each ancien As Control In anciens
+            For Each enfant As Control In ancien.Controls
+                If TypeOf enfant Is PictureBox AndAlso CType(enfant, PictureBox).Image IsNot Nothing Then
+                    CType(enfant, PictureBox).Image.Dispose()
+                ElseIf TypeOf enfant Is Label Then
+                    enfant.Font.Dispose()
+                End If
+            Next
+            ancien.Dispose()
+        Next
     End Sub
     Private Sub etudeclick(sender As Object, e As EventArgs)
         Try

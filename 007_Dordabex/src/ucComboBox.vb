@@ -284,6 +284,7 @@ Public Class ucComboBox
             encoursdechargement = False
         Catch ex As Exception
             LoggingManager.LogException(ex, "ucComboBox.ChargementCombo")
+            encoursdechargement = False
         End Try
 
     End Sub
@@ -313,10 +314,11 @@ Public Class ucComboBox
     Private Sub pbAide_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbAide.Click
 
         If Not Me.saquestion Is Nothing Then
-            Dim fenetreAide As New frmAide
-            fenetreAide.aide = Me.saquestion.Aide
-            fenetreAide.titre = Me.saquestion.Libelle
-            fenetreAide.ShowDialog()
+            Using fenetreAide As New frmAide
+                fenetreAide.aide = Me.saquestion.Aide
+                fenetreAide.titre = Me.saquestion.Libelle
+                fenetreAide.ShowDialog()
+            End Using
         End If
 
     End Sub
@@ -472,8 +474,8 @@ Public Class ucComboBox
                             Me.ComboBox1.SelectedItem = _itemAncienneReponse
                         Else
                             'La réponse est modifiée:
-                            If _itemAncienneReponse <> Me.ComboBox1.SelectedItem.ToString Then
-                                _itemAncienneReponse = Me.ComboBox1.SelectedItem.ToString
+                            If _itemAncienneReponse <> Convert.ToString(Me.ComboBox1.SelectedItem) Then
+                                _itemAncienneReponse = Convert.ToString(Me.ComboBox1.SelectedItem)
                                 ' Storing the extracted label lets a later reload preselect this
                                 ' answer.
                                 Me._anciennereponse = ZendaTro.Communs.RenvoiLibelleCombo(Me._itemAncienneReponse)
@@ -499,6 +501,7 @@ Public Class ucComboBox
             _EnCoursDeSelectionHumaine = False
         Catch ex As Exception
             LoggingManager.LogException(ex, "ucComboBox.ChangementValeurSelectionnee")
+            _EnCoursDeSelectionHumaine = False
         End Try
 
     End Sub

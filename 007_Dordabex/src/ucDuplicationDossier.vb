@@ -218,7 +218,7 @@ Public Class ucDuplicationDossier
 
     ''' <summary>
     ''' Builds one Reponse per row, copying each rp_ column only when it is not DBNull, so absent
-    ''' values keep the Reponse defaults. On any error it logs and returns Nothing instead of a
+    ''' values keep the Reponse defaults. On any error it logs and rethrows instead of returning a
     ''' partial list.
     ''' </summary>
     Private Function ObtenirListeReponsesDepuisDataTable(ByVal dtReponses As DataTable) As List(Of Reponse)
@@ -269,7 +269,7 @@ Public Class ucDuplicationDossier
             Return listeReponses
         Catch ex As Exception
             Core.LoggingManager.LogException(ex, "ucDuplicationDossier.ObtenirListeEtudesDepuisDataTable", Nothing)
-            Return Nothing
+            Throw
         End Try
 
     End Function

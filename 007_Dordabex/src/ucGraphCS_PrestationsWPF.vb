@@ -505,10 +505,12 @@ Public Class ucGraphCS_PrestationsWPF
                 indiceLibellesSecondaires = 1
             End If
             ' Example: 4 displayed columns in phase 2 with 3 benefits need (4 + 1) * 3 = 15
-            ' labels. With fewer, LibellesAxeSecondaire keeps its previous value, which may be
-            ' Nothing, and the secondary axis gets no labels.
+            ' labels. With fewer, LibellesAxeSecondaire is set to Nothing and the secondary axis
+            ' gets no labels.
             If Not LibellesSecondaires Is Nothing AndAlso LibellesSecondaires.Count >= (_nbColonnesAffichees + indiceLibellesSecondaires) * Me.NbPrestationsAffichees Then
                 LibellesAxeSecondaire = LibellesSecondaires.GetRange(0, (_nbColonnesAffichees + indiceLibellesSecondaires) * Me.NbPrestationsAffichees)
+            Else
+                LibellesAxeSecondaire = Nothing
             End If
 
 
@@ -915,6 +917,7 @@ Public Class ucGraphCS_PrestationsWPF
             End If
 
             If PrestationsActuelles >= 0 Then
+                DirectCast(chartCtrl.Diagram, XYDiagram2D).AxisY.ConstantLinesInFront(0).Visible = True
                 ' When the current amount lies above the axis maximum, the line is pinned at the
                 ' top of the axis with its title below it so the title stays inside the plot.
                 ' Example: axis maximum 80, PrestationsActuelles 95000, coefficient 1000 gives 95

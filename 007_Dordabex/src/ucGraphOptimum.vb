@@ -213,6 +213,7 @@ Public Class ucGraphOptimum
         If Me._MinimumDividendes <> 0 OrElse Me._MaximumDividendes <> 0 Then
             CType(Me.chartCtrl.Diagram, XYDiagram).SecondaryAxesX(0).WholeRange.SetMinMaxValues(Me._MinimumDividendes, Me._MaximumDividendes)
             CType(Me.chartCtrl.Diagram, XYDiagram).SecondaryAxesX(0).VisualRange.SetMinMaxValues(Me._MinimumDividendes, Me._MaximumDividendes)
+            CType(Me.chartCtrl.Diagram, XYDiagram).SecondaryAxesX(0).Visible = True
         Else
             CType(Me.chartCtrl.Diagram, XYDiagram).SecondaryAxesX(0).Visible = False
         End If
@@ -395,7 +396,7 @@ Public Class ucGraphOptimum
 
                             ' Si le point est le point maximum (statut quo), et que le point
                             ' maximum et le point optimum sont les mêmes, on n'affiche pas deux points
-                            If kvp.Key <> "MAXIMUM" OrElse _pointOptimum.Argument <> e.SeriesPoint.Argument OrElse _
+                            If kvp.Key <> "MAXIMUM" OrElse _pointOptimum Is Nothing OrElse _pointOptimum.Argument <> e.SeriesPoint.Argument OrElse _
                                 _pointOptimum.Values(0) <> e.SeriesPoint.Values(0) Then
                                 ' Skipped only for a MAXIMUM point that equals the optimum. That
                                 ' point is then shown only by the optimum annotation, not by a

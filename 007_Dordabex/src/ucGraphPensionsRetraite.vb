@@ -12,8 +12,8 @@ Public Class ucGraphPensionsRetraite
     ''' </summary>
     Private _ageDepartTauxPlein As Dordabex.Communs.Communs.Age
     ''' <summary>
-    ''' Set to True when the first axis label contains "et ". Nothing in this class resets it to
-    ''' False, so once set it stays True for the life of the control.
+    ''' Set to True when the first axis label contains "et ", and back to False otherwise, each
+    ''' time InitialiserGraphique runs.
     ''' </summary>
     Private _labelsAgesEtendus As Boolean = False
     ''' <summary>
@@ -55,10 +55,8 @@ Public Class ucGraphPensionsRetraite
         ucGraphWPF_Histo_PR.UneCouleurParBarre = False
         ucGraphWPF_Histo_PR.XAxisLabels = New List(Of String)(Communs.RenvoyerLibellesAgesPensionsRetraite(_ageDepartTauxPlein, Communs.NbAnneesPensionsEtudeEnCours))
 
-        If Me.ucGraphWPF_Histo_PR.XAxisLabels.Count > 0 AndAlso _
-        Me.ucGraphWPF_Histo_PR.XAxisLabels(0).Contains("et ") Then
-            _labelsAgesEtendus = True
-        End If
+        _labelsAgesEtendus = Me.ucGraphWPF_Histo_PR.XAxisLabels.Count > 0 AndAlso _
+        Me.ucGraphWPF_Histo_PR.XAxisLabels(0).Contains("et ")
 
         ucGraphWPF_Histo_PR.YAxisLabel = "(€)"
         ucGraphWPF_Histo_PR.AbscisseEnZero = True
@@ -170,6 +168,7 @@ Public Class ucGraphPensionsRetraite
             Next
             For Each ctrl In listeControlesASupprimer
                 Me.Controls.Remove(ctrl)
+                ctrl.Dispose()
             Next
 
         Catch ex As Exception

@@ -292,6 +292,7 @@ Public Class ucGraphWPF_Histo
         Try
             ' Initialiser les listes
             list1 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)
+            list2 = Nothing
             If _listeDePoints2 IsNot Nothing AndAlso _listeDePoints2.Count > 0 Then
                 list2 = New List(Of DevExpress.Xpf.Charts.SeriesPoint)
                 serie2EstPleine = True
@@ -512,14 +513,15 @@ Public Class ucGraphWPF_Histo
 
     ''' <summary>
     ''' {S} passes through String.Format as literal text, so the chart later replaces it with the
-    ''' series name. Example: 2.5 at coefficient 1000 gives v = 2500 and the pattern "{S} : 2,500
-    ''' k€", using the culture's group separator.
+    ''' series name. Example: 2.5 at coefficient 1000 gives the pattern "{S} : 2.50 k€", using the
+    ''' culture's number format.
     ''' </summary>
     Protected Overridable Sub ChartToolTipController_ToolTipOpening(sender As Object, e As ChartToolTipEventArgs)
         Dim v As Double = e.SeriesPoint.Value * CoefficientEchelle
         Dim ut As String = "€"
-        If CoefficientEchelle = 1000 Then ut = "k€"
-        e.Pattern = String.Format("{0} : {1} {2}", "{S}", v.ToString("#,#"), ut)
+        Dim fmt As String = "#,#"
+        If CoefficientEchelle = 1000 Then ut = "k€" : v = e.SeriesPoint.Value : fmt = "n2"
+        e.Pattern = String.Format("{0} : {1} {2}", "{S}", v.ToString(fmt), ut)
     End Sub
 
     ''' <summary>

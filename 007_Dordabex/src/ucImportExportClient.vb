@@ -236,9 +236,13 @@ Public Class ucImportExportClient
 
             FillListesEtudes()
             lblCptEtudesAExporter.Text = "> Nb d'études : " & listeEtudesAExporter.Count
-            ' Unchecking raises CheckedChanged, which moves every study still in the export list
-            ' back to the available list, not only the one selected here.
-            If ckhExporterTout.Checked = True Then Me.ckhExporterTout.Checked = False
+            ' Unchecking would raise CheckedChanged and move every study still in the export list
+            ' back, so the handler is detached while the box is unchecked here.
+            If ckhExporterTout.Checked = True Then
+                RemoveHandler ckhExporterTout.CheckedChanged, AddressOf ckhExporterTout_CheckedChanged
+                Me.ckhExporterTout.Checked = False
+                AddHandler ckhExporterTout.CheckedChanged, AddressOf ckhExporterTout_CheckedChanged
+            End If
 
         End If
 
@@ -246,7 +250,7 @@ Public Class ucImportExportClient
 
     ''' <summary>
     ''' Moves all studies in one direction: checked moves everything to the export list, unchecked
-    ''' moves everything back. It also runs when the button handlers change Checked in code.
+    ''' moves everything back. It also runs when btVersExport_Click checks the box in code.
     ''' </summary>
     Private Sub ckhExporterTout_CheckedChanged(sender As Object, e As EventArgs) Handles ckhExporterTout.CheckedChanged
 
@@ -268,7 +272,7 @@ Public Class ucImportExportClient
     ''' career records per regime, career periods per regime and answers. Each kind is gathered into
     ''' one table by cloning the schema of the first query result and importing rows from every
     ''' query. That table goes to a worksheet when Excel is chosen or into ds_MAJ when XML is
-    ''' chosen. Exceptions are only logged; the user sees no message.
+    ''' chosen. Exceptions are logged and reported to the user with a generic message.
     ''' </summary>
     Private Sub btExport_Click(sender As Object, e As EventArgs) Handles btExport.Click
 
@@ -493,6 +497,7 @@ Public Class ucImportExportClient
 
         Catch ex As Exception
             LoggingManager.LogException(ex, "ucImportExport.btExport_Click", LoggingManager.eTypeLogApplication.Defaut)
+            MessageBox.Show("Une erreur s'est produite lors de l'export.", "Import/Export - Dordabex", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
 
         ' Restores the normal cursor after a completed export or a logged exception.
@@ -666,16 +671,23 @@ Public Class ucImportExportClient
                 ' iteration are attached to it.
                 Dim numEtude As Integer = -1
 
+                ' Child rows grouped by the study number read from the file.
+                Dim rapportsParEtude = ListeRapportsEtudeImport.ToLookup(Function(obj) obj.NumEtude)
+                Dim relevesParEtude = ListeCarriereRelevesImport.ToLookup(Function(obj) obj.NumEtude)
+                Dim periodesParEtude = ListeCarrierePeriodesImport.ToLookup(Function(obj) obj.NumEtude)
+                Dim reponsesParEtude = ListeReponsesImport.ToLookup(Function(obj) obj.NumeroEtude)
+
                 'on insère l'étude avec son client et récupère son numéro d'étude
                 For Each etudeImport As Etude In ListeEtudesImport
                     etudeImport.CodeClient = codeClient
+                    Dim numEtudeOrigine As Integer = etudeImport.Numero
                     etudeImport.Insert()
                     ' Numero is read back after Insert and becomes the study number for the child
                     ' rows inserted in this iteration.
                     numEtude = etudeImport.Numero
 
                     'Import des rapports étude liés
-                    For Each rapportImport As EtudeRapport In ListeRapportsEtudeImport
+                    For Each rapportImport As EtudeRapport In rapportsParEtude(numEtudeOrigine)
                         rapportImport.CodeClient = codeClient
                         rapportImport.NumEtude = numEtude
                         rapportImport.Insert()
@@ -683,14 +695,14 @@ Public Class ucImportExportClient
 
 
                     'Import des carrieres releves
-                    For Each releveImport As ReleveCarriere In ListeCarriereRelevesImport
+                    For Each releveImport As ReleveCarriere In relevesParEtude(numEtudeOrigine)
                         releveImport.CodeClient = codeClient
                         releveImport.NumEtude = numEtude
                         releveImport.InsertReleveCarriere(Nothing)
                     Next
 
                     'Import des carrieres periodes
-                    For Each carrierePeriodes As CarrieresPeriodes In ListeCarrierePeriodesImport
+                    For Each carrierePeriodes As CarrieresPeriodes In periodesParEtude(numEtudeOrigine)
                         carrierePeriodes.ClientID = codeClient
                         carrierePeriodes.NumEtude = numEtude
                         carrierePeriodes.InsertCarrieresPeriodes()
@@ -698,7 +710,7 @@ Public Class ucImportExportClient
 
 
                     'Import des réponses
-                    For Each reponseImport As Reponse In ListeReponsesImport
+                    For Each reponseImport As Reponse In reponsesParEtude(numEtudeOrigine)
                         reponseImport.CodeClient = codeClient
 
                         ' Answers read with study number -1 keep -1; all others are moved to the
@@ -710,6 +722,12 @@ Public Class ucImportExportClient
                         reponseImport.Insert()
                     Next
 
+                Next
+
+                'Import des réponses sans étude
+                For Each reponseImport As Reponse In reponsesParEtude(-1)
+                    reponseImport.CodeClient = codeClient
+                    reponseImport.Insert()
                 Next
             End If
 
@@ -988,10 +1006,11 @@ Public Class ucImportExportClient
 
             unClient.Sexe = CBool(dr("cl_sexe"))
 
-            If Not IsDBNull(dr("cl_conjoint")) Then
+            If Not IsDBNull(dr("cl_conjoint")) AndAlso CStr(dr("cl_conjoint")) <> String.Empty Then
                 ' The spouse is looked up by its code in the local database and the first result
-                ' is used, so the file must name a spouse client that already exists here.
-                unClient.Conjoint = CType(Client.ListeClient(CStr(dr("cl_conjoint")), Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)(0), Client)
+                ' is used; a spouse that does not exist here is left unset.
+                Dim conjoints As ArrayList = Client.ListeClient(CStr(dr("cl_conjoint")), Client.eChampsRecherche.Aucun, Nothing, Nothing, Nothing, Nothing, False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True)
+                If Not conjoints Is Nothing AndAlso conjoints.Count > 0 Then unClient.Conjoint = CType(conjoints(0), Client)
             End If
 
             ' cas particuliers de la création des indexes : À NE PAS SUPPRIMER SINON ERREUR ON INSERT
@@ -1107,6 +1126,7 @@ Public Class ucImportExportClient
                         ' column DBNull.
                         Dim firstCell As IXLCell = row.FirstCellUsed()
                         If Not firstCell Is Nothing Then
+                            nbCol = firstCell.Address.ColumnNumber - 1
                             For Each cell As IXLCell In row.Cells(firstCell.Address.ColumnNumber, row.LastCellUsed().Address.ColumnNumber)
                                 dtDonnees.Rows(dtDonnees.Rows.Count() - 1)(nbCol) = cell.Value.ToString()
                                 nbCol = nbCol + 1
@@ -1182,25 +1202,25 @@ Public Class ucImportExportClient
                     If extension = ".dbo" Then countFichier += 1
                 Next
 
-                ' With exactly five backups, copy 5 is deleted, then 4 becomes 5, 3 becomes 4, 2
-                ' becomes 3 and 1 becomes 2, counting down so that no move lands on a file not yet
-                ' shifted.
+                ' With exactly five backups, copy 1 (the oldest) is deleted, then 2 becomes 1, 3
+                ' becomes 2, 4 becomes 3 and 5 becomes 4, counting up so that no move lands on a
+                ' file not yet shifted.
                 If countFichier = 5 Then
-                    For i = 5 To 1 Step -1
-                        If i = 5 Then
+                    For i = 1 To 5
+                        If i = 1 Then
                             System.IO.File.Delete(DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & i.ToString & ".dbo")
                         Else
-                            System.IO.File.Move(DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & i.ToString & ".dbo", DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & (i + 1).ToString & ".dbo")
+                            System.IO.File.Move(DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & i.ToString & ".dbo", DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & (i - 1).ToString & ".dbo")
                         End If
                     Next
                 End If
 
                 ' Worked example: with 3 copies the new file is <base>4.dbo; after rotating 5
-                ' copies it is <base>1.dbo, so once five exist, number 1 holds the newest.
+                ' copies it is <base>5.dbo, so number 5 always holds the newest.
                 If countFichier < 5 Then
                     cheminBDFichierDestinationMaj = DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & (countFichier + 1).ToString & ".dbo"
                 Else
-                    cheminBDFichierDestinationMaj = DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & 1.ToString & ".dbo"
+                    cheminBDFichierDestinationMaj = DorvoTor.PathUserData + Path.GetFileNameWithoutExtension(cheminBDFichierDestinationMaj) & 5.ToString & ".dbo"
                 End If
 
                 ' Copie de sauvegarde de la base avant l'import

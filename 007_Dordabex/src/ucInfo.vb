@@ -80,7 +80,9 @@ Public Class ucInfo
         ' bottom-right corners stay rounded; the brush fades diagonally from light grey to white.
         Dim f As New Communs.RoundedCorner.RoundedRectangle(0, 0, MyBase.Width, MyBase.Height, Communs.RoundedCorner.h.All, rad)
         f.RoundedCorners = Communs.RoundedCorner.h.TopLeft Or Communs.RoundedCorner.h.BottomRight
-        e.Graphics.FillPath(New System.Drawing.Drawing2D.LinearGradientBrush(f.ToRectangle(), Color.LightGray, Color.White, Drawing2D.LinearGradientMode.ForwardDiagonal), f.ToGraphicsPath())
+        Using brush As New System.Drawing.Drawing2D.LinearGradientBrush(f.ToRectangle(), Color.LightGray, Color.White, Drawing2D.LinearGradientMode.ForwardDiagonal), path As System.Drawing.Drawing2D.GraphicsPath = f.ToGraphicsPath()
+            e.Graphics.FillPath(brush, path)
+        End Using
     End Sub
     Private Sub ucInfo_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
         If Type = eTypeInfo.LibelleBlanc Then

@@ -42,7 +42,7 @@ Partial Class ucMenu
         'lblQuitter
         '
         Me.lblQuitter.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.lblQuitter.BackColor = System.Drawing.Color.White
+        Me.lblQuitter.BackColor = System.Drawing.Color.Black
         Me.lblQuitter.Cursor = System.Windows.Forms.Cursors.Hand
         Me.lblQuitter.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblQuitter.ForeColor = System.Drawing.Color.White

@@ -191,7 +191,7 @@ Public Class ucOnglets
             Else
                 MonControleOnglets.Tabs(MonControleOnglets.Tabs.Count - 1).Appearance.ImageBackground = My.Resources.bt_inactif
                 MonControleOnglets.Tabs(MonControleOnglets.Tabs.Count - 1).Text = "  " & NomOnglet & "  "
-                MonControleOnglets.Tabs(MonControleOnglets.Tabs.Count - 1).SelectedAppearance.ForeColor = Color.FromArgb(135, 136, 138)
+                MonControleOnglets.Tabs(MonControleOnglets.Tabs.Count - 1).Appearance.ForeColor = Color.FromArgb(135, 136, 138)
             End If
 
             'couleurs des bordures onglets non sélectionnés
@@ -335,7 +335,7 @@ Public Class ucOnglets
     Private Sub MonControleOnglets_ActiveTabChanged(sender As Object, e As Global.Infragistics.Win.UltraWinTabControl.ActiveTabChangedEventArgs) Handles MonControleOnglets.ActiveTabChanged
 
         ' Saves the tab being left, so statement edits are stored before any other tab reads them.
-        If EstOngletReleveCarriere(e.PreviousActiveTab) Then
+        If e.PreviousActiveTab IsNot Nothing AndAlso EstOngletReleveCarriere(e.PreviousActiveTab) Then
             SauvegarderOngletCarriere(e.PreviousActiveTab)
         End If
     End Sub

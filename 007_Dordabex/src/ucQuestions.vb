@@ -7,6 +7,8 @@ Imports ZendaTro.Welvovo.Core
 ''' </summary>
 Public Class ucQuestions
 
+    Private m_ToolTipEditions As Windows.Forms.ToolTip
+
     ''' <summary>
     '''     Afficher ou masquer les boutons d'impression
     ''' </summary>
@@ -110,7 +112,9 @@ Public Class ucQuestions
         Dim p As New Windows.Forms.Panel
         Dim pb As New Windows.Forms.PictureBox
         Dim pb2 As New Windows.Forms.PictureBox
-        Dim obj As Windows.Forms.ToolTip = New Windows.Forms.ToolTip()
+        If m_ToolTipEditions IsNot Nothing Then m_ToolTipEditions.Dispose()
+        m_ToolTipEditions = New Windows.Forms.ToolTip()
+        Dim obj As Windows.Forms.ToolTip = m_ToolTipEditions
 
         Dim dictionnaireRessources As New System.ComponentModel.ComponentResourceManager(GetType(ucQuestions))
 
@@ -217,7 +221,12 @@ Public Class ucQuestions
         ' Clear removes every child, including the question controls. The rebuild then creates a
         ' fresh, hidden print panel and recalculation button, so callers must set the two
         ' properties again.
+        Dim anciens(Me.Controls.Count - 1) As Windows.Forms.Control
+        Me.Controls.CopyTo(anciens, 0)
         Me.Controls.Clear()
+        For Each ctrl As Windows.Forms.Control In anciens
+            ctrl.Dispose()
+        Next
         Me.ReinitialiseEcran()
     End Sub
 
@@ -333,5 +342,12 @@ Public Class ucQuestions
         ' Invalidate queues a repaint of the whole control on each wheel event, so the child
         ' controls are redrawn while scrolling.
         Me.Invalidate()
+    End Sub
+
+    Private Sub ucQuestions_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If m_ToolTipEditions IsNot Nothing Then
+            m_ToolTipEditions.Dispose()
+            m_ToolTipEditions = Nothing
+        End If
     End Sub
 End Class

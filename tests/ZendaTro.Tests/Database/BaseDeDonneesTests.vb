@@ -70,6 +70,8 @@ Namespace Database
             Assert.NotEqual(-1, lu.Update())
             Assert.Equal("Grenoble", CType(Client.ListeClient(nouveau.Code)(0), Client).Ville)
             Assert.Contains(Client.ListeClient(Nothing, Client.eChampsRecherche.Aucun, "Durand").Cast(Of Client)(), Function(c) c.Code = nouveau.Code)
+            ' Read back from its row, the client (saved without a spouse) still has none.
+            Assert.Null(Client.RetourneClient(Client.SelectClient(nouveau.Code).Tables("Clients").Rows(0)).Conjoint)
         End Sub
 
         ''' <summary>A client, a study and the four answers of the tool's screen.</summary>

@@ -382,6 +382,7 @@ Public Class Condition
         sqlQuery += "left join Scenarii on (ScenarioSousTranches.ss_codeScenario = Scenarii.sc_code AND Scenarii.sc_code <> 'Z999') )"
         sqlQuery += "left join ObjGraphiques on (ScenarioSousTranches.ss_codeScenario = ObjGraphiques.og_codeScenario ) )"
         sqlQuery += " WHERE ScenarioSousTranches.ss_codeScenario = ObjGraphiques.og_codeSousScenario AND ObjGraphiques.og_type = 'Scenario'"
+        sqlQuery += " AND ScenarioSousTranches.ss_codeScenario <> 'Z999'"
         sqlQuery += " AND ScenarioSousTranches.ss_codeSousTranche = " & codeSousTranche
         If actif Then
             sqlQuery += " AND Scenarii.sc_actif = " & Communs.RenvoiBoolean(True)

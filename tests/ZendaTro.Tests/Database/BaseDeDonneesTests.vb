@@ -51,6 +51,17 @@ Namespace Database
         End Sub
 
         <Fact>
+        Public Sub ObjetsSansClasse_NeRemplacentPasLObjetPrecedent()
+            ' A screen, a career statement whose text names no regime code, then an element with no type.
+            For Each objet As String() In {New String() {"1", "Écran", "Ecran"}, New String() {"2", "Régime général", "ReleveCarrieres"}, New String() {"3", "Note", ""}}
+                Assert.NotEqual(-1, New ObjetGraphique(CInt(objet(0)), "TESTOG", Nothing, objet(1), objet(2), Nothing, Nothing, False, Nothing, Nothing, Nothing, False, Nothing, Nothing).Insert())
+            Next
+
+            Dim objets As List(Of ObjetGraphique) = ObjetGraphique.ListeObjetGraphique(0, "TESTOG")
+            Assert.Equal({"1 Ecran", "3 "}, objets.Select(Function(o) o.Code & " " & o.Type).ToArray())
+        End Sub
+
+        <Fact>
         Public Sub Client_EstCreeModifieEtListe()
             Dim nouveau As New Client()
             nouveau.Nom = "Durand"

@@ -30,6 +30,8 @@ Namespace Bibliotheque
 
             Fonctions.AjouteEntierAUneReponse(calc, 42, 4, True, "C1", 1, False)
             Fonctions.AjouteEntierAUneReponse(calc, 43, 4, True, "C1", 1, False)
+            ' With creation asked for, an existing answer that is no number is still left as it is.
+            Fonctions.AjouteEntierAUneReponse(calc, 43, 4, True, "C1", 1, True)
             Fonctions.AjouteEntierAUneReponse(calc, 7, 4, True, "C1", 1, True)
             Fonctions.AjouteEntierAUneReponse(calc, 8, 4, True, "C1", 1, False)
 

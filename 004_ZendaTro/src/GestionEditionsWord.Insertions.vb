@@ -67,7 +67,7 @@ Partial Public Class GestionEditionsWord
 			_appWord.Selection.PasteAndFormat(Word.WdRecoveryType.wdPasteDefault)
 			If largeur > 0 OrElse hauteur > 0 Then
 				_objDoc.Range(debut, debut + 1).Select()
-				With _appWord.Selection.Sections(1).Range.InlineShapes(1)
+				With _objDoc.Range(debut, debut + 1).InlineShapes(1)
 					.LockAspectRatio = If(largeur > 0 AndAlso hauteur > 0, Core.MsoTriState.msoFalse, Core.MsoTriState.msoTrue)
 					If largeur > 0 Then .Width = largeur
 					If hauteur > 0 Then .Height = hauteur

@@ -91,6 +91,23 @@ Namespace Bibliotheque
         End Sub
 
         <Fact>
+        Public Sub DebugNumerique_LesEntreesSuivantesSontLues()
+            Using etat As New EtatPartage()
+                Dim ds As New XMLSchemaParametres
+                ds.ReadXml(EcrireParametres(etat.Dossier))
+                ds.Tables("ParametresBD").Rows(0)("Debug") = "1"
+                Dim fichier As String = Path.Combine(etat.Dossier, "Parametres2.xml")
+                ds.WriteXml(fichier)
+
+                Dim config As New FichierConfigWelvovo(fichier)
+
+                Assert.True(config.debug)
+                Assert.Equal("Poste 1", config.NomUtilisateur)
+                Assert.Equal(Path.Combine(etat.Dossier, "data") & Path.DirectorySeparatorChar, DorvoTor.PathApplicationData)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub TypeSortieInconnu_DonneLeFichier()
             Using etat As New EtatPartage()
                 Dim ds As New XMLSchemaParametres

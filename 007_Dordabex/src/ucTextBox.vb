@@ -559,6 +559,7 @@ Public Class ucTextBox
                 faide.aide = saquestion.Aide
                 faide.titre = saquestion.Libelle
                 faide.ShowDialog()
+                faide.Dispose()
             End If
 
         End Sub

@@ -217,6 +217,7 @@ Public Class ucTextBoxDate
             laide.aide = Me.saquestion.Aide
             laide.titre = Me.saquestion.Libelle
             laide.ShowDialog()
+            laide.Dispose()
         End If
 
     End Sub

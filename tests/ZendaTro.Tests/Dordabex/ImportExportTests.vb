@@ -7,8 +7,8 @@ Imports Programme = Dordabex
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The client import/export (J10): a client and its study exported to XML through the folder dialog,
-    ''' then read back through the file dialog and inserted as a second client with the study's answers.
+    ''' The client import/export (J10): a client and its studies exported to XML through the folder dialog,
+    ''' then read back through the file dialog and inserted as a second client, each study with its own answers.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class ImportExportTests
@@ -19,18 +19,20 @@ Namespace DordabexTests
             _dx = dx
         End Sub
 
-        <Fact>
-        Public Sub ExporterPuisImporter_EcritLeFichierEtReinsereLeClient()
+        <Theory>
+        <InlineData(1)>
+        <InlineData(2)>
+        Public Sub ExporterPuisImporter_EcritLeFichierEtReinsereLeClient(exportees As Integer)
             Dim client As New ZendaTro.Client()
             client.Nom = "Exporte"
-            client.Prenom = "Jean"
+            client.Prenom = "Jean" & exportees
             client.CodePostal = "75001"
             client.DateNaissance = New Date(1965, 4, 12)
             client.DateCreation = Now
             client.DateModification = Now
             Assert.True(client.Insert() >= 0)
-            ' Two studies, each with an answer of its own: the first listed is exported.
-            For Each libelle As String In {"Etude A", "Etude B"}
+            ' One study more than are exported, each with an answer of its own: the first listed are exported.
+            For Each libelle As String In {"Etude A", "Etude B", "Etude C"}.Take(exportees + 1)
                 Dim etude As New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", False, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, libelle)
                 Assert.Equal(1, etude.Insert())
                 Assert.True(New ZendaTro.Reponse("101", client.Code, etude.Numero, CStr(41000 + etude.Numero), "", Now, DordabexFixture.Login).Insert() >= 0)
@@ -41,7 +43,7 @@ Namespace DordabexTests
             Dim dossier As String = ServeurSql.NouveauDossier("export-")
             Dim dossierExport As String = Directory.CreateDirectory(Path.Combine(dossier, "export")).FullName
             Dim fichier As String = Nothing
-            Dim reponse As String = Nothing
+            Dim numeros As New List(Of Integer)
             Dim messages As New List(Of String)
             Using f As New Programme.frmImportExportClient()
                 Dim uc As Programme.ucImportExportClient = f.Controls.OfType(Of Programme.ucImportExportClient)().Single()
@@ -54,21 +56,23 @@ Namespace DordabexTests
                     Dim tours As Integer = 0
                     AddHandler veilleur.Tick, Sub() Repondre(dossierExport, fichier, messages, tours)
                     veilleur.Start()
-                    ' The study to export, chosen in the list and moved across. (Mono's ListBox cannot be rebound
-                    ' to a list emptied in place, which "export all" does: one study stays behind.)
+                    ' The studies to export, each chosen in the list and moved across. (Mono's ListBox cannot be
+                    ' rebound to a list emptied in place, which "export all" does: one study stays behind.)
                     Dim etudes As ListBox = CType(uc.Controls.Find("lbEtudes", True)(0), ListBox)
-                    etudes.SelectedIndex = 0
-                    Dim numero As Integer = CInt(CStr(etudes.Items(0)).Split("-"c)(0))
-                    reponse = CStr(41000 + numero)
-                    CType(uc.Controls.Find("btVersExport", True)(0), Button).PerformClick()
-                    Assert.Equal({numero}, uc.ListeEtudesAExporter.Select(Function(x) x.Numero).ToArray())
+                    For i As Integer = 1 To exportees
+                        etudes.SelectedIndex = 0
+                        numeros.Add(CInt(CStr(etudes.Items(0)).Split("-"c)(0)))
+                        CType(uc.Controls.Find("btVersExport", True)(0), Button).PerformClick()
+                    Next
+                    numeros.Sort()
+                    Assert.Equal(numeros, uc.ListeEtudesAExporter.Select(Function(x) x.Numero).OrderBy(Function(x) x))
                     CType(uc.Controls.Find("btExport", True)(0), Button).PerformClick()
 
                     fichier = Directory.GetFiles(dossierExport, "Export_de_Exporte_*.xml").Single()
                     Dim xml As New DataSet()
                     xml.ReadXml(fichier)
                     Assert.Equal(client.Code, CStr(xml.Tables("Clients").Rows(0)("cl_code")))
-                    Assert.Equal({reponse}, xml.Tables("Reponses").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("rp_reponse"))).ToArray())
+                    Assert.Equal(numeros.Select(Function(n) CStr(41000 + n)), xml.Tables("Reponses").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("rp_reponse"))).OrderBy(Function(x) x))
 
                     CType(uc.Controls.Find("btnRechercher", True)(0), Button).PerformClick()
                     CType(uc.Controls.Find("btImport", True)(0), Button).PerformClick()
@@ -78,11 +82,13 @@ Namespace DordabexTests
             End Using
             Directory.Delete(dossier, True)
 
-            Dim clients As List(Of ZendaTro.Client) = ZendaTro.Client.ListeClient(Nothing, ZendaTro.Client.eChampsRecherche.Aucun, "Exporte", "Jean", Nothing, "75001", False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True).Cast(Of ZendaTro.Client)().ToList()
+            Dim clients As List(Of ZendaTro.Client) = ZendaTro.Client.ListeClient(Nothing, ZendaTro.Client.eChampsRecherche.Aucun, "Exporte", "Jean" & exportees, Nothing, "75001", False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True).Cast(Of ZendaTro.Client)().ToList()
             Dim copie As ZendaTro.Client = clients.Single(Function(c) c.Code <> client.Code)
             Assert.Equal(client.DateNaissance, copie.DateNaissance)
+            ' The answer of each exported study, once, each on a copied study of its own.
             Dim reponses As DataSet = ZendaTro.Reponse.SelectReponse(Nothing, copie.Code, Nothing, Nothing, Nothing, False, Nothing, False, False)
-            Assert.Equal({"101:" & reponse}, reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))).ToArray())
+            Assert.Equal(numeros.Select(Function(n) "101:" & CStr(41000 + n)), reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))).OrderBy(Function(x) x))
+            Assert.Equal(exportees, reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("rp_numeroEtude"))).Distinct().Count())
         End Sub
 
         ''' <summary>

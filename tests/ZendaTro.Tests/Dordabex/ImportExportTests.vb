@@ -85,6 +85,7 @@ Namespace DordabexTests
             Dim clients As List(Of ZendaTro.Client) = ZendaTro.Client.ListeClient(Nothing, ZendaTro.Client.eChampsRecherche.Aucun, "Exporte", "Jean" & exportees, Nothing, "75001", False, Date.MinValue, Date.MinValue, Nothing, Nothing, Nothing, Date.MinValue, Date.MinValue, Nothing, True).Cast(Of ZendaTro.Client)().ToList()
             Dim copie As ZendaTro.Client = clients.Single(Function(c) c.Code <> client.Code)
             Assert.Equal(client.DateNaissance, copie.DateNaissance)
+            Assert.Null(copie.Conjoint)
             ' The answer of each exported study, once, each on a copied study of its own.
             Dim reponses As DataSet = ZendaTro.Reponse.SelectReponse(Nothing, copie.Code, Nothing, Nothing, Nothing, False, Nothing, False, False)
             Assert.Equal(numeros.Select(Function(n) "101:" & CStr(41000 + n)), reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))).OrderBy(Function(x) x))

@@ -82,6 +82,35 @@ Namespace DordabexTests
         End Sub
 
         <Fact>
+        Public Sub Recherche_LEtudeDUnAutreClientRefuseeLaisseLEtudeEnCours()
+            ' A study of one client is running; the search lists another client with its finished study.
+            Dim enCours As ZendaTro.Client = CarriereTests.NouveauClientEtEtude("EnCours")
+            Dim etudeEnCours As ZendaTro.Etude = Commun.EtudeCourante
+            Commun.EtudeDemarree = True
+            Dim autre As ZendaTro.Client = NouveauClient("AutreEtude")
+            Assert.Equal(1, New ZendaTro.Etude(autre.Code, 0, Now, "", DordabexFixture.Login, "", False, False, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, "").Insert())
+            Try
+                Using f As New Form(), recherche As New Programme.UCRecherche()
+                    f.Controls.Add(recherche)
+                    f.Show()
+                    CType(recherche.Controls.Find("txtNom", True)(0), Object).Text = "AutreEtude"
+                    recherche.charge(Nothing)
+                    Application.DoEvents()
+                    ' The user double-clicks the other client's study, then answers No when asked to interrupt the
+                    ' running study.
+                    Dim etudes As DataGridView = recherche.Controls.Find("gridClients", True)(0).Controls.OfType(Of SplitContainer)().Single().Panel2.Controls.OfType(Of DataGridView)().Single()
+                    Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
+                        GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(etudes, {New DataGridViewCellEventArgs(0, 0)})
+                    End Using
+                End Using
+                Assert.Same(enCours, Commun.ClientEnCours)
+                Assert.Same(etudeEnCours, Commun.EtudeCourante)
+            Finally
+                Commun.EtudeDemarree = False
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub EnregistrerReponses_LesReponsesDeLEcranArriventDansReponses()
             Dim client As ZendaTro.Client = CarriereTests.NouveauClientEtEtude("Saisie")
             Dim etude As ZendaTro.Etude = Commun.EtudeCourante

@@ -90,7 +90,7 @@ Namespace DordabexTests
                 Next
                 File.WriteAllBytes(pdf, document.Build())
 
-                NouveauClientEtEtude("Ris")
+                Dim client As ZendaTro.Client = NouveauClientEtEtude("Ris")
                 Using f As New Form(), ecran As New Programme.ucQuestions()
                     f.Controls.Add(ecran)
                     f.Show()
@@ -122,6 +122,13 @@ Namespace DordabexTests
                     ' The statement's total of quarters, shown and handed to the calculator in the scheme's donnee.
                     Assert.Equal("9", releve.Controls.Find("tbNbTrimestres", True)(0).Text)
                     Assert.Equal(9.0, CDbl(Commun.monCalculateur.HtDonnees(releve.Regime.DonneeNbTrimestres.codeDonnee).valeurNumerique))
+
+                    ' The user types the Arrco points of 2016 (not computed: its CalculAuto box is unticked); leaving the tab
+                    ' saves the statement, which rebuilds the study's career periods from it: 2016 is a period of its own.
+                    grille.Rows(2016 - releve.AnneeDebut).Cells("PointsArrcoTA").Value = 120
+                    releve.SauvegarderReleve()
+                    Dim periode As ZendaTro.CarrieresPeriodes = CType(Commun.monCalculateur.htCarrieres(client.Code & ":::RG:::2016:::" & Commun.EtudeCourante.Numero), ZendaTro.CarrieresPeriodes)
+                    Assert.Equal(120.0, periode.PointsArrcoTA)
                 End Using
             Finally
                 File.Delete(pdf)

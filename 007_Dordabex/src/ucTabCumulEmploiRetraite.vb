@@ -78,7 +78,7 @@ Public Class ucTabCumulEmploiRetraite
 
                     'Si rubrique affichage -> la tester
                     '--> Et si rubrique affichage on enregistre pas le regime mais il faut DEBARASSER DES QUESTIONS
-                    If TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur OrElse TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur Then
+                    If TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur OrElse TypeLogiciel = Communs.ETypeLogiciel.AffichageTableauDepuisGenerateur Then
                         'si affichage du generateur on ne garde que les cases
                         bAjout = True
                     Else
@@ -230,9 +230,9 @@ Public Class ucTabCumulEmploiRetraite
 
 
         Try
-            ' In screen-display mode from the generator, all schemes come from
+            ' In either display mode from the generator, all schemes come from
             ' Regimes.ListeRegimes; otherwise the calculator's list is used.
-            If TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur OrElse TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur Then
+            If TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur OrElse TypeLogiciel = Communs.ETypeLogiciel.AffichageTableauDepuisGenerateur Then
                 listeRegimes = ZendaTro.Regimes.ListeRegimes(Nothing, Nothing, Nothing, False)
             Else
                 listeRegimes = monCalculateur.ArrayListeRegimes
@@ -246,7 +246,7 @@ Public Class ucTabCumulEmploiRetraite
 
                     'Si rubrique affichage -> la tester
                     '--> Et si rubrique affichage on enregistre pas le regime mais il faut DEBARASSER DES QUESTIONS
-                    If TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur OrElse TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur Then
+                    If TypeLogiciel = Communs.ETypeLogiciel.AffichageEcranDepuisGenerateur OrElse TypeLogiciel = Communs.ETypeLogiciel.AffichageTableauDepuisGenerateur Then
                         'si affichage du generateur on ne garde que les cases
                         bAjout = True
                     Else
@@ -273,7 +273,7 @@ Public Class ucTabCumulEmploiRetraite
                             ' scheme's codes.
                             If (ctrl.GetType.FullName = "Dordabex.UcCaseACocher" AndAlso _
                                 Me._listeNumerosQuestions.Contains(CType(CType(ctrl, Dordabex.UcCaseACocher).saquestion, ZendaTro.ObjetGraphique).CodeQuestion)) _
-                            Or (ctrl.GetType.FullName = "Dordabex.ucLabel" AndAlso Me._listeNumerosQuestions.Contains(CType(ctrl, Dordabex.ucLabel).sonobjet.CodeQuestion)) Then
+                            Or (ctrl.GetType.FullName = "Dordabex.ucLabel" AndAlso CType(ctrl, Dordabex.ucLabel).sonobjet IsNot Nothing AndAlso Me._listeNumerosQuestions.Contains(CType(ctrl, Dordabex.ucLabel).sonobjet.CodeQuestion)) Then
                                 'on decale toutes celles situees sous les questions desactivees..
                                 If ctrl.Location.Y > (59 * cpt) + 60 + Me.Location.Y Then
                                     ' Scheme questions lying more than 60 + 59 * cpt pixels below
@@ -336,7 +336,7 @@ Public Class ucTabCumulEmploiRetraite
                 For Each ctrl As Control In monEcran.Controls
                     If Not ((ctrl.GetType.FullName = "Dordabex.UcCaseACocher" AndAlso _
                         Me._listeNumerosQuestions.Contains(CType(CType(ctrl, Dordabex.UcCaseACocher).saquestion, ZendaTro.ObjetGraphique).CodeQuestion)) _
-                        Or (ctrl.GetType.FullName = "Dordabex.ucLabel" AndAlso Me._listeNumerosQuestions.Contains(CType(ctrl, Dordabex.ucLabel).sonobjet.CodeQuestion))) _
+                        Or (ctrl.GetType.FullName = "Dordabex.ucLabel" AndAlso CType(ctrl, Dordabex.ucLabel).sonobjet IsNot Nothing AndAlso Me._listeNumerosQuestions.Contains(CType(ctrl, Dordabex.ucLabel).sonobjet.CodeQuestion))) _
                             AndAlso Not ctrl.Name = Me.Name Then
                         'on decale toutes celles situees sous le tableau..
                         If ctrl.Location.Y > Me.Location.Y Then

@@ -112,7 +112,7 @@ namespace Welvovo.Shared.Utils.RIS
         CARPIMKO = 17,
         CAVEC = 18,
         CARMF = 19,
-        CAVOM = 13,
+        CAVOM = 20,
         CNBF = 21,
         CPRN = 22,
         CAVP = 23,

@@ -1671,16 +1671,16 @@ namespace Welvovo.Shared.Utils.RIS
         }
 
         /// <summary>
-        /// Index of the first non-empty group; whitespace counts as non-empty, so a year column
-        /// made of spaces still selects its own alternative. Defaults to 1 when every group is
-        /// empty.
+        /// Index of the first group that took part in the match, even with an empty value, so a
+        /// year column made of spaces or of nothing still selects its own alternative. Defaults to
+        /// 1 when no group took part.
         /// </summary>
         private int DeterminerIndexTypeLigneDeCarriereCARSAT(Match ligneRdC)
         {
             int idxType = 1;
             for (int i = 1; i < ligneRdC.Groups.Count; i++)
             {
-                if (!string.IsNullOrEmpty(ligneRdC.Groups[i].Value))
+                if (ligneRdC.Groups[i].Success)
                 {
                     idxType = i;
                     break;

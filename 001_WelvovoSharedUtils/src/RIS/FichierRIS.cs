@@ -84,10 +84,19 @@ namespace Welvovo.Shared.Utils.RIS
             }
 
             PdfReader reader = new PdfReader(pdfFile);
-            PdfDocument doc = new PdfDocument(reader);
-            SimpleTextExtractionStrategy strategy = new SimpleTextExtractionStrategy();
-            // A new strategy is created here, so content holds the text of page 1 only.
-            string content = PdfTextExtractor.GetTextFromPage(doc.GetPage(1), strategy);
+            string content;
+            try
+            {
+                PdfDocument doc = new PdfDocument(reader);
+                SimpleTextExtractionStrategy strategy = new SimpleTextExtractionStrategy();
+                // A new strategy is created here, so content holds the text of page 1 only.
+                content = PdfTextExtractor.GetTextFromPage(doc.GetPage(1), strategy);
+            }
+            catch (Exception)
+            {
+                reader.Close();
+                throw;
+            }
             // If closing fails, the document is treated as unclassifiable: FormatValide is cleared
             // and Inconnu is returned before any marker test.
             try
@@ -102,12 +111,14 @@ namespace Welvovo.Shared.Utils.RIS
 
             if (content.Contains("DAICRIS"))
             {
-                // The position of DAICRISE01V is taken in the text with spaces, 11 is added to it,
-                // and four characters are cut at that position from a copy with spaces removed.
+                // The position of DAICRISE01V is taken in a copy with spaces removed, 11 is added
+                // to it, and four characters are cut at that position from the same copy.
                 // Those characters are parsed as an integer. A value of 238 or more selects
-                // Ris2023 and anything lower selects Ris2021. A slice that is not numeric makes
-                // int.Parse throw FormatException.
-                if(int.Parse(content.Replace(" ", "").Substring(content.IndexOf("DAICRISE01V") + 11, 4)) >= 238)
+                // Ris2023 and anything lower, or a missing marker, selects Ris2021. A slice that
+                // is not numeric makes int.Parse throw FormatException.
+                string contentSansEspaces = content.Replace(" ", "");
+                int indexVersion = contentSansEspaces.IndexOf("DAICRISE01V");
+                if(indexVersion > -1 && int.Parse(contentSansEspaces.Substring(indexVersion + 11, 4)) >= 238)
                 {
                     return ETypeFichierRis.Ris2023;
                 }
@@ -156,19 +167,27 @@ namespace Welvovo.Shared.Utils.RIS
             
             string content = string.Empty;
             PdfReader reader = new PdfReader(pdfFile);
-            PdfDocument doc = new PdfDocument(reader);
-            SimpleTextExtractionStrategy strategy = new SimpleTextExtractionStrategy();
-            int page = 1;
-            // The same SimpleTextExtractionStrategy is reused for every page, and it appends each
-            // page to its accumulated result. The loop stops one page short, and for a one-page
-            // document it never runs, leaving page at 1.
-            for (; page < doc.GetNumberOfPages(); page++)
+            try
             {
-                PdfTextExtractor.GetTextFromPage(doc.GetPage(page), strategy);
+                PdfDocument doc = new PdfDocument(reader);
+                SimpleTextExtractionStrategy strategy = new SimpleTextExtractionStrategy();
+                int page = 1;
+                // The same SimpleTextExtractionStrategy is reused for every page, and it appends each
+                // page to its accumulated result. The loop stops one page short, and for a one-page
+                // document it never runs, leaving page at 1.
+                for (; page < doc.GetNumberOfPages(); page++)
+                {
+                    PdfTextExtractor.GetTextFromPage(doc.GetPage(page), strategy);
+                }
+                // page now equals the page count, so this last call adds the final page and returns
+                // the text of every page read so far.
+                content = PdfTextExtractor.GetTextFromPage(doc.GetPage(page), strategy);
             }
-            // page now equals the page count, so this last call adds the final page and returns
-            // the text of every page read so far.
-            content = PdfTextExtractor.GetTextFromPage(doc.GetPage(page), strategy);
+            catch (Exception)
+            {
+                reader.Close();
+                throw;
+            }
 
             try
             {
@@ -236,7 +255,7 @@ namespace Welvovo.Shared.Utils.RIS
                 {
                     version2019 = false;
                     int indexTotalDesPoints = texteNettoyé.IndexOf("TOTAL DES POINTS", indexPremierParagraphePointsArrco, StringComparison.CurrentCulture);
-                    indexTotalDesPoints = texteNettoyé.IndexOf("*****", indexTotalDesPoints, StringComparison.CurrentCulture);
+                    indexTotalDesPoints = indexTotalDesPoints == -1 ? -1 : texteNettoyé.IndexOf("*****", indexTotalDesPoints, StringComparison.CurrentCulture);
                     if (indexTotalDesPoints != -1)
                     {
                         texteNettoyé = texteNettoyé.Substring(indexPremierParagraphePointsArrco, indexTotalDesPoints - indexPremierParagraphePointsArrco);
@@ -608,12 +627,12 @@ namespace Welvovo.Shared.Utils.RIS
                         // Non pertinent car on ne lit pas les points des régimes
                         patternLigneRdC.Append(@"|X297A00");
 
-                        // Results are copied with Dictionary.Add, which throws ArgumentException
-                        // when two schemes produce the same year and acronym. This can happen when
-                        // employer texts from two schemes are both reclassified to the same
-                        // acronym, such as CHOMAGE, for one year. Duplicates within a single
+                        // Results are merged with AjouterOuModifierAnneeDeCarrierePL_SSI_MSA, so
+                        // two schemes that produce the same year and acronym are combined. This can
+                        // happen when employer texts from two schemes are both reclassified to the
+                        // same acronym, such as CHOMAGE, for one year. Duplicates within a single
                         // scheme were already merged.
-                        ExtraireCarrierePL_SSI_MSA(ExtraireLignesReleveDeCarrierePL_SSI_MSA(texteNettoyé, identifiantDebutTexte, identifiantFinTexte, patternLigneRdC.ToString()), regEnum).ToList().ForEach(x => toutesCarrièrePL_SSI_MSA.Add(x.Key, x.Value));
+                        ExtraireCarrierePL_SSI_MSA(ExtraireLignesReleveDeCarrierePL_SSI_MSA(texteNettoyé, identifiantDebutTexte, identifiantFinTexte, patternLigneRdC.ToString()), regEnum).ToList().ForEach(x => this.AjouterOuModifierAnneeDeCarrierePL_SSI_MSA(x.Value, toutesCarrièrePL_SSI_MSA));
                     }
                 }
                 return toutesCarrièrePL_SSI_MSA;
@@ -1007,7 +1026,7 @@ namespace Welvovo.Shared.Utils.RIS
                 identifiantDebutCarrière = @"RETRAITE DE BASE DES SALARIÉS DU PRIVÉ";
             }
             // Uses the same culture-sensitive comparison as the other section lookups.
-            return texteNettoyé.IndexOf(identifiantDebutCarrière, StringComparison.CurrentCulture);
+            return identifiantDebutCarrière.Length == 0 ? -1 : texteNettoyé.IndexOf(identifiantDebutCarrière, StringComparison.CurrentCulture);
         }
         /// <summary>
         /// Cuts the base-career section and matches every row form inside it. The section ends at
@@ -1387,7 +1406,7 @@ namespace Welvovo.Shared.Utils.RIS
             {
                 pointsAgircArrco = ConversionHelper.ConvertStringToDouble(m.Groups[indexTypeLigne + 2].Value);
             }
-            if (!version2021 && pointsAgircArrco > 0)
+            if (!version2021 && indexTypeLigne < 55 && pointsAgircArrco > 0)
             {
                 carrière[tupleRecherché].PointsAgircArrco += pointsAgircArrco;
             }

@@ -35,11 +35,14 @@ namespace Welvovo.Windows8AppUtils
             string operatingSystemFriendlyName = string.Empty;
             // Only the first Caption returned is kept; if the query yields no instance, the result
             // stays the empty string and fails every later version test.
-            System.Management.ManagementObjectSearcher searcher = new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem");
-            foreach (System.Management.ManagementObject mo in searcher.Get())
+            using (System.Management.ManagementObjectSearcher searcher = new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem"))
+            using (System.Management.ManagementObjectCollection results = searcher.Get())
             {
-                operatingSystemFriendlyName = mo["Caption"].ToString();
-                break;
+                foreach (System.Management.ManagementObject mo in results)
+                {
+                    operatingSystemFriendlyName = mo["Caption"].ToString();
+                    break;
+                }
             }
             return operatingSystemFriendlyName;
         }
@@ -50,9 +53,9 @@ namespace Welvovo.Windows8AppUtils
         public static bool IsAppInstalled(string appName)
         {
             string osName = GetOSFriendlyName();
-            // A plain substring check on the caption, so any caption containing "10" or "8" takes
+            // A plain substring check on the caption, so any caption containing "11", "10" or "8" takes
             // this path; any other caption returns false without querying packages.
-            if (osName.Contains("10") || osName.Contains("8"))
+            if (osName.Contains("11") || osName.Contains("10") || osName.Contains("8"))
             {
                 PackageManager pkgManager = new PackageManager();
                 IEnumerable<Package> packagesForUser = pkgManager.FindPackagesForUser("");
@@ -130,7 +133,7 @@ namespace Welvovo.Windows8AppUtils
             string osName = GetOSFriendlyName();
             // The tests run in order and the first match wins; for example, "Microsoft Windows 10
             // Pro" yields a one-entry list holding the first address.
-            if (osName.Contains("10"))
+            if (osName.Contains("10") || osName.Contains("11"))
                 storeUrlGroup.Add(@"https://www.microsoft.com/store/apps/9nblggh5xbrt");
             else if (osName.Contains("8"))
                 storeUrlGroup.Add(@"http://apps.microsoft.com/windows/app/36007866-5a6c-4c00-9c8c-77314df83d66");

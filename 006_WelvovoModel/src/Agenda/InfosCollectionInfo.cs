@@ -74,7 +74,7 @@ namespace Welvovo.Model.Agenda
         public string BigTitre
         {
             get => this.Titre;
-            set => BigTitre = this.Titre;
+            set { }
         }
 
         [XmlIgnore]
@@ -99,7 +99,7 @@ namespace Welvovo.Model.Agenda
                 }
                 return monBuilder.ToString();
             }
-            set => SousTitre1 = value;
+            set { }
         }
 
         [XmlIgnore]
@@ -123,7 +123,7 @@ namespace Welvovo.Model.Agenda
                 }
                 return monBuilder.ToString();
             }
-            set => SousTitre2 = value;
+            set { }
         }
 
         /// <summary>
@@ -174,7 +174,7 @@ namespace Welvovo.Model.Agenda
                 }
                 return FontWelvovoIcon;
             }
-            set => FontWelvovoIcon = value;
+            set { }
         }
 
         [XmlIgnore]
@@ -196,7 +196,7 @@ namespace Welvovo.Model.Agenda
                     return true;
                 }
             }
-            set => EnableClickableEffect = value;
+            set { }
         }
     }
 }

@@ -102,7 +102,8 @@ namespace Welvovo.Model
                 .ToList();
             HasErrors = Errors.Any();
             // The property's internal and external messages are joined with newlines into one
-            // string, so the result always has exactly one element.
+            // string, so the result has one element, or none when the property has no errors.
+            if (!internalErrors[propertyName].Any() && !ExternalErrors[propertyName].Any()) return new List<string>();
             return new List<string>
             {
                 string.Join("\n",

@@ -47,11 +47,10 @@ namespace Welvovo.Model.Entity
         public long? IdRegime
         {
             get { return Regime?.Id; }
-            // A null or zero value is ignored, so the regime cannot be cleared here. Otherwise the
-            // Id is written onto the existing Regime, creating one if absent. Duplicated years
-            // share one Regime instance, so setting the Id changes it for each year holding that
-            // instance.
-            set { if (value != null && value != 0) { if (Regime == null) Regime = new Regime(); Regime.Id = (long)value; } }
+            // A null or zero value is ignored, so the regime cannot be cleared here. Otherwise a new
+            // Regime with that Id replaces the current one when absent or different, so years that
+            // shared the previous instance keep their own regime.
+            set { if (value != null && value != 0) { if (Regime == null || Regime.Id != value) Regime = new Regime { Id = (long)value }; } }
         }
 
         public double? RevenusAnnuel
@@ -108,9 +107,8 @@ namespace Welvovo.Model.Entity
                 if (value != pointsArrco)
                 {
                     pointsArrco = value;
-                    // The notification passes the field's spelling, pointsArrco, as the property
-                    // name, not the default caller name.
-                    NotifyPropertyChanged("pointsArrco");
+                    // The notification passes the property name, PointsArrco.
+                    NotifyPropertyChanged(nameof(PointsArrco));
                 }
             }
         }
@@ -218,7 +216,7 @@ namespace Welvovo.Model.Entity
             }
         }
         [NotMapped]
-        public double TotalPointsAgirc { get { return PointsAgircTB + PointsAgircTC; } set { this.PointsAgircTB = value; NotifyPropertyChanged(); } }
+        public double TotalPointsAgirc { get { return PointsAgircTB + PointsAgircTC; } set { this.PointsAgircTB = value - PointsAgircTC; NotifyPropertyChanged(); } }
 
         private bool est25MeilleureAnneeLura;
         [NotMapped]

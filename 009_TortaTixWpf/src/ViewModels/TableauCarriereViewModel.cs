@@ -2361,8 +2361,7 @@ namespace TortaTix.Wpf.ViewModels
 
                             anneeCarriere.PointsAgircTB = resultatCalcul.PointsAgircTB;
                             anneeCarriere.PointsAgircTC = resultatCalcul.PointsAgircTC;
-                            // TotalPointsAgirc takes only the TB points here.
-                            anneeCarriere.TotalPointsAgirc = anneeCarriere.PointsAgircTB;
+                            anneeCarriere.TotalPointsAgirc = anneeCarriere.PointsAgircTB + anneeCarriere.PointsAgircTC;
                             anneeCarriere.PointsAgircArrco = resultatCalcul.PointsArccoTA + resultatCalcul.PointsArccoT2 + anneeCarriere.TotalPointsAgirc;
                         }
                     }

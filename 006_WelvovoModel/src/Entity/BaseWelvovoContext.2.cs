@@ -221,7 +221,7 @@ namespace Welvovo.Model.Entity
 
                 entity.HasOne(d => d.IdParentNavigation)
                     .WithMany(p => p.CategorieQuestions)
-                    .HasForeignKey(d => d.Id)
+                    .HasForeignKey(d => d.IdParent)
                     .HasConstraintName("ForeignKey_ConditionValidationQuestion_Question");
             });
 

@@ -92,16 +92,16 @@ namespace Welvovo.Model.Entity
                     .HasConstraintName("ForeignKey_ItemsUser_ItemTreeViewGenerationDocument");
                 }
             });
-            // Question category with an Id generated on insert. The same Id property is given as
-            // the foreign key to the parent reached through IdParentNavigation, whose
-            // CategorieQuestions collection is the inverse.
+            // Question category with an Id generated on insert. IdParent is given as the foreign
+            // key to the parent reached through IdParentNavigation, whose CategorieQuestions
+            // collection is the inverse.
             modelBuilder.Entity<CategorieQuestion>(entity =>
             {
                 entity.Property(e => e.Id).ValueGeneratedOnAdd();
                 entity.HasOne(d => d.IdParentNavigation)
                     .WithMany(p => p.CategorieQuestions)
-                    .HasForeignKey(d => d.Id)
-                    .HasConstraintName("ForeignKey_ConditionValidationQuestion_Question");
+                    .HasForeignKey("IdParent")
+                    .HasConstraintName("ForeignKey_CategorieQuestion_CategorieQuestion");
             });
 
             // Validation condition attached to a question. CodeQuestion holds the question's Code,

@@ -43,7 +43,7 @@ namespace Welvovo.Model.Entity
 
         /// <summary>
         /// For callers that build options themselves; EF Core still calls OnConfiguring afterwards,
-        /// so UseSqlite is applied here too.
+        /// which keeps the provider already set in these options.
         /// </summary>
         public BaseWelvovoContext(DbContextOptions<BaseWelvovoContext> options)
             : base(options)
@@ -59,7 +59,10 @@ namespace Welvovo.Model.Entity
             //Pour affiche les colonnes modifié des tables
             optionsBuilder.EnableSensitiveDataLogging(true);
 
-            optionsBuilder.UseSqlite(ConnectionString);
+            if (!optionsBuilder.IsConfigured)
+            {
+                optionsBuilder.UseSqlite(ConnectionString);
+            }
 
             // Base call comes last, after the SQLite provider has been set on the builder.
             base.OnConfiguring(optionsBuilder);

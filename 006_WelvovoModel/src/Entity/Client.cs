@@ -201,7 +201,7 @@ namespace Welvovo.Model.Entity
             {
                 // When the passed client has an address but the old list is empty, the result is
                 // false.
-                if (adresseClientsOld.Any() == false)
+                if (adresseClientsOld != null && adresseClientsOld.Any() == false)
                     return false;
 
 

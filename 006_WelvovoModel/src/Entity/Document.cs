@@ -38,7 +38,7 @@ namespace Welvovo.Model.Entity
         public int? TypeDoc
         {
             get => (int?)TypesDeDocument;
-            set => TypesDeDocument = (ETypesDeDocument)value;
+            set => TypesDeDocument = value.HasValue ? (ETypesDeDocument)value.Value : default(ETypesDeDocument);
         }
 
         [NotMapped]

@@ -79,7 +79,7 @@ namespace Welvovo.Model.Entity
         /// <summary>
         /// Persisted form of MissionId. Both directions pass through short: the getter widens the
         /// enum value, and the setter narrows the long. Values outside the short range therefore
-        /// wrap, and assigning null throws InvalidOperationException from the nullable cast.
+        /// wrap, and assigning null sets MissionId to its default value.
         /// </summary>
         public long? Mission 
         {
@@ -89,7 +89,7 @@ namespace Welvovo.Model.Entity
             }
             set
             {
-                MissionId = (EMission) (short) value;
+                MissionId = value.HasValue ? (EMission) (short) value.Value : default(EMission);
             }
         }
         public int? IdUtilisateur { get; set; }

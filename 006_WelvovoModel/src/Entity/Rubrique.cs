@@ -38,14 +38,13 @@ namespace Welvovo.Model.Entity
         public ETypeResultat? TypeResultat { get; set; }
 
         /// <summary>
-        /// Converts through short in both directions, so TypeRubrique must be set before this is
-        /// read: a null enum makes .Value throw InvalidOperationException, and assigning null here
-        /// throws the same way.
+        /// Converts through short in both directions; a null TypeRubrique reads as null, and
+        /// assigning null here clears TypeRubrique.
         /// </summary>
         public int? Type
         {
-            get { return (int)(short)TypeRubrique.Value; }
-            set { TypeRubrique = (ETypeRubrique)(short)value.Value; }
+            get { return TypeRubrique.HasValue ? (int?)(int)(short)TypeRubrique.Value : null; }
+            set { TypeRubrique = value.HasValue ? (ETypeRubrique?)(ETypeRubrique)(short)value.Value : null; }
         }
 
         [JsonIgnore]

@@ -11,6 +11,7 @@ namespace Welvovo.Controls.Main
 {
     using System;
     using System.Collections;
+    using System.ComponentModel;
     using System.Windows;
     using System.Windows.Controls;
     using System.Windows.Input;
@@ -18,13 +19,13 @@ namespace Welvovo.Controls.Main
     /// <summary>
     /// Interaction logic for ListViewSynthese.xaml.
     /// </summary>
-    public partial class ListViewSynthese : UserControl
+    public partial class ListViewSynthese : UserControl, INotifyPropertyChanged
     {
         /// <summary>
         /// These constants are the names passed to DependencyProperty.Register below. Bindings and
         /// code can refer to a property by a constant instead of repeating the string literal.
         /// </summary>
-        public const string ActionVisibilityPropertyName = "ActionVisibility";
+        public const string ActionVisibilityPropertyName = "ActionsVisibility";
 
         public const string TitlePropertyName = "Title";
 
@@ -111,7 +112,7 @@ namespace Welvovo.Controls.Main
             "MontantVisibility",
             typeof(Visibility),
             typeof(ListViewSynthese),
-            new UIPropertyMetadata(Visibility.Visible));
+            new UIPropertyMetadata(Visibility.Visible, OnMontantVisibilityChanged));
 
         /// <summary>
         /// Uses plain PropertyMetadata rather than UIPropertyMetadata. The default is Visible.
@@ -165,6 +166,18 @@ namespace Welvovo.Controls.Main
             this.InitializeComponent();
         }
 
+        public event PropertyChangedEventHandler PropertyChanged;
+
+        private static void OnMontantVisibilityChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
+        {
+            var control = (ListViewSynthese)d;
+            var handler = control.PropertyChanged;
+            if (handler != null)
+            {
+                handler(control, new PropertyChangedEventArgs("AffichageBonusMalus"));
+            }
+        }
+
         /// <summary>
         /// The cast succeeds because registration constrains stored values to System.Drawing.Brush
         /// or null.
@@ -183,7 +196,7 @@ namespace Welvovo.Controls.Main
         }
 
         /// <summary>
-        /// Reads and writes the property registered under the name ActionVisibility.
+        /// Reads and writes the property registered under the name ActionsVisibility.
         /// </summary>
         public int ActionsVisibility
         {

@@ -762,7 +762,7 @@ namespace Welvovo.Controls.Main
             }
             finally
             {
-                Mouse.OverrideCursor = Cursors.Arrow;
+                Mouse.OverrideCursor = null;
             }
             // Turns hover highlighting back on. DataGrid_CurrentCellActivated turns it off while a
             // cell is active.

@@ -24,15 +24,6 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             var reponsesClient = GetReponsesClient(client);
             // On récupère les questions réponses correspondantes à la situation de la page setup
             LesReponses = reponsesClient.Union(etude.Reponses, comparer).ToList();
-
-            // Si enfant est handicapé, on regarde l'état de santé actuel
-            var hasEnfantHandicape = LesReponses.FirstOrDefault(r => r.CodeQuestion == 146L);
-            // Cast to object so the null test skips any == overload; value 3 on question 146 adds
-            // 1171 set to 1.
-            if ((object)hasEnfantHandicape != null && hasEnfantHandicape.Valeur == "3")
-            {
-                LesReponses.Add(new Reponse(1171, "1"));
-            }
             
             // On rajoute dans les reponses celles de l'hypothèse si elles existent
             if ((object)hypothese != null && hypothese.Reponses != null && hypothese.Reponses.Any())
@@ -41,6 +32,15 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                 // Hypothesis answers come first so they override; ReponseHypothese must derive
                 // from Reponse for this union to compile.
                 LesReponses = reponseHypothese.Union(LesReponses, comparer).ToList();
+            }
+
+            // Si enfant est handicapé, on regarde l'état de santé actuel
+            var hasEnfantHandicape = LesReponses.FirstOrDefault(r => r.CodeQuestion == 146L);
+            // Cast to object so the null test skips any == overload; value 3 on question 146 adds
+            // 1171 set to 1 unless question 1171 is already answered.
+            if ((object)hasEnfantHandicape != null && hasEnfantHandicape.Valeur == "3")
+            {
+                LesReponses = LesReponses.Union(new[] { new Reponse(1171, "1") }, comparer).ToList();
             }
         }
 

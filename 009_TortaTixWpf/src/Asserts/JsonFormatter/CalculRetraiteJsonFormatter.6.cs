@@ -63,7 +63,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             // HasFlag is true when every bit of the year's IdGroupeRegimes is also set in SA_MSA,
             // so a year whose group value is zero also matches. The earliest such year is picked
             // and may be null.
-            AnneeCarriere premiereAnneeCarriereMSA = hypothese.AnneeCarrieres.Where(ac => EGroupeRegimes.SA_MSA.HasFlag(ac.Regime.IdGroupeRegimes)).OrderBy(ac => ac.Annee).FirstOrDefault();
+            AnneeCarriere premiereAnneeCarriereMSA = hypothese.AnneeCarrieres.Where(ac => ac.Regime != null && EGroupeRegimes.SA_MSA.HasFlag(ac.Regime.IdGroupeRegimes)).OrderBy(ac => ac.Annee).FirstOrDefault();
 
             // The list is passed by ref, so the helper may add to it or even replace it. The year
             // and its regime may both be null when no matching year exists.
@@ -127,12 +127,12 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
 
             // Merchant membership pools two acronyms and two attachment ids into one flag, so a
             // MICROSSI year alone is enough to answer True.
-            bool hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime.Acronyme == "SSICO" || ac.Regime.Acronyme == "MICROSSI" || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MCC || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MICROSSI);
+            bool hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime?.Acronyme == "SSICO" || ac.Regime?.Acronyme == "MICROSSI" || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MCC || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MICROSSI);
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUS_RATTACHE_COMMERCANT, hasResult.ToString()));
 
             // Either CARCDSF variant, whether matched by acronym or by attachment id, sets this
             // single flag.
-            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime.Acronyme == "CARCDSF-CD" || ac.Regime.Acronyme == "CARCDSF-SF" || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.CARCDSF || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.CARCDSF_SF);
+            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime?.Acronyme == "CARCDSF-CD" || ac.Regime?.Acronyme == "CARCDSF-SF" || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.CARCDSF || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.CARCDSF_SF);
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUS_RATTACHE_INDEPENDANT_6, hasResult.ToString()));
 
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUSS_RATTACHE_INDEPENDANT_1, HasAtLeastOneAnneeCarriere(hypothese.AnneeCarrieres, "CARMF", (int)ERegimeEnfant.CARMF).ToString()));
@@ -144,23 +144,23 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUSS_RATTACHE_INDEPENDANT_9, HasAtLeastOneAnneeCarriere(hypothese.AnneeCarrieres, "CAVP", (int)ERegimeEnfant.CAVP).ToString()));
             // CIPAV and MICROCIPAV years share one flag, just as they share one income average
             // further down.
-            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime.Acronyme == "CIPAV" || ac.Regime.Acronyme == "MICROCIPAV" || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.CIPAV || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MICROCIPAV);
+            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime?.Acronyme == "CIPAV" || ac.Regime?.Acronyme == "MICROCIPAV" || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.CIPAV || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MICROCIPAV);
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUSS_RATTACHE_INDEPENDANT_3, hasResult.ToString()));
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUSS_RATTACHE_INDEPENDANT_CNBF, HasAtLeastOneAnneeCarriere(hypothese.AnneeCarrieres, "CNBF", (int)ERegimeEnfant.CNBF).ToString()));
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUSS_RATTACHE_INDEPENDANT_CPRN, HasAtLeastOneAnneeCarriere(hypothese.AnneeCarrieres, "CPRN", (int)ERegimeEnfant.CPRN).ToString()));
             // StartsWith matches any acronym that begins with MSA, such as an MSA-prefixed one,
             // but not SA_MSA, because that acronym begins with SA. Each of the seven MSA
             // attachment ids also counts.
-            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime.Acronyme.StartsWith("MSA") || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_AG || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_JR || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_EL || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_SYL || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_PRO || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_ME || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_CB);
+            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime?.Acronyme.StartsWith("MSA") == true || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_AG || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_JR || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_EL || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_SYL || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_PRO || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_ME || ac.IdRegimeRattachementAutreSituation == (long)ERegimeEnfant.MSA_CB);
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUSS_RATTACHE_INDEPENDANT_ENSEIGNANT, hasResult.ToString()));
             // The flag is True when either of the two helper checks finds a year.
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_A_QUELLE_CAISSE_DE_RETRAITE_DE_BASE_ETES_VOUSS_RATTACHE_INDEPENDANT_AUTRES, (HasAtLeastOneAnneeCarriere(hypothese.AnneeCarrieres, "Autres", (int)ERegimeEnfant.IEG) || HasAtLeastOneAnneeCarriere(hypothese.AnneeCarrieres, "ETRANGER", (int)ERegimeEnfant.ETRANGER_AUTRES)).ToString()));
             // The AVPF and MATERNITE flags look at all years, while the quarter totals for the
             // same acronyms, computed above, count only years up to the start year. A future-only
             // AVPF year therefore gives True here but 0 quarters.
-            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime.Acronyme == "AVPF");
+            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime?.Acronyme == "AVPF");
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_AF_AVPF, hasResult.ToString()));
-            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime.Acronyme == "MATERNITE");
+            hasResult = hypothese.AnneeCarrieres.Any(ac => ac.Regime?.Acronyme == "MATERNITE");
             reponses.Add(new ReponseHypothese((int)ValeurConstanteTheme.QUESTION_RG_MATERNITE, hasResult.ToString()));
 
             // This averages yearly income over the kept RG years; for example, 30000 and 40000
@@ -230,7 +230,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             {
                 // As with the merges above, the helper's answers come first and replace any
                 // existing answer the comparer treats as equal.
-                reponses = AddReponsesNbretrimestresLacunairesPourRachat(carrierePassee, hypothese.Reponses.ToList()).Union(reponses, comparer).ToList();
+                reponses = AddReponsesNbretrimestresLacunairesPourRachat(carrierePassee, hypothese.Reponses?.ToList() ?? new List<ReponseHypothese>()).Union(reponses, comparer).ToList();
             }
 
             // The list holds the last merged helper's answers first, followed by the surviving

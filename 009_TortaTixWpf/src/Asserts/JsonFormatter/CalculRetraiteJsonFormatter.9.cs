@@ -39,19 +39,21 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             {
                 var nbreTrimestresLacunaires = 4;
                 var b = false;
+                var bPL = false;
                 foreach (AnneeCarriere ac1 in annee)
                 {
-                    // Reset for each entry, so after the inner loop the value reflects only the
-                    // year's last entry. Example: entries of 1 and 2 quarters give 4 - 3 = 1, and
+                    // Reset for each entry until one matches, so after the inner loop the value
+                    // reflects the whole year. Example: entries of 1 and 2 quarters give 4 - 3 = 1, and
                     // a year totalling 5 quarters gives -1, since the value is not clamped.
-                    nbreTrimestresLacunaires = 4;
+                    if (!b && !bPL)
+                        nbreTrimestresLacunaires = 4;
 
-                    if (regimeFillon.Contains(ac1.Regime.Acronyme) || ac1.Regime.IdGroupeRegimes == EGroupeRegimes.RegimesGeneraux)
+                    if (ac1.Regime != null && (regimeFillon.Contains(ac1.Regime.Acronyme) || ac1.Regime.IdGroupeRegimes == EGroupeRegimes.RegimesGeneraux))
                     {
-                        nbreTrimestresLacunaires -= annee.Sum(x => x.Trimestres);
+                        nbreTrimestresLacunaires = 4 - annee.Sum(x => x.Trimestres);
                         // The flag limits the aligned total to one addition per year even when
-                        // several entries match. The liberal-profession total below has no such
-                        // guard and grows once per matching entry.
+                        // several entries match. A second flag does the same for the
+                        // liberal-profession total below.
                         if (!b)
                         {
                             nbreTrimLacunairesTotauxFillonAlignes += nbreTrimestresLacunaires;
@@ -59,13 +61,17 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                         }
                     }
 
-                    if (ac1.Regime.IdGroupeRegimes == EGroupeRegimes.RegimesDesSalaries && ac1.Regime.Acronyme != "CNBF")
+                    if (ac1.Regime != null && ac1.Regime.IdGroupeRegimes == EGroupeRegimes.RegimesDesSalaries && ac1.Regime.Acronyme != "CNBF")
                     {
-                        nbreTrimestresLacunaires -= annee.Sum(x => x.Trimestres);
-                        nbreTrimLacunairesTotauxFillonPL += nbreTrimestresLacunaires;
+                        nbreTrimestresLacunaires = 4 - annee.Sum(x => x.Trimestres);
+                        if (!bPL)
+                        {
+                            nbreTrimLacunairesTotauxFillonPL += nbreTrimestresLacunaires;
+                            bPL = true;
+                        }
                     }
                 }
-                // Added once per year, so if the last entry matched neither condition the full 4
+                // Added once per year, so if no entry matched either condition the full 4
                 // is added.
                 nbreTrimestresLacunairesFillonTotaux = nbreTrimestresLacunairesFillonTotaux + nbreTrimestresLacunaires;
             }
@@ -98,7 +104,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                     return false;
             }
             else
-                return false;
+                return ac.IdRegimeRattachementAutreSituation ==3L || ac.IdRegimeRattachementAutreSituation ==4L || ac.IdRegimeRattachementAutreSituation ==5L || ac.IdRegimeRattachementAutreSituation ==6L || ac.IdRegimeRattachementAutreSituation ==13L || ac.IdRegimeRattachementAutreSituation ==16L || ac.IdRegimeRattachementAutreSituation ==21L || ac.IdRegimeRattachementAutreSituation ==22L || ac.IdRegimeRattachementAutreSituation ==23L || ac.IdRegimeRattachementAutreSituation ==24L || ac.IdRegimeRattachementAutreSituation ==26L || ac.IdRegimeRattachementAutreSituation ==27L;
         }
 
         internal static bool EstRegimeAligne(AnneeCarriere ac)

@@ -115,10 +115,10 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             // bool.ToString renders the flag as "True" or "False".
             valReponse.Add(new ReponseHypothese(788, nbCarDiff.ToString()));
 
-            bool existeReponse = this.LesAnneesCarrieres.Any(ac => ac.Regime.Acronyme == "CARCDSF-CD");
+            bool existeReponse = this.LesAnneesCarrieres.Any(ac => ac.Regime?.Acronyme == "CARCDSF-CD");
             valReponse.Add(new ReponseHypothese(1068, existeReponse.ToString()));
 
-            existeReponse = this.LesAnneesCarrieres.Any(ac => ac.Regime.Acronyme == "CARCDSF-SF");
+            existeReponse = this.LesAnneesCarrieres.Any(ac => ac.Regime?.Acronyme == "CARCDSF-SF");
             valReponse.Add(new ReponseHypothese(1069, existeReponse.ToString()));
 
             // The totals are on the left of the Union, so they win over the three flags if the
@@ -208,7 +208,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                 // HasFlag keeps an entry only when every bit of its regime's quarter type is also
                 // set in TypeTRG; the two listed MSA acronyms are excluded, and the groups are
                 // sorted by year.
-                List<IGrouping<int, AnneeCarriere>> carriereParAnneeTRG = carriere.Where(obj => obj.Annee <= dateFinCarriere.Year && obj.Regime.Acronyme != "MSA_CES" && obj.Regime.Acronyme != "MSA_CC_S"
+                List<IGrouping<int, AnneeCarriere>> carriereParAnneeTRG = carriere.Where(obj => obj.Regime != null && obj.Annee <= dateFinCarriere.Year && obj.Regime.Acronyme != "MSA_CES" && obj.Regime.Acronyme != "MSA_CC_S"
                                                                             && ETypeTrimestres.TypeTRG.HasFlag(obj.Regime.TypeTrimestresDuRegime))
                                                                      .GroupBy(obj => obj.Annee).OrderBy(obj => obj.Key).ToList();
 
@@ -225,7 +225,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                     // isDepartAnticipe says, and selects the regime group or the listed attachment
                     // identifiers; ToList runs the filter inside the try so that any exception it
                     // raises is logged.
-                    regimeParAnneeTRGJusqueHypoRetLeg = carriere.Where(obj =>
+                    regimeParAnneeTRGJusqueHypoRetLeg = carriere.Where(obj => obj.Regime != null &&
                                             (obj.Regime.IdGroupeRegimes == EGroupeRegimes.GPMAR ||
                                             obj.IdRegimeRattachementAutreSituation == 18 ||
                                             obj.IdRegimeRattachementAutreSituation == 19 ||
@@ -238,6 +238,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                 {
                     Helpers.LogHelper.MessageError(e);
                     Helpers.LogHelper.MessageFatal(e);
+                    regimeParAnneeTRGJusqueHypoRetLeg = new List<IGrouping<int, AnneeCarriere>>();
                 }
                 ReponseHypothese reponseTrimestresTotauxGpmarTRG = new ReponseHypothese();
                 double TrimestresTotalCotiseGpmarTRG = 0;

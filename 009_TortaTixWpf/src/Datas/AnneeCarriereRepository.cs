@@ -122,9 +122,9 @@ namespace TortaTix.Wpf.Datas
                     .Include(ac => ac.IdRegimeRattachementAutreSituationNavigation)
                     .Where(obj => obj.IdEtude == etude.Id);
 
-                // Each row is removed and saved one at a time while the query is still being
-                // enumerated, so a failure partway through leaves the earlier deletions committed.
-                foreach (AnneeCarriere anneeCarriere in anneeCarrieresToDelete)
+                // Each row is removed and saved one at a time after the query has been read into a
+                // list, so a failure partway through leaves the earlier deletions committed.
+                foreach (AnneeCarriere anneeCarriere in anneeCarrieresToDelete.ToList())
                 {
                     this.Context.AnneeCarriere.Remove(anneeCarriere);
                     Context.SaveChanges();

@@ -89,7 +89,7 @@ namespace TortaTix.Wpf.Datas
         public Etude GetLastEtudeByIdClient(long idClient)
         {
             // Returns null when the client has no study. Only the answers are loaded with it.
-            return Context.Set<Etude>().Where(obj => obj.IdClient == idClient).Include(obj => obj.Reponses).LastOrDefault();
+            return Context.Set<Etude>().Where(obj => obj.IdClient == idClient).Include(obj => obj.Reponses).OrderByDescending(obj => obj.Id).FirstOrDefault();
         }
 
         /// <summary>

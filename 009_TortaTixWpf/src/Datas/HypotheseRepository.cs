@@ -77,9 +77,9 @@ namespace TortaTix.Wpf.Datas
         }
         public Hypothese GetLastHypotheseByIdClient(long idClient)
         {
-            // Returns the client's final scenario in query order with its answers, or null when
+            // Returns the client's final scenario in Id order with its answers, or null when
             // the client has none.
-            return Context.Set<Hypothese>().Where(obj => obj.IdClient == idClient).Include(obj => obj.Reponses).LastOrDefault();
+            return Context.Set<Hypothese>().Where(obj => obj.IdClient == idClient).OrderBy(obj => obj.Id).Include(obj => obj.Reponses).LastOrDefault();
         }
         public void SupprimerHypotheses(Etude etude)
         {

@@ -101,7 +101,7 @@ namespace TortaTix.Wpf.Datas
         /// </summary>
         public void AddRange(IEnumerable<T> entities)
         {
-            IQueryable<T> alreadyInLocalContext = Context.Set<T>().Intersect(entities);
+            IQueryable<T> alreadyInLocalContext = entities.Where(e => Context.Set<T>().Any(obj => obj == e)).ToList().AsQueryable();
             IEnumerable<T> notAlreadyInLocalContext = entities.Except(alreadyInLocalContext);
 
             Context.AddRange(notAlreadyInLocalContext);
@@ -116,7 +116,7 @@ namespace TortaTix.Wpf.Datas
         public void UpdateRange(IEnumerable<T> entities)
         {
             // Only items found in the set are marked Modified; the others are left untouched.
-            IQueryable<T> alreadyInLocalContext = Context.Set<T>().Intersect(entities);
+            IQueryable<T> alreadyInLocalContext = entities.Where(e => Context.Set<T>().Any(obj => obj == e)).ToList().AsQueryable();
             Context.UpdateRange(alreadyInLocalContext);
         }
 

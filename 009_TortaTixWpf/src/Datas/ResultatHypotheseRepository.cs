@@ -69,9 +69,9 @@ namespace TortaTix.Wpf.Datas
             }
             catch (Exception e)
             {
-                // Failures in the lookup, remove or save are logged and not rethrown, so the
-                // caller gets no exception.
+                // Failures in the lookup, remove or save are logged and rethrown to the caller.
                 LogHelper.MessageError(e);
+                throw;
             }
         }
 
@@ -82,9 +82,9 @@ namespace TortaTix.Wpf.Datas
                 var resultatHypotheses = GetResultatsHypotheses(etude);
                 foreach (var resultatHypothese in resultatHypotheses)
                 {
-                    // Each single delete catches and logs its own failures, so one failing row
-                    // does not stop the loop; only errors from the fetch reach the catch below and
-                    // are rethrown.
+                    // Each single delete logs and rethrows its own failures, so a failing row stops
+                    // the loop; errors from the fetch or a delete reach the catch below and are
+                    // rethrown.
                     SupprimerResultatHypothese(resultatHypothese);
                 }
             }

@@ -25,7 +25,7 @@ namespace TortaTix.Wpf.Datas
         {
             try
             {
-                var res = Context.Set<TableauRapport>().Where(tr => tr.IdEtude == idEtude && tr.TypeTableau == TypeTableau.PRETAXML)
+                var res = Context.Set<TableauRapport>().Where(tr => tr.IdEtude == idEtude && tr.TypeTableau == typeTableau)
                        ?.Include(obj => obj.ElementLignes).ThenInclude(obj => obj.ValeurLignes);
                 // Any sends one query to test for rows and First sends a second, both with the
                 // includes.

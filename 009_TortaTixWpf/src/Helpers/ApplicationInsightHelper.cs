@@ -55,18 +55,24 @@ namespace TortaTix.Wpf.Helpers
                 // Only the first WMI row is used, and a null value becomes "Inconnu". If the query
                 // throws, the error is logged and any field not yet set stays null, which then
                 // flows into the device context.
-                _manufacturer = new ManagementObjectSearcher("SELECT Manufacturer FROM Win32_ComputerSystem")
-                    .Get()
-                    .OfType<ManagementObject>()
-                    .Select(x => x.GetPropertyValue("Manufacturer"))
-                    .FirstOrDefault()?
-                    .ToString() ?? "Inconnu";
-                _model = new ManagementObjectSearcher("SELECT Model FROM Win32_ComputerSystem")
-                    .Get()
-                    .OfType<ManagementObject>()
-                    .Select(x => x.GetPropertyValue("Model"))
-                    .FirstOrDefault()?
-                    .ToString() ?? "Inconnu";
+                using (var searcher = new ManagementObjectSearcher("SELECT Manufacturer FROM Win32_ComputerSystem"))
+                using (var results = searcher.Get())
+                {
+                    _manufacturer = results
+                        .OfType<ManagementObject>()
+                        .Select(x => x.GetPropertyValue("Manufacturer"))
+                        .FirstOrDefault()?
+                        .ToString() ?? "Inconnu";
+                }
+                using (var searcher = new ManagementObjectSearcher("SELECT Model FROM Win32_ComputerSystem"))
+                using (var results = searcher.Get())
+                {
+                    _model = results
+                        .OfType<ManagementObject>()
+                        .Select(x => x.GetPropertyValue("Model"))
+                        .FirstOrDefault()?
+                        .ToString() ?? "Inconnu";
+                }
             }
             catch (Exception e)
             {
@@ -100,12 +106,15 @@ namespace TortaTix.Wpf.Helpers
             {
                 // Returns the first WMI Caption, falls back to Environment.OSVersion when that is
                 // null, and returns an empty string when the query throws.
-                return new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem")
-                    .Get()
-                    .OfType<ManagementObject>()
-                    .Select(x => x.GetPropertyValue("Caption"))
-                    .FirstOrDefault()?
-                    .ToString() ?? Environment.OSVersion.ToString();
+                using (var searcher = new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem"))
+                using (var results = searcher.Get())
+                {
+                    return results
+                        .OfType<ManagementObject>()
+                        .Select(x => x.GetPropertyValue("Caption"))
+                        .FirstOrDefault()?
+                        .ToString() ?? Environment.OSVersion.ToString();
+                }
             }
             catch (Exception e)
             {

@@ -56,7 +56,7 @@ namespace TortaTix.Wpf.Helpers
                 }
 
                 // A null or empty list means a study not yet saved. With more than two hypotheses
-                // no branch runs, nothing is saved or assigned, and saveOk keeps its initial true.
+                // no save routine runs, nothing is saved or assigned, and saveOk is set to false.
                 if (etude.Hypothese == null || !etude.Hypothese.Any() || etude.Hypothese.Count == 0)
                 {
                     saveOk = SauvegardeSiNouvelleEtude(etude, avecCalcul, resultatHypothese, dataService);
@@ -68,6 +68,10 @@ namespace TortaTix.Wpf.Helpers
                 else if (etude.Hypothese.Count == 2)
                 {
                     saveOk = SauvegarderSi2Hypotheses(etude, dataService, isPrevoyanceActuelleCalcul, avecCalcul, resultatHypothese);
+                }
+                else
+                {
+                    saveOk = false;
                 }
             }
             catch (Exception e)
@@ -103,7 +107,10 @@ namespace TortaTix.Wpf.Helpers
                 AffecterResultat(etude, avecCalcul, resultatHypothese);
                 saveOk = dataService.SauvegarderEtudeAuditPrevoyance(etude, true);
             }
-            etude.Hypothese.Add(saveHypothese);
+            if (!etude.Hypothese.Any(hyp => hyp.Id == saveHypothese.Id))
+            {
+                etude.Hypothese.Add(saveHypothese);
+            }
 
             return saveOk;
         }

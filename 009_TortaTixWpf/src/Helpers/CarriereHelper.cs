@@ -139,8 +139,8 @@ namespace TortaTix.Wpf.Helpers
                     break;
                 case ETypeCarriere.MIXTE:
                     // Because && binds tighter than ||, a row matches when it is a past year with
-                    // no hypothesis, or when its IdHypothese equals the given one, in any year.
-                    predicatAnneeCarriere = ac => ac.IdEtude == etude.Id && ac.IdClient == etude.IdClient && (ac.Annee >= 0 && ac.Annee < anneeEnCours && ac.IdHypothese == null || ac.IdHypothese == idHypothese.Value || ac.IdHypothese == idHypothese.Value && ac.Annee >= anneeEnCours);
+                    // no hypothesis, or when its IdHypothese equals the given one from anneeEnCours onward.
+                    predicatAnneeCarriere = ac => ac.IdEtude == etude.Id && ac.IdClient == etude.IdClient && (ac.Annee >= 0 && ac.Annee < anneeEnCours && ac.IdHypothese == null || ac.IdHypothese == idHypothese.Value && ac.Annee >= anneeEnCours);
                     break;
                 default:
                     break;

@@ -22,7 +22,7 @@ namespace TortaTix.Wpf.Helpers
         }
 
         /// <summary>
-        /// Drops one year when the current month is earlier than the birth month: born in month 9,
+        /// Drops one year when the current month and day fall before the birthday: born in month 9,
         /// now month 3 forty years later, gives 39.
         /// </summary>
         public static int GetAge(DateTime dateNaissance)
@@ -31,7 +31,8 @@ namespace TortaTix.Wpf.Helpers
 
             age = DateTime.Now.Year - dateNaissance.Year;
 
-            if ((DateTime.Now.Month - dateNaissance.Month) < 0)
+            if ((DateTime.Now.Month - dateNaissance.Month) < 0
+                || (DateTime.Now.Month == dateNaissance.Month && DateTime.Now.Day < dateNaissance.Day))
             {
                 age--;
             }

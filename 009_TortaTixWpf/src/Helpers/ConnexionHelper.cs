@@ -117,6 +117,10 @@ namespace TortaTix.Wpf.Helpers
                     if (httpWebRequest.Proxy?.Credentials == null)
                     {
                         httpWebRequest.Credentials = CredentialCache.DefaultNetworkCredentials;
+                        if (httpWebRequest.Proxy != null)
+                        {
+                            httpWebRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+                        }
 
                     }
                     else
@@ -125,9 +129,12 @@ namespace TortaTix.Wpf.Helpers
                     }
                 }
 
-                if ((httpWebRequest.GetResponse() as HttpWebResponse).StatusCode == HttpStatusCode.OK)
+                using (HttpWebResponse response = httpWebRequest.GetResponse() as HttpWebResponse)
                 {
-                    return true;
+                    if (response.StatusCode == HttpStatusCode.OK)
+                    {
+                        return true;
+                    }
                 }
                 return false;
             }

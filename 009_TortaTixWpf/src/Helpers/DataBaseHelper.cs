@@ -49,7 +49,7 @@ namespace TortaTix.Wpf.Helpers
                         {
                             transaction.Rollback();
                             LogHelper.MessageError(ex);
-                            return;
+                            throw;
                         }
                     }
 
@@ -70,7 +70,7 @@ namespace TortaTix.Wpf.Helpers
                         {
                             transaction.Rollback();
                             LogHelper.MessageError(ex);
-                            return;
+                            throw;
                         }
                     }
                 }
@@ -121,7 +121,7 @@ namespace TortaTix.Wpf.Helpers
                             {
                                 transaction.Rollback();
                                 LogHelper.MessageError(ex);
-                                return;
+                                throw;
                             }
                         }
                     }

@@ -11,7 +11,7 @@ namespace TortaTix.Wpf.Helpers
 
         private static string GetRandomSalt()
         {
-            return BCrypt.Net.BCrypt.GenerateSalt(6, 'a');
+            return BCrypt.Net.BCrypt.GenerateSalt();
         }
 
         public static string HashPassword(string password)

@@ -76,7 +76,7 @@ namespace TortaTix.Wpf.Helpers
                     StreamWriter writer = new StreamWriter(ms);
                     while ((textData = readerHtml.ReadLine()) != null)
                     {
-                        writer.Write(textData);
+                        writer.WriteLine(textData);
                     }
                     writer.Flush();
                     ms.Position = 0;

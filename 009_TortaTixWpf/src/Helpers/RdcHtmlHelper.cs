@@ -138,7 +138,7 @@ namespace TortaTix.Wpf.Helpers
             }
             // Standalone page: logo, title block, the shared paragraph, then an empty page-number
             // holder.
-            if (carriereModifieePourZoomRISStopRIS.Count > 28 && page == 2)
+            if (carriereModifieePourZoomRISStopRIS.Count >= 28 && page == 2)
             {
                 sbPoints.Append($"<div class=\"logo d-absolute logo_position\">{logo}</div>");
                 sbPoints.Append($"<p class=\"rappel-titre futura-light\">ZOOM CARRIÈRE</p>\n");
@@ -606,7 +606,7 @@ namespace TortaTix.Wpf.Helpers
             {
                 // Matched on the lower-cased Type.Name, for example "boolean", "int32", "int64" or
                 // "double".
-                switch (myType.Name.ToLower())
+                switch ((Nullable.GetUnderlyingType(myType) ?? myType).Name.ToLower())
                 {
                     case "bool":
                     case "bool?":
@@ -630,9 +630,9 @@ namespace TortaTix.Wpf.Helpers
                         break;
                     case "double?":
                     case "double":
-                        // The double goes through ConvertStringToInt first and is then printed
+                        // The double goes through ConvertStringToDouble first and is then printed
                         // with the "#0.00" pattern.
-                        int val2 = ConversionHelper.ConvertStringToInt(value.ToString());
+                        double val2 = ConversionHelper.ConvertStringToDouble(value.ToString());
                         valueStr = val2.ToString("#0.00");
                         break;
                     case "string":

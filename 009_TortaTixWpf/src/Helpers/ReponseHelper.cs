@@ -48,9 +48,9 @@ namespace TortaTix.Wpf.Helpers
 
                     case Question.ETypeReponse.Nombre:
                         // Integer answers still go through a decimal conversion, so the custom
-                        // format keeps up to two decimals and drops trailing zeros; the space in
-                        // the pattern is a literal character.
-                        return ConversionHelper.ConvertStringToDec(reponse.Valeur).ToString("# ##0.##");
+                        // format keeps up to two decimals and drops trailing zeros; every group of
+                        // thousands takes the culture's separator, as amounts do.
+                        return ConversionHelper.ConvertStringToDec(reponse.Valeur).ToString("#,##0.##");
 
                     case Question.ETypeReponse.Texte:
                         return GetReponsesTypeTexte(reponse);
@@ -61,7 +61,10 @@ namespace TortaTix.Wpf.Helpers
                         return NewMethod(reponse);
 
                     case Question.ETypeReponse.Jour:
-                        DateTime.TryParse(reponse.Valeur, out DateTime resultDate);
+                        if (!DateTime.TryParse(reponse.Valeur, out DateTime resultDate))
+                        {
+                            return "<span></span>";
+                        }
                         return resultDate.ToShortDateString();
 
                     case Question.ETypeReponse.Liste:

@@ -654,6 +654,10 @@ namespace TortaTix.Wpf.Helpers
         /// </summary>
         internal static int CalculerNbrDeTrimestresRachatFillonPossible(List<AnneeCarriere> anneesCarriere)
         {
+            if (!anneesCarriere.Any(ac => ac.Annee <= 2020))
+            {
+                return 0;
+            }
             return CalculerNbrDeTrimestresLacunairesCarriere(anneesCarriere, 2020) -
                    CalculerNbrDeTrimestresRachatMadelinPossible(anneesCarriere);
         }

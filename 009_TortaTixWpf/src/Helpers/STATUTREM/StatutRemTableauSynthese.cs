@@ -32,8 +32,8 @@ namespace TortaTix.Wpf.Helpers.STATUTREM
         /// </summary>
         public void OpenPopupTableau(TypeTableau typeTableau, Etude etude)
         {
-            // Created before the lookup, so it exists even when only the warning is shown.
-            TableauRevenuDisponibleWindow popupTableau = new TableauRevenuDisponibleWindow();
+            // Declared before the lookup; created only when a table is found.
+            TableauRevenuDisponibleWindow popupTableau = null;
             TableauRapport tableau = null;
 
             switch (typeTableau)
@@ -109,6 +109,7 @@ namespace TortaTix.Wpf.Helpers.STATUTREM
             // assigned first; ShowDialog blocks until the window is closed.
             if (tableau is not null)
             {
+                popupTableau = new TableauRevenuDisponibleWindow();
                 popupTableau.TableauRapport = tableau;
                 popupTableau.GenererTableau();
                 popupTableau.ShowDialog();
@@ -120,8 +121,8 @@ namespace TortaTix.Wpf.Helpers.STATUTREM
         /// <summary>
         /// Builds a new table from three study tables, each taken in Ordre order. The family table
         /// gets a sub-title inserted as its third line. The activity and current situation tables
-        /// each have their first two lines replaced by a sub-title. All three tables must exist and
-        /// hold enough lines for these inserts and removals.
+        /// each have their first two lines replaced by a sub-title. Returns null when any of the
+        /// three tables is missing; each must hold enough lines for these inserts and removals.
         /// </summary>
         private TableauRapport FusionTableauPrevoyance(Etude etude)
         {
@@ -129,7 +130,9 @@ namespace TortaTix.Wpf.Helpers.STATUTREM
             TableauRapport tableau = new TableauRapport();
 
             // ID 187 : PREVOYANCE - SYNTHESE_INDIVIDUELLE 3
-            var tableauPrevoyance = etude.TableauRapports.FirstOrDefault(p => p.TypeTableau == TypeTableau.SituationFamillePrevoyance).ElementLignes.OrderBy(p => p.Ordre).ToList();
+            var tableauPrevoyance = etude.TableauRapports.FirstOrDefault(p => p.TypeTableau == TypeTableau.SituationFamillePrevoyance)?.ElementLignes.OrderBy(p => p.Ordre).ToList();
+            if (tableauPrevoyance == null)
+                return null;
             ElementLigne ligne0 = new ElementLigne()
             {
                 LibelleLigne = "Indemnités journalières",
@@ -151,7 +154,9 @@ namespace TortaTix.Wpf.Helpers.STATUTREM
             // ID 223 : PREVOYANCE INVALIDITE REGIME 2
             // ID 283 : PREVOYANCE INVALIDITE REGIME 2 GIR
             // ID 393 : PREVOYANCE INVALIDITE REGIME 2 TS
-            var tableauInvalidite = etude.TableauRapports.FirstOrDefault(p => p.TypeTableau == TypeTableau.SituationActivitePrevoyance).ElementLignes.OrderBy(p => p.Ordre).ToList();
+            var tableauInvalidite = etude.TableauRapports.FirstOrDefault(p => p.TypeTableau == TypeTableau.SituationActivitePrevoyance)?.ElementLignes.OrderBy(p => p.Ordre).ToList();
+            if (tableauInvalidite == null)
+                return null;
             ElementLigne ligne1 = new ElementLigne()
             {
                 LibelleLigne = "Prestations invalidité",
@@ -173,7 +178,9 @@ namespace TortaTix.Wpf.Helpers.STATUTREM
             // ID 194 : PREVOYANCE - DECES TS
             // ID 199 : PREVOYANCE - DECES 2 TS
             // ID 205 : PREVOYANCE - DECES REGIME 2
-            var tableauDeces = etude.TableauRapports.FirstOrDefault(p => p.TypeTableau == TypeTableau.SituationActuelle).ElementLignes.OrderBy(p => p.Ordre).ToList();
+            var tableauDeces = etude.TableauRapports.FirstOrDefault(p => p.TypeTableau == TypeTableau.SituationActuelle)?.ElementLignes.OrderBy(p => p.Ordre).ToList();
+            if (tableauDeces == null)
+                return null;
             ElementLigne ligne2 = new ElementLigne()
             {
                 LibelleLigne = "Prestations en cas de décès",

@@ -27,7 +27,7 @@ namespace TortaTix.Wpf.Helpers
 
             // The description and the link are each skipped when null or empty.
             if (!String.IsNullOrEmpty(Info.Description))
-                bodyMail.AppendLine("%0D%0A%0D%0A" + Info.Description);
+                bodyMail.Append("%0D%0A%0D%0A" + Uri.EscapeDataString(Info.Description));
 
             if (!String.IsNullOrEmpty(Info.Link))
                 bodyMail.Append("%0D%0A%0D%0ALien associé : " + Info.Link);
@@ -37,7 +37,7 @@ namespace TortaTix.Wpf.Helpers
 
             StringBuilder retour = new StringBuilder();
             retour.Append("mailto:mondestinataire@adresse.example");
-            retour.Append("?subject=" + Info.Titre);
+            retour.Append("?subject=" + Uri.EscapeDataString(Info.Titre ?? String.Empty));
             retour.Append("&body=" + bodyMail.ToString());
 
             #endregion
@@ -58,12 +58,12 @@ namespace TortaTix.Wpf.Helpers
                 {
                     if (Info.DatesRdv.Length == 1)
                     {
-                        bodyMail.AppendLine("%0D%0A%0D%0ADate de rendez-vous : ");
+                        bodyMail.Append("%0D%0A%0D%0ADate de rendez-vous : ");
                         bodyMail.Append(Info.DatesRdv.First());
                     }
                     else
                     {
-                        bodyMail.AppendLine("%0D%0A%0D%0ADates de rendez-vous : ");
+                        bodyMail.Append("%0D%0A%0D%0ADates de rendez-vous : ");
                         foreach (var item in Info.DatesRdv)
                         {
                             bodyMail.Append(item + " . ");
@@ -86,12 +86,12 @@ namespace TortaTix.Wpf.Helpers
                 {
                     if (Info.Lieux.Length == 1)
                     {
-                        bodyMail.AppendLine("%0D%0A%0D%0ALieu de rendez-vous : ");
+                        bodyMail.Append("%0D%0A%0D%0ALieu de rendez-vous : ");
                         bodyMail.Append(Info.Lieux.First());
                     }
                     else
                     {
-                        bodyMail.AppendLine("%0D%0A%0D%0ALieux de rendez-vous : ");
+                        bodyMail.Append("%0D%0A%0D%0ALieux de rendez-vous : ");
                         foreach (var item in Info.Lieux)
                         {
                             bodyMail.Append(item + " . ");

@@ -728,7 +728,7 @@ namespace TortaTix.Wpf.Helpers
                     var acServ = carriereAutreMemeAnnee.FirstOrDefault(a => a != anneeCarriereATraiter && (a.Regime.Acronyme == "SERVICE" || a.IdRegime == 10));
                     if (acServ != null)
                     {
-                        acServ.Trimestres = Math.Max(acServ.Trimestres, trimAutres);
+                        acServ.Trimestres = Math.Min(acServ.Trimestres, trimAutres);
                         sommeTrimestres += acServ.Trimestres;
                         trimAutres = Math.Max(0, nbTrimMaxAnnee - sommeTrimestres);
                     }

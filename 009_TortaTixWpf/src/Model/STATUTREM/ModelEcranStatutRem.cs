@@ -77,7 +77,7 @@ namespace TortaTix.Wpf.Model.STATUTREM
                 _situationEnCours = value;
 
                 // Update bindings, no broadcast
-                RaisePropertyChanged("SituationEnCoursPropertyName");
+                RaisePropertyChanged(SituationEnCoursPropertyName);
             }
         }
 
@@ -205,7 +205,7 @@ namespace TortaTix.Wpf.Model.STATUTREM
             {
                 // With no equality guard, the same question reporting again still notifies.
                 _questionBase = value;
-                RaisePropertyChanged("QuestionBaseChangedPropertyName");
+                RaisePropertyChanged(QuestionBaseChangedPropertyName);
             }
         }
 

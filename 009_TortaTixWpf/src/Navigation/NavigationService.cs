@@ -711,7 +711,7 @@ namespace TortaTix.Wpf.Navigation
             // only after navigation succeeds, so a refused navigation leaves the history intact.
             var contentType = _stack.FirstOrDefault();
 
-            if (Navigate(contentType, param, false))
+            if (Navigate(contentType, param, false) && _stack.Count > 0)
             {
                 _stack.Pop();
                 RaisePropertyChanged("CanGoBack");
@@ -842,12 +842,12 @@ namespace TortaTix.Wpf.Navigation
         }
 
         /// <summary>
-        /// Empties the history without raising CanGoBack, so bindings keep the old value until the
-        /// next notification.
+        /// Empties the history and raises CanGoBack, so bindings see the empty history.
         /// </summary>
         public void ClearHistory()
         {
             _stack.Clear();
+            RaisePropertyChanged("CanGoBack");
         }
 
         /// <summary>

@@ -96,7 +96,7 @@ namespace TortaTix.Wpf.Services.Implementations
                     }
 
                     ObservableCollection<Hypothese> hypotheseListToPersist = null;
-                    if (avecHypotheses && etude.Reponses != null && etude.Reponses.Any())
+                    if (avecHypotheses && etude.Hypothese != null && etude.Hypothese.Any())
                     {
                         // This copy is only used to put the list back on the study after commit;
                         // the scenarios in it are not saved here.
@@ -348,7 +348,7 @@ namespace TortaTix.Wpf.Services.Implementations
                             etude.Reponses.Where(rep => rep.TypeReponse == ETypeReponse.Problematique));
                     // Line items are taken only from the first result, matching the single result
                     // that is saved below.
-                    if (hypothese.ResultatHypothese != null && hypothese.ResultatHypothese.Any())
+                    if (hypothese?.ResultatHypothese != null && hypothese.ResultatHypothese.Any())
                     {
                         resultaHypo = hypothese.ResultatHypothese.ToList();
                         if ((resultaHypo != null) && (resultaHypo.Any()))

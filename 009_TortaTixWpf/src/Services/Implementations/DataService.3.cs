@@ -317,11 +317,11 @@ namespace TortaTix.Wpf.Services.Implementations
                             unitOfWork.ElementLigne.DeleteRange(lignes);
                             unitOfWork.TableauRapport.DeleteRange(lstTableauRapports);
                             unitOfWork.Complete();
-
-                            // Cleared only when stored tables existed; either way, the copy in
-                            // tableaux is what gets saved below.
-                            etude.TableauRapports.Clear();
                         }
+
+                        // Cleared whether or not stored tables existed; the copy in
+                        // tableaux is what gets saved below.
+                        etude.TableauRapports.Clear();
                     }
 
                     #endregion Suppression des tableaux de l'etude

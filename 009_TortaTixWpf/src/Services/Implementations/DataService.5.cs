@@ -94,6 +94,8 @@ namespace TortaTix.Wpf.Services.Implementations
                     }
 
 
+                    await unitOfWork.CompleteAsync();
+
                     // Report tables are purged only when the study object has a loaded
                     // TableauRapports collection. Rows are read from the database by IdEtude
                     // rather than taken from that collection.

@@ -175,8 +175,8 @@ namespace TortaTix.Wpf.Services.Implementations
                     if (ListeClientsWithEtudes[idClient].Etude.SelectMany(et => et.Hypothese).Any(hyp => hyp.Id == hypothese.Id))
                     {
                         var Hypotheseafficher = ListeClientsWithEtudes[idClient].Etude.SelectMany(et => et.Hypothese).First(hyp => hyp.Id == hypothese.Id);
-                        var listtoremove = ListeClientsWithEtudes[idClient].Etude.SelectMany(et => et.Hypothese).ToList();
-                        listtoremove.Remove(Hypotheseafficher);
+                        var etudeCache = ListeClientsWithEtudes[idClient].Etude.First(et => et.Hypothese.Any(hyp => hyp.Id == hypothese.Id));
+                        etudeCache.Hypothese.Remove(Hypotheseafficher);
                     }
 
                     // Reached only after the commit and the cache lookup above, so true means both
@@ -360,7 +360,7 @@ namespace TortaTix.Wpf.Services.Implementations
             {
                 using (var unitOfWork = new UnitOfWork())
                 {
-                    unitOfWork.ResultatHypothese.basewelvovoContext.Database.RollbackTransaction();
+                    unitOfWork.ResultatHypothese.basewelvovoContext.Database.CurrentTransaction?.Rollback();
                 }
 
                 LogHelper.MessageWarning(string.Format("-- Rollback de la transaction --{0}{1}{0}{2}", Environment.NewLine, ex.Message, ex.StackTrace));

@@ -521,10 +521,9 @@ namespace TortaTix.Wpf.Services.Implementations
                 majInfo.Link = (string)infoElement.Element("lien");
             }
 
-            if (!string.IsNullOrEmpty((string)infoElement.Element("lblButton")))
+            if (!string.IsNullOrEmpty((string)infoElement.Element("titreLien")))
             {
-                // LinkTitle takes the titreLien text, but this happens only when lblButton has
-                // text.
+                // LinkTitle takes the titreLien text when that element has text.
                 majInfo.LinkTitle = (string)infoElement.Element("titreLien");
             }
         }
@@ -537,11 +536,20 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         public void UpdateResultatHypotheseRange(List<ResultatHypothese> listResultatHypothese, UnitOfWork unitOfWork = null)
         {
-            if (unitOfWork == null)
+            bool ownsUnitOfWork = unitOfWork == null;
+            if (ownsUnitOfWork)
                 unitOfWork = new UnitOfWork();
 
-            unitOfWork.ResultatHypothese.UpdateRange(listResultatHypothese);
-            unitOfWork.Complete();
+            try
+            {
+                unitOfWork.ResultatHypothese.UpdateRange(listResultatHypothese);
+                unitOfWork.Complete();
+            }
+            finally
+            {
+                if (ownsUnitOfWork)
+                    unitOfWork.Dispose();
+            }
         }
     }
 }

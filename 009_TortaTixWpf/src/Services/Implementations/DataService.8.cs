@@ -104,10 +104,10 @@ namespace TortaTix.Wpf.Services.Implementations
                                 break;
                         }
                     }
-                    listeAsupprimer.ForEach(rep => reponses.Remove(rep));
                     // All deletes go in one Complete call, after the whole collection has been
                     // walked.
                     db.Complete();
+                    listeAsupprimer.ForEach(rep => reponses.Remove(rep));
                 }
             }
             catch (Exception ex)
@@ -169,9 +169,12 @@ namespace TortaTix.Wpf.Services.Implementations
                         // On a concurrency conflict the user is reloaded from the store and the
                         // new path is applied again on top of the fresh values before the commit.
                         transaction.Rollback();
+                        transaction.Dispose();
                         db.User.Reload(user);
                         user.PathImageDeGarde = path;
                         db.User.Update(user);
+                        transaction = db.Client.basewelvovoContext.Database.BeginTransaction();
+                        db.Complete();
                         transaction.Commit();
                     }
                     catch (Exception ex)

@@ -168,13 +168,16 @@ namespace TortaTix.Wpf.Services.Implementations
                     {
                         if (et.AnneeCarrieres.Any())
                         {
-                            // Only the first group whose key matches the study is taken, so for
-                            // study 7 above only group {2,2019,7} is processed.
-                            var anneesCarriereDuGroup = listeAnneesCarrieresGroupees?.FirstOrDefault(obj => obj.Key.IdEtude == et.Id)?.ToList();
-
-                            if (anneesCarriereDuGroup != null && anneesCarriereDuGroup.Any())
+                            // Every group whose key matches the study is processed, so for
+                            // study 7 above both groups {2,2019,7} and {3,2020,7} keep one row.
+                            foreach (var groupe in listeAnneesCarrieresGroupees.Where(obj => obj.Key.IdEtude == et.Id))
                             {
-                                TraiterAnneesAConserver(unitOfWork, anneesCarriereDuGroup);
+                                var anneesCarriereDuGroup = groupe.ToList();
+
+                                if (anneesCarriereDuGroup != null && anneesCarriereDuGroup.Any())
+                                {
+                                    TraiterAnneesAConserver(unitOfWork, anneesCarriereDuGroup);
+                                }
                             }
                         }
                     }
@@ -371,18 +374,22 @@ namespace TortaTix.Wpf.Services.Implementations
             // GetProperty returns null when there is no public instance property with that name,
             // and SetValue then throws NullReferenceException.
             entity.GetType().GetProperty(nameProperty, BindingFlags.Public | BindingFlags.Instance).SetValue(entity, value);
-            BaseWelvovoContext context = new BaseWelvovoContext(App.DbPath, App.PWord);
-            // Update marks the entity as modified in this new context, so SaveChanges writes all
-            // of its columns.
-            context.Update(entity);
-            context.SaveChanges();
+            using (BaseWelvovoContext context = new BaseWelvovoContext(App.DbPath, App.PWord))
+            {
+                // Update marks the entity as modified in this new context, so SaveChanges writes all
+                // of its columns.
+                context.Update(entity);
+                context.SaveChanges();
+            }
         }
 
         #region moché
         public void SupprimerLogiciel(Logiciel logiciel)
         {
-            var unitOfWork = new UnitOfWork();
-            unitOfWork.Logiciel.Delete(logiciel);
+            using (var unitOfWork = new UnitOfWork())
+            {
+                unitOfWork.Logiciel.Delete(logiciel);
+            }
         }
 
         /// <summary>

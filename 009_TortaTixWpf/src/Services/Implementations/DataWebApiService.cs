@@ -83,12 +83,24 @@ namespace TortaTix.Wpf.Services.Implementations
             return res.Any() && res1.Any() && res2.Any() && b.Any();
         }
 
+        private async Task<bool> TryGetDonneesFromWebApi()
+        {
+            try
+            {
+                return await GetDonneesFromWebApi();
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
         private async Task GetAndAffectDonneesFromWebApi()
         {
-            bool result = await GetDonneesFromWebApi();
+            bool result = await TryGetDonneesFromWebApi();
             while (!result) // une boucle pour le dordabexnniste
             {
-                result = await GetDonneesFromWebApi();
+                result = await TryGetDonneesFromWebApi();
                 // The pause follows each retry, so it blocks the current thread before the loop
                 // condition is tested again.
                 System.Threading.Thread.Sleep(2000);
@@ -124,12 +136,19 @@ namespace TortaTix.Wpf.Services.Implementations
                 calcul.LesReponses = new List<Welvovo.Model.Entity.Reponse>() { };
                 calcul.LesRubriquesACalculer = new List<Asserts.JsonFormatter.RubriqueACalculer>() { new Asserts.JsonFormatter.RubriqueACalculer(543309) };
 
-                var lesRubrique = await _webDataService.ValidateRubriques(calcul);
-                if (lesRubrique != null && lesRubrique.Count > 0)
+                try
                 {
-                    // Only the first returned rubric's Valeur string is converted; any other
-                    // entries are ignored.
-                    this.AssietteMinimale = TortaTix.Wpf.Helpers.ConversionHelper.ConvertStringToDouble(lesRubrique.FirstOrDefault().Valeur);
+                    var lesRubrique = await _webDataService.ValidateRubriques(calcul);
+                    if (lesRubrique != null && lesRubrique.Count > 0)
+                    {
+                        // Only the first returned rubric's Valeur string is converted; any other
+                        // entries are ignored.
+                        this.AssietteMinimale = TortaTix.Wpf.Helpers.ConversionHelper.ConvertStringToDouble(lesRubrique.FirstOrDefault().Valeur);
+                    }
+                }
+                catch (Exception)
+                {
+                    await Task.Delay(2000);
                 }
             }
         }

@@ -10,6 +10,7 @@
  */
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
@@ -265,8 +266,8 @@ namespace TortaTix.Wpf.Services.Implementations
         }
 
         /// <summary>
-        /// Takes a file path and copies the file into a MemoryStream line by line. Write is used
-        /// rather than WriteLine, so the lines are joined without line breaks. The writer is left
+        /// Takes a file path and copies the file into a MemoryStream line by line. WriteLine is
+        /// used, so each line keeps its line break. The writer is left
         /// undisposed so the stream stays open, and Position is reset to 0 so the caller reads from
         /// the start. The caller owns the returned stream.
         /// </summary>
@@ -279,7 +280,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 string s;
                 while ((s = sr.ReadLine()) != null)
                 {
-                    writer.Write(s);
+                    writer.WriteLine(s);
                 }
                 writer.Flush();
                 stream.Position = 0;
@@ -323,19 +324,19 @@ namespace TortaTix.Wpf.Services.Implementations
         }
 
         /// <summary>
-        /// Unlike the PDF saver, it removes the old record before writing the file and has no try
-        /// block. A save error reaches the caller after the old record is already gone, and a
-        /// normal return is always true.
+        /// Like the PDF saver, it writes the file before removing the old record, but it has no try
+        /// block. A save error reaches the caller with the old record kept, and a normal return
+        /// is always true.
         /// </summary>
         public bool SauvegarderDocumentHtml(HtmlDocument documentHtml, Document documentBase)
         {
+            documentHtml.Save(documentBase.NomDocument);
+
             Document documentATrou = _dataService.GetAllDocuments().FirstOrDefault(doc => doc.NomDocument == documentBase.NomDocument);
             if (documentATrou != null)
             {
                 _dataService.SupprimerDocument(documentATrou);
             }
-
-            documentHtml.Save(documentBase.NomDocument);
 
             _dataService.SauvegarderDocument(documentBase);
 
@@ -667,11 +668,11 @@ namespace TortaTix.Wpf.Services.Implementations
 
             if (signets != null)
             {
-                // The try surrounds the whole loop, so a token whose code does not parse, such as
-                // $QABC$, stops the loop and leaves every later token as it is.
-                try
+                // Each token has its own try, so a token whose code does not parse, such as
+                // $QABC$, is logged and the loop goes on with the later tokens.
+                foreach (TextSelection signet in signets)
                 {
-                    foreach (TextSelection signet in signets)
+                    try
                     {
                         WTextRange textRange = signet.GetAsOneRange();
                         // Answers stored on the study are searched first, then those of the
@@ -691,10 +692,10 @@ namespace TortaTix.Wpf.Services.Implementations
                             textRange.Text = string.Empty;
                         }
                     }
-                }
-                catch (Exception ex)
-                {
-                    LogHelper.MessageInfo(ex.Message);
+                    catch (Exception ex)
+                    {
+                        LogHelper.MessageInfo(ex.Message);
+                    }
                 }
             }
         }
@@ -756,7 +757,10 @@ namespace TortaTix.Wpf.Services.Implementations
         private void RemplacerSignet(BookmarksNavigator bookmarkNavigator, string pathChargementImage)
         {
             WPicture picture = bookmarkNavigator.InsertParagraphItem(ParagraphItemType.Picture) as WPicture;
-            picture.LoadImage(System.Drawing.Image.FromFile(pathChargementImage));
+            using (var image = System.Drawing.Image.FromFile(pathChargementImage))
+            {
+                picture.LoadImage(image);
+            }
             picture.WidthScale = 70f;
             picture.HeightScale = 70f;
         }
@@ -982,6 +986,14 @@ namespace TortaTix.Wpf.Services.Implementations
         }
 
         /// <summary>
+        /// Space as group separator and comma as decimal separator for answer formatting.
+        /// </summary>
+        private static NumberFormatInfo FormatNombre()
+        {
+            return new NumberFormatInfo { NumberGroupSeparator = " ", NumberDecimalSeparator = "," };
+        }
+
+        /// <summary>
         /// Formats a stored answer by its question type. An answer with no type is returned as is.
         /// A type the switch does not handle, or any conversion error, gives an empty string.
         /// </summary>
@@ -996,10 +1008,10 @@ namespace TortaTix.Wpf.Services.Implementations
                         case ETypeReponse.Nombre:
                             {
                                 var resultatDouble = ConversionHelper.ConvertStringToDouble(resultatReponse);
-                                // In this pattern the space is a literal that separates thousands.
+                                // Groups of thousands are separated by a space.
                                 // For example, 1234 becomes "1 234", and the value is rounded to a
                                 // whole number.
-                                return resultatDouble.ToString("# ##0");
+                                return resultatDouble.ToString("#,##0", FormatNombre());
                             }
 
                         case ETypeReponse.TexteMemo:
@@ -1051,7 +1063,7 @@ namespace TortaTix.Wpf.Services.Implementations
                         case ETypeReponse.Montant:
                             {
                                 double resultatDouble = ConversionHelper.ConvertStringToDouble(resultatReponse);
-                                return resultatDouble.ToString("# ##0,00 €");
+                                return resultatDouble.ToString("#,##0.00 €", FormatNombre());
                             }
 
                         case ETypeReponse.Pourcentage:
@@ -1059,7 +1071,7 @@ namespace TortaTix.Wpf.Services.Implementations
                                 var resultatDouble = ConversionHelper.ConvertStringToDouble(resultatReponse);
                                 // The % in the pattern makes .NET multiply the value by 100 before
                                 // formatting, so a stored 0.05 is shown as five percent.
-                                return resultatDouble.ToString("##0,000 %");
+                                return resultatDouble.ToString("##0.000 %", FormatNombre());
                             }
                     }
                     return "";

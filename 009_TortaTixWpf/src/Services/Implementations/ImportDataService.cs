@@ -415,7 +415,7 @@ namespace TortaTix.Wpf.Services.Implementations
 
             if (clientDataRow["cl_portable"].ToString() != string.Empty)
             {
-                clientNew.Telephone = clientDataRow["cl_telephone"].ToString();
+                clientNew.Telephone = clientDataRow["cl_portable"].ToString();
             }
 
             // "Mlle" maps to Madame, and an empty or unknown civility defaults to Monsieur.

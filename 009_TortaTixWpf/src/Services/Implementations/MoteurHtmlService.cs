@@ -1711,9 +1711,9 @@ namespace TortaTix.Wpf.Services.Implementations
         private string ReplaceTrimestresRachetes(List<ReponseHypothese> reponsesHypothese)
         {
             List<ReponseHypothese> listReponsesTrimestres = new List<ReponseHypothese>();
-            // Only these four question codes are kept. The output lists the answers in the order
+            // Only these five question codes are kept. The output lists the answers in the order
             // they appear in the input, not in the order of the switch.
-            List<string> listeQuestionRachat = new List<string>() { "1469", "1472", "1724", "1473" };
+            List<string> listeQuestionRachat = new List<string>() { "1469", "1472", "1724", "1473", "1904" };
 
             StringBuilder texte = new StringBuilder();
             if (reponsesHypothese.Any())
@@ -2426,7 +2426,7 @@ namespace TortaTix.Wpf.Services.Implementations
             int idFusionTrim = 486752;
             if (rubrique.Id == idFusionTrim)
             {
-                int? tag = subItem.Tag;
+                int? tag = subItem?.Tag;
                 int id = idFusionTrim;
                 if (tag.GetValueOrDefault() == id & tag.HasValue && !subItem.IsChecked)
                 {
@@ -2449,7 +2449,7 @@ namespace TortaTix.Wpf.Services.Implementations
 
             if (rubrique.Id == idRenteComplementaire)
             {
-                int? tag = subItem.Tag;
+                int? tag = subItem?.Tag;
                 int id = idRenteComplementaire;
                 if (tag.GetValueOrDefault() == id & tag.HasValue && !subItem.IsChecked)
                 {
@@ -2483,7 +2483,7 @@ namespace TortaTix.Wpf.Services.Implementations
 
             if (rubrique.Id == idCERComplementaire)
             {
-                int? tag = subItem.Tag;
+                int? tag = subItem?.Tag;
                 int id = idCERComplementaire;
                 if (tag.GetValueOrDefault() == id & tag.HasValue && !subItem.IsChecked)
                 {

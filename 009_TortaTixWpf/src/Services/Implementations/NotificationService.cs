@@ -28,7 +28,7 @@ namespace TortaTix.Wpf.Services.Implementations
 			if (parametres[0]?.TempsAffichageNotifications != null)
 			{
 				Delay = (int)parametres[0].TempsAffichageNotifications.Value;
-				MaxNotifications = (int)parametres[0].NbreNotificationsMax.Value;
+				MaxNotifications = (int)(parametres[0].NbreNotificationsMax ?? 0);
 			}
 
 			if (Delay == 0)

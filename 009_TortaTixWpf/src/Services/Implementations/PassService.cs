@@ -5,6 +5,7 @@
  */
 using TortaTix.Wpf.Services.Interfaces;
 using Welvovo.Model;
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using Microsoft.ApplicationInsights.DataContracts;
@@ -26,9 +27,16 @@ namespace TortaTix.Wpf.Services.Implementations
 
 		public async void GetListPass()
 		{
-			while (LesPASS == null)
+			try
 			{
-				LesPASS = await WebDataService.GetListePASSAsync();
+				while (LesPASS == null)
+				{
+					LesPASS = await WebDataService.GetListePASSAsync();
+				}
+			}
+			catch (Exception)
+			{
+				return;
 			}
 
 			App.InsightHelper.TrackEvent(new EventTelemetry("PassService/GetListPass"));

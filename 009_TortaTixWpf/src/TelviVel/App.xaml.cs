@@ -26,6 +26,8 @@ namespace TelviVel
         /// </summary>
         private static ApplicationInsightHelper _applicationInsightHelper;
 
+        private bool _arretDemande;
+
         public static ApplicationInsightHelper theApplicationInsightHelper
         {
             get
@@ -86,6 +88,8 @@ namespace TelviVel
                 // Registry failures are reported as fatal exceptions but do not stop start-up.
                 _applicationInsightHelper.TrackFatalException(ex);
             }
+
+            if (_arretDemande) return;
 
             var ident = new TelviVel.Views.MainWindow();
 
@@ -150,6 +154,7 @@ namespace TelviVel
                 if (DorvoTor.AppliDejaLancee())
                 {
                     MessageBox.Show("L'TortaTix est déjà lancé.", "TortaTix", MessageBoxButton.OK, MessageBoxImage.Information);
+                    _arretDemande = true;
                     Application.Current.Shutdown();
                 }
                 else
@@ -172,22 +177,30 @@ namespace TelviVel
                             if (!DorvoTor.ConnexionBD())
                             {
                                 MessageBox.Show($"Echec de la connection à la base de données.{Environment.NewLine}L'application va être fermée.{Environment.NewLine}Parametres: {DorvoTor.PathParametres}{Environment.NewLine}Serveur: {DorvoTor.ObjFichierConfig.BDServeur}{Environment.NewLine}");
+                                _arretDemande = true;
                                 Application.Current.Shutdown();
+                                return;
                             }
                         }
                         catch (Exception ex)
                         {
                             // Only this runtime error opens the download dialog. Any other
-                            // exception thrown while connecting to Access is caught here and
-                            // start-up continues.
+                            // exception thrown while connecting to Access closes the application
+                            // and is passed on to the outer catch, which logs it.
                             if (ex.Message.Contains("Erreur avec le Runtime Access"))
                             {
                                 var theWindow = new MsgBoxLink();
                                 ViewModelLocator.MsgBoxLinkVM.Message = string.Format("Echec de la connexion à la base de données.{0}Pour résoudre ce problème, il convient d'installer le moteur de base de données Access redistribuable 32bits, avant de relancer l'TortaTix.{0}{0}Pour cela cliquez sur le bouton 'Télécharger maintenant'.{0}{0}Si vous avez déjà installé ce composant, contactez l'assistance technique Welvovo.{0}{0}Parametres: {1}{0}Serveur: {2}{0}", Environment.NewLine, DorvoTor.PathParametres, DorvoTor.ObjFichierConfig.BDServeur);
                                 ViewModelLocator.MsgBoxLinkVM.Link = "http://download.microsoft.com/download/2/3/F/23F451FD-B61B-4DE4-82EB-ED79AA80DFF1/AccessDatabaseEngine.exe";
                                 theWindow.ShowDialog();
+                                _arretDemande = true;
                                 Application.Current.Shutdown();
+                                return;
                             }
+                            MessageBox.Show($"Echec de la connection à la base de données.{Environment.NewLine}L'application va être fermée.{Environment.NewLine}Parametres: {DorvoTor.PathParametres}{Environment.NewLine}Serveur: {DorvoTor.ObjFichierConfig.BDServeur}{Environment.NewLine}");
+                            _arretDemande = true;
+                            Application.Current.Shutdown();
+                            throw;
                         }
                     }
                     else
@@ -197,7 +210,9 @@ namespace TelviVel
                         if (!DorvoTor.ConnexionBD())
                         {
                             MessageBox.Show("Echec de la connection à la base de données SQL Server." + Environment.NewLine + "L'application va être fermée." + Environment.NewLine + "Parametres: " + DorvoTor.PathParametres + Environment.NewLine + "Serveur: " + DorvoTor.ObjFichierConfig.BDServeur);
+                            _arretDemande = true;
                             Application.Current.Shutdown();
+                            return;
                         }
                     }
 
@@ -293,7 +308,7 @@ namespace TelviVel
         protected override void OnExit(ExitEventArgs e)
         {
             //Sauvegarde des données
-            if (!String.IsNullOrEmpty(ZendaTro.ParametresClient.ListeParametresClient().SauvegardeChemin) && (DorvoTor.ObjParametresClient.SauvegardeFermeture))
+            if (DorvoTor.ObjParametresClient != null && !String.IsNullOrEmpty(ZendaTro.ParametresClient.ListeParametresClient()?.SauvegardeChemin) && (DorvoTor.ObjParametresClient.SauvegardeFermeture))
             {
                 SauvegardeDonnees.SauvegarderSilencieusement();
             }

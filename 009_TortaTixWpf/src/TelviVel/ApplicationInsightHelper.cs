@@ -64,13 +64,21 @@ namespace TelviVel
             {
                 // Takes the first Win32_ComputerSystem row. If there is no row or the property is
                 // null, the value falls back to "Inconnu".
-                _manufacturer =
-                    Enumerable.FirstOrDefault(from x in new ManagementObjectSearcher("SELECT Manufacturer FROM Win32_ComputerSystem").Get().OfType<ManagementObject>()
-                                              select x.GetPropertyValue("Manufacturer"))
-                              ?.ToString() ?? "Inconnu";
-                _model = Enumerable.FirstOrDefault(from x in new ManagementObjectSearcher("SELECT Model FROM Win32_ComputerSystem").Get().OfType<ManagementObject>()
-                                                   select x.GetPropertyValue("Model"))
-                                   ?.ToString() ?? "Inconnu";
+                using (var manufacturerSearcher = new ManagementObjectSearcher("SELECT Manufacturer FROM Win32_ComputerSystem"))
+                using (var manufacturerResults = manufacturerSearcher.Get())
+                {
+                    _manufacturer =
+                        Enumerable.FirstOrDefault(from x in manufacturerResults.OfType<ManagementObject>()
+                                                  select x.GetPropertyValue("Manufacturer"))
+                                  ?.ToString() ?? "Inconnu";
+                }
+                using (var modelSearcher = new ManagementObjectSearcher("SELECT Model FROM Win32_ComputerSystem"))
+                using (var modelResults = modelSearcher.Get())
+                {
+                    _model = Enumerable.FirstOrDefault(from x in modelResults.OfType<ManagementObject>()
+                                                       select x.GetPropertyValue("Model"))
+                                       ?.ToString() ?? "Inconnu";
+                }
             }
             catch (Exception ex)
             {
@@ -129,9 +137,13 @@ namespace TelviVel
         {
             try
             {
-                return Enumerable.FirstOrDefault(from x in new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem").Get().OfType<ManagementObject>()
-                                                 select x.GetPropertyValue("Caption"))
-                                 ?.ToString() ?? Environment.OSVersion.ToString();
+                using (var captionSearcher = new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem"))
+                using (var captionResults = captionSearcher.Get())
+                {
+                    return Enumerable.FirstOrDefault(from x in captionResults.OfType<ManagementObject>()
+                                                     select x.GetPropertyValue("Caption"))
+                                     ?.ToString() ?? Environment.OSVersion.ToString();
+                }
             }
             catch (Exception ex)
             {

@@ -30,8 +30,8 @@ namespace TelviVel
                     }
                     catch
                     {
-                        // Any exception from the action ends the loop without rethrowing.
-                        break;
+                        // Any exception from the action ends the loop and faults the task.
+                        throw;
                     }
                 }
             }, token, TaskCreationOptions.LongRunning, TaskScheduler.Default);

@@ -221,7 +221,7 @@ namespace TelviVel.Services
                             if (!string.IsNullOrEmpty((string)xmlInfo.Element("lien")))
                                 item.Link = (string)xmlInfo.Element("lien");
 
-                            if (!string.IsNullOrEmpty((string)xmlInfo.Element("lblButton")))
+                            if (!string.IsNullOrEmpty((string)xmlInfo.Element("titreLien")))
                                 item.LinkTitle = (string)xmlInfo.Element("titreLien");
 
                             theMajInfos.Add(item);
@@ -297,9 +297,14 @@ namespace TelviVel.Services
                 // 5000 ms caps how long the caller is blocked when the network is down.
                 myRequest.Timeout = 5000;
                 myRequest.Credentials = CredentialCache.DefaultNetworkCredentials;
-                var response = (HttpWebResponse)myRequest.GetResponse();
-
-                return response.StatusCode == HttpStatusCode.OK;
+                if (myRequest.Proxy != null && myRequest.Proxy.Credentials == null)
+                {
+                    myRequest.Proxy.Credentials = CredentialCache.DefaultNetworkCredentials;
+                }
+                using (var response = (HttpWebResponse)myRequest.GetResponse())
+                {
+                    return response.StatusCode == HttpStatusCode.OK;
+                }
             }
             catch
             {
@@ -477,10 +482,11 @@ namespace TelviVel.Services
             // the user list.
             ArrayList theUser = null;
             bool updateUser = false;
+            ServiceWelvovoClientsClient serviceClientsTorveren = null;
 
             try
             {
-                ServiceWelvovoClientsClient serviceClientsTorveren = new ServiceWelvovoClientsClient();
+                serviceClientsTorveren = new ServiceWelvovoClientsClient();
 
                 if (serviceClientsTorveren != null)
                 {
@@ -827,6 +833,19 @@ namespace TelviVel.Services
                 LoggingManager.LogException(ex, "ServiceClientsHelper.MAJInfoInstallClient : ");
 
                 return false;
+            }
+            finally
+            {
+                if (serviceClientsTorveren != null)
+                {
+                    if (serviceClientsTorveren.State == System.ServiceModel.CommunicationState.Faulted)
+                        serviceClientsTorveren.Abort();
+                    else
+                    {
+                        try { serviceClientsTorveren.Close(); }
+                        catch { serviceClientsTorveren.Abort(); }
+                    }
+                }
             }
         }
     }

@@ -307,7 +307,8 @@ namespace TelviVel.ViewModels
         {
             // Restores the configuration cloned by Init and sends an empty string on
             // fillPasswordProxy. LoadPage uses the same token to send the stored proxy password.
-            FichierConfig = saveFichierConfig;
+            FichierConfig = (FichierConfigWelvovo)saveFichierConfig.Clone();
+            DorvoTor.ObjFichierConfig = FichierConfig;
 
             Messenger.Default.Send(String.Empty, "fillPasswordProxy");
         }

@@ -291,6 +291,8 @@ namespace TelviVel.ViewModels
         }
         private void AjouterChampChaineDonnees(ref StringBuilder sb, string champ, char separateur)
         {
+            if (champ.IndexOfAny(new[] { separateur, '"', '\r', '\n' }) >= 0)
+                champ = "\"" + champ.Replace("\"", "\"\"") + "\"";
             sb.AppendFormat("{0}{1}", champ, separateur);
         }
 

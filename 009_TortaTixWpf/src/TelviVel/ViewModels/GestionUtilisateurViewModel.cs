@@ -817,12 +817,6 @@ namespace TelviVel.ViewModels
             {
                 aUser.Admin = false;
             }
-            if (UtilisateurCourant.unUtilisateur.Login == loginUtilAvantModif)
-            {
-                UtilisateurCourant.unUtilisateur = aUser;
-                UtilisateurCourant.IsAdmin = aUser.Admin;
-                UtilisateurCourant.theProfil = Profil.renvoiProfil(aUser.RoleParDefaut);
-            }
             if (modeCreation)
             {
                 if (aUser.Insert() != -1)
@@ -844,6 +838,13 @@ namespace TelviVel.ViewModels
                 {
                     bOk = false;
                 }
+            }
+
+            if (bOk && UtilisateurCourant.unUtilisateur.Login == loginUtilAvantModif)
+            {
+                UtilisateurCourant.unUtilisateur = aUser;
+                UtilisateurCourant.IsAdmin = aUser.Admin;
+                UtilisateurCourant.theProfil = Profil.renvoiProfil(aUser.RoleParDefaut);
             }
 
             return bOk;

@@ -299,6 +299,7 @@ namespace TelviVel.ViewModels
                         if (listeUtilisateur.Count == 1)
                         {
                             LDAPUser = (Utilisateur)listeUtilisateur[0];
+                            LDAPUser.Mdp = UtilisateurCourant.unUtilisateur.Mdp.Trim();
                         }
                         else
                         {
@@ -494,6 +495,7 @@ namespace TelviVel.ViewModels
             catch (Exception ex)
             {
                 LoggingManager.LogException(ex, string.Format("IdentificationViewModel.Authenticate : "), LoggingManager.eTypeLogApplication.WPF);
+                Messenger.Default.Send<string>("Une erreur est survenue lors de l'identification.", "displayMessageBoxWarning");
             }
             finally
             {
@@ -672,11 +674,11 @@ namespace TelviVel.ViewModels
 
             foreach (string fileMaj in System.IO.Directory.GetFiles(cheminMaj))
             {
-                VersionMaj = ObtenirVersion(fileMaj);
-                if (VersionMaj > VersionCourante)
+                Version versionFichier = ObtenirVersion(fileMaj);
+                if (versionFichier > VersionCourante && versionFichier > VersionMaj)
                 {
                     MajLink = fileMaj;
-                    VersionCourante = VersionMaj;
+                    VersionMaj = versionFichier;
                 }
             }
 
@@ -727,14 +729,16 @@ namespace TelviVel.ViewModels
 
         private Version ObtenirVersionMaj()
         {
+            ServiceWelvovoClientsClient svc = null;
             try
             {
-                ServiceWelvovoClientsClient svc = new ServiceWelvovoClientsClient();
+                svc = new ServiceWelvovoClientsClient();
                 if (svc != null)
                 {
                     ((BasicHttpBinding)svc.Endpoint.Binding).UseDefaultWebProxy = true;
                     WebRequest.DefaultWebProxy = Proxy.CreerProxy(false, null);
                     ServiceWelvovoClients.Version version = svc.ObtenirVersionMajDisponible(DorvoTor.ObjParametresClient.CodeClient, DorvoTor.ObjParametresClient.Mdp, DorvoTor.ObjFichierConfig.TestProduction == "OUI");
+                    svc.Close();
 
                     return new Version(version._Major, version._Minor, version._Build);
                 }
@@ -745,6 +749,10 @@ namespace TelviVel.ViewModels
             }
             catch (Exception ex)
             {
+                if (svc != null)
+                {
+                    svc.Abort();
+                }
                 LoggingManager.LogException(ex, "ucMaj.ObtenirVersionMaj()", LoggingManager.eTypeLogApplication.WPF);
                 return new Version();
             }
@@ -752,7 +760,7 @@ namespace TelviVel.ViewModels
 
         private bool IsCheminHttp(string adresse)
         {
-            return adresse.StartsWith("http://");
+            return adresse.StartsWith("http://") || adresse.StartsWith("https://");
         }
 
         #endregion

@@ -176,11 +176,11 @@ namespace TelviVel.ViewModels
                 // hides it, one remark shows it.
                 if (_remarquesList.Any())
                 {
-                    isRemarquesLstVisible = true;
+                    IsRemarquesLstVisible = true;
                 }
                 else
                 {
-                    isRemarquesLstVisible = false;
+                    IsRemarquesLstVisible = false;
                 }
 
                 RaisePropertyChanged(() => RemarquesList);
@@ -301,7 +301,8 @@ namespace TelviVel.ViewModels
             finally
             {
 
-                TmpConnexion.Close();
+                if (TmpConnexion != null)
+                    TmpConnexion.Close();
             }
 
         }
@@ -465,10 +466,11 @@ namespace TelviVel.ViewModels
                         result = c.Insert();
 
                         // pour chaque client créer directement l'étude correspondante s'il n'y en a pas.
-                        if (Etude.ListeEtude(c.Code, -1, false).Count == 0)
+                        if (result >= 1 && Etude.ListeEtude(c.Code, -1, false).Count == 0)
                         {
-                            // A "GC" study is created only when ListeEtude finds none for this
-                            // client code, so a client imported again does not get a second study.
+                            // A "GC" study is created only when the client insert succeeded and
+                            // ListeEtude finds none for this client code, so a client imported
+                            // again does not get a second study.
                             Etude etude = new Etude(c.Code, -1, DateTime.Now, null, null, null, false, false, 0, 0, null
                                             , null, Etude.eTypeEtude.GC, string.Empty);
                             result = etude.Insert();
@@ -556,6 +558,7 @@ namespace TelviVel.ViewModels
                 // without reloading it.
                 IsLancerImportsEnabled = true;
                 IsCbClasseurEnabled = true;
+                RemarquesList = new List<string>(RemarquesList);
             }
         }
 
@@ -564,10 +567,10 @@ namespace TelviVel.ViewModels
         /// </summary>
         public void Init()
         {
-            // The two flags are written to their backing fields, so no PropertyChanged is raised
-            // for them here, unlike SelectedClasseur and TexCheminExcell below.
-            isRemarquesLstVisible = false;
-            isCbClasseurEnabled = false;
+            // The two flags are written through their properties, so PropertyChanged is raised
+            // for them here, like SelectedClasseur and TexCheminExcell below.
+            IsRemarquesLstVisible = false;
+            IsCbClasseurEnabled = false;
             IsLancerImportsEnabled = false;
             RemarquesList.Clear();
 

@@ -476,8 +476,7 @@ namespace TelviVel.ViewModels
             }
             catch (Exception ex)
             {
-                // A null IdentVM lets the window open, but Logout and CanDoLogout then depend on
-                // it being set.
+                // A null IdentVM lets the window open; CanDoLogout then keeps logout disabled.
                 IdentVM = null;
             }
 
@@ -606,12 +605,14 @@ namespace TelviVel.ViewModels
                             {
                                 MessageBox.Show(string.Format("Echec de la connection à la base de données.{0}L'application va être fermée.{0}Parametres: {1}{0}Serveur: {2}{0}", Environment.NewLine, DorvoTor.PathParametres, DorvoTor.ObjFichierConfig.BDServeur));
                                 Application.Current.Shutdown();
+                                return;
                             }
                         }
                         catch (Exception ex)
                         {
                             // Only this message text gets the download dialog; any other exception
-                            // from the Access connection is swallowed here and start-up goes on.
+                            // from the Access connection gets the plain failure message. Either
+                            // way the application is closed.
                             if (ex.Message.Contains("Erreur avec le Runtime Access"))
                             {
                                 MsgBoxLink msg = new MsgBoxLink();
@@ -620,6 +621,13 @@ namespace TelviVel.ViewModels
                                 msg.ShowDialog();
                                 Application.Current.Shutdown();
                             }
+                            else
+                            {
+                                LoggingManager.LogException(ex, "TortaTix.Main : ");
+                                MessageBox.Show(string.Format("Echec de la connection à la base de données.{0}L'application va être fermée.{0}Parametres: {1}{0}Serveur: {2}{0}", Environment.NewLine, DorvoTor.PathParametres, DorvoTor.ObjFichierConfig.BDServeur));
+                                Application.Current.Shutdown();
+                            }
+                            return;
                         }
                         
                     }
@@ -631,6 +639,7 @@ namespace TelviVel.ViewModels
                         {
                             MessageBox.Show("Echec de la connection à la base de données SQL Server." + Environment.NewLine + "L'application va être fermée." + Environment.NewLine + "Parametres: " + DorvoTor.PathParametres + Environment.NewLine + "Serveur: " + DorvoTor.ObjFichierConfig.BDServeur);
                             Application.Current.Shutdown();
+                            return;
                         }
                     }
                     // The shared database handle is published before MiseAJourBaseClient and the
@@ -732,7 +741,7 @@ namespace TelviVel.ViewModels
         private bool CanDoLogout()
         {
             // Gates the logout button on the identification view model's authenticated state.
-            return IdentVM.IsAuthenticated;
+            return IdentVM != null && IdentVM.IsAuthenticated;
         }
 
         #endregion
@@ -807,12 +816,20 @@ namespace TelviVel.ViewModels
                     break;
 
             }
-            // Process.Start opens the file with its associated program; a missing file throws, and
-            // nothing here catches it.
-            System.Diagnostics.Process.Start(@strPath);
-            // The event name holds the full resolved path, so telemetry shows exactly which
-            // document was opened.
-            SendEventTrackingTelemetry("Chargement Argumentaires Commerciaux : " + strPath);
+            // Process.Start opens the file with its associated program; a missing file throws and
+            // is reported below.
+            try
+            {
+                System.Diagnostics.Process.Start(@strPath);
+                // The event name holds the full resolved path, so telemetry shows exactly which
+                // document was opened.
+                SendEventTrackingTelemetry("Chargement Argumentaires Commerciaux : " + strPath);
+            }
+            catch (Exception ex)
+            {
+                LoggingManager.LogException(ex, "MainViewModel.LoadArgumentairesCommerciaux");
+                MessageBox.Show("Fichier introuvable", "Espace Welvovo", MessageBoxButton.OK, MessageBoxImage.Hand);
+            }
         }
 
         private void LoadRachat()
@@ -822,22 +839,22 @@ namespace TelviVel.ViewModels
                 // ComputerInfo.OSFullName is the operating system's display name, for example
                 // "Microsoft Windows 10 Pro".
                 ComputerInfo myComputer = new Microsoft.VisualBasic.Devices.ComputerInfo();
-                // A name containing "10" or "8" first tries the installed store app; when it
+                // A name containing "10", "11" or "8" first tries the installed store app; when it
                 // launches, the method returns before telemetry is sent.
-                if (myComputer.OSFullName.Contains("10")  || myComputer.OSFullName.Contains("8"))
+                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11") || myComputer.OSFullName.Contains("8"))
                 {
                     if (TestAndLaunchAppOptimiseurMadelin("rachat")) return; //On a lancé l'application
                 }
 
                 //Echec du Launch                
-                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("8"))
+                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11") || myComputer.OSFullName.Contains("8"))
                 {
                     // Reached when the app is not installed: the store page opens instead.
                     System.Diagnostics.Process.Start("https://www.microsoft.com/fr-fr/store/p/optimiseur-rachat/9msqcfbphqz6");
                 }
                 else
                 {
-                    // Names with neither "10" nor "8" get a warning and still open the store page.
+                    // Names with none of "10", "11" or "8" get a warning and still open the store page.
                     System.Windows.Forms.MessageBox.Show(string.Format("Nous ne détectons pas correctement la version de votre système d'exploitation.{0}Il se peut qu'il soit incompatible avec les optimiseurs.{0}Nous vous rappelons que les optimiseurs nécessitent Windows 8.1 au minimum.", Environment.NewLine), "OS incompatible ?", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
                     System.Diagnostics.Process.Start("https://www.microsoft.com/fr-fr/store/p/optimiseur-rachat/9msqcfbphqz6");
                 }
@@ -957,13 +974,13 @@ namespace TelviVel.ViewModels
                 ComputerInfo myComputer = new Microsoft.VisualBasic.Devices.ComputerInfo();
                 // Same flow as LoadRachat, with "perp" for the app check and the PERP store page
                 // as fallback.
-                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("8"))
+                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11") || myComputer.OSFullName.Contains("8"))
                 {
                     if (TestAndLaunchAppOptimiseurMadelin("perp")) return; //On a lancé l'application
                 }
 
                 //Echec du Launch                
-                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("8"))
+                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11") || myComputer.OSFullName.Contains("8"))
                 {
                     System.Diagnostics.Process.Start("https://www.microsoft.com/fr-fr/store/p/optimiseur-perp/9nblggh4vnsz");
                 }
@@ -988,14 +1005,14 @@ namespace TelviVel.ViewModels
                 ComputerInfo myComputer = new Microsoft.VisualBasic.Devices.ComputerInfo();
                 // Tries the installed Madelin app first; returning early skips both the store page
                 // and telemetry.
-                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("8"))
+                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11") || myComputer.OSFullName.Contains("8"))
                 {
                     if (TestAndLaunchAppOptimiseurMadelin("madelin")) return; //On a lancé l'application
                 }
 
                 // Unlike the Perp and Rachat paths, "10" and "8" lead to different store links
                 // here, and "10" is tested first.
-                if (myComputer.OSFullName.Contains("10"))
+                if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11"))
                 {
                     System.Diagnostics.Process.Start("https://www.microsoft.com/store/apps/9nblggh5xbrt");
                 }
@@ -1221,13 +1238,14 @@ namespace TelviVel.ViewModels
                 // The empty string is passed as LanceApplication's second argument.
                 DorvoTor.LanceApplication(logiciel, "");
                 SendEventTrackingTelemetry("Chargement logiciel : " + strEventName);
-                // The cursor is reset only on this path and the early return; when an exception is
-                // caught, only the log entry is made.
+                // The cursor is reset on this path, the early return and the catch below.
                 Messenger.Default.Send<Cursor>(null, "changeCursor");
             }
             catch (Exception ex)
             {
                 LoggingManager.LogException(ex, "MainViewModel.LoadSoftware");
+                Messenger.Default.Send<Cursor>(null, "changeCursor");
+                Messenger.Default.Send<string>("Le logiciel n'a pas pu être lancé.", "showMsgMainWindow");
             }
         }
 

@@ -659,7 +659,7 @@ namespace TelviVel.ViewModels
             dialog.DefaultExt = "jpg";
             dialog.Filter = "jpg files (*.jpg)|*.jpg|gif files (*.gif)|*.gif|bmp files (*.bmp)|*.bmp|png files (*.png)|*.png|jpeg files (*.jpeg)|*.jpeg";
             dialog.FilterIndex = 1;
-            dialog.CheckFileExists = false;
+            dialog.CheckFileExists = true;
             dialog.CheckPathExists = false;
             dialog.Multiselect = false;
 

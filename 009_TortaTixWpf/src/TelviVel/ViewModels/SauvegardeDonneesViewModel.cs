@@ -311,9 +311,6 @@ namespace TelviVel.ViewModels
         private bool VerifierParametresSaisis()
         {
             bool bResultat = false;
-            // dirInfo is null for an empty path, but that case is caught by the first branch
-            // before dirInfo is used.
-            DirectoryInfo dirInfo = string.IsNullOrEmpty(DossierSauvegarde) ? null : new DirectoryInfo(DossierSauvegarde);
 
             if (string.IsNullOrEmpty(DossierSauvegarde))
             {
@@ -323,18 +320,26 @@ namespace TelviVel.ViewModels
             //Vérification que le dossier sauvegarde existe
             else if (!Directory.Exists(DossierSauvegarde))
             {
-                // A missing folder is created on the spot; it counts as an error only if the
-                // returned DirectoryInfo still reports that it does not exist.
-                DirectoryInfo directoryInfo = Directory.CreateDirectory(DossierSauvegarde);
+                // A missing folder is created on the spot; it counts as an error if creation
+                // fails or the returned DirectoryInfo still reports that it does not exist.
+                DirectoryInfo directoryInfo = null;
+                try
+                {
+                    directoryInfo = Directory.CreateDirectory(DossierSauvegarde);
+                }
+                catch (Exception)
+                {
+                    directoryInfo = null;
+                }
 
-                if (!directoryInfo.Exists)
+                if (directoryInfo == null || !directoryInfo.Exists)
                 {
                     bResultat = true;
                     string librelle = "Le dossier de destination n'existe pas :" + DossierSauvegarde + ". Veuillez le créer.";
                     RemarquesList.Add(librelle);
                 }
             }
-            else if (dirInfo.Attributes == FileAttributes.ReadOnly)
+            else if (new DirectoryInfo(DossierSauvegarde).Attributes == FileAttributes.ReadOnly)
             {
                 SauvegardeDonnees.TesterDroitsAdmin();
                 bResultat = true;
@@ -342,11 +347,12 @@ namespace TelviVel.ViewModels
             }
             if (bResultat)
             {
-                isRemarquesLstVisible = true;
+                RemarquesList = new List<string>(RemarquesList);
+                IsRemarquesLstVisible = true;
                 return false;
             }
 
-            isRemarquesLstVisible = false;
+            IsRemarquesLstVisible = false;
 
             return true;
         }

@@ -266,6 +266,7 @@ namespace TelviVel.ViewModels
             {
                 // Runs on every path, including both returns, so the remarks list is shown exactly
                 // when it holds messages.
+                RemarquesList = new List<string>(RemarquesList);
                 if (RemarquesList.Any() == true)
                 {
                     IsRemarquesLstVisible = true;
@@ -301,8 +302,12 @@ namespace TelviVel.ViewModels
             }
             catch (Exception e)
             {
-                // Failures are only logged; the user gets no message from this method.
+                // Failures are logged and shown to the user.
                 LoggingManager.LogException(e, "frmTransfertsClients.RemplitDataGridClients");
+                System.Windows.MessageBox.Show("Problème lors du chargement des clients : " + e.Message,
+                    "Espace Welvovo",
+                    System.Windows.MessageBoxButton.OK,
+                    System.Windows.MessageBoxImage.Hand);
             }
         }
 
@@ -359,14 +364,14 @@ namespace TelviVel.ViewModels
 
         /// <summary>
         /// Reloads users and resets the login list, the transfer flag and the remarks visibility.
-        /// The visibility is set through its field, so no change notification is raised.
+        /// The visibility is set through its property, so a change notification is raised.
         /// </summary>
         public void Init()
         {
             ChargeLvUtilisateur();
             collabos = new ArrayList();
             canTranfert = false;
-            isRemarquesLstVisible = false;
+            IsRemarquesLstVisible = false;
         }
 
         public override void Cleanup()

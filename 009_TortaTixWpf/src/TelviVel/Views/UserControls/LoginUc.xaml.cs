@@ -79,7 +79,7 @@ namespace TelviVel.Views.UserControls
         {
             // The password is copied only when asked for by message because PasswordBox content
             // cannot be bound.
-            if(this.identificationVM.UtilisateurCourant != null)
+            if(this.identificationVM.UtilisateurCourant != null && this.identificationVM.UtilisateurCourant.unUtilisateur != null)
             {
                 identificationVM.UtilisateurCourant.unUtilisateur.Mdp = tbPassword.Password;
             }

@@ -227,7 +227,10 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     return "Le calcul est en cours.";
 
                 if (Item.HypotheseEnCours == null)
+                {
+                    cancellationLoadingBar.Cancel();
                     return "Erreur lors du traitement de l'hypothèse en cours.";
+                }
 
 
                 AddReponsesManquantesPourCalcul();

@@ -311,9 +311,9 @@ namespace TortaTix.Wpf.ViewModels.APVM
             var htmldoc = _documentService.CreerDocumentHtml(modeleNameInAssembly, NomDocument, Item, listeItemsHypothesesSelectionnes, ETypesDeDocument.TypeHtmlComp, brut, false);
 
             var sb = new System.Text.StringBuilder();
-            // The asset source is resolved from the current working directory, unlike the custom
-            // templates, which use the application base directory.
-            sb.Append(Environment.CurrentDirectory);
+            // The asset source is resolved from the application base directory, like the custom
+            // templates.
+            sb.Append(AppDomain.CurrentDomain.BaseDirectory);
             sb.Append("\\Rapports\\AP");
             var source = new DirectoryInfo(sb.ToString());
             var target = new DirectoryInfo(path);

@@ -227,7 +227,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
             // Charts are filled only when the study has answers and the first hypothesis result
             // has rubrics. Otherwise the collections keep their earlier contents, which on a first
             // call means empty.
-            if (Item.Reponses.Any() && selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.Any())
+            if (Item.Reponses.Any() && selectedHypothese.ResultatHypothese.FirstOrDefault()?.Rubrique.Any() == true)
             {
                 // The client counts as salaried only when the study answer with code 145 exists
                 // and its value is exactly the string "1". A missing answer, or any other value
@@ -343,16 +343,15 @@ namespace TortaTix.Wpf.ViewModels.APVM
             }
             else
             {
-                // Here the proposal is read from the study answers (Item.Reponses), whereas the
-                // other branches read it from the hypothesis answers. The mandatory-scheme amount
-                // is again fixed at zero.
+                // As in the other branches, the proposal is read from the hypothesis answers.
+                // The mandatory-scheme amount is again fixed at zero.
                 data.Add(new APGraphDecesModel()
                 {
                     Besoin = "Besoin en rente conjoint",
                     MontantContratSouscrits = ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 524)?.Valeur ?? "0"),
                     MontantRegimeObligatoire = 0,
                     MontantBesoinAGarantir = ConversionHelper.ConvertStringToDouble(selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(rub => rub.Id == 277433)?.Valeur ?? "0"),
-                    MontantProposition = ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1357)?.Valeur ?? "0"),
+                    MontantProposition = ConversionHelper.ConvertStringToDouble(selectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1357)?.Valeur ?? "0"),
                     MontantCouvertureIdeale = ConversionHelper.ConvertStringToDouble(selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(rub => rub.Id == 275636)?.Valeur ?? "0")
                 });
             }

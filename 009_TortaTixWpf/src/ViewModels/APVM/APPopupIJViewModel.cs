@@ -205,7 +205,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
             // ResultatHypothese of the selected hypothesis, whose Rubrique list serves every
             // lookup below. If the guard fails, DataIJ and ListColumnSeries keep their previous
             // values.
-            if(Item.Reponses.Any() && selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.Any())
+            if(Item.Reponses.Any() && selectedHypothese.ResultatHypothese.FirstOrDefault()?.Rubrique.Any() == true)
             {
                 // True only when question 145 has an answer whose Valeur is exactly "1"; a missing
                 // answer gives null, which compares unequal, so it falls to the first branch.
@@ -360,11 +360,11 @@ namespace TortaTix.Wpf.ViewModels.APVM
         private StackingColumnSeries CreateStackingColumnSeries(string XBindingPath, string Label, string YBindingPath)
         {
             DataTemplate TooltipTemplate = null;
-            // Each pass overwrites TooltipTemplate, so the value kept is whatever the last merged
-            // dictionary returns, which may be null. With no merged dictionaries it stays null.
+            // Each pass keeps the keyed template if that merged dictionary defines one, so the last
+            // dictionary defining it wins. With no merged dictionary defining it, it stays null.
             foreach (ResourceDictionary s in App.Current.Resources.MergedDictionaries)
             {
-                TooltipTemplate = s.FindName("TooltipTemplate") as DataTemplate;
+                TooltipTemplate = s["TooltipTemplate"] as DataTemplate ?? TooltipTemplate;
             }
             // Every series gets the same black stroke and the same resource brush as fill, so the
             // series differ only by Label. The adornment labels use format "C2", a currency string

@@ -34,7 +34,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     : null;
 
             if (hypotheseNotreProposition != null &&
-                Item.Hypothese.Last().Id != Item.HypotheseEnCours.Id)
+                hypotheseNotreProposition.Id != Item.HypotheseEnCours.Id)
             {
                 Item.HypotheseEnCours = hypotheseNotreProposition;
             }

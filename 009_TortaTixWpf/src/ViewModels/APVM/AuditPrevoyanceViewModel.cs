@@ -118,6 +118,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                 #region Création et ajout de tous les viewmodels propre à cette étude
 
                 RegisterViewModel(ViewModelLocator.APDonneesComplementairesVM, false, "Données complémentaires", string.Empty, string.Empty);
+                APDonneesComplementairesViewModel.AfficheContratSouscritChangedEvent -= APDonneesComplementairesViewModel_AfficheContratSouscritChangedEvent;
                 APDonneesComplementairesViewModel.AfficheContratSouscritChangedEvent += APDonneesComplementairesViewModel_AfficheContratSouscritChangedEvent;
                 // Resumes only when at least one hypothesis exists and every hypothesis has
                 // results; otherwise the steps start at complementary data. For example, two

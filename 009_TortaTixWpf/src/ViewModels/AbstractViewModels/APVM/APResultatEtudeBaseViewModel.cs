@@ -1033,7 +1033,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
         /// <summary>
         /// Builds the spouse-annuity column for the saved image. Existing contracts come from
         /// answer 592 or 524. The proposal comes from the hypothesis's answer 1383 for non-salaried
-        /// clients but from the study's answer 1357 for salaried ones. GetGraphRenteConjoint builds
+        /// clients and 1357 for salaried ones. GetGraphRenteConjoint builds
         /// the same rows for the screen, so the two must change together.
         /// </summary>
         ChartSeriesCollection GetSeriesConjoint()
@@ -1059,7 +1059,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
                     MontantContratSouscrits = Helpers.ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 524)?.Valeur ?? "0"),
                     MontantRegimeObligatoire = 0,
                     MontantBesoinAGarantir = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 277433)?.Valeur ?? "0"),
-                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1357)?.Valeur ?? "0"),
+                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1357)?.Valeur ?? "0"),
                     MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 275636)?.Valeur ?? "0"),
                 });
             }
@@ -1336,7 +1336,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
                     MontantRegimeObligatoire = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 279028)?.Valeur ?? "0"),
                     MontantBesoinAGarantir = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 281631)?.Valeur ?? "0"),
                     MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1379)?.Valeur ?? "0"),
-                    MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 277577)?.Valeur ?? "0"),
+                    MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 277577)?.Valeur ?? "0"),
                 });
             }
             else
@@ -1348,7 +1348,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
                     MontantRegimeObligatoire = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 275623)?.Valeur ?? "0"),
                     MontantBesoinAGarantir = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 277419)?.Valeur ?? "0"),
                     MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1355)?.Valeur ?? "0"),
-                    MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 275628)?.Valeur ?? "0"),
+                    MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 275628)?.Valeur ?? "0"),
                 });
             }
             ChartSeriesCollection chartSeriescoll = new ChartSeriesCollection();
@@ -1524,7 +1524,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
                 TitleTuileIJManquantes = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese?.Rubrique?.FirstOrDefault(rub => rub.Id == 275280)?.Valeur ?? "0");
                 TitleTuileInvalPartielleManquantes = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese?.Rubrique?.FirstOrDefault(rub => rub.Id == 275590)?.Valeur ?? "0");
                 TitleTuileInvalTotaleManquantes = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese?.Rubrique?.FirstOrDefault(rub => rub.Id == 275592)?.Valeur ?? "0");
-                TitleTuileCapitalDCManquant = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese?.Rubrique?.FirstOrDefault(rub => rub.Id == 275628)?.Valeur ?? "0");
+                TitleTuileCapitalDCManquant = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese?.Rubrique?.FirstOrDefault(rub => rub.Id == 277419)?.Valeur ?? "0");
                 TitleTuileRenteConjointManquante = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese?.Rubrique?.FirstOrDefault(rub => rub.Id == 277433)?.Valeur ?? "0");
                 TitleTuileRenteOphelinManquante = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 277450)?.Valeur ?? "0");
             }
@@ -1607,7 +1607,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
                     MontantContratSouscrits = Helpers.ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 524)?.Valeur ?? "0"),
                     MontantRegimeObligatoire = 0,
                     MontantBesoinAGarantir = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 277433)?.Valeur ?? "0"),
-                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1357)?.Valeur ?? "0"),
+                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1357)?.Valeur ?? "0"),
                     MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 275636)?.Valeur ?? "0"),
                 });
             }

@@ -918,9 +918,12 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 // PDF path is still opened.
                 if (!_documentService.SauvegarderDocumentPdf(pdfDoc, doc))
                 {
-                    _dialogService.ShowMessageBox(
-                        this, "Une erreur s'est produite lors de la sauvegarde du document, veuillez recommencer. Si le problème persiste contactez Welvovo", "Erreur de sauvegarde",
-                        MessageBoxButton.OK);
+                    Application.Current.Dispatcher.Invoke((Action)(() =>
+                    {
+                        _dialogService.ShowMessageBox(
+                            this, "Une erreur s'est produite lors de la sauvegarde du document, veuillez recommencer. Si le problème persiste contactez Welvovo", "Erreur de sauvegarde",
+                            MessageBoxButton.OK);
+                    }));
                 }
                 RefreshListeDocuments();
                 // Opens the PDF with the shell's default program for PDF files.
@@ -930,8 +933,11 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             {
                 // When the conversion fails, the temporary copy stays on disk and nothing is
                 // recorded or opened.
-                _dialogService.ShowMessageBox(
-                    this, "Une erreur s'est produite lors de la conversion du document en PDF. Si le problème persiste contactez Welvovo", "Erreur de conversion PDF", MessageBoxButton.OK);
+                Application.Current.Dispatcher.Invoke((Action)(() =>
+                {
+                    _dialogService.ShowMessageBox(
+                        this, "Une erreur s'est produite lors de la conversion du document en PDF. Si le problème persiste contactez Welvovo", "Erreur de conversion PDF", MessageBoxButton.OK);
+                }));
             }
         }
 
@@ -992,9 +998,14 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
 
                     var outputFileName = Path.Combine(App.PathRapports, safeFileName);
 
-                    // Copies under the file's own name, overwriting any file with the same name
-                    // already in the reports folder.
-                    File.Copy(path, outputFileName, true);
+                    // Copies under the file's own name. When a file of the same name is already in
+                    // the reports folder, the copy gets a unique suffix before its extension and
+                    // the existing file is kept.
+                    if (File.Exists(outputFileName))
+                    {
+                        outputFileName = Path.Combine(App.PathRapports, Path.GetFileNameWithoutExtension(safeFileName) + "_" + Guid.NewGuid().ToString("N") + Path.GetExtension(safeFileName));
+                    }
+                    File.Copy(path, outputFileName, false);
 
                     if (!string.IsNullOrEmpty(outputFileName))
                     {
@@ -1328,7 +1339,8 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             ListDocuments = listBoxItems;
 
             SetToolBarDocumentListActions();
-            // Unticks hypotheses past the third in TreeViewItems when four or more are ticked.
+            // Unticks hypotheses past the third in TreeViewItems and in ListOfListCheckBoxItems
+            // when four or more are ticked.
             VerifierNbreHypotheseCochees();
             // When the edition-limit flag is false, the tooltip is shown and the user is warned
             // once per load. Creation is not blocked here.
@@ -1355,9 +1367,9 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
         /// <returns></returns>
         private List<ImageDeGarde> GetImagesPageDeGarde()
         {
-            // The folder is relative to the current working directory. GetFiles throws when the
+            // The folder is relative to the application base directory. GetFiles throws when the
             // folder does not exist.
-            DirectoryInfo di = new DirectoryInfo(Environment.CurrentDirectory + "/Rapports/SR/img");
+            DirectoryInfo di = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory + "/Rapports/SR/img");
             // Keeps files whose name contains "SR" (case-sensitive), in the order the file system
             // returns them.
             IEnumerable<FileInfo> fileInfosSR = di.GetFiles().Where(fileInfo => fileInfo.Name.Contains("SR"));
@@ -1398,6 +1410,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 for (int i = 3; i < TreeViewItems.Count; i++)
                 {
                     TreeViewItems[i].IsChecked = false;
+                    ListOfListCheckBoxItems.First(obj => obj.Id == TreeViewItems[i].Id).IsChecked = false;
                 }
             }
         }

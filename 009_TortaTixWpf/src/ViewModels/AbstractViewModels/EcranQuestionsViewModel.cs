@@ -102,8 +102,8 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
 
         /// <summary>
         /// Reassigned once per category during a fill, so afterwards it holds only the controls of
-        /// the last category processed. CalculerConditionsAffichageStatutRem,
-        /// RemplireQuestionText1258 and GetEcranReponsesDatas read it in that state.
+        /// the last category processed; the STATUTREM fill then sets it to every control of the
+        /// screen. CalculerConditionsAffichageStatutRem and RemplireQuestionText1258 read it.
         /// </summary>
         public List<global::Welvovo.Controls.Base.ControlesUtilisateur.Questions.QuestionBase> LesQuestions
         {
@@ -366,6 +366,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             catch (Exception exception)
             {
                 LogHelper.MessageError(exception);
+                Mouse.OverrideCursor = null;
             }
         }
 
@@ -395,9 +396,8 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                                          (r.Valeur == "0" || string.IsNullOrEmpty(r.Valeur))).Select(r => r.Id).ToList() ??
                     new List<int>();
 
-                // After a fill, LesQuestions holds only the last category built, so only those
-                // controls are updated. A control whose condition code is not in the list is made
-                // visible again.
+                // Only the controls in LesQuestions are updated. A control whose condition code is
+                // not in the list is made visible again.
                 foreach (var qb in LesQuestions)
                 {
                     if (conditionsAffichage.Exists(code =>
@@ -415,6 +415,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             catch (Exception exception)
             {
                 LogHelper.MessageError(exception);
+                Mouse.OverrideCursor = null;
             }
         }
 
@@ -512,6 +513,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 LesConditionsDeValidation.Clear();
 
                 ListeQuestionsObligatoires.Clear();
+                eqsAvecCodesValeurParDefaut.Clear();
 
                 currentCodeEcran = CODE_ECRAN;
                 var ecranQuestions = ListEcranDeQuestions.Where(obj => obj.CodeEcran == CODE_ECRAN);
@@ -625,6 +627,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 LesConditionsDeValidation.Clear();
 
                 ListeQuestionsObligatoires.Clear();
+                eqsAvecCodesValeurParDefaut.Clear();
 
                 currentCodeEcran = CODE_ECRAN;
                 var ecranQuestions = ListEcranDeQuestions.Where(obj => obj.CodeEcran == CODE_ECRAN);
@@ -675,6 +678,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 }
 
                 LesQuestionsGroup = questionGroupsTemp;
+                LesQuestions = questionGroupsTemp.SelectMany(g => g.Questions.Cast<QuestionBase>()).ToList();
 
                 if (_codeRubriquesConditionAffichage.Any())
                 {
@@ -819,8 +823,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
         /// Empties the stored value of every answer whose control is collapsed, so hidden questions
         /// do not keep old answers, and ties each such answer to the holder's client and to its
         /// hypothesis or study. Members are resolved at runtime through dynamic and throw
-        /// RuntimeBinderException when missing. Only controls in LesQuestions are checked, which
-        /// after a fill means the last category.
+        /// RuntimeBinderException when missing. Controls of every group of the screen are checked.
         /// </summary>
         public virtual void GetEcranReponsesDatas(IDataService _dataService, string CODE_ECRAN)
         {
@@ -829,7 +832,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             dynamic EtudeOrHypothese = DynamicEtudeOrHypothese();
             foreach (dynamic reponse in ((IEnumerable) EtudeOrHypothese.Reponses).Cast<dynamic>())
             {
-                if (LesQuestions != null && LesQuestions.Any(obj =>
+                if (LesQuestionsGroup != null && LesQuestionsGroup.SelectMany(g => g.Questions.Cast<QuestionBase>()).Any(obj =>
                     obj.QuestionId == reponse.CodeQuestion &&
                     obj.Visibility == Visibility.Collapsed))
                 {
@@ -1068,7 +1071,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
 
                     if (((Etude) Item).Reponses.Any(p => p.CodeQuestion == question.Code && p.TypeReponse == ETypeReponse.Etude))
                     {
-                        uneReponse = ((Etude) Item).Reponses.FirstOrDefault(p => p.CodeQuestion == question.Code);
+                        uneReponse = ((Etude) Item).Reponses.FirstOrDefault(p => p.CodeQuestion == question.Code && p.TypeReponse == ETypeReponse.Etude);
                     }
                     else if (situationEnCours.HypotheseEnCours.Reponses.Any(p => p.CodeQuestion == question.Code))
                     {
@@ -1163,9 +1166,11 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                             question, unEcranQuestion.CodeEcran);
                     }
 
-                    // The shared default rules also run, after the STATUTREM-specific ones above.
-                    // They act only on empty answers and on the listed question codes.
-                    ValeurParDefautReponse(uneReponse, question, unEcranQuestion, controlQuestion);
+                    // The shared default rules also run, after the STATUTREM-specific ones above,
+                    // when those did not already handle an empty answer.
+                    if (question.Code == 1966 && !string.IsNullOrEmpty(situationEnCours.PoucentagePartsDetenues) ||
+                        uneReponse != null && !string.IsNullOrEmpty(uneReponse.Valeur))
+                        ValeurParDefautReponse(uneReponse, question, unEcranQuestion, controlQuestion);
 
                     listQuestionsControlsTemp.Add(controlQuestion);
 
@@ -1537,7 +1542,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             {
                 // Also resets the cursor on the exception path, which returns before the reset in
                 // the try block.
-                Mouse.OverrideCursor = Cursors.Arrow;
+                Mouse.OverrideCursor = null;
             }
         }
 
@@ -1569,6 +1574,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
 
             foreach (var questionWithConditionValidation in questionsAvecCV)
             {
+                var enErreur = false;
                 foreach (var conditionValidation in questionWithConditionValidation.ConditionValidation)
                 {
                     if (conditionValidation.CodeRubriqueValidation != null && 
@@ -1577,8 +1583,9 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                         UpdateMessageErrorQuestionObligatoire(questionWithConditionValidation,
                             conditionValidation.MessageErreur);
                         isValid = false;
+                        enErreur = true;
                     }
-                    else
+                    else if (!enErreur)
                     {
                         questionWithConditionValidation.EnErreur = false;
                     }
@@ -1782,8 +1789,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
         protected List<int> _codeRubriquesConditionAffichage = new List<int>();
         /// <summary>
         /// Maps a default-value rubrique code to the controls waiting for its value. It is filled
-        /// while controls are built and consumed by SetDefaultValues; the fill calls do not clear
-        /// it.
+        /// while controls are built and consumed by SetDefaultValues; each fill call clears it first.
         /// </summary>
         protected Dictionary<int, List<global::Welvovo.Controls.Base.ControlesUtilisateur.Questions.QuestionBase>> eqsAvecCodesValeurParDefaut =
             new Dictionary<int, List<global::Welvovo.Controls.Base.ControlesUtilisateur.Questions.QuestionBase>>();

@@ -706,6 +706,7 @@ public class AccueilViewModel : NavigationViewModel
 			{
 				_isEnabledBonusDuDirigeantTile = value;
 				RaisePropertyChanged("IsEnabledBonusDuDirigeantTile");
+				UpdateIsMissionsHighlighted();
 			}
 		}
 	}
@@ -1665,7 +1666,6 @@ public class AccueilViewModel : NavigationViewModel
 	/// </summary>
 	public override void OnNavigateTo(NavigationEventArgs argument)
 	{
-		App.InsightHelper.TrackPageView(new PageViewTelemetry("Accueil"));
 		// Leaving a mission context: a new study starts only after ExecuteListClientsCommand sets
 		// a mission.
 		NavigationService.Instance.MissionCourante = EMission.Indetermine;
@@ -1832,6 +1832,7 @@ public class AccueilViewModel : NavigationViewModel
 			}
 			else
 			{
+				VisibilityIconeRIS = Visibility.Collapsed;
 				// Each EMission value reaching this point needs a DisplayAttribute with a
 				// Description.
 				textMiddle = missionId.GetAttributeDescription<DisplayAttribute>().Description;

@@ -260,6 +260,7 @@ namespace TortaTix.Wpf.ViewModels
             // cancels.
             var cts = new CancellationTokenSource();
 
+            IsCalculating = true;
             try
             {
                 var t = Task.Run(() => StartLoadingBar(cts.Token));
@@ -316,10 +317,11 @@ namespace TortaTix.Wpf.ViewModels
                 //Sauvegarde
                 if (!_dataService.SauvegarderEtude(Item, false, true))
                 {
-                    // A failed save is only logged and tracked. The success notification and the
-                    // navigation still follow.
+                    // A failed save is logged, tracked and reported to the user. No notification
+                    // or navigation follows.
                     LogHelper.MessageWarning("CalculViewModel : Erreur lors de la sauvegarde de l'étude, après les calculs");
                     App.InsightHelper.TrackNonFatalExceptions(new Exception("CalculViewModel : Erreur lors de la sauvegarde de l'étude, après les calculs"));
+                    return "Erreur lors de la sauvegarde de l'étude, après les calculs";
                 }
 
                 //Affiche un pop-up pour dire que les résultats ont été calculés
@@ -348,6 +350,7 @@ namespace TortaTix.Wpf.ViewModels
             {
                 // Cleared on every path, so a later Reset finds null and its ?. call does nothing.
                 _calculRetaiteCancellationToken = null;
+                IsCalculating = false;
             }
 
             return string.Empty;

@@ -242,9 +242,9 @@ namespace TortaTix.Wpf.ViewModels
                     _navigationCustomActions.Add(viewModel.GetType(), new List<NamedRelayCommand>());
                     // The new frame takes the number after that of the frame just before the
                     // insertion point. indexToInsert must therefore be between 1 and Count. The
-                    // counter is set to this number instead of being incremented.
-                    currentIndexRegister = ViewModelList[indexToInsert - 1].StepNumber + 1;
-                    viewModel.Initialise(currentIndexRegister, isReadOnly, stepName, previousName, nextName);
+                    // counter is incremented, since the list now holds one more step.
+                    currentIndexRegister++;
+                    viewModel.Initialise(ViewModelList[indexToInsert - 1].StepNumber + 1, isReadOnly, stepName, previousName, nextName);
 
                     ViewModelList.Insert(indexToInsert, viewModel);
 
@@ -610,6 +610,8 @@ namespace TortaTix.Wpf.ViewModels
                        MessageBoxButton.OK, MessageBoxImage.None,
                        MessageBoxResult.None);
 
+                    if (ViewModelLocator.MainWindowVM != null) // pb de test unitaire
+                        ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                     MovePreviousCommand.Execute(null);
 
                     await UpdateBusyIndicator(false);
@@ -675,6 +677,8 @@ namespace TortaTix.Wpf.ViewModels
                 // current step.
                 LogHelper.MessageFatal(ex);
                 App.InsightHelper.TrackNonFatalExceptions(ex);
+                if (ViewModelLocator.MainWindowVM != null) // pb de test unitaire
+                    ViewModelLocator.MainWindowVM.ResetWindowOpacity();
             }
         }
 

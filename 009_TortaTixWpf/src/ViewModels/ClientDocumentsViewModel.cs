@@ -256,10 +256,15 @@ namespace TortaTix.Wpf.ViewModels
                 {
                     source = dialogSetting.FileName;
                     destination = dialogSetting.SafeFileName;
-                    // The copy overwrites any file of the same name already in the reports folder.
+                    // When a file of the same name is already in the reports folder, the copy gets
+                    // a unique suffix before its extension and the existing file is kept.
                     // The stored name is this full destination path, not the source path.
                     string path = Path.Combine(App.PathRapports, destination);
-                    File.Copy(source, path, true);
+                    if (File.Exists(path))
+                    {
+                        path = Path.Combine(App.PathRapports, Path.GetFileNameWithoutExtension(destination) + "_" + Guid.NewGuid().ToString("N") + Path.GetExtension(destination));
+                    }
+                    File.Copy(source, path, false);
 
                     if (!string.IsNullOrEmpty(path))
                     {

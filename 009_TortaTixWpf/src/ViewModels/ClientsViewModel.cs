@@ -346,6 +346,7 @@ namespace TortaTix.Wpf.ViewModels
 
                     if (await SupprimerClient(clientAÉtéTrouvé))
                     {
+                        ListeClients?.Remove(ListeClients.FirstOrDefault(cl => cl.Id == clientAÉtéTrouvé.Id));
                         MiseÀJourListe(contentItem);
                     }
                     else
@@ -643,14 +644,20 @@ namespace TortaTix.Wpf.ViewModels
             //Add the files to Zip archive
             if (listeFichiersCrees.Any())
             {
-                foreach (var file in listeFichiersCrees)
+                try
                 {
-                    archive.AddFile(file);
-                }
+                    foreach (var file in listeFichiersCrees)
+                    {
+                        archive.AddFile(file);
+                    }
 
-                archive.Save(Path.Combine(Path.GetDirectoryName(sfd.FileName),
-                    Path.GetFileNameWithoutExtension(sfd.FileName) + ".zip"), true);
-                archive.Close();
+                    archive.Save(Path.Combine(Path.GetDirectoryName(sfd.FileName),
+                        Path.GetFileNameWithoutExtension(sfd.FileName) + ".zip"), true);
+                }
+                finally
+                {
+                    archive.Close();
+                }
 
                 // After the archive is saved and closed, the loose JSON and document copies are
                 // deleted, so only the zip remains in the target folder.
@@ -710,7 +717,7 @@ namespace TortaTix.Wpf.ViewModels
 
             //Boucle sur les clients regroupés par la première lettre de leur nom de famille
             foreach (IGrouping<char, Client> clientGroupedByAlpha in listeClients.OrderBy(cl => cl.Nom)
-                .GroupBy(cl => cl.Nom.First()))
+                .GroupBy(cl => cl.Nom.FirstOrDefault()))
             {
                 var listContentItems = new List<ContentItem>();
                 //Pour chacun de ces clients regroupés par la première lettre du nom

@@ -1166,12 +1166,12 @@ namespace TortaTix.Wpf.ViewModels
             IsReadOnly = false;
             hypotheseModifie = false;
             // This runs before Item is replaced, so it compares the date saved last visit with the
-            // hypothesis date of the study object kept from that visit. On the first visit
-            // DateDepartEnCours is default and the test stops before reading Item. For example,
+            // hypothesis date of the study passed as the navigation parameter. On the first visit
+            // DateDepartEnCours is default and the test stops before reading that study. For example,
             // same study Id with a saved date D1 and a current date D2 ≠ D1 gives hypotheseModifie
             // = true.
             if (DateDepartEnCours != default(DateTime) && EtudeEnCours != null
-                    && DateDepartEnCours != Item.HypotheseEnCours.DateDebutHypothese && (!AutreHypotheseDUneMemeEtude && Item.Id == EtudeEnCours.Id))
+                    && DateDepartEnCours != ((Etude)argument.Parameter).HypotheseEnCours.DateDebutHypothese && (!AutreHypotheseDUneMemeEtude && ((Etude)argument.Parameter).Id == EtudeEnCours.Id))
             {
                 hypotheseModifie = true;
                 DisplayResult = false;
@@ -1179,13 +1179,12 @@ namespace TortaTix.Wpf.ViewModels
             Item = (Etude)argument.Parameter;
             EtudeEnCours = Item;
             EstInapte = false;
-            // Single throws unless each inaptitude answer occurs exactly once, so when either
-            // exists both must be present. EstInapte becomes true if either value is "oui" in any
-            // casing.
+            // Either inaptitude answer may be missing, for example for a single client. EstInapte
+            // becomes true if either value is "oui" in any casing.
             if (Item.Reponses.Any(rep => rep.CodeQuestion == (int)ECodeQuestion.ETUDE_REQUERANT_INAPTITUDE || rep.CodeQuestion == (int)ECodeQuestion.ETUDE_CONJOINT_INAPTITUDE))
             {
-                if (!string.IsNullOrEmpty(Item.Reponses.Single(rep => rep.CodeQuestion == (int)ECodeQuestion.ETUDE_REQUERANT_INAPTITUDE).Valeur)
-                    || !string.IsNullOrEmpty(Item.Reponses.Single(rep => rep.CodeQuestion == (int)ECodeQuestion.ETUDE_CONJOINT_INAPTITUDE).Valeur))
+                if (!string.IsNullOrEmpty(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == (int)ECodeQuestion.ETUDE_REQUERANT_INAPTITUDE)?.Valeur)
+                    || !string.IsNullOrEmpty(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == (int)ECodeQuestion.ETUDE_CONJOINT_INAPTITUDE)?.Valeur))
                 {
                     var inaptitudeeRequerant = Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == (int)ECodeQuestion.ETUDE_REQUERANT_INAPTITUDE)?.Valeur;
                     var inaptitudeConjoint = Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == (int)ECodeQuestion.ETUDE_CONJOINT_INAPTITUDE)?.Valeur;
@@ -2251,7 +2250,11 @@ namespace TortaTix.Wpf.ViewModels
             var plafondRubrique = Item.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == (int)ERubriquesRetraite.RRC_DATE_PREMIERE_LIQ_CER_5_ANS);
             if (plafondRubrique == null)
             {
-                Item.HypotheseEnCours.ResultatHypothese.First().Rubrique.Add(resultCalculRubriques.First(rub => rub.Id == (int)ERubriquesRetraite.RRC_DATE_PREMIERE_LIQ_CER_5_ANS));
+                var plafondCalcule = resultCalculRubriques?.FirstOrDefault(rub => rub.Id == (int)ERubriquesRetraite.RRC_DATE_PREMIERE_LIQ_CER_5_ANS);
+                if (plafondCalcule != null)
+                {
+                    Item.HypotheseEnCours.ResultatHypothese.First().Rubrique.Add(plafondCalcule);
+                }
             }
             else
             {

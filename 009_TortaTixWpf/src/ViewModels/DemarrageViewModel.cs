@@ -168,13 +168,13 @@ namespace TortaTix.Wpf.ViewModels
             string[] filePaths = Directory.GetFiles(cheminMaj);
             foreach (var filePath in filePaths)
             {
-                VersionMaj = ObtenirVersion(filePath);
-                // VersionCourante is raised after each match, so a later file wins only if it is
-                // newer than every file accepted before it.
-                if (VersionMaj > VersionCourante)
+                Version versionFichier = ObtenirVersion(filePath);
+                // VersionMaj keeps the newest file above the current version, so a later file wins
+                // only if it is newer than every file accepted before it.
+                if (versionFichier > VersionCourante && versionFichier > VersionMaj)
                 {
                     MajLink = filePath;
-                    VersionCourante = VersionMaj;
+                    VersionMaj = versionFichier;
                 }
             }
 
@@ -216,7 +216,7 @@ namespace TortaTix.Wpf.ViewModels
         }
         private bool IsCheminHttp(string adresse)
         {
-            return adresse.StartsWith(@"https://");
+            return adresse.StartsWith("http://") || adresse.StartsWith(@"https://");
         }
 
         /// <summary>
@@ -232,7 +232,7 @@ namespace TortaTix.Wpf.ViewModels
             {
                 // The link adds the stored client parameters and the three-component version, for
                 // example v=1.2.4, to the update address.
-                MajLink = string.Format("{0}?cc={1}&p={2}&v={3}", cheminMaj, CodeClientWelvovo, MdpWelvovo, VersionMaj.ToString(3));
+                MajLink = string.Format("{0}?cc={1}&p={2}&v={3}", cheminMaj, Uri.EscapeDataString(CodeClientWelvovo ?? string.Empty), Uri.EscapeDataString(MdpWelvovo ?? string.Empty), VersionMaj.ToString(3));
             }
 
             return MajLink != string.Empty;

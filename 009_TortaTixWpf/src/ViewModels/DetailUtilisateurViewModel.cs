@@ -405,9 +405,9 @@ namespace TortaTix.Wpf.ViewModels
         /// <returns></returns>
         private async Task GetUserRaldavia()
         {
-            // Blocks on Result inside an async method. The lookup also writes IdRaldavia on
+            // Awaits the lookup. The lookup also writes IdRaldavia on
             // SelectedUser when it finds the contact by mail.
-            ContactRecord contactRecord = GetContactIfExistInRaldavia(SelectedUser, _codeClientWelvovo).Result;
+            ContactRecord contactRecord = await GetContactIfExistInRaldavia(SelectedUser, _codeClientWelvovo);
 
             // A new CRM contact is created only when neither the stored id nor a mail match found
             // one.
@@ -683,9 +683,9 @@ namespace TortaTix.Wpf.ViewModels
                 SelectedUser = _dataService.GetUser(SelectedUser);
                 
 
-                // When the edited user has the same Nom as the session user, the session's user
+                // When the edited user has the same Id as the session user, the session's user
                 // object is replaced by the reloaded one.
-                if (NavigationService.Instance.GetUser().Nom == SelectedUser.Nom)
+                if (NavigationService.Instance.GetUser().Id == SelectedUser.Id)
                 {
                     NavigationService.Instance.SetUser(SelectedUser);
                 }
@@ -1421,6 +1421,7 @@ namespace TortaTix.Wpf.ViewModels
                                                   Mouse.OverrideCursor = Cursors.Arrow;
                                                   ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                                                   IsBusy = false;
+                                                  ControlOpacity = 1;
                                                   return;
                                               }
                                               // Covers the mail shape, reserved logins and
@@ -1429,14 +1430,23 @@ namespace TortaTix.Wpf.ViewModels
                                               {
                                                   ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                                                   IsBusy = false;
+                                                  ControlOpacity = 1;
                                                   return;
                                               }
 
 
-                                              // Runs the save on a thread-pool thread and blocks
-                                              // that thread on the task, while the UI thread
-                                              // awaits the wrapper.
-                                              await Task.Run(() => ExecuteSaveUserCommand().Wait());
+                                              // Runs the save on a thread-pool thread, while the
+                                              // UI thread awaits the wrapper.
+                                              bool isSaved = await Task.Run(() => ExecuteSaveUserCommand());
+                                              if (!isSaved)
+                                              {
+                                                  _dialogService.ShowMessageBox(this, "L'enregistrement de l'utilisateur n'a pas pu être effectué.", "Enregistrement impossible",
+                                                    MessageBoxButton.OK, MessageBoxImage.None);
+                                                  ViewModelLocator.MainWindowVM.ResetWindowOpacity();
+                                                  IsBusy = false;
+                                                  ControlOpacity = 1;
+                                                  return;
+                                              }
                                               // Refreshes the list view model reached through
                                               // ViewModelLocator so that the list page shows the
                                               // saved user.

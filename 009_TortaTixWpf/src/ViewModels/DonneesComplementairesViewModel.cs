@@ -310,6 +310,7 @@ namespace TortaTix.Wpf.ViewModels
 
             // Empties the list from an earlier visit. The rebuilt list is assigned only after the
             // loop.
+            var previousStepItems = AllStepItems?.ToList();
             AllStepItems?.Clear();
 
             var stepItems = new List<StepItem>();
@@ -354,13 +355,13 @@ namespace TortaTix.Wpf.ViewModels
                     ButtonEtapeSuivanteEnabled = true
                 };
 
-                // Looks in the existing AllStepItems for a visible question answered on this
-                // study. When one is found, the earlier step that shares a question with the
+                // Looks in the steps kept from the earlier visit for a visible question answered on
+                // this study. When one is found, the earlier step that shares a question with the
                 // current group supplies its EstValide flag. Once lastStepFilled is set, it stays
                 // set for the rest of the loop.
-                if (AllStepItems?.SelectMany(step => step.StepQuestionsDetail.ListQuestions).Any(q => q.Visibility == Visibility.Visible && q.AttachedReponse != null && q.AttachedReponse.IdEtude == Item.Id) == true)
+                if (previousStepItems?.SelectMany(step => step.StepQuestionsDetail.ListQuestions).Any(q => q.Visibility == Visibility.Visible && q.AttachedReponse != null && q.AttachedReponse.IdEtude == Item.Id) == true)
                 {
-                    lastStepFilled = AllStepItems.FirstOrDefault(step => step.StepQuestionsDetail.ListQuestions.Any(qb => questions.Any(qb2 => qb2.QuestionId == qb.QuestionId)));
+                    lastStepFilled = previousStepItems.FirstOrDefault(step => step.StepQuestionsDetail.ListQuestions.Any(qb => questions.Any(qb2 => qb2.QuestionId == qb.QuestionId)));
                 }
 
                 // Without such a step, the group's questions are checked against saved answers;
@@ -380,6 +381,7 @@ namespace TortaTix.Wpf.ViewModels
             // The handler is attached to the static event before the display conditions are
             // computed, so it can collapse empty steps and pick the first visible one. The
             // computation is started here without being awaited.
+            EcranQuestionsViewModel<Etude>.ConditionAffichageChangedEvent -= DonneesComplementairesViewModel_ConditionAffichageChangedEvent;
             EcranQuestionsViewModel<Etude>.ConditionAffichageChangedEvent += DonneesComplementairesViewModel_ConditionAffichageChangedEvent;
             CalculerConditionsAffichage(null).ConfigureAwait(false);
 
@@ -423,8 +425,8 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Runs on every display-condition change. It clears hidden questions and sets the
-        /// visibility of every step, selects the first visible step only if none is selected yet,
-        /// and then focuses the first text question if there is one.
+        /// visibility of every step, selects the first visible step only if none of the current
+        /// steps is selected yet, and then focuses the first text question if there is one.
         /// </summary>
         private void DonneesComplementairesViewModel_ConditionAffichageChangedEvent()
         {
@@ -437,7 +439,7 @@ namespace TortaTix.Wpf.ViewModels
                 }
             }
 
-            if (SelectedStepItem == null)
+            if (SelectedStepItem == null || !AllStepItems.Contains(SelectedStepItem))
             {
                 // FirstOrDefault gives null when no step is visible, which leaves nothing
                 // selected.

@@ -318,6 +318,7 @@ namespace TortaTix.Wpf.ViewModels
             if (boutonCheckBox.ContentButton.ToString() == "Oui")
             {
                 IsCheckedEnfantsOui = true;
+                IsCheckedEnfantsNon = false;
                 Item.HasEnfants = true;
             }
             if (boutonCheckBox.ContentButton.ToString() == "Non")
@@ -325,6 +326,7 @@ namespace TortaTix.Wpf.ViewModels
                 // Answering "Non" also resets the child count to 0, so a number typed earlier does
                 // not stay on the client.
                 IsCheckedEnfantsNon = true;
+                IsCheckedEnfantsOui = false;
                 Item.HasEnfants = false;
                 Item.NombreEnfant = 0;
             }

@@ -95,6 +95,8 @@ namespace TortaTix.Wpf.ViewModels
             }
             catch (Exception ex)
             {
+                IsBusy = false;
+                ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                 LogHelper.MessageError(ex);
                 App.InsightHelper.TrackNonFatalExceptions(ex);
             }
@@ -344,13 +346,20 @@ namespace TortaTix.Wpf.ViewModels
 
             // StopBusy is chained with ContinueWith, so the busy state and opacity are cleared
             // once the task finishes, whether or not it faulted.
-            await Task.Factory.StartNew(() =>
+            var chargement = Task.Factory.StartNew(() =>
             {
                 SetToolBarEtudeListActions();
 
                 RemplirListe();
 
-            }).ContinueWith(StopBusy);
+            });
+            await chargement.ContinueWith(StopBusy);
+
+            if (chargement.IsFaulted)
+            {
+                LogHelper.MessageError(chargement.Exception);
+                App.InsightHelper.TrackNonFatalExceptions(chargement.Exception);
+            }
 
             // Paired with the "Menu3Out" sent on leaving, this highlights and un-highlights this
             // page's menu entry.
@@ -374,7 +383,8 @@ namespace TortaTix.Wpf.ViewModels
             NavigationService.Instance.ResetTitleForeground();
 
             // Runs after the awaited fill, so the count reflects the loaded list.
-            ReloadTitle();
+            if (!chargement.IsFaulted)
+                ReloadTitle();
         }
 
         private void ReloadTitle()

@@ -242,8 +242,9 @@ namespace TortaTix.Wpf.ViewModels
             var repCahierProg = hypProg?.Reponses?.FirstOrDefault(rep => rep.CodeQuestion == 1899)?.Valeur;
 
             // The buy-back section is offered when answer 1899 exists, is not "0", and some file
-            // in the Rachat folder has the scenario id anywhere in its path.
-            bool test = repCahierProg != null && repCahierProg != "0" && Directory.GetFiles(pathRachat).Any(fi => fi.Contains(itemTree.Tag.ToString()));
+            // in the Rachat folder has the scenario id as the hypothesis part of its name, as in
+            // GraphRachatTaux.42.7.3.png for scenario 3.
+            bool test = repCahierProg != null && repCahierProg != "0" && Directory.Exists(pathRachat) && Directory.GetFiles(pathRachat).Any(fi => Path.GetFileName(fi).Split('.').ElementAtOrDefault(3) == itemTree.Tag.ToString());
 
             if (Directory.Exists(dirInfo.FullName) && File.Exists(pathImg))
             {
@@ -452,10 +453,10 @@ namespace TortaTix.Wpf.ViewModels
             catch (IOException)
             {
                 var files = Directory.GetFiles(Path.Combine(pathRacine, "Temp"),
-                    Path.GetFileNameWithoutExtension(outputFileName) + "*.");
+                    Path.GetFileNameWithoutExtension(outputFileName) + "*" + Path.GetExtension(outputFileName));
 
                 var extension = Path.GetExtension(outputFileName);
-                var lastIndex = 2;
+                var lastIndex = 1;
                 foreach (var file in files)
                 {
                     _ = int.TryParse(file[file.Length - (extension.Length + 1)].ToString(),
@@ -466,9 +467,9 @@ namespace TortaTix.Wpf.ViewModels
                     }
                 }
 
-                // Inserts "2" five characters from the end, before a .docx extension: Rapport.docx
-                // becomes Rapport2.docx.
-                outputFileName = outputFileName.Insert(outputFileName.Length - 5, "2");
+                // Inserts the next free index before the extension: Rapport.docx
+                // becomes Rapport2.docx, then Rapport3.docx.
+                outputFileName = outputFileName.Insert(outputFileName.Length - extension.Length, (lastIndex + 1).ToString());
                 document.Save(outputFileName, typeDeDoc);
             }
         }
@@ -522,7 +523,7 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Fills the HTML template with the study and the selected sections, then copies the
-        /// Rapports\SR folder under the current working directory into Temp so the page's companion
+        /// Rapports\SR folder under the application base directory into Temp so the page's companion
         /// files sit beside it. The output path Temp\&lt;NomDocument&gt;.html is written into doc
         /// before the document service saves it, which means the stored name is the full path.
         /// </summary>
@@ -535,7 +536,7 @@ namespace TortaTix.Wpf.ViewModels
 
             StringBuilder stringBuilder = new StringBuilder();
 
-            stringBuilder.Append(Environment.CurrentDirectory);
+            stringBuilder.Append(AppDomain.CurrentDomain.BaseDirectory);
             stringBuilder.Append("\\Rapports\\SR");
             DirectoryInfo source = new DirectoryInfo(stringBuilder.ToString());
             DirectoryInfo target = new DirectoryInfo(pathRacine);

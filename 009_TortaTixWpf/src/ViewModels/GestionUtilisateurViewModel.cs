@@ -601,10 +601,17 @@ namespace TortaTix.Wpf.ViewModels
                                                                       await Task.Delay(200);
                                                                       ViewModelLocator.MainWindowVM
                                                                           .ChangeWindowOpacity();
-                                                                      // The returned task is not awaited, so the command
-                                                                      // handler finishes as soon as this call reaches its
-                                                                      // first await.
-                                                                      ExecuteClickCommand(contentItem);
+                                                                      // The returned task is awaited so that a failure is
+                                                                      // logged and the busy state cleared.
+                                                                      try
+                                                                      {
+                                                                          await ExecuteClickCommand(contentItem);
+                                                                      }
+                                                                      catch (Exception exception)
+                                                                      {
+                                                                          LogHelper.MessageError(exception);
+                                                                          StopBusy();
+                                                                      }
                                                                   }));
 
         /// <summary>
@@ -755,6 +762,7 @@ namespace TortaTix.Wpf.ViewModels
                                                                       if (NavigationService.Instance.GetUser().Mail == user.Mail)
                                                                       {
                                                                           _dialogService.ShowMessageBox(this, "Vous ne pouvez pas supprimer l'utilisateur avec lequel vous êtes connecté.", "Suppression impossible", MessageBoxButton.OK, MessageBoxImage.Stop);
+                                                                          ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                                                                           return;
                                                                       }
                                                                   }
@@ -764,6 +772,7 @@ namespace TortaTix.Wpf.ViewModels
                                                                   if (NavigationService.Instance.GetUser().Role == User.ERole.COMMERCIAL)
                                                                   {
                                                                       _dialogService.ShowMessageBox(this, "Vous ne pouvez pas supprimer un utilisateur. Vous devez être administrateur.", "Suppression impossible", MessageBoxButton.OK, MessageBoxImage.Stop);
+                                                                      ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                                                                       return;
                                                                   }
                                                                   var question = _dialogService.ShowMessageBox(this,
@@ -776,10 +785,22 @@ namespace TortaTix.Wpf.ViewModels
                                                                       TextBusyIndicator = "Suppression de l'utilisateur " + user.Nom + " en cours...";
                                                                       IsBusy = true;
                                                                       ViewModelLocator.MainWindowVM.ChangeWindowOpacity();
-                                                                      // The deletion runs on a thread-pool thread, and the
-                                                                      // continuation calls StopBusy whether that task
-                                                                      // completed or faulted.
-                                                                      await Task.Run(() => ExecuteSupprimerCommand(user)).ContinueWith(contentitem => { StopBusy(); });
+                                                                      // The deletion runs on a thread-pool thread; StopBusy
+                                                                      // runs whether that task completed or faulted, and a
+                                                                      // failure is logged and shown to the user.
+                                                                      try
+                                                                      {
+                                                                          await Task.Run(() => ExecuteSupprimerCommand(user));
+                                                                      }
+                                                                      catch (Exception exception)
+                                                                      {
+                                                                          LogHelper.MessageError(exception);
+                                                                          _dialogService.ShowMessageBox(this, "La suppression de l'utilisateur n'a pas pu aboutir.", "Suppression impossible", MessageBoxButton.OK, MessageBoxImage.Error);
+                                                                      }
+                                                                      finally
+                                                                      {
+                                                                          StopBusy();
+                                                                      }
                                                                   }
                                                                   #endregion
 		                                                          ViewModelLocator.MainWindowVM.ResetWindowOpacity();
@@ -1338,7 +1359,7 @@ namespace TortaTix.Wpf.ViewModels
         #region régionRaldavia
 
         /// <summary>
-        /// Tries a direct lookup by IdRaldavia first, blocking on the task; when that gives
+        /// Tries a direct lookup by IdRaldavia first, awaiting the task; when that gives
         /// nothing, it searches the client's contacts for one whose email1 or email2 equals the
         /// user's Mail. A match writes its id into the user's IdRaldavia. Any exception is logged
         /// and turns into a null result.
@@ -1349,7 +1370,7 @@ namespace TortaTix.Wpf.ViewModels
             {
                 if (selectedUser.IdRaldavia != null)
                 {
-                    var result = _crmService.GetContact(selectedUser.IdRaldavia).Result;
+                    var result = await _crmService.GetContact(selectedUser.IdRaldavia);
                     if (result != null)
                     {
                         return result;
@@ -1433,7 +1454,7 @@ namespace TortaTix.Wpf.ViewModels
                 {
                     // The lookup may set IdRaldavia from an email match; when no contact turns up
                     // at all, one is created so the product read below has an id to use.
-                    if (GetContactIfExistInRaldavia(SelectedUser, _codeClientWelvovo).Result == null)
+                    if (await GetContactIfExistInRaldavia(SelectedUser, _codeClientWelvovo) == null)
                     {
                         await GererUserRaldaviaNull();
                     }

@@ -406,7 +406,7 @@ namespace TortaTix.Wpf.ViewModels
 
                         // HasFlag is called on the group constant, so the test holds when the
                         // entry's group flags are all contained in RegimeComplementaire.
-                        if (EGroupeRegimes.RegimeComplementaire.HasFlag(anneeCarriere.Regime.IdGroupeRegimes))
+                        if (anneeCarriere.Regime != null && EGroupeRegimes.RegimeComplementaire.HasFlag(anneeCarriere.Regime.IdGroupeRegimes))
                         {
                             hasMSA = true;
                         }
@@ -1021,8 +1021,12 @@ namespace TortaTix.Wpf.ViewModels
                     if (anneeCarriereToUpdate.Annee >= DateTime.Now.Year && anneeCarriereToUpdate.Regime?.Acronyme == "MICROSSI")
                     {
                         var revenu = anneeCarriereToUpdate.RevenusAnnuel;
-                        // For a current or future year under MICROSSI, the annual revenue is added
-                        // as a hypothesis answer with code 1984, as text.
+                        // For a current or future year under MICROSSI, the annual revenue replaces
+                        // any earlier hypothesis answer with code 1984, as text.
+                        foreach (var ancienneReponse in Item.HypotheseEnCours.Reponses.Where(r => r.CodeQuestion == 1984).ToList())
+                        {
+                            Item.HypotheseEnCours.Reponses.Remove(ancienneReponse);
+                        }
                         Item.HypotheseEnCours.Reponses.Add(new ReponseHypothese(1984, revenu.ToString()));
                     }
                     //Calcul Revenu revalorise
@@ -1216,9 +1220,9 @@ namespace TortaTix.Wpf.ViewModels
         /// <returns>vrai si le cumul des regimes est possilble</returns>
         public bool VerifCumulRegimesRdcFutur(Regime regime)
         {
-            // Only years from the current calendar year onward are compared; past years never
-            // block a combination.
-            List<AnneeCarriere> anneesCarriereFuture = Item.HypotheseEnCours.AnneeCarrieres.Where(ac => ac.Annee >= DateTime.Now.Year).ToList();
+            // Only years with a scheme, from the current calendar year onward, are compared;
+            // past years never block a combination.
+            List<AnneeCarriere> anneesCarriereFuture = Item.HypotheseEnCours.AnneeCarrieres.Where(ac => ac.Annee >= DateTime.Now.Year && ac.Regime != null).ToList();
 
             // With no scheme, or no future years yet, there is nothing to conflict with, so the
             // combination is allowed.
@@ -1310,9 +1314,9 @@ namespace TortaTix.Wpf.ViewModels
                     anneeCarriere.AddRangeExternalError("Année", errors);
                 }
 
-                // The expected year moves one past each entry, so a repeated year advances it too:
-                // after 2025 and 2025, the next expected year is 2027.
-                annee++;
+                // The expected year moves one past each entry's year, so a repeated year does not
+                // advance it: after 2025 and 2025, the next expected year is 2026.
+                annee = Convert.ToInt32(anneeCarriere.Annee) + 1;
             }
         }
 
@@ -1516,12 +1520,12 @@ namespace TortaTix.Wpf.ViewModels
             //Récupere les réponses d'hypoese en question
             ObtenirReponsesHypotheseEnCours();
             // The notice shows when the hypothesis, or failing that the study's own career, has a
-            // complementary-group year. Every entry needs a scheme for this test.
-            MsgDateDepartPossiblePLVisibility = Item.HypotheseEnCours.AnneeCarrieres.Any(ac => EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
+            // complementary-group year. Entries without a scheme are skipped by this test.
+            MsgDateDepartPossiblePLVisibility = Item.HypotheseEnCours.AnneeCarrieres.Any(ac => ac.Regime != null && EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
 
             if (!MsgDateDepartPossiblePLVisibility)
             {
-                MsgDateDepartPossiblePLVisibility = Item.AnneeCarrieres.Any(ac => EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
+                MsgDateDepartPossiblePLVisibility = Item.AnneeCarrieres.Any(ac => ac.Regime != null && EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
             }
 
             IsBusy = false;
@@ -1592,8 +1596,8 @@ namespace TortaTix.Wpf.ViewModels
         {
             // Applies when the hypothesis has a complementary-group year whose scheme Id is
             // neither 3 nor 37; the departure date then moves to the start of a civil quarter.
-            // Every entry needs a scheme here.
-            if (Item.HypotheseEnCours.AnneeCarrieres.Any(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.RegimeComplementaire
+            // Entries without a scheme are skipped here.
+            if (Item.HypotheseEnCours.AnneeCarrieres.Any(ac => ac.Regime != null && ac.Regime.IdGroupeRegimes == EGroupeRegimes.RegimeComplementaire
                                                                    && ac.Regime.Id != 3
                                                                    && ac.Regime.Id != 37))
             {
@@ -1620,13 +1624,13 @@ namespace TortaTix.Wpf.ViewModels
             }
 
             //Check la date saisie est un trimestre civil sinon
-            MsgDateDepartPossiblePLVisibility = Item.HypotheseEnCours.AnneeCarrieres.Any(ac => EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
+            MsgDateDepartPossiblePLVisibility = Item.HypotheseEnCours.AnneeCarrieres.Any(ac => ac.Regime != null && EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
 
             // Falls back to the study's own career years when the hypothesis has none in the
             // complementary group.
             if (!MsgDateDepartPossiblePLVisibility)
             {
-                MsgDateDepartPossiblePLVisibility = Item.AnneeCarrieres.Any(ac => EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
+                MsgDateDepartPossiblePLVisibility = Item.AnneeCarrieres.Any(ac => ac.Regime != null && EGroupeRegimes.RegimeComplementaire.HasFlag(ac.Regime.IdGroupeRegimes));
             }
         }
 
@@ -1667,10 +1671,10 @@ namespace TortaTix.Wpf.ViewModels
                     // year.
                     Item.HypotheseEnCours.DateDebutHypothese = new DateTime(DateTime.Now.Year, DateTime.Now.Month, 1).AddMonths(1);
                 }
-                else if (DateTime.Now.Day == 1)
+                else if (Item.HypotheseEnCours.DateDebutHypothese < DateTime.Now && DateTime.Now.Day == 1)
                 {
-                    // On the 1st of a month, the start becomes the current date and time, whether
-                    // the early date lay in the past or in the future.
+                    // On the 1st of a month, when the early date lies in the past, the start
+                    // becomes the current date and time.
                     Item.HypotheseEnCours.DateDebutHypothese = DateTime.Now;
                 }
 

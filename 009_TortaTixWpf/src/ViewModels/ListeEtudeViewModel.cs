@@ -379,6 +379,7 @@ namespace TortaTix.Wpf.ViewModels
                 // Any exception from loading or navigating is logged through LogHelper and goes no
                 // further than this handler.
                 LogHelper.MessageError(ex);
+                ViewModelLocator.MainWindowVM.IsBusy = false;
             }
         }
         #endregion
@@ -449,6 +450,7 @@ namespace TortaTix.Wpf.ViewModels
                 // the full list. The copy that follows gives the setter a new reference, so
                 // PropertyChanged fires.
                 ListeEtudeTriee.Remove(MyRow);
+                _listeEtude.Remove(_listeEtude.FirstOrDefault(obj => obj.Id == currentEtude.Id));
                 // Nécessaire pour déclencher la mise à jour du composant graphique
                 ListeEtudeTriee = new ObservableCollection<Etude>(ListeEtudeTriee);
 

@@ -925,8 +925,8 @@ namespace TortaTix.Wpf.ViewModels
                 if (item.Genre == EGenre.Femme)
                 {
                     // The null-conditional call turns a missing birth date into an empty date text
-                    // here. The age line below reads DateDeNaissance.Value, which throws
-                    // InvalidOperationException for such a client and ends the whole method.
+                    // here. Such a client is skipped before the age line below, which reads
+                    // DateDeNaissance.Value.
                     item.SousTitre1 = "née le : " + item.DateDeNaissance?.ToShortDateString();
                 }
                 else
@@ -934,6 +934,10 @@ namespace TortaTix.Wpf.ViewModels
                     item.SousTitre1 = "né le : " + item.DateDeNaissance?.ToShortDateString();
                 }
                 item.FontWelvovoIcon = FontWelvovoIconEnum.FontWelvovo_RIS;
+                if (!item.DateDeNaissance.HasValue)
+                {
+                    continue;
+                }
                 int year = DateTime.Now.Year;
                 var age = year - item.DateDeNaissance.Value.Year;
                 // Only multiples of five qualify. An age of 45 gives 45 % 5 == 0 and the client
@@ -984,8 +988,12 @@ namespace TortaTix.Wpf.ViewModels
             List<ListViewItem> listToBind = new List<ListViewItem>();
             foreach (var client in ListeClients)
             {
-                // GetDateDeDepart keeps the birth day and month, so the departure date falls on
-                // the client's birthday in the computed year.
+                if (!client.DateDeNaissance.HasValue)
+                {
+                    continue;
+                }
+                // GetDateDeDepart keeps the birth day, so the departure date falls on that day of
+                // the computed month.
                 var dateDeDepart = GetDateDeDepart(client);
 
                 if (DateTime.Now < dateDeDepart)
@@ -994,7 +1002,7 @@ namespace TortaTix.Wpf.ViewModels
                     {
                         // The age comes from RetraiteHelper.CalculerAge at today's date, and only
                         // its Annee part is displayed. A null birth date cannot reach this line,
-                        // because GetDateDeDepart has already read .Value.
+                        // because such clients are skipped at the top of the loop.
                         var age = RetraiteHelper.CalculerAge(client.DateDeNaissance.Value, DateTime.Now);
 
                         // TextLeft shows the surname and the age, and TextMiddle shows the
@@ -1072,14 +1080,13 @@ namespace TortaTix.Wpf.ViewModels
             return string.Empty;
         }
         /// <summary>
-        /// Integer division turns the month count into whole years, which are then added to the
-        /// birth date: 744 / 12 = 62 gives the 62nd birthday. A table value of 747 also gives 62
-        /// years, because the 3 months beyond the last full year are truncated.
+        /// The month count is added to the birth date as is: 744 months gives the 62nd birthday,
+        /// and a table value of 747 gives 62 years and 3 months.
         /// </summary>
         private DateTime GetDateDeDepart(Client client)
         {
-            int nombreMoisDepart = GetDateDepartLegal(client) / 12;
-            return client.DateDeNaissance.Value.AddYears(nombreMoisDepart);
+            int nombreMoisDepart = GetDateDepartLegal(client);
+            return client.DateDeNaissance.Value.AddMonths(nombreMoisDepart);
         }
 
         /// <summary>

@@ -164,7 +164,7 @@ namespace TortaTix.Wpf.ViewModels
             if (parametres != null && parametres.TempsAffichageNotifications != null)
             {
                 TempsAffichageNotification = (int) parametres.TempsAffichageNotifications.Value;
-                NbreNotificationsMax = (int) parametres.NbreNotificationsMax.Value;
+                NbreNotificationsMax = (int) (parametres.NbreNotificationsMax ?? 0);
             }
 
             // A stored 0 is treated like a missing value. For example, a stored time of 0 becomes
@@ -204,6 +204,8 @@ namespace TortaTix.Wpf.ViewModels
 
             var stopWatch = Stopwatch.StartNew();
 
+            try
+            {
             using (BaseWelvovoContext dbContext = new BaseWelvovoContext(App.DbPath, App.PWord))
             {
                 // Create Transactions
@@ -243,6 +245,15 @@ namespace TortaTix.Wpf.ViewModels
                     IsBusy = false;
                     SwapFenetreOpacite();
                 }
+            }
+            }
+            catch (Exception ex)
+            {
+                LogHelper.MessageError(ex);
+                App.InsightHelper.TrackNonFatalExceptions(ex);
+
+                IsBusy = false;
+                SwapFenetreOpacite();
             }
         }
 
@@ -299,6 +310,8 @@ namespace TortaTix.Wpf.ViewModels
                 // The limit is converted with DateTimeHelper.ConvertDateTimeToTicks and passed as
                 // the single {0} parameter that every statement shares.
                 var dateLimite = DateTimeHelper.ConvertDateTimeToTicks(DateRequeteSuppressionDonnees);
+                try
+                {
                 using (BaseWelvovoContext dbContext = new BaseWelvovoContext(App.DbPath, App.PWord))
                 {
                     // Create Transactions
@@ -356,6 +369,15 @@ namespace TortaTix.Wpf.ViewModels
                         IsBusy = false;
                         SwapFenetreOpacite();
                     }
+                }
+                }
+                catch (Exception ex)
+                {
+                    LogHelper.MessageError(ex);
+                    App.InsightHelper.TrackNonFatalExceptions(ex);
+
+                    IsBusy = false;
+                    SwapFenetreOpacite();
                 }
             }
             else

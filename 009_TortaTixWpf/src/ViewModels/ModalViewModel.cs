@@ -54,9 +54,10 @@ namespace TortaTix.Wpf.ViewModels
 			}
 			// Duplicates are not checked; registering the same name twice adds two commands.
 			_navigationCustomActions[viewmModelType].Add(new NamedRelayCommand(commandAction) { CommandName = actionName });
-			if (viewmModelType == ViewModelControl.GetType())
+			if (viewmModelType == ViewModelControl?.GetType())
 			{
-				SetCustomsActions(viewmModelType);
+				// A new list, so the setter sees a change and the view shows the added command.
+				CustomsActions = new List<NamedRelayCommand>(_navigationCustomActions[viewmModelType]);
 			}
 		}
 

@@ -114,6 +114,7 @@ namespace TortaTix.Wpf.ViewModels
             // The stopwatch covers only the window close.
             var stopWatch = System.Diagnostics.Stopwatch.StartNew();
 
+            TuileOptimiseur.CommandExecutedEvent -= new TuileOptimiseur.CommandExecutedDelegate(TuileOptimiseur_CommandExecutedEvent);
             OptimiseursWindow.Close();
 
             stopWatch.Stop();
@@ -257,8 +258,9 @@ namespace TortaTix.Wpf.ViewModels
 
             this.TextEgibiliteRetProg = eligibilite;
 
-            // The event is static, so raising it from any tile runs this handler; each Init call
-            // adds one more subscription with +=.
+            // The event is static, so raising it from any tile runs this handler; the subscription
+            // is held once per view model until the popup closes.
+            TuileOptimiseur.CommandExecutedEvent -= new TuileOptimiseur.CommandExecutedDelegate(TuileOptimiseur_CommandExecutedEvent);
             TuileOptimiseur.CommandExecutedEvent += new TuileOptimiseur.CommandExecutedDelegate(TuileOptimiseur_CommandExecutedEvent);
         }
 

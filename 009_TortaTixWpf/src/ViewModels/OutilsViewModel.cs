@@ -644,30 +644,38 @@ using TortaTix.Wpf.Properties;
                 ofd.RestoreDirectory = true;
                 ofd.FileName = "baseWelvovo.sqlite";
                 ofd.DefaultExt = "sqlite";
+                bool baseRestauree = false;
                 if (ofd.ShowDialog() == true)
                 {
-                    var baseConnection = new BaseWelvovoContext(App.DbPath, App.PWord).Database.GetDbConnection();
-                    string folderSource = ofd.FileName;
-                    string fileName = Path.GetFileName(ofd.FileName);
-                    if (File.Exists(folderSource) && fileName == "baseWelvovo.sqlite")
+                    using (var baseContext = new BaseWelvovoContext(App.DbPath, App.PWord))
+                    using (var baseConnection = baseContext.Database.GetDbConnection())
                     {
-                        baseConnection.Close();
-                        File.Copy(App.DbPath, App.DbPath + ".back", true);
-                        File.Copy(folderSource, App.DbPath, true);
-                    }
+                        string folderSource = ofd.FileName;
+                        string fileName = Path.GetFileName(ofd.FileName);
+                        if (File.Exists(folderSource) && fileName == "baseWelvovo.sqlite")
+                        {
+                            baseConnection.Close();
+                            File.Copy(App.DbPath, App.DbPath + ".back", true);
+                            File.Copy(folderSource, App.DbPath, true);
+                            baseRestauree = true;
+                        }
 
-                    var command = baseConnection.CreateCommand();
-                    command.CommandText = "PRAGMA journal_mode = 'DELETE';";
-                    command.Connection.Open();
-                    command.ExecuteScalar();
-                    command.Connection.Close();
+                        var command = baseConnection.CreateCommand();
+                        command.CommandText = "PRAGMA journal_mode = 'DELETE';";
+                        command.Connection.Open();
+                        command.ExecuteScalar();
+                        command.Connection.Close();
+                    }
 
                     _dataService.ReloadDatas();
                 }
 
                 IsBusy = false;
                 ViewModelLocator.MainWindowVM.ResetWindowOpacity();
-                _dialogService.ShowMessageBox(this, "La base de données a été restaurée", "Restauration de la base", MessageBoxButton.OK);
+                if (baseRestauree)
+                {
+                    _dialogService.ShowMessageBox(this, "La base de données a été restaurée", "Restauration de la base", MessageBoxButton.OK);
+                }
 
                 stopwatch.Stop();
                 App.InsightHelper.TrackEvent(new EventTelemetry("OutilsViewModel/ExecuteRestaurerBaseCommand"), (stopwatch.Elapsed.TotalSeconds));
@@ -686,6 +694,7 @@ using TortaTix.Wpf.Properties;
         #region RecupererClientTransfereCommand
         private RelayCommand _recupererClientTransfereCommand;
         private RelayCommand _transfererClientCommand;
+        private bool _clientEnregistre;
 
         public RelayCommand RecupererClientTransfereCommand
         {
@@ -706,8 +715,18 @@ using TortaTix.Wpf.Properties;
             var ofd = RecupererFichierZip();
 
             if (ofd.ShowDialog() == true)
-            {                
-                DecompresserClientZip(ofd);                
+            {
+                try
+                {
+                    DecompresserClientZip(ofd);
+                }
+                catch (Exception)
+                {
+                    _dialogService.ShowMessageBox(this, "La décompression du fichier zip a rencontré un problème", "Récupération client", MessageBoxButton.OK);
+                    RecuperationClientEnCours = false;
+                    ViewModelLocator.MainWindowVM.ResetWindowOpacity();
+                    return;
+                }
             }
             else
             {
@@ -739,8 +758,18 @@ using TortaTix.Wpf.Properties;
                 }
 
                 await EnregistrerClientComplet(newClient); ;
+                if (!_clientEnregistre)
+                {
+                    return;
+                }
                 _dataService.ListeClientsWithEtudes.Add(newClient.Id, newClient);
                 TortaTix.Wpf.Helpers.ClientHelper.ListeClientRefresh();
+            }
+            else
+            {
+                _dialogService.ShowMessageBox(this, "Aucun client n'a été trouvé dans le fichier zip", "Récupération client", MessageBoxButton.OK);
+                RecuperationClientEnCours = false;
+                ViewModelLocator.MainWindowVM.ResetWindowOpacity();
             }
 
             stopwatch.Stop();
@@ -751,6 +780,7 @@ using TortaTix.Wpf.Properties;
         {
             try
             {
+                _clientEnregistre = false;
                 if (newClient != null)
                 {
                     await Task.Run(async () =>
@@ -774,8 +804,9 @@ using TortaTix.Wpf.Properties;
 
                             uw.Complete();
                         }
-                    }).ContinueWith((param) => StopBusy(param));
+                    }).ContinueWith((param) => { StopBusy(param); return param; }).Unwrap();
 
+                    _clientEnregistre = true;
                     _dialogService.ShowMessageBox(this, "Le client a bien été enregistré", "Récupération d'un client", MessageBoxButton.OK);
                 }
             }
@@ -873,6 +904,7 @@ using TortaTix.Wpf.Properties;
         {
             decimal pourcentageRealise = 0;
             int count = -1;
+            var documentsParHypothese = etude.Document.Where(d => d.IdHypothese != null && d.IdHypothese != 0).ToLookup(d => d.IdHypothese);
             // Hypothèses de l'étude
             foreach (Hypothese hypothese in etude.Hypothese)
             {
@@ -881,6 +913,7 @@ using TortaTix.Wpf.Properties;
                     InfosRecupClient = $"Enregistrement des hypothèses...";
                 }));
 
+                var documentsHypothese = documentsParHypothese[hypothese.Id].ToList();
                 uw.Hypothese.DetachAndReset(hypothese);
                 hypothese.IdEtude = etude.Id;
                 hypothese.IdEtudeNavigation = null;
@@ -892,10 +925,12 @@ using TortaTix.Wpf.Properties;
                 uw.Complete();
 
                 // Résultats simulation de l'hypothèse
+                count = -1;
+                int nombreResultats = hypothese.ResultatHypothese.Count();
                 foreach (ResultatHypothese rh in hypothese.ResultatHypothese)
                 {
                     count++;
-                    pourcentageRealise = (decimal)count / hypothese.ResultatHypothese.ToList().Count;
+                    pourcentageRealise = (decimal)count / nombreResultats;
                     await Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.Render, new Action(() =>
                     {
                         InfosRecupClient = $"Enregistrement des données des hypothèses : {pourcentageRealise:P0}";
@@ -940,7 +975,7 @@ using TortaTix.Wpf.Properties;
                     }
                 }
 
-                foreach (Document d in etude.Document)
+                foreach (Document d in documentsHypothese)
                 {
                     uw.Document.DetachAndReset(d);
 
@@ -1017,11 +1052,12 @@ using TortaTix.Wpf.Properties;
 
         private static void DecompresserClientZip(Microsoft.Win32.OpenFileDialog ofd)
         {
+            ZipArchive zipArchiveRead = new ZipArchive();
+            FileStream readerStream = null;
             try
             {
-                ZipArchive zipArchiveRead = new ZipArchive();
                 string foldername = Path.Combine(App.PathRapports, "Temp\\FichiersClientsDecompresses\\");
-                FileStream readerStream = new FileStream(ofd.FileName, FileMode.Open);
+                readerStream = new FileStream(ofd.FileName, FileMode.Open);
                 zipArchiveRead.Open(readerStream, true);
 
                 if (Directory.Exists(foldername))
@@ -1038,17 +1074,22 @@ using TortaTix.Wpf.Properties;
                     {
                         filename = filename.Replace("/", "\\");
                     }
+                    if (!Path.GetFullPath(filename).StartsWith(Path.GetFullPath(foldername), StringComparison.OrdinalIgnoreCase))
+                    {
+                        continue;
+                    }
                     if (!Directory.Exists(filename) || filename.Contains("\\"))
                     {
                         int index;
                         index = filename.LastIndexOf("\\");
                         Directory.CreateDirectory(filename.Remove(index, filename.Length - index));
                     }
-                    FileStream outputStream = new FileStream(filename, FileMode.OpenOrCreate, FileAccess.ReadWrite);
-
-                    (currentItem.DataStream as MemoryStream).WriteTo(outputStream);
-                    outputStream.Flush();
-                    outputStream.Close();
+                    using (FileStream outputStream = new FileStream(filename, FileMode.OpenOrCreate, FileAccess.ReadWrite))
+                    {
+                        (currentItem.DataStream as MemoryStream).WriteTo(outputStream);
+                        outputStream.Flush();
+                        outputStream.Close();
+                    }
                 }
             }
             catch (Exception ex)
@@ -1056,6 +1097,12 @@ using TortaTix.Wpf.Properties;
                 ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                 LogHelper.MessageError(ex);
                 App.InsightHelper.TrackNonFatalExceptions(ex);
+                throw;
+            }
+            finally
+            {
+                zipArchiveRead.Close();
+                readerStream?.Dispose();
             }
         }
 
@@ -1079,9 +1126,6 @@ using TortaTix.Wpf.Properties;
 
             ViewModelLocator.MainWindowVM.ChangeWindowOpacity();
 
-            stopwatch.Stop();
-
-            App.InsightHelper.TrackEvent(new EventTelemetry("OutilsViewModel/ExecuteTransfererClientCommand"), stopwatch.Elapsed.TotalSeconds);
             _dialogService.ShowDialog<ModalWindow>(this, popUpModal);
             ViewModelLocator.MainWindowVM.ResetWindowOpacity();
             stopwatch.Stop();

@@ -349,10 +349,10 @@ namespace TortaTix.Wpf.ViewModels
             // The ASV amount is formatted before the test below because that test compares text,
             // not a number.
             var DecCotiFuturASV = resultatHypothese.Rubrique.FirstOrDefault(obj => obj.Id == (int)OutilCalCommonRubriques.COTISSALFUTURAGIRCCCONT)?.Valeur.ConvertStringToDec().ToString("C2");
-            // The zero test matches only when the current culture renders zero exactly as this
-            // string. A missing rubric gives null, which differs from it, so the property is then
+            // The zero test compares against zero formatted the same way in the current culture.
+            // A missing rubric gives null, which differs from it, so the property is then
             // set to null.
-            if (DecCotiFuturASV != "0,00 €")
+            if (DecCotiFuturASV != 0m.ToString("C2"))
             {
                 TotalASVCotisationsFutures = DecCotiFuturASV;
             }            

@@ -276,7 +276,7 @@ namespace TortaTix.Wpf.ViewModels
                 resultatHypothese = selectedHypothese.ResultatHypothese;
             }
 
-            var premierAgeMontant = resultatHypothese.ElementAtOrDefault(0).MontantPension;
+            var premierAgeMontant = resultatHypothese.ElementAtOrDefault(0)?.MontantPension;
 
             for (int i = 0; i < resultatHypothese.Count; i++)
             {

@@ -231,15 +231,20 @@ namespace TortaTix.Wpf.ViewModels
 
             if (listeFichiersCrees.Any())
             {
-                foreach (var fichier in listeFichiersCrees)
+                try
                 {
-                    archives.AddFile(fichier);
+                    foreach (var fichier in listeFichiersCrees)
+                    {
+                        archives.AddFile(fichier);
+                    }
+
+                    archives.Save(Path.Combine(Path.GetDirectoryName(sfd.FileName), Path.GetFileNameWithoutExtension(sfd.FileName) + ".zip"), true);
                 }
-
-                archives.Save(Path.Combine(Path.GetDirectoryName(sfd.FileName), Path.GetFileNameWithoutExtension(sfd.FileName) + ".zip"), true);
-
-                // The archive is closed before the deletes.
-                archives.Close();
+                finally
+                {
+                    // The archive is closed before the deletes.
+                    archives.Close();
+                }
 
                 foreach (var fichier in listeFichiersCrees)
                 {

@@ -556,11 +556,11 @@ namespace TortaTix.Wpf.ViewModels
 
                     ResultatCalculPointsAgircArcco resultat = task.Result;
                     // With TA 100, T2 20, TB 50 and TC 10: PointsArrco is 120, TotalPointsAgirc is
-                    // 50, and PointsAgircArrco is 170. TC is stored but left out of both totals.
+                    // 60, and PointsAgircArrco is 180. TC is stored and counted in both totals.
                     AnneeCarriereCalculee.PointsArrco = resultat.PointsArccoTA + resultat.PointsArccoT2;
                     AnneeCarriereCalculee.PointsAgircTB = resultat.PointsAgircTB;
                     AnneeCarriereCalculee.PointsAgircTC = resultat.PointsAgircTC;
-                    AnneeCarriereCalculee.TotalPointsAgirc = AnneeCarriereCalculee.PointsAgircTB;
+                    AnneeCarriereCalculee.TotalPointsAgirc = AnneeCarriereCalculee.PointsAgircTB + AnneeCarriereCalculee.PointsAgircTC;
                     AnneeCarriereCalculee.PointsAgircArrco = AnneeCarriereCalculee.PointsArrco + AnneeCarriereCalculee.TotalPointsAgirc;
                     if (AnneeCarriereCalculee.Annee < 2019)
                         EstAvant2019 = true;

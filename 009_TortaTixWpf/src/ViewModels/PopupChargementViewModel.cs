@@ -57,7 +57,7 @@ namespace TortaTix.Wpf.ViewModels
 
             string imagePath = string.Empty;
             // Only "SREM" selects an image file; every other code, listed or not, falls to the
-            // default branch and leaves the path empty, so the URI then ends at the images folder.
+            // default branch and leaves the path empty, so no image is shown then.
             switch (missionId)
             {
                 case "SREM" : 
@@ -75,7 +75,9 @@ namespace TortaTix.Wpf.ViewModels
             }
             // Relative component URI into the TortaTix assembly's resources, built as the images
             // folder plus the chosen file name.
-            SourceImage = new BitmapImage(new Uri("/TortaTix;component\\images/" + imagePath, UriKind.Relative));
+            SourceImage = string.IsNullOrEmpty(imagePath)
+                ? null
+                : new BitmapImage(new Uri("/TortaTix;component\\images/" + imagePath, UriKind.Relative));
             PopupChargement.Show();
         }
 

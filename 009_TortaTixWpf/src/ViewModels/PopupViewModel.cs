@@ -96,7 +96,7 @@ namespace TortaTix.Wpf.ViewModels
             => _OuvrirEtudeCommand
                ?? (_OuvrirEtudeCommand = new RelayCommand<ContentItem>(ExecuteOuvrirEtudeCommand));
 
-        private void ExecuteOuvrirEtudeCommand(ContentItem contentItem)
+        private async void ExecuteOuvrirEtudeCommand(ContentItem contentItem)
         {
             var time = Stopwatch.StartNew();
             if (contentItem != null)
@@ -106,9 +106,17 @@ namespace TortaTix.Wpf.ViewModels
                 // the study.
                 Etude letude = (Etude)contentItem.AttachedObject;
                 letude.AnneeCarrieres = new ObservableCollection<AnneeCarriere>(_dataService.GetCarriere(letude, ETypeCarriere.Simple));
-                // NavigateToEtude is started without being awaited, so the modal closes while the
-                // navigation work is still running on its background task.
-                NavigateToEtude(letude);
+                // NavigateToEtude is awaited, so the modal closes once the navigation work on its
+                // background task has finished, and a failure is logged.
+                try
+                {
+                    await NavigateToEtude(letude);
+                }
+                catch (Exception ex)
+                {
+                    LogHelper.MessageError(ex);
+                    App.InsightHelper.TrackNonFatalExceptions(ex);
+                }
                 ViewModelLocator.ModalVM.CloseModal();
             }
             else
@@ -173,7 +181,10 @@ namespace TortaTix.Wpf.ViewModels
                 // a study with no hypotheses would open the results page.
                 if (letude.Hypothese.Count > 0 && letude.Hypothese.All(hyp => hyp.ResultatHypothese.Any()))
                 {
-                    NavigationService.Instance.Navigate(typeof(ResultatEtude), letude, true);
+                    Application.Current.Dispatcher.Invoke(new Action(() =>
+                    {
+                        NavigationService.Instance.Navigate(typeof(ResultatEtude), letude, true);
+                    }));
                 }
                 else
                 {
@@ -267,7 +278,6 @@ namespace TortaTix.Wpf.ViewModels
             // record with a new empty Client and isClientExistant set to false.
             ViewModelLocator.ModalVM.CloseModal();
             ViewModelLocator.MainWindowVM.ChangeWindowOpacity();
-            time.Stop();
             Client client = new Client();
             bool isClientExistant = false;
             NavigationService.Instance.GoFicheClient(_dataService, isClientExistant, client);
@@ -380,6 +390,7 @@ namespace TortaTix.Wpf.ViewModels
             // raises nothing.
             ListeClients = new ObservableCollection<Client>(_dataService.ListeClientsWithEtudes.Values);
             RechercheClientTxt = string.Empty;
+            RaisePropertyChanged(FilteredListeClientsPropertyName);
             
         }
        

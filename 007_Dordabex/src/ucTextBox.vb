@@ -157,7 +157,7 @@ Public Class ucTextBox
 
                     ' With no default configured, questions 784, 785 and 786 keep their current
                     ' text when disabled, and every other question is reset.
-                    If Me.saquestion.CodeQuestion <> "784" AndAlso Me.saquestion.CodeQuestion <> "785" AndAlso Me.saquestion.CodeQuestion <> "786" Then
+                    If Me.saquestion Is Nothing OrElse (Me.saquestion.CodeQuestion <> "784" AndAlso Me.saquestion.CodeQuestion <> "785" AndAlso Me.saquestion.CodeQuestion <> "786") Then
 
 
                         If saquestion IsNot Nothing AndAlso (saquestion.TypeReponse = Question.eTypeReponse.Montant Or saquestion.TypeReponse = Question.eTypeReponse.Pourcentage Or saquestion.TypeReponse = Question.eTypeReponse.Nombre) Then
@@ -278,7 +278,7 @@ Public Class ucTextBox
     Public Function controleValidation() As Boolean
         Dim resultat As Boolean = True
         If IsNothing(Me.saquestion) = False Then
-            If Me.Enabled Then
+            If Me.Enabled AndAlso Me.enable Then
                 ' The screen's answers are saved first so that the validation condition sees the
                 ' value just typed. The control's index in UcQuestions1 identifies which answer is
                 ' being recorded.
@@ -452,11 +452,11 @@ Public Class ucTextBox
                     If Microsoft.VisualBasic.Information.IsNumeric(Me.Text) AndAlso String.IsNullOrEmpty(Me.TextBox1.Mask) AndAlso Me.Text.Length > 3 Then
                         Dim astuce As Double = CDbl(Me.Text)
                         ' Whole numbers are regrouped at every key. Decimals are regrouped only
-                        ' above 999 and keep one fractional digit: 1234,56 shows as "1 234,6". The
+                        ' above 999 and keep two fractional digits: 1234,56 shows as "1 234,56". The
                         ' caret is moved to the end because replacing the text resets it.
                         If IsDecimal(astuce) Then
                             If Math.Floor(astuce) > 999 Then
-                                Me.Text = CDbl(Me.Text.Replace(Chr(160), "")).ToString("#,#.#")
+                                Me.Text = CDbl(Me.Text.Replace(Chr(160), "")).ToString("#,#.##")
                                 Me.TextBox1.SelectionStart = Me.Text.Length
                             End If
                         Else

@@ -72,8 +72,8 @@ Public Class ucTextBoxDate
     End Function
     Public Function VerifReponse() As Boolean
         ' A blank answer counts as missing only when a question is attached and flagged mandatory;
-        ' the test reads the control's own Text property.
-        If String.IsNullOrEmpty(Me.Text) AndAlso Not saquestion Is Nothing AndAlso saquestion.ReponseObligatoire Then
+        ' the test reads the date box's value through LaDate.
+        If LaDate = Nothing AndAlso Not saquestion Is Nothing AndAlso saquestion.ReponseObligatoire Then
             MessageBoxONYX("Cette réponse est obligatoire", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return False
         Else
@@ -94,7 +94,7 @@ Public Class ucTextBoxDate
     End Function
     Public Function controleValidation() As Boolean
         Dim resultat As Boolean = True
-        If Me.Enabled AndAlso Not saquestion Is Nothing Then
+        If Me.Enabled AndAlso Me.enable AndAlso Not saquestion Is Nothing Then
 
             ' For question code 987, the month gap between the current client's birth date and the
             ' entered date must lie between 672 and 1080 months (56 and 90 years times 12), and

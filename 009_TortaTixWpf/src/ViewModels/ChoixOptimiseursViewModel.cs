@@ -66,12 +66,12 @@ namespace TortaTix.Wpf.ViewModels
 				// Because && binds tighter than ||, the installed-app probe runs only when the OS
 				// name matches. A true result means the app was already launched, and returning
 				// here skips the timing event, so only link launches are recorded.
-				if (myComputer.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("madelin") || myComputer.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("madelin"))
+				if (myComputer.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("madelin") || myComputer.OSFullName.Contains("11") && TestAndLaunchAppOptimiseur("madelin") || myComputer.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("madelin"))
 					return;
 
 				// Madelin has a separate link per version, and "10" is tested first. For example,
 				// "Microsoft Windows 10 Pro" selects MadelinW10.
-				if (myComputer.OSFullName.Contains("10"))
+				if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11"))
 					Process.Start(Settings.Default.MadelinW10);
 				else if (myComputer.OSFullName.Contains("8"))
 					Process.Start(Settings.Default.MadelinW8);
@@ -103,11 +103,11 @@ namespace TortaTix.Wpf.ViewModels
 				var sw = Stopwatch.StartNew();
 				var myComputer = new ComputerInfo();
 
-				if (myComputer.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("rachat") || myComputer.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("rachat"))
+				if (myComputer.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("rachat") || myComputer.OSFullName.Contains("11") && TestAndLaunchAppOptimiseur("rachat") || myComputer.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("rachat"))
 					return;
 
 				// Unlike Madelin, this tool uses one link for both "10" and "8".
-				if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("8"))
+				if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11") || myComputer.OSFullName.Contains("8"))
 					Process.Start(Settings.Default.RachatW8or10);
 				else
 				{
@@ -132,10 +132,10 @@ namespace TortaTix.Wpf.ViewModels
 				var sw = Stopwatch.StartNew();
 				var myComputer = new ComputerInfo();
 
-				if (myComputer.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("perp") || myComputer.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("perp"))
+				if (myComputer.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("perp") || myComputer.OSFullName.Contains("11") && TestAndLaunchAppOptimiseur("perp") || myComputer.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("perp"))
 					return;
 
-				if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("8"))
+				if (myComputer.OSFullName.Contains("10") || myComputer.OSFullName.Contains("11") || myComputer.OSFullName.Contains("8"))
 					Process.Start(Settings.Default.PerpW8or10);
 				else
 				{

@@ -995,11 +995,11 @@ namespace TortaTix.Wpf.ViewModels
                 // (OS has "8" and the app launched). For a name such as "Microsoft Windows 10
                 // Pro", the install check runs first, and only when it fails does the code go on
                 // to the settings target for "10".
-                if (ci.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("madelin") || ci.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("madelin"))
+                if (ci.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("madelin") || ci.OSFullName.Contains("11") && TestAndLaunchAppOptimiseur("madelin") || ci.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("madelin"))
                 {
                     return;
                 }
-                else if (ci.OSFullName.Contains("10"))
+                else if (ci.OSFullName.Contains("10") || ci.OSFullName.Contains("11"))
                 {
                     replacedMyString = Properties.Settings.Default.MadelinW10;
                 }
@@ -1046,11 +1046,11 @@ namespace TortaTix.Wpf.ViewModels
             {
                 ComputerInfo ci = new ComputerInfo();
 
-                if (ci.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("perp") || ci.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("perp"))
+                if (ci.OSFullName.Contains("10") && TestAndLaunchAppOptimiseur("perp") || ci.OSFullName.Contains("11") && TestAndLaunchAppOptimiseur("perp") || ci.OSFullName.Contains("8") && TestAndLaunchAppOptimiseur("perp"))
                 {
                     return;
                 }
-                else if (ci.OSFullName.Contains("10") || ci.OSFullName.Contains("8"))
+                else if (ci.OSFullName.Contains("10") || ci.OSFullName.Contains("11") || ci.OSFullName.Contains("8"))
                 {
                     Process.Start(Properties.Settings.Default.PerpW8or10);
                 }

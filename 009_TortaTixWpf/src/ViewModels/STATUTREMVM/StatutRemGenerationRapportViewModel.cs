@@ -264,9 +264,9 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
             //Copier les fichiers du répertoire dans le dossier temporaire
             StringBuilder downloadfolder = new StringBuilder();
-            // Environment.CurrentDirectory is the process working directory, so the source folder
-            // depends on where the application was launched from.
-            downloadfolder.Append(Environment.CurrentDirectory);
+            // The source folder is under the application base directory, wherever the
+            // application was launched from.
+            downloadfolder.Append(AppDomain.CurrentDomain.BaseDirectory);
             downloadfolder.Append(@"\Rapports\StatutRem");
 
             DirectoryInfo sourceDir = new DirectoryInfo(downloadfolder.ToString());

@@ -651,10 +651,10 @@ namespace TortaTix.Wpf.ViewModels
                 null, ETypesDeDocument.ZOOMRIS, zoomRIS: true);
 
             // Copies the report's static resources from the Rapports\ZoomRIS folder under the
-            // current working directory into the working folder, next to the generated HTML, so
+            // application base directory into the working folder, next to the generated HTML, so
             // the page's relative references resolve.
             var dirToCopy = new StringBuilder();
-            dirToCopy.Append(Environment.CurrentDirectory);
+            dirToCopy.Append(AppDomain.CurrentDomain.BaseDirectory);
             dirToCopy.Append("\\Rapports\\ZoomRIS");
 
             DirectoryInfo dirInfo = new DirectoryInfo(dirToCopy.ToString());

@@ -1734,7 +1734,7 @@ namespace TortaTix.Wpf.ViewModels
         /// <summary>
         /// Writes one HTML edition to outputFileName. Fonts are copied, the document service builds
         /// the document from an embedded template name and the study, and the report assets in
-        /// Rapports\SR under the process working directory are copied into App.PathRapports\Temp.
+        /// Rapports\SR under the application base directory are copied into App.PathRapports\Temp.
         /// Only then is the file saved. Both callers put outputFileName in that same Temp folder,
         /// so the saved file sits beside the copied assets.
         /// </summary>
@@ -1748,10 +1748,10 @@ namespace TortaTix.Wpf.ViewModels
             var editionHtml = _documentService.CreerDocumentHtml(modeleNameInAssembly, outputFileName, Item, listEmail, typeDocument);
             string locationTemp = System.IO.Path.Combine(App.PathRapports, "Temp");
 
-            // The source path depends on Environment.CurrentDirectory, so it resolves correctly
-            // only while the working directory is the application folder.
+            // The source path is under the application base directory, whatever the working
+            // directory is.
             StringBuilder locationOfSRReports = new StringBuilder();
-            locationOfSRReports.Append(Environment.CurrentDirectory);
+            locationOfSRReports.Append(AppDomain.CurrentDomain.BaseDirectory);
             locationOfSRReports.Append("\\Rapports\\SR");
 
             DirectoryInfo SlrDir = new DirectoryInfo(locationOfSRReports.ToString());

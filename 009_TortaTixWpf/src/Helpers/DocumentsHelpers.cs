@@ -10,7 +10,7 @@ namespace TortaTix.Wpf.Helpers
         {
             //Récupération des polices de caractères situées dans le dossier Fonts
             StringBuilder cheminPolicePath = new StringBuilder();
-            cheminPolicePath.Append(Environment.CurrentDirectory);
+            cheminPolicePath.Append(AppDomain.CurrentDomain.BaseDirectory);
             cheminPolicePath.Append("\\Rapports\\Fonts");
 
             DirectoryInfo sourceDirectory = new DirectoryInfo(cheminPolicePath.ToString());

@@ -478,6 +478,10 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
 
             foreach (var client in FilteredListeItems)
             {
+                if (!client.DateDeNaissance.HasValue)
+                {
+                    continue;
+                }
                 var dateDeDepart = GetDateDeDepart(client);
                 if (DateTime.Now < dateDeDepart)
                 {
@@ -493,17 +497,14 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
         }
 
         /// <summary>
-        /// Divides the legal age in months by 12 with integer division, dropping leftover months,
-        /// so 762 months gives the birthday at 63. The default 768 gives 64, and a client without a
-        /// birth date makes .Value throw.
+        /// Adds the legal age in months to the birth date, so 762 months gives 63 years and 6
+        /// months. The default 768 gives 64; clients without a birth date are skipped by the caller.
         /// </summary>
         private DateTime GetDateDeDepart(Client client)
         {
             int mois = GetDateDepartLegal(client);
 
-            int nbAnneeDepart = mois / 12;
-
-            return client.DateDeNaissance.Value.AddYears(nbAnneeDepart);
+            return client.DateDeNaissance.Value.AddMonths(mois);
         }
 
         /// <summary>

@@ -150,7 +150,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
         {
             // The acronym comparison is exact and case-sensitive, unlike the CARCDSF prefix test
             // above.
-            return carriere.Any(ac => ac.Regime.Acronyme == acronymeRegime || ac.IdRegimeRattachementAutreSituation == idRegimeRattachement);
+            return carriere.Any(ac => ac.Regime?.Acronyme == acronymeRegime || ac.IdRegimeRattachementAutreSituation == idRegimeRattachement);
         }
 
         /// <summary>

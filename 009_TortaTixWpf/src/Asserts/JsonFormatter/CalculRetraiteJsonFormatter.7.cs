@@ -104,7 +104,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             // once for each list.
             if (carrierePassee != null && carrierePassee.Any())
             {
-                nbAnneeExploitationAgricole = nbAnneeExploitationAgricole + carrierePassee.Where(ac => ac.Regime.Acronyme == "MSA" || ac.IdRegimeRattachementAutreSituation == 28)
+                nbAnneeExploitationAgricole = nbAnneeExploitationAgricole + carrierePassee.Where(ac => ac.Regime?.Acronyme == "MSA" || ac.IdRegimeRattachementAutreSituation == 28)
                     .GroupBy(ac => ac.Annee)
                     .Count();
             }

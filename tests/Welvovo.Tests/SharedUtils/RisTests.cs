@@ -98,6 +98,29 @@ namespace Welvovo.Tests.SharedUtils
         }
 
         [Fact]
+        public void IndependentsSectionWithASicknessRowGivesCareerYears()
+        {
+            // A pre-2021 statement: the base scheme's section, then the independents' complementary section, read for both
+            // SSICO and SSIART, with a sickness row; two spaces read as the statement's column breaks.
+            string[] releve =
+            {
+                "RELEVE DE SITUATION INDIVIDUELLE",
+                "RETRAITE DE BASE DES SALARIÉS DU SECTEUR PRIVÉ",
+                "2016  01/01  31/12  l'Assurance retraite  SOCIETE DUPONT  5 000  €  3",
+                "Total trimestres régime général",
+                "*****",
+                "RETRAITE COMPLÉMENTAIRE DES INDÉPENDANTS",
+                "2017  01/01  31/12  Commerçant  150,00",
+                "2018  01/03  30/04  Maladie  12,00",
+                "TOTAL",
+                "*****",
+            };
+            var carriere = new FichierRIS("releve.txt").ExtraireCarriere(string.Join("\n", releve) + "\n");
+            Assert.Equal(new[] { "2016 RG", "2017 SSIART", "2017 SSICO", "2018 MALADIE" },
+                carriere.Keys.Select(k => k.Item1 + " " + k.Item2).OrderBy(k => k));
+        }
+
+        [Fact]
         public void TextThatIsNoStatementIsNotValid()
         {
             var ris = new ExtractionRIS("facture.pdf");

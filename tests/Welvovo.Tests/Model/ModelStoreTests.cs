@@ -89,6 +89,45 @@ namespace Welvovo.Tests.Model
             }
         }
 
+        // Transferred client import (OutilsViewModel.EnregistrementDonneesHypotheses): a hypothesis result is added
+        // with its rubriques, which then go through the rubrique repository's AddRange, and all is saved.
+        [Fact]
+        public void ImportedHypothesisResultSavedWithItsRubriques()
+        {
+            string dbPath = Path.Combine(Path.GetTempPath(), "welvovo-" + Guid.NewGuid().ToString("N") + ".sqlite");
+            try
+            {
+                long idHypothese;
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                {
+                    db.Database.EnsureCreated();
+                    var etude = new Etude { IdClientNavigation = new Client { Nom = "Martin", DateDeNaissance = new DateTime(1965, 3, 14) } };
+                    db.Etude.Add(etude);
+                    db.SaveChanges();
+                    var hypothese = new Hypothese { IdClient = etude.IdClient, IdEtude = etude.Id };
+                    db.Hypothese.Add(hypothese);
+                    db.SaveChanges();
+                    idHypothese = hypothese.Id;
+                }
+
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                {
+                    var resultat = new ResultatHypothese { IdHypothese = idHypothese, DateDepartRetraite = new DateTime(2030, 4, 1) };
+                    resultat.Rubrique.Add(new Rubrique { Id = 1, CodeRubriqueWelvovo = "PENSION", Valeur = "1850", TypeRubrique = ETypeRubrique.Principale });
+                    new ResultatHypotheseRepository(db).AddEntity(resultat);
+                    new RubriqueRepository(db).AddRange(resultat.Rubrique);
+                    db.SaveChanges();
+                }
+
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                    Assert.Equal("1850", db.Rubrique.Single(r => r.IdResultatHypothese != null).Valeur);
+            }
+            finally
+            {
+                File.Delete(dbPath);
+            }
+        }
+
         // The hypothesis part of DataService.SauvegarderEtude on a unit of work's context: the hypothesis saved alone,
         // then each of its answers linked to it and saved through the answer repository.
         static void SauvegarderHypothese(string dbPath, Hypothese hypothese)

@@ -197,7 +197,19 @@ namespace TortaTix.Wpf.ViewModels
             // to its finished state.
             if (ViewModelLocator.CarriereVM.CurrentContent is TableauCarriereViewModel carriereVM)
             {
-                await carriereVM.CreateRapportZoomRis();
+                try
+                {
+                    await carriereVM.CreateRapportZoomRis();
+                }
+                catch (Exception ex)
+                {
+                    TortaTix.Wpf.Helpers.LogHelper.MessageError(ex);
+                    App.InsightHelper.TrackNonFatalExceptions(ex);
+                    ViewModelLocator.MainWindowVM.IsBusy = false;
+                    IsBusy = false;
+                    ViewModelLocator.MainWindowVM.ResetWindowOpacity();
+                    return;
+                }
             }
 
             // Blocks the current thread for 500 ms after the report step and before the message

@@ -165,6 +165,8 @@ namespace TortaTix.Wpf.ViewModels
                     // the last visible step.
                     if (SelectedStepItem.Id == stepItemVisible.Id)
                         SelectedStepItem.StepQuestionsDetail.ButtonEtapeSuivanteVisibility = Visibility.Hidden;
+                    else
+                        SelectedStepItem.StepQuestionsDetail.ButtonEtapeSuivanteVisibility = Visibility.Visible;
                 }
                 RaisePropertyChanged(SelectedStepItemPropertyName);
             }
@@ -328,10 +330,9 @@ namespace TortaTix.Wpf.ViewModels
             var newStepItemSelected = AllStepItems.FirstOrDefault((step) =>
                                     step.Id > SelectedStepItem.Id && step.Visibility == Visibility.Visible);
 
-            SelectedStepItem.Opacity = 0.5;
-            
             if (newStepItemSelected != null)
             {
+                SelectedStepItem.Opacity = 0.5;
                 SelectedStepItem = newStepItemSelected;
                 SelectedStepItem.IsActive = true;
                 SelectedStepItem.Opacity = 1;
@@ -359,10 +360,13 @@ namespace TortaTix.Wpf.ViewModels
             this.IsBusy = true;
 
             IsDarkMode = ViewModelLocator.MainWindowVM.DarkMode;
+            MainViewModel.DarkModeChangedEvent -= MainViewModel_DarkModeChangedEvent;
             MainViewModel.DarkModeChangedEvent += MainViewModel_DarkModeChangedEvent;
 
             // Nettoyage des anciens StepItem
+            var anciensStepItems = AllStepItems?.ToList();
             AllStepItems?.Clear();
+            SelectedStepItem = null;
 
             // Steps are collected in a new list and assigned once at the end, so the view gets a
             // single change notification.
@@ -411,9 +415,9 @@ namespace TortaTix.Wpf.ViewModels
                     ButtonEtapeSuivanteEnabled = true
                 };
 
-                if (AllStepItems?.SelectMany(step => step.StepQuestionsDetail.ListQuestions).Any(q => q.Visibility == Visibility.Visible && q.AttachedReponse != null && q.AttachedReponse.IdEtude == Item.Id) ?? false)
+                if (anciensStepItems?.SelectMany(step => step.StepQuestionsDetail.ListQuestions).Any(q => q.Visibility == Visibility.Visible && q.AttachedReponse != null && q.AttachedReponse.IdEtude == Item.Id) ?? false)
                 {
-                    stepItemToSelect = AllStepItems.FirstOrDefault(step => step.StepQuestionsDetail.ListQuestions.Any(qb => questions.Any(qb2 => qb2.QuestionId == qb.QuestionId)));
+                    stepItemToSelect = anciensStepItems.FirstOrDefault(step => step.StepQuestionsDetail.ListQuestions.Any(qb => questions.Any(qb2 => qb2.QuestionId == qb.QuestionId)));
                 }
 
                 if (stepItemToSelect == null)
@@ -433,6 +437,7 @@ namespace TortaTix.Wpf.ViewModels
             // The handler is attached before the conditions are computed, so the first calculation
             // already sets which steps are visible. AffichagerEcran runs after that calculation
             // has finished.
+            ConditionAffichageChangedEvent -= QuestionCarriereFutureViewModel_ConditionAffichageChangedEvent;
             ConditionAffichageChangedEvent += QuestionCarriereFutureViewModel_ConditionAffichageChangedEvent;
             CalculerConditionsAffichage(null).ContinueWith(AffichagerEcran);
 
@@ -475,6 +480,12 @@ namespace TortaTix.Wpf.ViewModels
                     SetNullResultQuestionCollapsed(stepItem);
                     SetCollapsedStepWithNoVisibleQuestion(stepItem);
                 }
+            }
+
+            if (SelectedStepItem != null)
+            {
+                SelectedStepItem.StepQuestionsDetail.ButtonEtapeSuivanteVisibility =
+                    SelectedStepItem.Id == AllStepItems.LastOrDefault(step => step.Visibility == Visibility.Visible)?.Id ? Visibility.Hidden : Visibility.Visible;
             }
 
             // A step is chosen only when none is selected yet, so later condition changes keep the

@@ -363,7 +363,11 @@ namespace TortaTix.Wpf.ViewModels
       if (Item != null)
       {
         GetEcranReponsesDatas(_dataService, CODE_ECRAN);
-        _dataService.SauvegarderEtude(Item, false, false);
+        if (!_dataService.SauvegarderEtude(Item, false, false))
+        {
+          MessageBox.Show("Erreur lors de la sauvegarde de l'étude. Veuillez réessayer ou contacter Welvovo.");
+          return;
+        }
         _notificationService.Show(string.Empty, "La sauvegarde de l'étude a été effectuée.", "/TortaTix;component/images/information.png");
       }
 
@@ -454,7 +458,8 @@ namespace TortaTix.Wpf.ViewModels
       //Recuperer les reponse des 2 questions
       if (q1255?.IsVisible != true || String.IsNullOrEmpty(q1255?.Result))
       {
-        q1255.Result = "0";
+        if (q1255 != null)
+          q1255.Result = "0";
       }
       else
       {
@@ -464,7 +469,8 @@ namespace TortaTix.Wpf.ViewModels
       //Recuperer les reponse des 2 questions
       if (q1258?.IsVisible != true || String.IsNullOrEmpty(q1258.Result))
       {
-        q1258.Result = "0";
+        if (q1258 != null)
+          q1258.Result = "0";
       }
       else
       {
@@ -618,14 +624,14 @@ namespace TortaTix.Wpf.ViewModels
 
       #region AssertRetraiteMinimaleAutoFormatter
 
-      // Only an editable study is merged. Union yields the career-statement answers first and
-      // drops any later hypothesis answer the comparer finds equal, so on a match the element from
-      // the statement is kept.
+      // Only an editable study is merged. Union yields the hypothesis answers first and drops any
+      // later career-statement answer the comparer finds equal, so on a match the element from
+      // the hypothesis is kept.
       if (!IsReadOnly)
       {
 		  var relevé = new CalculRetraiteJsonFormatter().GetReponsesReleveDeCarriereFutur(Item.HypotheseEnCours, false, Item.AnneeCarrieres.ToList(), _dataWebApiService.ValeurValidationTrimestreCotiseFutur);
-        var newReponses = relevé
-          .Union(Item.HypotheseEnCours.Reponses, new SameQuestionReponseHypotheseComparer()) //Surchage des données de la fiche carrière par ceux saisie sur l'aide saisie des hypothèses
+        var newReponses = Item.HypotheseEnCours.Reponses
+          .Union(relevé, new SameQuestionReponseHypotheseComparer()) //Surchage des données de la fiche carrière par ceux saisie sur l'aide saisie des hypothèses
           .ToList();
         Item.HypotheseEnCours.Reponses = new ObservableCollection<ReponseHypothese>(newReponses);
         // Every answer, including those built from the statement, is re-linked to the hypothesis
@@ -670,6 +676,8 @@ namespace TortaTix.Wpf.ViewModels
       if (LesQuestions.Any(qb => qb.EnErreur))
         return;
       PreparerCalculsRVC_Conjoint();
+      if ((Item.IdClientNavigation?.SituationMatrimoniale == ESituationMatrimoniale.Concubin || Item.IdClientNavigation?.SituationMatrimoniale == ESituationMatrimoniale.Pacsé) && !Item.IdClientNavigation.DateDeNaissanceConjoint.HasValue)
+        return;
       PreparerCalculsRVC();
 
       var client = _dataService.GetClient(Item.IdClient);

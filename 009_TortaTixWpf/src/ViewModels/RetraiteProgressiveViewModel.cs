@@ -228,12 +228,15 @@ namespace TortaTix.Wpf.ViewModels
             VisibilityNonEligible = Visibility.Visible;
             VisibilityEligible = Visibility.Collapsed;
 
-            // This block only restates the defaults, so a "1" here still shows the non-eligible
-            // panel.
+            // A "1" here shows the eligible panel in place of the non-eligible one, with no scheme
+            // line until a scheme check below matches.
             if (isEligibleToAge != null && isEligibleToAge == "1")
             {
-                VisibilityNonEligible = Visibility.Visible;
-                VisibilityEligible = Visibility.Collapsed;
+                VisibilityNonEligible = Visibility.Collapsed;
+                VisibilityEligible = Visibility.Visible;
+                VisibilityEligibleSalarie = Visibility.Collapsed;
+                VisibilityEligibleSSI = Visibility.Collapsed;
+                VisibilityEligibleMSA = Visibility.Collapsed;
             }
 
             // The scheme checks run in order and the last match wins. If Salarie and MSA are both

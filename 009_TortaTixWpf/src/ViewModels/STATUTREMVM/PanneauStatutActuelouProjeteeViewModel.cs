@@ -154,14 +154,14 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         }
 
         /// <summary>
-        /// Refreshes the buttons only once a legal form and tax regime is chosen, and only
-        /// re-raises CanExecuteChanged without recomputing the cached flag.
+        /// Refreshes the buttons only once a legal form and tax regime is chosen, recomputing the
+        /// cached flag before CanExecuteChanged is raised.
         /// </summary>
-        private void SituationActuelle_PropertyChanged(object sender, PropertyChangedEventArgs e)
+        private async void SituationActuelle_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
             if (Item.SituationActuelle.FormeJuridiqueEtRegimeFiscal != null)
             {
-                CheckCanExecute();
+                await UpdateCanExecuteAsync();
             }
         }
 

@@ -64,8 +64,8 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     ?? (_buttonChoixUnCommand = new RelayCommand(
                     async () =>
                     {
-                        // The wait cursor is reset only inside CompleteCheminEtGoNext, which runs
-                        // after a successful save. An exception from the save is logged and not
+                        // The wait cursor is reset once the save has finished, whatever its
+                        // outcome. An exception from the save is logged and not
                         // rethrown.
                         System.Windows.Input.Mouse.OverrideCursor = System.Windows.Input.Cursors.Wait;
                         try
@@ -77,6 +77,10 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         catch (System.Exception ex)
                         {
                             LogHelper.MessageError(ex);
+                        }
+                        finally
+                        {
+                            System.Windows.Input.Mouse.OverrideCursor = null;
                         }
                     }
                     ));
@@ -104,6 +108,10 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         catch (System.Exception ex)
                         {
                             LogHelper.MessageError(ex);
+                        }
+                        finally
+                        {
+                            System.Windows.Input.Mouse.OverrideCursor = null;
                         }
                     }
                     ));

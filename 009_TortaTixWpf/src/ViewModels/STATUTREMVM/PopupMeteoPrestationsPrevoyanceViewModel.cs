@@ -1039,7 +1039,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         /// </summary>
         private void GetPictoMeteo()
         {
-            var indicateurResultat = ConversionHelper.ConvertStringToDouble(SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 543951).Valeur);
+            var indicateurResultat = ConversionHelper.ConvertStringToDouble(SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 543951)?.Valeur);
 
             // Built anew on every call, so all four resource brushes are fetched even though only
             // one is used. The cast throws if a resource is not a SolidColorBrush.

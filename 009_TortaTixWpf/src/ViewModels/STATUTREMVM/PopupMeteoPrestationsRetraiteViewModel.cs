@@ -537,9 +537,10 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // current culture's currency format with two decimals; under en-US, 1234.5 becomes
             // $1,234.50, and an absent rubrique gives null.
             PensionBase = rubriquePensionBase == null ? null : ConversionHelper.ConvertStringToDec(rubriquePensionBase.Valeur).ToString("C2");
-            // The rubrique lookup here is dereferenced directly, so rubrique 547605 must exist in
-            // the first result; its value is formatted the same way as the base pension.
-            PensionSup = ConversionHelper.ConvertStringToDec(SituationEnCours.HypotheseEnCours.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(rub => rub.Id == 547605).Valeur).ToString("C2");
+            // An absent rubrique 547605 gives null, as for the base pension; otherwise its value
+            // is formatted the same way as the base pension.
+            Rubrique rubriquePensionSup = SituationEnCours.HypotheseEnCours.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(rub => rub.Id == 547605);
+            PensionSup = rubriquePensionSup == null ? null : ConversionHelper.ConvertStringToDec(rubriquePensionSup.Valeur).ToString("C2");
 
             // Pictograms are derived last because GetPictoValidation reads NbTrim, PensionBase and
             // PensionSup as set just above.
@@ -606,7 +607,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             PictoValidationBase = pictoValidationBase;
             ColorPictoValidationBase = pictoColorValidationbase;
 
-            StatutRemPopupMeteoHelper.SetPictoValidation(ConversionHelper.ConvertStringToDec(PensionSup) > 0, out string pictoValidationSupp, out SolidColorBrush pictoColorValidationSupp);
+            StatutRemPopupMeteoHelper.SetPictoValidation(PensionSup != null && ConversionHelper.ConvertStringToDec(PensionSup) > 0, out string pictoValidationSupp, out SolidColorBrush pictoColorValidationSupp);
             PictoValidationSup = pictoValidationSupp;
             ColorPictoValidationSup = pictoColorValidationSupp;
         }

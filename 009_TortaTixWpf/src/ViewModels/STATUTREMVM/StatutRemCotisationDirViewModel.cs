@@ -185,12 +185,16 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
     }
 
     /// <summary>
-    /// IsValid is awaited first, then base-question listening is stopped on every situation model,
-    /// and only after that does the screen move forward.
+    /// IsValid is awaited first and a false result keeps the screen as it is; otherwise
+    /// base-question listening is stopped on every situation model, and only after that does the
+    /// screen move forward.
     /// </summary>
     private async Task ExecuteButtonSuivantCommand()
     {
-        await this.IsValid();
+        if (!await this.IsValid())
+        {
+            return;
+        }
 
         // arret écoute des questions des salariés de base suite à coche dans les écrans suivants
         foreach (var model in this.QuestionsBySituation.Values)
@@ -207,7 +211,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
     /// Works in three stages: any step explicitly marked invalid fails at once, then each visible
     /// question is validated, then the study is saved. For example, if step 3 has EstValide false,
     /// no question is validated, nothing is saved and false is returned; a step whose mark is still
-    /// null does not block.
+    /// null does not block. A failed save also returns false.
     /// </summary>
     public override async Task<bool> IsValid()
     {
@@ -277,6 +281,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
                         string.Empty,
                         "Erreur lors de la sauvegarde de l'étude.",
                         "/TortaTix;component/images/warning.png");
+                valid = false;
             }
         }
 
@@ -977,7 +982,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
 
     /// <summary>
     /// Each situation whose status is TravailleurNonSalarie has its code-146 answer read from its
-    /// hypothesis. The fund read from the current situation wins when that situation is TNS,
+    /// hypothesis. The fund read from the current situation wins when that situation has one,
     /// otherwise the compared one is used. The matching enum member selects one fixed question id,
     /// which is set to "True" in every TNS situation, so with two TNS situations both receive the
     /// question for the current situation's fund.
@@ -1019,7 +1024,7 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
         {
             ECAISSE_RETRAITE_TNS tnsCaisseRetraite = ECAISSE_RETRAITE_TNS.AUCUN;
 
-            if (caisseRetraiteActuelle)
+            if (codeQuestionCaisseRetraite != null)
             {
                 // Valeur must be a member name or numeric value of ECAISSE_RETRAITE_TNS; any other
                 // text makes Enum.Parse throw.

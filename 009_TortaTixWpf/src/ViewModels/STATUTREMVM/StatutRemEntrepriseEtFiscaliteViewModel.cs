@@ -102,7 +102,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // swallowed, so they do not reach the view.
             try
             {
-                if (Model.QuestionBaseChanged != null || e.PropertyName == "QuestionBaseChanged")
+                if (Model.QuestionBaseChanged != null && e.PropertyName == "QuestionBaseChanged")
                     StatutRemHelper.SaveReponseInSituation(Model.QuestionBaseChanged.QuestionId, Model.QuestionBaseChanged.Result, this.Item.SituationActuelle);
             }
             catch (Exception ex)
@@ -118,8 +118,8 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         {
             get
             {
-                // The wait cursor set inside this async lambda is cleared in
-                // ExecuteButtonSuivantCommand, which runs only when the save succeeds.
+                // The wait cursor set inside this async lambda is cleared when the
+                // command finishes, whatever the outcome of the save.
                 return _buttonSuivantCommand ?? (_buttonSuivantCommand = new RelayCommand(async () =>
                 {
                     Mouse.OverrideCursor = Cursors.Wait;
@@ -144,6 +144,11 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     catch (Exception e)
                     {
                         LogHelper.MessageError(e);
+                        _notificationService.Show(string.Empty, "Erreur dans la sauvegarde de l'etude.", "/TortaTix;component/images/warning.png");
+                    }
+                    finally
+                    {
+                        Mouse.OverrideCursor = null;
                     }
                 }));
             }

@@ -221,7 +221,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
                 if (!_documentService.SauvegarderDocumentPdf(pdfDocument, doc))
                 {
-                    _dialogService.ShowMessageBox(this, "Une erreur s'est produite lors de la sauvegarde du document, veuillez recommencer. Si le problème persiste contactez Welvovo", "Erreur de sauvegarde");
+                    Application.Current.Dispatcher.Invoke(() => { _dialogService.ShowMessageBox(this, "Une erreur s'est produite lors de la sauvegarde du document, veuillez recommencer. Si le problème persiste contactez Welvovo", "Erreur de sauvegarde"); });
                 }
 
                 // The PDF is opened even when SauvegarderDocumentPdf reports failure.
@@ -229,7 +229,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             }
             else
             {
-                _dialogService.ShowMessageBox(this, "Une erreur s'est produite lors de la conversion du document en PDF. Si le problème persiste contactez Welvovo", "Erreur de conversion PDF");
+                Application.Current.Dispatcher.Invoke(() => { _dialogService.ShowMessageBox(this, "Une erreur s'est produite lors de la conversion du document en PDF. Si le problème persiste contactez Welvovo", "Erreur de conversion PDF"); });
             }
         }
 

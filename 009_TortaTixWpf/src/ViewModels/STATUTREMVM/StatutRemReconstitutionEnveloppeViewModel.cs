@@ -233,6 +233,8 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         // Cleared after every pass, including when validation failed and nothing
                         // was saved.
                         _calculsLancés = false;
+                        IsBusy = false;
+                        TextIsBusy = string.Empty;
                     }
 
                     ViewModelLocator.MainWindowVM.ResetWindowOpacity();
@@ -536,7 +538,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             var rappelContratActuel2True = Model.AllQuestionsBase.FirstOrDefault(qb => qb.Visibility == Visibility.Visible && qb.QuestionId == 1980);
             if (rappelContratActuel2True != null)
             {
-                rappelContratActuel2True.Result = rappelContratActuel2True.Result.Replace("-", "");
+                rappelContratActuel2True.Result = rappelContratActuel2True.Result?.Replace("-", "");
             }
             
             if (!EstPremierChargement)
@@ -646,7 +648,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         private void CalculRAP()
         {
             var result = 0.0;
-            foreach (var qb in Model.AllQuestionsBase.Where(qb => qb.Visibility == Visibility.Visible && qb.QuestionId != 479))
+            foreach (var qb in Model.AllQuestionsBase.Where(qb => qb.Visibility == Visibility.Visible && qb.QuestionId != 479 && qb.Result != null))
             {
                 result += Math.Abs(ConversionHelper.ConvertStringToDouble(qb.Result.TrimEnd('€')));
             }

@@ -176,7 +176,14 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // For example, GraphiqueName "G", IdClient 12, Id 34 and a first hypothesis with Id 5
             // give the file App.PathRapports + "G.12.34.5.png". Item.Hypothese must contain at
             // least one element, otherwise First throws.
-            chart.Save($"{App.PathRapports}{graphique.GraphiqueName}.{Item.IdClient}.{Item.Id}.{Item.Hypothese.First().Id}.png");
+            try
+            {
+                chart.Save($"{App.PathRapports}{graphique.GraphiqueName}.{Item.IdClient}.{Item.Id}.{Item.Hypothese.First().Id}.png");
+            }
+            finally
+            {
+                src.Dispose();
+            }
         }
 
         private GalaSoft.MvvmLight.Command.RelayCommand<string> _UpdateContenuCommand;
@@ -460,6 +467,16 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                     Mouse.OverrideCursor = Cursors.Arrow;
                                     ViewModelLocator.StatutREMVM.MovePreviousCommand.Execute(null);
                                 }
+                                else
+                                {
+                                    ViewModelLocator.MainWindowVM.ResetWindowOpacity();
+
+                                    TextIsBusy = string.Empty;
+                                    IsBusy = false;
+
+                                    Mouse.OverrideCursor = Cursors.Arrow;
+                                    _notificationService.Show(string.Empty, "Erreur lors de la suppression des résultats de l'étude.", "/TortaTix;component/images/warning.png");
+                                }
                             }
                             else
                             {
@@ -475,6 +492,13 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         catch (Exception ex)
                         {
                             Helpers.LogHelper.MessageError(ex);
+
+                            ViewModelLocator.MainWindowVM.ResetWindowOpacity();
+
+                            TextIsBusy = string.Empty;
+                            IsBusy = false;
+
+                            Mouse.OverrideCursor = Cursors.Arrow;
                         }
                     }));
             }
@@ -747,6 +771,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                 // For example, if CalculerMaximum returns 100 for series 1 and 150
                                 // for series 2, MaximumValue1 becomes 150.
                                 pageGraphiqueSynthese.MaximumValue1 = Math.Max(pageGraphiqueSynthese.MaximumValue1, pageGraphiqueSynthese.CalculerMaximum(valeurMaximale2));
+                                pageGraphiqueSynthese.MinimumValue1 = Math.Min(pageGraphiqueSynthese.MinimumValue1, pageGraphiqueSynthese.CalculerMinimum(valeurMinimale2));
                             }
 
                             pageGraphiqueSynthese.IsSerie2Visible = true;

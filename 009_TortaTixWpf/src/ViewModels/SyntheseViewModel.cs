@@ -726,6 +726,8 @@ namespace TortaTix.Wpf.ViewModels
             }
             catch (Exception e)
             {
+                IsBusy = false;
+                ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                 LogHelper.MessageError(e);
                 App.InsightHelper.TrackNonFatalExceptions(e);
             }
@@ -854,6 +856,8 @@ namespace TortaTix.Wpf.ViewModels
 
             // Clearing HypotheseEnCours before navigating lets the assessment page start from no
             // hypothesis rather than the one shown here.
+            var hypotheseEnCoursPrecedente = Item.HypotheseEnCours;
+            var anneeCarrieresPrecedentes = Item.AnneeCarrieres;
             Item.HypotheseEnCours = null;
 
             Item.AnneeCarrieres = _dataService.GetCarriere(Item, ETypeCarriere.PeriodeEtatCivil);
@@ -876,6 +880,8 @@ namespace TortaTix.Wpf.ViewModels
                     }
                     else
                     {
+                        Item.HypotheseEnCours = hypotheseEnCoursPrecedente;
+                        Item.AnneeCarrieres = anneeCarrieresPrecedentes;
                         IsBusy = false;
                         SpinnerVisibility = false;
                         sw.Stop();
@@ -1370,10 +1376,11 @@ namespace TortaTix.Wpf.ViewModels
                     ViewModelLocator.MainWindowVM.ChangeWindowOpacity();
                     string outputFileName = String.Empty;
                     Stopwatch sw = Stopwatch.StartNew();
+                    List<ResultatHypothese> resultatHypothesesSave = null;
                     try
                     {
                         /*On supprime les résultatHypothèses non nécessaires*/
-                        List<ResultatHypothese> resultatHypothesesSave = Item.HypotheseEnCours.ResultatHypothese.ToList();
+                        resultatHypothesesSave = Item.HypotheseEnCours.ResultatHypothese.ToList();
                         // The document generator reads Item, so every result except the clicked
                         // one (matched by Id) is removed for the duration of the generation. The
                         // edition then covers only that departure age. A copy of the full list was
@@ -1402,6 +1409,10 @@ namespace TortaTix.Wpf.ViewModels
                         sw.Stop();
                         IsBusy = false;
                         ViewModelLocator.MainWindowVM.ResetWindowOpacity();
+                        if (resultatHypothesesSave != null)
+                        {
+                            Item.HypotheseEnCours.ResultatHypothese = resultatHypothesesSave;
+                        }
 
                         _dialogService.ShowMessageBox(this, ex.Message, "");
                         _dialogService.ShowMessageBox(this, $"Impossible de trouver : TortaTix.Wpf.Rapports.SR.editionRegimesObligatoires.html", "");

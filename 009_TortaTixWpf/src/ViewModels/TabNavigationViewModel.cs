@@ -114,6 +114,7 @@ namespace TortaTix.Wpf.ViewModels
                 {
                     ViewModelList[i].StepNumber += 1;
                 }
+                currentIndexRegister = ViewModelList.Max(vm => vm.StepNumber);
 
                 // A new list instance is assigned so the ViewModelList setter notifies; navigation
                 // then goes to step 1, which validates the current step first.
@@ -133,7 +134,11 @@ namespace TortaTix.Wpf.ViewModels
             {
                 // Removes by reference; the type check only guards the call. The list is then
                 // reassigned so bindings refresh, and the counter is decremented.
-                ViewModelList.Remove(viewModel);
+                // Later steps move down by one so numbers stay contiguous.
+                if (ViewModelList.Remove(viewModel))
+                {
+                    ViewModelList.Where(vm => vm.StepNumber > viewModel.StepNumber).ToList().ForEach(vm => vm.StepNumber--);
+                }
             }
 
             ViewModelList = new List<NavigationFrameViewModel<T>>(ViewModelList);
@@ -200,14 +205,14 @@ namespace TortaTix.Wpf.ViewModels
             (_moveToCommand = new RelayCommand<int>(stepNumber =>
                 {
                     ExecuteMoveToCommand(stepNumber);
-                }, CanExectuteMoveToCommand()));
+                }, _ => CanExectuteMoveToCommand()));
         #endregion Properties
 
         #region Methods
 
         private bool CanExectuteMoveToCommand()
         {
-            return !CurrentContent.IsBusy;
+            return CurrentContent != null && !CurrentContent.IsBusy;
         }
 
         private void ExecuteMoveToCommand(int stepNumber)
@@ -220,6 +225,7 @@ namespace TortaTix.Wpf.ViewModels
             }
            
             CurrentContent.IsBusy = true;
+            _moveToCommand?.RaiseCanExecuteChanged();
             // The continuation of the asynchronous IsValid may run off the UI thread, so IsBusy is
             // cleared there and all view changes go through the dispatcher.
             CurrentContent.IsValid().ContinueWith(isvalid =>
@@ -227,6 +233,14 @@ namespace TortaTix.Wpf.ViewModels
                 CurrentContent.IsBusy = false;
                 Application.Current.Dispatcher.Invoke(() =>
                 {
+                    _moveToCommand?.RaiseCanExecuteChanged();
+                    if (isvalid.IsFaulted)
+                    {
+                        LogHelper.MessageError(isvalid.Exception.InnerException);
+                        App.InsightHelper.TrackNonFatalExceptions(isvalid.Exception);
+                        return;
+                    }
+
                     // An invalid step shows its error and stays current.
                     if (!isvalid.Result)
                     {

@@ -583,11 +583,16 @@ namespace TortaTix.Wpf.ViewModels
         }
 
         /// <summary>
-        /// Runs as the continuation whatever the outcome of the background task. The task argument
-        /// is not examined.
+        /// Runs as the continuation whatever the outcome of the background task. A faulted task
+        /// has its error logged.
         /// </summary>
         private void StopBusy(Task param)
         {
+            if (param.IsFaulted)
+            {
+                LogHelper.MessageError(param.Exception.InnerException);
+                App.InsightHelper.TrackNonFatalExceptions(param.Exception);
+            }
             // Clearing the busy flag first lets the view leave its busy state before the totals
             // are recalculated.
             EstCalculPointsEnCours = false;
@@ -824,7 +829,7 @@ namespace TortaTix.Wpf.ViewModels
                 var i = 2;
                 // Only years whose regime group is RG or RFP are written, in year order, starting
                 // at row 2 under the headers.
-                foreach (var annee in Item.AnneeCarrieres.OrderBy(t => t.Annee).Where(ac => ac.Regime.IdGroupeRegimes == EGroupeRegimes.RG || ac.Regime.IdGroupeRegimes == EGroupeRegimes.RFP))
+                foreach (var annee in Item.AnneeCarrieres.OrderBy(t => t.Annee).Where(ac => ac.Regime?.IdGroupeRegimes == EGroupeRegimes.RG || ac.Regime?.IdGroupeRegimes == EGroupeRegimes.RFP))
                 {
                     // The ceiling lookup is only used for the cap below. With no ceiling for the
                     // year, the ?. comparison is false and no cap applies.

@@ -277,7 +277,7 @@ namespace TortaTix.Wpf.ViewModels
                 // Data starts on row 2, under the header. Rows follow ascending `Annee`, so the
                 // third-earliest year writes to row 4.
                 int i = 2;
-                foreach (var item in Item.AnneeCarrieres.OrderBy(t => t.Annee))
+                foreach (var item in Carriere.OrderBy(t => t.Annee))
                 {
                     lettre1 = "D";
                     lettre2 = "J";

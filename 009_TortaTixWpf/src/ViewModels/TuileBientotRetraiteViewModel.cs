@@ -131,7 +131,14 @@ namespace TortaTix.Wpf.ViewModels
 			// NombresMoisDepartRetraiteLegale stays unset until the Web API answers.
 			Task.Run(async () =>
 			{
-				await GetDonneesFromWebApi();
+				try
+				{
+					await GetDonneesFromWebApi();
+				}
+				catch (Exception ex)
+				{
+					TortaTix.Wpf.Helpers.LogHelper.MessageError(ex);
+				}
 			});
 
 		}

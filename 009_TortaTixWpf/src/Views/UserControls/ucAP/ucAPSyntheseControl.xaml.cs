@@ -43,7 +43,7 @@ namespace TortaTix.Wpf.Views.UserControls.ucAP
 
         /// <summary>
         /// Passes the IJ button to Select, which checks it and forwards its title if its data
-        /// context is APSyntheseVM.
+        /// context is APSyntheseVM or APSyntheseNotrePropositionVM.
         /// </summary>
         private void ExecuteMyCommand()
         {
@@ -114,7 +114,7 @@ namespace TortaTix.Wpf.Views.UserControls.ucAP
                 {
                     ViewModelLocator.APSyntheseVM.SelectedContentCommand.Execute(bouton.Titre);
                 }
-                if (bouton.DataContext == ViewModelLocator.APNotrePropositionVM)
+                if (bouton.DataContext == ViewModelLocator.APSyntheseNotrePropositionVM)
                 {
                     ViewModelLocator.APSyntheseNotrePropositionVM.SelectedContentCommand.Execute(bouton.Titre);
                 }

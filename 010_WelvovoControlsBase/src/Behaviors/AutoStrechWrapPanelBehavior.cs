@@ -92,7 +92,7 @@ namespace Welvovo.Controls.Base.Behaviors
             var sum = 0d;
             foreach (var child in AssociatedObject.Children.Cast<FrameworkElement>())
             {
-                if (sum + child.ActualHeight > AssociatedObject.ActualHeight)
+                if (sum > 0d && sum + child.ActualHeight > AssociatedObject.ActualHeight)
                 {
                     sum = 0d;
                     col++;

@@ -89,6 +89,13 @@ namespace Welvovo.Controls.Base.Behaviors
             AssociatedObject.QueryCoveredRange += DataGrid_QueryCoveredRange;
         }
 
+        protected override void OnDetaching()
+        {
+            AssociatedObject.ItemsSourceChanged -= DataGrid_ItemsSourceChanged;
+            AssociatedObject.QueryCoveredRange -= DataGrid_QueryCoveredRange;
+            base.OnDetaching();
+        }
+
         private void DataGrid_ItemsSourceChanged(object sender, GridItemsSourceChangedEventArgs e)
         {
             reflector = AssociatedObject.View != null ? AssociatedObject.View.GetPropertyAccessProvider() : null;

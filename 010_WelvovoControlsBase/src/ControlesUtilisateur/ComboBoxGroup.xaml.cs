@@ -30,7 +30,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
                 new UIPropertyMetadata(string.Empty, new PropertyChangedCallback((depObj, depPropChangedArgs) =>
                 {
                     var instance = depObj as ComboBoxGroup;
-                    if (instance != null && !string.IsNullOrWhiteSpace(depPropChangedArgs.NewValue.ToString()))
+                    if (instance != null && !string.IsNullOrWhiteSpace(depPropChangedArgs.NewValue as string))
                     {
                         // Clearing first keeps a single grouping level, because adding a second
                         // description without clearing would nest the new groups inside the old

@@ -53,8 +53,8 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
         /// <summary>
         /// Built by CalculerCourbes from ListeDePoints and ListeDePoints2, already divided by
         /// CoefficientEchelle; ChargerDonneesSeries copies them into the first and second chart
-        /// series. list2 is only replaced when ListeDePoints2 is set, and the second series is
-        /// shown whenever list2 is not null.
+        /// series. list2 is rebuilt when ListeDePoints2 is set and reset to null otherwise, and the
+        /// second series is shown whenever list2 is not null.
         /// </summary>
         protected List<SeriesPoint> list1, list2;
         /// <summary>
@@ -279,6 +279,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
                 {
                     EvolutionPensionsRetraite.list2 = new List<SeriesPoint>();
                     Graph2 = true;
+                }
+                else
+                {
+                    EvolutionPensionsRetraite.list2 = null;
                 }
 
                 // XAxisLabels is indexed with the same i, so it must hold at least
@@ -598,9 +602,9 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
 
                     #region Gérer les Labels, les afficher à partir de 0.01
 
-                    // Only values above 0.01 get a label; with coefficient 1, a zero input clamped
-                    // to 0.01 gives exactly 0.01 and stays unlabelled.
-                    if (val > 0.01)
+                    // Only plotted values above 0.01 get a label; a zero input clamped to 0.01
+                    // stays unlabelled whatever the coefficient.
+                    if (e.SeriesPoint.Value > 0.01)
                     {
 
                         // Second-series points are increases, so their label gets a leading '+'.

@@ -110,8 +110,8 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
             InitializeComponent();
 
             // The readonly field has no initializer, so it is null here and the list is always
-            // created; the drawing methods append most rectangles, ticks, labels and connector
-            // lines they put on the canvas to it.
+            // created; the drawing methods append every rectangle, tick, label, box and connector
+            // line they put on the canvas to it.
             if (this._listeControlesAjoutes == null)
             {
                 this._listeControlesAjoutes = new System.Collections.ArrayList();
@@ -251,8 +251,8 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
 
             try
             {
-                // Only empties the tracking list of added controls; nothing is taken off the
-                // canvas here.
+                // Takes the tracked controls of an earlier draw off the canvas and empties the
+                // tracking list.
                 ClearGraphique(ctrlFriseDeVieGraph);
 
                 /* Label de l'année de début de vie pro */
@@ -446,6 +446,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
                 // Slot 4, for example, gives column 4 / 3 = 1 and row 4 % 3 = 1, so the square
                 // sits at left 24 + 284 = 308 and top 360 + 20 = 380.
                 ctrlFriseDeVieGraph.CanvasFriseDeVie.Children.Add(bordureCouleurRegime);
+                ctrlFriseDeVieGraph._listeControlesAjoutes.Add(bordureCouleurRegime);
 
                 // Copies size and colours from the txtRegime template and sits 21 pixels right of
                 // its square, in the same column and row.
@@ -491,10 +492,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
                     // give 46 each, a lone period keeps all 92.
                     rectangleRegime.RectangleDuRegime.Height = hauteurTotal / itemsRectangle.Count();
                     rectangleRegime.Hauteur = hauteurTotal / itemsRectangle.Count();
-                    // Left is 72 plus the slice's own Largeur times the years since the start
+                    // Left is 72 plus the exact year width times the years since the start
                     // year; top starts at 84 and moves down by each earlier slice of the group, so
                     // a pair lands at 84 and 130.
-                    rectangleRegime.RectangleDuRegime.Margin = new Thickness(72 + (rectangleRegime.Largeur * (rectangleRegime.AnneeDebut - ctrlFriseDeVieGraph.AnneeDebutViePro)), 84 + estimationHauteurRectangle, 0, 0);
+                    rectangleRegime.RectangleDuRegime.Margin = new Thickness(72 + ((624.0 / (ctrlFriseDeVieGraph.AnneeDepartRetraite - ctrlFriseDeVieGraph.AnneeDebutViePro)) * (rectangleRegime.AnneeDebut - ctrlFriseDeVieGraph.AnneeDebutViePro)), 84 + estimationHauteurRectangle, 0, 0);
                     estimationHauteurRectangle += rectangleRegime.RectangleDuRegime.Height;
                     ctrlFriseDeVieGraph.CanvasFriseDeVie.Children.Add(rectangleRegime.RectangleDuRegime);
                     ctrlFriseDeVieGraph._listeControlesAjoutes.Add(rectangleRegime.RectangleDuRegime);
@@ -562,6 +563,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
             if (largeurTxtFutur > 0)
             {
                 ctrlFriseDeVieGraph.txtFutur.Width = largeurTxtFutur;
+                ctrlFriseDeVieGraph.imgFlecheFutur.Visibility = Visibility.Visible;
                 // Anchors the zone's right edge at x 668 whatever its width, so the zone grows
                 // leftward from there.
                 ctrlFriseDeVieGraph.txtFutur.Margin = new Thickness(668 - ctrlFriseDeVieGraph.txtFutur.Width, 259, 0, 0);
@@ -629,6 +631,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
             if (largeurTxtPasse > 0)
             {
                 ctrlFriseDeVieGraph.txtPasse.Width = largeurTxtPasse;
+                ctrlFriseDeVieGraph.imgFlechePassee.Visibility = Visibility.Visible;
             }
             else
             {
@@ -719,10 +722,15 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
         /// <param name="ctrlFriseDeVieGraph">Mon contrôle utilisateur</param>
         private static void ClearGraphique(FriseDeVie_Graph ctrlFriseDeVieGraph)
         {
-            // Empties only the tracking list; the shapes added by an earlier draw stay among the
-            // canvas children.
+            // Removes the tracked shapes of an earlier draw from the canvas, then empties the
+            // tracking list.
             if (ctrlFriseDeVieGraph._listeControlesAjoutes != null && ctrlFriseDeVieGraph._listeControlesAjoutes.Count > 0)
             {
+                foreach (UIElement controle in ctrlFriseDeVieGraph._listeControlesAjoutes)
+                {
+                    ctrlFriseDeVieGraph.CanvasFriseDeVie.Children.Remove(controle);
+                }
+
                 ctrlFriseDeVieGraph._listeControlesAjoutes.Clear();
             }
         }
@@ -955,8 +963,9 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Graphiques
                     XDernierTLBas = Convert.ToInt32(pnl.Margin.Left);
                 }
 
-                // The box is added to the canvas but not to the tracking list.
+                // The box is added to the canvas and to the tracking list.
                 ctrlFriseDeVieGraph.CanvasFriseDeVie.Children.Add(bd);
+                ctrlFriseDeVieGraph._listeControlesAjoutes.Add(bd);
 
                 // A 1-pixel white connector between the label and the band.
                 Rectangle line = new Rectangle

@@ -1,10 +1,11 @@
 /*
  * Saves and restores the layout of a DevExpress tile layout, but only for an instance named
  * "MenuAccueil"; every other instance only sets IsLoadedOk on load. The constructor resolves the
- * save file under the user's roaming application data folder and hooks load, unload, tile move and
- * application exit. On load, each tile is named after its PersistID, the layout control reads its
- * own XML, and then a second pass over the same file restores per-tile settings such as
- * visibility, item count, size and the sort and date filter choices. Saving also takes two steps.
+ * save file under the user's roaming application data folder and hooks load, unload and tile move;
+ * load hooks application exit. On load, each tile is named after its PersistID, the layout
+ * control reads its own XML, and then a second pass over the same file restores per-tile settings
+ * such as visibility, item count, size and the sort and date filter choices. Saving also takes two
+ * steps.
  * The layout control writes the file first, then AddCustomAttibutes reloads it, adds the extra
  * attributes to each Element whose ID matches a tile, and saves it again. Both passes share
  * SaveTileLayoutAccueilPath as their only state.
@@ -64,8 +65,6 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
             MenuTuileLayoutControl.Loaded += MenuTuileLayoutControl_Loaded;
             MenuTuileLayoutControl.ItemPositionChanged += MenuTuileLayoutControl_ItemPositionChanged;
             this.MenuTuileLayoutControl.Unloaded += this.MenuTuileLayoutControl_Unloaded;
-            // Saving on application exit covers a shutdown in which the control is never unloaded.
-            System.Windows.Application.Current.Exit += this.Current_Exit;
         }
         #region Save Tiles
         /// <summary>
@@ -74,6 +73,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         /// </summary>
         private void MenuTuileLayoutControl_Unloaded(object sender, RoutedEventArgs e)
         {
+            System.Windows.Application.Current.Exit -= this.Current_Exit;
             if (this.Name == "MenuAccueil")
             {
                 SaveTiles();
@@ -140,6 +140,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         /// </summary>
         private void MenuTuileLayoutControl_Loaded(object sender, RoutedEventArgs e)
         {
+            // Saving on application exit covers a shutdown in which the control is never unloaded;
+            // the handler is held only while the control is loaded.
+            System.Windows.Application.Current.Exit -= this.Current_Exit;
+            System.Windows.Application.Current.Exit += this.Current_Exit;
             if (this.Name == "MenuAccueil")
             {
                 foreach (Tile tile in MenuTuileLayoutControl.Children.OfType<Tile>())
@@ -148,8 +152,12 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
                     // InvalidCastException. The PersistID must be unique and a valid WPF element
                     // name, because RegisterName rejects duplicates.
                     tile.Name = ((Tuile)tile).PersistID;
+                    tile.ContextMenuClosing -= Tile_ContextMenuClosing;
                     tile.ContextMenuClosing += Tile_ContextMenuClosing;
-                    this.RegisterName(tile.Name, tile);
+                    if (this.FindName(tile.Name) == null)
+                    {
+                        this.RegisterName(tile.Name, tile);
+                    }
                 }
                 // On first run no file exists, so the tiles keep their declared layout and
                 // IsLoadedOk is still set.

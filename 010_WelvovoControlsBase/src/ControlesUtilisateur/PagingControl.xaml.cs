@@ -38,7 +38,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         {
             // With an assigned list this picks "Tout voir", while with the default empty list
             // FirstOrDefault yields null.
-            SelectedPaginateItem = PaginateItems.FirstOrDefault();
+            SelectedPaginateItem = PaginateItems?.FirstOrDefault();
 
         }
 
@@ -55,7 +55,9 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         /// </summary>
         private static void InsertToutVoir(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            (d as PagingControl).PaginateItems.Insert(0, "Tout voir");
+            List<string> items = (d as PagingControl).PaginateItems;
+            if (items != null)
+                items.Insert(0, "Tout voir");
         }
 
         public string SelectedPaginateItem

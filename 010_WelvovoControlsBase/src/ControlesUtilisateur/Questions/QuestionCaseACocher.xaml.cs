@@ -582,7 +582,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 
         /// <summary>
         /// Makes the visuals and Result follow IsChecked. It is called from SetChange on every
-        /// change and once from Border_Loaded.
+        /// change.
         /// </summary>
         private void ApplyStyle()
         {
@@ -627,9 +627,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
             // kept so the mouse handlers and ApplyStyle can recolour it.
             var brd = (Border)sender;
             Border = brd;
-            // Applies the style now that the Border exists, covering an IsChecked value set before
-            // loading that only updated Result and CocheVisibility at the time.
-            ApplyStyle();
+            // Applies the colours now that the Border exists, covering an IsChecked value set before
+            // loading that only updated Result and CocheVisibility at the time. Result is left as it is.
+            Border.BorderBrush = IsChecked ? ActiveBorderBrush : InactiveBorderBrush;
+            Border.Background = IsChecked ? CaseACocherBackgroundChecked : CaseACocherBackgroundNotChecked;
         }
 
         #endregion

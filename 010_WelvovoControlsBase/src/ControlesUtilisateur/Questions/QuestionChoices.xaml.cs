@@ -63,6 +63,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 
         public QuestionChoices()
         {
+            Choices = new List<Choice>();
             InitializeComponent();
         }
 

@@ -53,6 +53,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                 typeof(QuestionChoicesOptimiseur),
                 new UIPropertyMetadata(0, new PropertyChangedCallback(SelectedIndexChanged)));
 
+        private Window _parentWindow;
+
+        private System.EventHandler _locationChangedHandler;
+
         /// <summary>
         /// Référence au DependencyProperty Choices 
         /// </summary>
@@ -111,6 +115,8 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                 // A negative index, such as -1 when no text matched, falls back to the first
                 // choice in list order.
                 int nindex = (int)e.NewValue >= 0 ? (int)e.NewValue : 0;
+                if (nindex >= questionChoicesSuggestBox.Choices.Count)
+                    return;
                 questionChoicesSuggestBox.SelectedItem = questionChoicesSuggestBox.Choices.ElementAt((int)nindex).ChoiceText;
                 questionChoicesSuggestBox.Result = questionChoicesSuggestBox.Choices.ElementAt((int)nindex).IdChoice.ToString();
             }
@@ -202,23 +208,27 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 
         private void myPopup_Loaded(object sender, RoutedEventArgs e)
         {
-            // Hooks window moves before the selection is set. A handler is added on each Loaded
-            // event.
+            // Hooks window moves before the selection is set. The handler is removed again when
+            // the popup unloads.
             AncrageDeLaPopup((Popup)sender);
 
             // Unlike ChoicesChangedCallBack, this picks the first choice in list order, not the
-            // lowest IdChoice. It needs Choices to hold at least one item.
+            // lowest IdChoice. It does nothing while Choices is empty or unset.
             if (string.IsNullOrEmpty(Result))
             {
-                SelectedItem = Choices[0].ChoiceText;
-                Result = Choices[0].IdChoice.ToString();
+                var premierChoix = Choices?.FirstOrDefault();
+                if (premierChoix != null)
+                {
+                    SelectedItem = premierChoix.ChoiceText;
+                    Result = premierChoix.IdChoice.ToString();
+                }
             }
             else
             {
                 // Same lookup as in ChoicesChangedCallBack: a failed parse gives 0, and a missing
                 // match gives a null SelectedItem.
                 int.TryParse(Result, out int idChoice);
-                var selectedChoice = Choices.FirstOrDefault(ch => ch.IdChoice.Equals(idChoice));
+                var selectedChoice = Choices?.FirstOrDefault(ch => ch.IdChoice.Equals(idChoice));
                 SelectedItem = selectedChoice?.ChoiceText;
             }
         }
@@ -227,10 +237,14 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
         {
             // If the placement target is not inside a window, GetWindow returns null and the popup
             // is left unanchored.
+            DetacherDeLaFenetre();
             Window parentWindow = Window.GetWindow(myPopup.PlacementTarget);
             if (parentWindow != null)
             {
-                parentWindow.LocationChanged += delegate (object senderBis, System.EventArgs args)
+                _parentWindow = parentWindow;
+                myPopup.Unloaded -= myPopup_Unloaded;
+                myPopup.Unloaded += myPopup_Unloaded;
+                _locationChangedHandler = delegate (object senderBis, System.EventArgs args)
                 {
                     // A popup does not follow its window when the window moves. Changing
                     // HorizontalOffset by one and back makes it recompute its position against
@@ -240,7 +254,21 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                     myPopup.HorizontalOffset = horizontalOffset + 1;
                     myPopup.HorizontalOffset = horizontalOffset;
                 };
+                parentWindow.LocationChanged += _locationChangedHandler;
             }
+        }
+
+        private void myPopup_Unloaded(object sender, RoutedEventArgs e)
+        {
+            DetacherDeLaFenetre();
+        }
+
+        private void DetacherDeLaFenetre()
+        {
+            if (_parentWindow != null && _locationChangedHandler != null)
+                _parentWindow.LocationChanged -= _locationChangedHandler;
+            _parentWindow = null;
+            _locationChangedHandler = null;
         }
 
         #endregion

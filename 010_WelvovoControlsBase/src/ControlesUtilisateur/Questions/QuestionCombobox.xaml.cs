@@ -160,7 +160,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 					Choice selectedChoice = null;
 					var isParsed = int.TryParse(e.NewValue.ToString(), out idChoice);
 					// With an empty Choices list nothing changes, not even a previous selection.
-					if (questionOption.Choices.Count > 0)
+					if (questionOption.Choices != null && questionOption.Choices.Count > 0)
 					{
 						if (isParsed)
 						{

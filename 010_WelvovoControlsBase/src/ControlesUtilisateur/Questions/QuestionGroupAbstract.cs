@@ -51,6 +51,12 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
         /// </summary>
         public static readonly DependencyProperty QuestionsGroupProperty = DependencyProperty.Register(QuestionsGroupPropertyName, typeof(IList), typeof(QuestionGroup), new UIPropertyMetadata(new List<QuestionGroup>()));
 
+        protected QuestionGroupAbstract()
+        {
+            SetValue(QuestionsProperty, new List<QuestionBase>());
+            SetValue(QuestionsGroupProperty, new List<QuestionGroup>());
+        }
+
         public IList Questions
         {
             get

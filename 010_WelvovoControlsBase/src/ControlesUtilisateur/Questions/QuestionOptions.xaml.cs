@@ -121,12 +121,18 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                 // Numeric answers are read as choice ids; for example, "2" selects the choice
                 // whose IdChoice is 2.
                 bool isParsing = int.TryParse(e.NewValue.ToString(), out var idChoice);
+                // A Result equal to the current choice's text keeps that choice.
+                bool keepsSelection = question.SelectedChoice != null && question.SelectedChoice.ChoiceText == e.NewValue.ToString();
                
                 // With no choices present, the answer is ignored here, and nothing reapplies it
                 // when Choices changes later.
-                if (question.Choices.Count > 0)
+                if (question.Choices != null && question.Choices.Count > 0)
                 {
-                    if (isParsing)
+                    if (keepsSelection)
+                    {
+                        selectedChoice = question.SelectedChoice;
+                    }
+                    else if (isParsing)
                     {
                         selectedChoice = question.Choices.Cast<Choice>().FirstOrDefault(choice => choice.IdChoice == System.Convert.ToInt32(idChoice));
                         // Used only when no choice has that id: 0 and 1 are then read as stored
@@ -147,6 +153,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                         // If the buttons have not loaded yet, RadioButton_Loaded checks the
                         // matching one when it arrives.
                         CheckButtonIfSelectedChoiceExist(question);
+                    }
+                    else if (question.ToggleButtonChecked != null)
+                    {
+                        question.ToggleButtonChecked.IsChecked = false;
                     }
                 }
                 

@@ -118,6 +118,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
                 }
 
                 Rect bounds = VisualTreeHelper.GetDescendantBounds(control);
+                if ((int)(control.ActualWidth) < 1 || (int)(control.ActualHeight) < 1)
+                {
+                    return;
+                }
                 // The pixel size is the layout size truncated to whole pixels at 96 DPI, so 200.7
                 // by 100.2 gives a 200 by 100 bitmap.
                 RenderTargetBitmap rtb = new RenderTargetBitmap((int)(control.ActualWidth), (int)(control.ActualHeight), 96, 96, PixelFormats.Pbgra32);

@@ -7,6 +7,7 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media;
+using System.Globalization;
 
 namespace Welvovo.Controls.Base.ControlesUtilisateur
 {
@@ -74,11 +75,11 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         private void TestPhone()
         {
             string test = tb.Text.Trim();
-            int result;
+            long result;
 
-            // The input needs exactly ten characters after trimming, and they must parse as an
-            // int. So "0612345678" passes, while "06 12 34 56" fails on length.
-            if (test.Length != 10 || !int.TryParse(test, out result))
+            // The input needs exactly ten characters after trimming, and they must all be
+            // digits. So "0612345678" passes, while "06 12 34 56" fails on length.
+            if (test.Length != 10 || !long.TryParse(test, NumberStyles.None, CultureInfo.InvariantCulture, out result))
             {
                 tb.BorderBrush = Brushes.Red;
             }

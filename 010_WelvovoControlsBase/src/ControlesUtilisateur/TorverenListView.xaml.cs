@@ -53,7 +53,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         /// AfficherEtudesCallBack writes it, and it is read when client headers are built, so the
         /// last instance whose AfficherEtudes changed decides for all of them.
         /// </summary>
-        public static bool DisplayedEtudes { get; set; }
+        public static bool DisplayedEtudes { get; set; } = true;
 
         #endregion
 
@@ -65,8 +65,8 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         }
 
         /// <summary>
-        /// The callback runs only when the effective value actually changes, so the default of true
-        /// on its own never reaches DisplayedEtudes.
+        /// The callback runs only when the effective value actually changes, so DisplayedEtudes
+        /// starts at true to match the default of true.
         /// </summary>
         public static readonly DependencyProperty AfficherEtudesProperty =
             DependencyProperty.Register(nameof(AfficherEtudes), typeof(bool), typeof(TorverenListView), new UIPropertyMetadata(true, new PropertyChangedCallback(AfficherEtudesCallBack)));
@@ -783,7 +783,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
                     case 2: //par Mission Client
                         contentItem.BigTitre1 = etude.IdClientNavigation.GetNomPrenomFromClientProperty();
                         contentItem.BigTitre2 = EnumExtension.GetDescription(etude.MissionId);
-                        contentItem.SousTitres = etude.Hypothese.Where(obj => obj.Nom != string.Empty).Select(obj => obj.Nom).ToList();
+                        contentItem.SousTitres = etude.Hypothese?.Where(obj => obj.Nom != string.Empty).Select(obj => obj.Nom).ToList();
                         contentItem.SousTitreDroit = etude.DateModification.FormatModifiedDate();
                         break;
                     case 1: //par Mission
@@ -944,9 +944,9 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         }
 
         public static readonly DependencyProperty ToolBarTitreEtudeFontSizeProperty =
-            DependencyProperty.Register("ToolBarTitreEtudeFontSizeSize", typeof(double), typeof(TorverenListView), new UIPropertyMetadata((double)20));
+            DependencyProperty.Register(nameof(ToolBarTitreEtudeFontSize), typeof(double), typeof(TorverenListView), new UIPropertyMetadata((double)20));
 
-        public new const string ToolBarTitreEtudeFootSizePropertyName = "ToolBarTitreEtudeFontSizeSize";
+        public new const string ToolBarTitreEtudeFootSizePropertyName = nameof(ToolBarTitreEtudeFontSize);
         #endregion
 
 

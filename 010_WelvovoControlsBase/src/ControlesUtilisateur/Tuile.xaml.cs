@@ -499,8 +499,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         public const string IsChecked5PropertyName = "IsChecked5";
 
         /// <summary>
-        /// InitNbElementsAffichesCheckedParam picks this flag for 5 and for any value outside 1 to
-        /// 4. That is what happens at construction, because the default is 5.
+        /// InitNbElementsAffichesCheckedParam picks this flag for any value outside 1 to 5.
         /// </summary>
         public bool IsChecked5
         {
@@ -698,7 +697,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
             {
                 if (persistID != value)
                 {
-                    Name = persistID;
+                    Name = value;
                     persistID = value;
                 }
             }
@@ -1088,7 +1087,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         private void InitParamTuile()
         {
             // The four groups are independent. Each call leaves exactly one flag set in its group:
-            // IsChecked5, IsCheckedMoyen, IsCheckedOrdreAlpha and IsChecked6mois.
+            // IsChecked1, IsCheckedMoyen, IsCheckedOrdreAlpha and IsChecked6mois.
             InitNbElementsAffichesCheckedParam();
             IsCheckedMoyen = true;
             IsCheckedOrdreAlpha = true;
@@ -1102,15 +1101,15 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         private void InitNbElementsAffichesCheckedParam()
         {
             // Runs in the constructor while NbElementsAffiches still holds its default 5, so this
-            // ends in IsChecked5. Values 1 to 4 pick the flag of the same number, and anything
-            // else also lands on IsChecked5.
+            // ends in IsChecked1, as UpdateCheckedParam does for 5. Values 1 to 4 pick the flag of
+            // the same number, and anything else lands on IsChecked5.
             switch (NbElementsAffiches)
             {
                 case 1: IsChecked1 = true; break;
                 case 2: IsChecked2 = true; break;
                 case 3: IsChecked3 = true; break;
                 case 4: IsChecked4 = true; break;
-                case 5: IsChecked5 = true; break;
+                case 5: IsChecked1 = true; break;
                 default: IsChecked5 = true; break;
             }
         }

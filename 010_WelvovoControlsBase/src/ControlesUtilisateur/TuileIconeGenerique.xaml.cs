@@ -143,10 +143,23 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
             nameof(TuileIconVisibility),
             typeof(Visibility),
             typeof(TuileIconeGenerique),
-            new UIPropertyMetadata(Visibility.Visible));
+            new UIPropertyMetadata(Visibility.Visible, OnTuileIconVisibilityChanged));
+
+        private static readonly DependencyPropertyKey PrevissimaVisibilityPropertyKey = DependencyProperty.RegisterReadOnly(
+            nameof(PrevissimaVisibility),
+            typeof(Visibility),
+            typeof(TuileIconeGenerique),
+            new UIPropertyMetadata(Visibility.Collapsed));
+
+        private static void OnTuileIconVisibilityChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
+        {
+            var tuile = (TuileIconeGenerique) d;
+            tuile.SetValue(PrevissimaVisibilityPropertyKey, tuile.PrevissimaVisibility);
+        }
 
         /// <summary>
-        /// Computed on each read from TuileIconVisibility and not stored. For example, an icon that
+        /// Computed on each read from TuileIconVisibility; a read-only copy is kept in step for
+        /// bindings whenever TuileIconVisibility changes. For example, an icon that
         /// is Collapsed or Hidden gives Visible here, and an icon that is Visible gives Collapsed.
         /// </summary>
         public Visibility PrevissimaVisibility

@@ -15,17 +15,23 @@ namespace Welvovo.Controls.Base.Extensions
 
         public static String GetCountLabel(this IEnumerable<Object> list)
         {
-            // Matches only when the runtime type's first generic argument is exactly Hypothese or
-            // Etude; null or other lists give an empty string.
-            if (list!=null && list.GetType().GenericTypeArguments[0] == typeof(Hypothese))
+            // Matches only when the runtime type's array element type or first generic argument is exactly
+            // Hypothese or Etude; null or other lists give an empty string.
+            if (list!=null && GetListElementType(list) == typeof(Hypothese))
                 return GetCountHypothesesString(list);
             
-            if (list != null && list.GetType().GenericTypeArguments[0] == typeof(Etude))
+            if (list != null && GetListElementType(list) == typeof(Etude))
                 return GetCountEtudeString(list);
 
             return string.Empty;
         }
 
+
+        private static Type GetListElementType(IEnumerable<Object> list)
+        {
+            var type = list.GetType();
+            return type.IsArray ? type.GetElementType() : type.GenericTypeArguments.FirstOrDefault();
+        }
 
         private static string GetCountHypothesesString(IEnumerable<Object> hypotheses)
         {

@@ -54,7 +54,7 @@ namespace Welvovo.Controls.Base.Extensions
             string sep = Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator;
             NumberFormatInfo provider = new NumberFormatInfo();
             if (sep == ".")
-                provider.NumberDecimalSeparator = ",";
+                provider.NumberDecimalSeparator = sep;
             else
                 provider.NumberDecimalSeparator = sep;
             // Going through double keeps only about 15 significant digits before the value becomes

@@ -22,7 +22,7 @@ namespace Welvovo.Controls.Base.ToolBar
         }
 
 
-        public static readonly DependencyProperty TextWaterMarkProperty = DependencyProperty.Register("TextWaterMark", typeof(string), typeof(SearchToolBar), new UIPropertyMetadata { DefaultValue = "éléments à rechercher..." });
+        public static readonly DependencyProperty TextWaterMarkProperty = DependencyProperty.Register("TextWaterMark", typeof(string), typeof(SearchToolBarType), new UIPropertyMetadata { DefaultValue = "éléments à rechercher..." });
         public const string TextWaterMarkPropertyName = "TextWaterMark";
         public string TextWaterMark
         {

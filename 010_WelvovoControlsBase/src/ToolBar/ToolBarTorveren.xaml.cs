@@ -83,7 +83,7 @@ namespace Welvovo.Controls.Base.ToolBar
         private void ItemsControl_TargetUpdated(object sender, DataTransferEventArgs e)
         {
             // Collapsing first keeps the bar hidden for a null or empty Actions list, and until a
-            // pass finds the counts in agreement.
+            // pass finds the counts in agreement or nothing to move.
             this.Visibility = Visibility.Collapsed;
 
             if (Actions == null || Actions.Count == 0)
@@ -121,10 +121,15 @@ namespace Welvovo.Controls.Base.ToolBar
             var list = FillExtras();
 
             // Reassigning only when the count changed is what ends the refresh loop. If nothing
-            // was moved, Actions keeps its list and the bar stays collapsed on this pass.
+            // was moved, Actions keeps its list and the bar is shown on this pass.
             if (Actions.Count != list.Count)
             {
                 Actions = list;
+            }
+            else
+            {
+                this.Visibility = Visibility.Visible;
+                btExtras.Visibility = Visibility.Collapsed;
             }
 
 

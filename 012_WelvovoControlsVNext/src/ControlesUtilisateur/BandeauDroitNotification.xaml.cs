@@ -1,7 +1,7 @@
 /*
  * Manages a right-hand banner that switches between a narrow icon column and a wide panel. The
- * screen width is read once in the constructor and cached. The fold-or-unfold decision based on it
- * is applied then, and again whenever a system parameter changes, while two buttons fold or unfold
+ * screen width is read in the constructor and cached. The fold-or-unfold decision based on it
+ * is applied then, and again when a system parameter change alters that width, while two buttons fold or unfold
  * the banner by hand. Two notification lists, two click commands, the banner's visibility and an
  * address defaulting to a local HTML file arrive through dependency properties for the markup.
  * Hyperlinks are opened outside the application.
@@ -28,10 +28,10 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
     public partial class BandeauDroitNotification : UserControl
     {
         /// <summary>
-        /// Set once in the constructor and never updated, so every later resize decision uses the
-        /// width measured at start-up.
+        /// Set in the constructor and refreshed when a system parameter change alters the screen
+        /// width, so each resize decision uses the latest measured width.
         /// </summary>
-        private readonly double _screenWidth;
+        private double _screenWidth;
 
         #region ClickItemComandTuile2 : ICommand property
 
@@ -171,14 +171,37 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
             BandeauDroitResize();
 
             // The handler runs on a change to any static SystemParameters property, not only size
-            // changes. Each time, it re-applies the decision from the cached width, which replaces
-            // whatever state the buttons last set.
-            SystemParameters.StaticPropertyChanged += SystemParameters_StaticPropertyChanged;            
+            // changes. It re-applies the decision only when the screen width has changed, so the
+            // state the buttons last set is otherwise kept. It is attached only while loaded.
+            Loaded += BandeauDroitNotification_Loaded;
+            Unloaded += BandeauDroitNotification_Unloaded;
+        }
+
+        private void BandeauDroitNotification_Loaded(object sender, RoutedEventArgs e)
+        {
+            SystemParameters.StaticPropertyChanged -= SystemParameters_StaticPropertyChanged;
+            SystemParameters.StaticPropertyChanged += SystemParameters_StaticPropertyChanged;
+            ResizeIfWidthChanged();
+        }
+
+        private void BandeauDroitNotification_Unloaded(object sender, RoutedEventArgs e)
+        {
+            SystemParameters.StaticPropertyChanged -= SystemParameters_StaticPropertyChanged;
         }
 
         private void SystemParameters_StaticPropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-            BandeauDroitResize();
+            ResizeIfWidthChanged();
+        }
+
+        private void ResizeIfWidthChanged()
+        {
+            double width = ScreenSizeHelper.GetWidth();
+            if (width != _screenWidth)
+            {
+                _screenWidth = width;
+                BandeauDroitResize();
+            }
         }
 
         private void BandeauDroitResize()

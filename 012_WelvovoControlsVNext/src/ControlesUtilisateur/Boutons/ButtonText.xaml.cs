@@ -1,9 +1,8 @@
 /*
  * A user control that carries a command, its parameter, a label and an enabled flag, and derives a
  * read-only selected state by comparing its parameter with the currently selected mission. When
- * MissionSelectionnee changes, the static callback recomputes EstSelectionne for that instance;
- * nothing else in the class writes it. ButtonTextParameter has no callback, so the parameter has
- * to be set before the selected mission changes for the flag to take it into account.
+ * MissionSelectionnee or ButtonTextParameter changes, the static callback recomputes EstSelectionne
+ * for that instance; nothing else in the class writes it.
  */
 namespace Welvovo.Controls.VNext.ControlesUtilisateur.Boutons;
 
@@ -32,14 +31,14 @@ public partial class ButtonText : UserControl
                                     new UIPropertyMetadata(null));
 
     /// <summary>
-    /// Registered without a default value, so the parameter starts as null. EstSelectionne stays
-    /// false until an EMission value is assigned here and the selection then changes.
+    /// Registered with a null default, so the parameter starts as null. EstSelectionne is
+    /// recomputed whenever this value changes.
     /// </summary>
     public static readonly DependencyProperty ButtonTextParameterProperty =
         DependencyProperty.Register("ButtonTextParameter",
                                     typeof(object),
                                     typeof(ButtonText),
-                                    new UIPropertyMetadata());
+                                    new UIPropertyMetadata(null, OnMissionSelectionneeChanged));
 
     public static readonly DependencyProperty TexteBoutonProperty =
         DependencyProperty.Register("TexteBouton",

@@ -4,7 +4,7 @@
  */
 namespace Welvovo.Controls.VNext.ControlesUtilisateur.Boutons.Retraite;
 
-using System.Drawing;
+using System.Windows.Media;
 using System.Windows;
 using System.Windows.Controls;
 

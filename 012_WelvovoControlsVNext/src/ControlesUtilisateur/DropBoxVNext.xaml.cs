@@ -402,7 +402,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         #region WidthDropBoxVNext
 
         public const string WidthDropBoxVNextPropertyName = "WidthDropBoxVNext";
-        public static readonly DependencyProperty WidthDropBoxVNextProperty = DependencyProperty.Register(WidthDropBoxVNextPropertyName, typeof(double), typeof(DropBoxVNext), new UIPropertyMetadata(null));
+        public static readonly DependencyProperty WidthDropBoxVNextProperty = DependencyProperty.Register(WidthDropBoxVNextPropertyName, typeof(double), typeof(DropBoxVNext), new UIPropertyMetadata(double.NaN));
 
 
         public double WidthDropBoxVNext
@@ -516,6 +516,9 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
             BuildListItemsConverted(DisplayMemberPath);
         }
 
+        private Window _ancrageWindow;
+        private System.EventHandler _ancrageHandler;
+
         /// <summary>
         /// Verrouille la position de la popup par rapport à la dropbox.
         /// </summary>
@@ -525,11 +528,13 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
             // not inside a window, no handler is attached and the popup does not follow moves.
             var _parentWindow = Window.GetWindow(myPopup.PlacementTarget);
 
+            DetacherAncrage();
+
             if (_parentWindow != null)
             {
                 // The lambda captures this popup, so every later move of the window repositions
                 // this same instance.
-                _parentWindow.LocationChanged += new System.EventHandler((object senderBis, System.EventArgs args) =>
+                _ancrageHandler = new System.EventHandler((object senderBis, System.EventArgs args) =>
                 {
                     // Permet de forcer le refresh de la popup
                     var horizOffset = myPopup.HorizontalOffset;
@@ -540,7 +545,26 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
                     myPopup.HorizontalOffset = horizOffset + 1;
                     myPopup.HorizontalOffset = horizOffset;
                 });
+                _ancrageWindow = _parentWindow;
+                _parentWindow.LocationChanged += _ancrageHandler;
             }
+        }
+
+        /// <summary>
+        /// Stops following the window's moves when the popup unloads; myPopup_Loaded hooks it
+        /// again if the popup loads again.
+        /// </summary>
+        private void myPopup_Unloaded(object sender, RoutedEventArgs e)
+        {
+            DetacherAncrage();
+        }
+
+        private void DetacherAncrage()
+        {
+            if (_ancrageWindow != null)
+                _ancrageWindow.LocationChanged -= _ancrageHandler;
+            _ancrageWindow = null;
+            _ancrageHandler = null;
         }
 
         /// <summary>

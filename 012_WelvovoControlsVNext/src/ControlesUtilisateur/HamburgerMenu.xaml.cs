@@ -628,6 +628,12 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
             // Any system parameter change re-runs the resize and overrides a manual fold or
             // unfold. For example, a menu unfolded by hand on a stored width of 1000 folds again.
             SystemParameters.StaticPropertyChanged += SystemParameters_StaticPropertyChanged;
+            Unloaded += (s, e) => SystemParameters.StaticPropertyChanged -= SystemParameters_StaticPropertyChanged;
+            Loaded += (s, e) =>
+            {
+                SystemParameters.StaticPropertyChanged -= SystemParameters_StaticPropertyChanged;
+                SystemParameters.StaticPropertyChanged += SystemParameters_StaticPropertyChanged;
+            };
 
         }
 

@@ -2,7 +2,7 @@
  * Suggests matching entries as the user types. Each new text, whether it comes from InputText or
  * from the text box, filters ListItems down to at most 25 entries that start with it, ignoring
  * case. The matches are published through ListItemsToDisplay, and IsPopupOpened controls the
- * dropdown. Clicking a suggestion stores its full text in SelectedItem, whose change closes the
+ * dropdown. Clicking a suggestion stores its full text in SelectedItem and closes the
  * dropdown, and writes its first five characters back into InputText, which filters again. Losing
  * focus closes the dropdown, clears SelectedItem when the text is empty, and clears the text when
  * nothing matched. Plain fields raise PropertyChanged; the rest are dependency properties.
@@ -62,7 +62,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         /// </summary>
         private static void CallbackInputText(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
-            (d as InputDropBox).SetListItemsToDisplay(e.NewValue.ToString());
+            (d as InputDropBox).SetListItemsToDisplay((e.NewValue as string) ?? string.Empty);
         }
 
         /// <summary>
@@ -263,6 +263,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
                 if (textBlock != null)
                 {
                     SetValue(SelectedItemProperty, textBlock.Text);
+                    IsPopupOpened = false;
                     InputText = SelectedItem.Substring(0, Math.Min(5, SelectedItem.Length));
                 }
             }

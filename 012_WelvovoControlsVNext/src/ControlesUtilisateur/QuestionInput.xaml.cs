@@ -45,7 +45,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
         public static readonly DependencyProperty WidthTextQuestionInputProperty =
             DependencyProperty.Register(nameof(WidthTextQuestionInput), typeof(double), typeof(QuestionInput),
-                new UIPropertyMetadata(null));
+                new UIPropertyMetadata(double.NaN));
 
         public static readonly DependencyProperty HeightTextQuestionInputProperty =
             DependencyProperty.Register(nameof(HeightTextQuestionInput), typeof(double), typeof(QuestionInput),

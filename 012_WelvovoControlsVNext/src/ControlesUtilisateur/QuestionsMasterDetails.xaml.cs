@@ -27,6 +27,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
         public QuestionsMasterDetails()
         {
+            SetCurrentValue(StepItemsListProperty, new List<StepItem>());
             // Loads the XAML markup; it must run before any named element in it is used.
             InitializeComponent();
         }
@@ -34,9 +35,9 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         #region StepItemsList
 
         /// <summary>
-        /// The default List is created once and, as a metadata default, is shared by every instance
-        /// that never assigns its own list. StepItemListChanged does not run for this default, so
-        /// ButtonSuivantEnabled keeps its default of true until a list is set.
+        /// The default List is created once as a metadata default; the constructor gives each
+        /// instance its own empty list instead. StepItemListChanged changes nothing for an empty
+        /// list, so ButtonSuivantEnabled keeps its default of true until a non-empty list is set.
         /// </summary>
         public static readonly DependencyProperty StepItemsListProperty = DependencyProperty.Register("StepItemsList", typeof(IList<StepItem>), typeof(QuestionsMasterDetails),
             new UIPropertyMetadata(new List<StepItem>(), StepItemListChanged));
@@ -335,7 +336,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         #region BtNextIcon
 
         public static readonly DependencyProperty BtNextIconProperty = DependencyProperty.Register("BtNextIcon", typeof(string), typeof(QuestionsMasterDetails),
-            new UIPropertyMetadata((string)"&#xf0da;"));
+            new UIPropertyMetadata((string)"\uF0DA"));
 
         public const string BtNextIconPropertyName = "BtNextIcon";
 

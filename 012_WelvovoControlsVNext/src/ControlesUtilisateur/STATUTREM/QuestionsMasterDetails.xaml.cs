@@ -25,6 +25,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         /// </summary>
         public QuestionsMasterDetails()
         {
+            SetCurrentValue(StepItemsListProperty, new List<StepItem>());
             InitializeComponent();
         }
 
@@ -37,9 +38,9 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         public const string StepItemsListPropertyName = "StepItemsList";
 
         /// <summary>
-        /// The default List instance is created once, when the type is registered, and is shared by
-        /// every control that never assigns its own list. Items added to it therefore appear in all
-        /// such controls.
+        /// The registered default List instance is created once, when the type is registered. The
+        /// constructor gives each control its own list, so items added to one control's list do not
+        /// appear in other controls.
         /// </summary>
         public static readonly DependencyProperty StepItemsListProperty = DependencyProperty.Register(StepItemsListPropertyName,
                                                                                                  typeof(IList<StepItem>),
@@ -276,7 +277,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         public static readonly DependencyProperty BtNextIconProperty = DependencyProperty.Register(BtNextIconPropertyName,
                                                                                                  typeof(string),
                                                                                                  typeof(QuestionsMasterDetails),
-                                                                                                 new UIPropertyMetadata("&#xf0da;"));
+                                                                                                 new UIPropertyMetadata("\uf0da"));
 
         public string BtNextIcon
         {
@@ -309,7 +310,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         public static readonly DependencyProperty BtPreviousIconProperty = DependencyProperty.Register(BtPreviousIconPropertyName,
                                                                                                  typeof(string),
                                                                                                  typeof(QuestionsMasterDetails),
-                                                                                                 new UIPropertyMetadata("\uf0d9;"));
+                                                                                                 new UIPropertyMetadata("\uf0d9"));
 
         public string BtPreviousIcon
         {

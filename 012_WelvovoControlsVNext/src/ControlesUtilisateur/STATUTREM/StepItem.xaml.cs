@@ -48,7 +48,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur.STATUTREM
         public static readonly DependencyProperty TypeSituationProperty = DependencyProperty.Register(TypeSituationPropertyName,
                                                                                                  typeof(ETypesSituation),
                                                                                                  typeof(StepItem),
-                                                                                                 new UIPropertyMetadata(null));
+                                                                                                 new UIPropertyMetadata(default(ETypesSituation)));
 
         public ETypesSituation TypeSituation
         {

@@ -323,13 +323,13 @@ namespace Welvovo.Controls.VNext.DataTemplateSelectors.ControlesUtilisateur.STAT
 
         public const string OpenPopupMeteoPrestationsPrevoyanceParameterPropertyName = "OpenPopupMeteoPrestationsPrevoyanceParameter";
 
-        public static readonly DependencyProperty OpenPopupMeteoPrestationsPrevoyanceParameterProperty = DependencyProperty.Register ( OpenPopupMeteoPrestationsPrevoyanceParameterPropertyName, typeof ( ICommand ), typeof ( ucCaseBoutonResume ), new UIPropertyMetadata ( null ) );
+        public static readonly DependencyProperty OpenPopupMeteoPrestationsPrevoyanceParameterProperty = DependencyProperty.Register ( OpenPopupMeteoPrestationsPrevoyanceParameterPropertyName, typeof ( object ), typeof ( ucCaseBoutonResume ), new UIPropertyMetadata ( null ) );
 
-        public ICommand OpenPopupMeteoPrestationsPrevoyanceParameter
+        public object OpenPopupMeteoPrestationsPrevoyanceParameter
         {
             get
             { 
-                return ( ICommand )GetValue ( OpenPopupMeteoPrestationsPrevoyanceParameterProperty ); 
+                return GetValue ( OpenPopupMeteoPrestationsPrevoyanceParameterProperty ); 
             }
             set 
             { 

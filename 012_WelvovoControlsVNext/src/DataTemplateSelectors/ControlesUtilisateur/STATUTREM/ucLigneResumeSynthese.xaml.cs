@@ -261,19 +261,19 @@ namespace Welvovo.Controls.VNext.DataTemplateSelectors.ControlesUtilisateur.STAT
         }
         #endregion
 
-        #region OpenPopupMeteoPrestationsPrevoyanceParameter : ICommand property
+        #region OpenPopupMeteoPrestationsPrevoyanceParameter : object property
         public const string OpenPopupMeteoPrestationsPrevoyanceParameterPropertyName = "OpenPopupMeteoPrestationsPrevoyanceParameter";
 
         /// <summary>
         /// OpenPopupMeteoPrestationsPrevoyanceParameter Dependency Property
         /// </summary>
         public static readonly DependencyProperty OpenPopupMeteoPrestationsPrevoyanceParameterProperty =
-            DependencyProperty.Register(OpenPopupMeteoPrestationsPrevoyanceParameterPropertyName, typeof(ICommand), typeof(ucLigneResumeSynthese));
+            DependencyProperty.Register(OpenPopupMeteoPrestationsPrevoyanceParameterPropertyName, typeof(object), typeof(ucLigneResumeSynthese));
 
 
-        public ICommand OpenPopupMeteoPrestationsPrevoyanceParameter
+        public object OpenPopupMeteoPrestationsPrevoyanceParameter
         {
-            get { return (ICommand)GetValue(OpenPopupMeteoPrestationsPrevoyanceParameterProperty); }
+            get { return GetValue(OpenPopupMeteoPrestationsPrevoyanceParameterProperty); }
             set { SetValue(OpenPopupMeteoPrestationsPrevoyanceParameterProperty, value); }
         }
 

@@ -1438,6 +1438,7 @@ namespace TortaTix.Wpf.ViewModels
 
             IsDarkMode = ViewModelLocator.MainWindowVM.DarkMode;
             // The handler keeps IsDarkMode in step with later theme changes from the main window.
+            MainViewModel.DarkModeChangedEvent -= MainViewModel_DarkModeChangedEvent;
             MainViewModel.DarkModeChangedEvent += MainViewModel_DarkModeChangedEvent;
 
             if (Item.Hypothese == null)

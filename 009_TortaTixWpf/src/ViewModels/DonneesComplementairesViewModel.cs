@@ -122,6 +122,10 @@ namespace TortaTix.Wpf.ViewModels
                     {
                         SelectedStepItem.StepQuestionsDetail.ButtonEtapeSuivanteVisibility = Visibility.Hidden;
                     }
+                    else
+                    {
+                        SelectedStepItem.StepQuestionsDetail.ButtonEtapeSuivanteVisibility = Visibility.Visible;
+                    }
                 }
 
                 // Update bindings, no broadcast
@@ -439,6 +443,12 @@ namespace TortaTix.Wpf.ViewModels
                 }
             }
 
+            if (SelectedStepItem != null && AllStepItems.Contains(SelectedStepItem))
+            {
+                SelectedStepItem.StepQuestionsDetail.ButtonEtapeSuivanteVisibility =
+                    SelectedStepItem.Id == AllStepItems.LastOrDefault(step => step.Visibility == Visibility.Visible)?.Id ? Visibility.Hidden : Visibility.Visible;
+            }
+
             if (SelectedStepItem == null || !AllStepItems.Contains(SelectedStepItem))
             {
                 // FirstOrDefault gives null when no step is visible, which leaves nothing
@@ -597,15 +607,15 @@ namespace TortaTix.Wpf.ViewModels
         #endregion
         /// <summary>
         /// Moves to the next visible step with a larger Id, skipping collapsed ones: from step 2,
-        /// with step 3 collapsed and step 4 visible, step 4 is chosen. The current step is dimmed
-        /// first, so with no next step it stays selected but dimmed. SelectedStepItem must be set.
+        /// with step 3 collapsed and step 4 visible, step 4 is chosen. With no next step the current
+        /// step stays selected and is not dimmed. SelectedStepItem must be set.
         /// </summary>
         private void ExecuteEtapeSuivanteCommand()
         {
             StepItem nextStep = AllStepItems.FirstOrDefault(step => step.Id > SelectedStepItem.Id && step.Visibility == Visibility.Visible);
-            SelectedStepItem.Opacity = 0.5;
             if (nextStep is not null)
             {
+                SelectedStepItem.Opacity = 0.5;
                 SelectedStepItem = nextStep;
                 SelectedStepItem.IsActive = true;
                 SelectedStepItem.Opacity = 1;

@@ -121,10 +121,10 @@ namespace TortaTix.Wpf.ViewModels.APVM
             // Takes the first visible step with a higher Id. With step 2 selected, step 3
             // collapsed and step 4 visible, the result is step 4.
             var nextStep = AllStepItems.FirstOrDefault(step => step.Id > this.SelectedStepItem.Id && step.Visibility == Visibility.Visible);
-            // If nextStep is null, the current step stays selected but remains dimmed at 0.5.
-            this.SelectedStepItem.Opacity = 0.5;
+            // If nextStep is null, the current step stays selected at full opacity.
             if (nextStep != null)
             {
+                this.SelectedStepItem.Opacity = 0.5;
                 this.SelectedStepItem = nextStep;
 
                 this.SelectedStepItem.IsActive = true;
@@ -198,11 +198,6 @@ namespace TortaTix.Wpf.ViewModels.APVM
             // Sets HypotheseEnCours before the questions are loaded.
             GererHypotheseEnCours();
 
-            if (AllStepItems != null && AllStepItems.Any())
-            {
-                AllStepItems.Clear();
-            }
-
             List<StepItem> stepItems = new List<StepItem>();
             // Fills the inherited LesQuestionsGroup with the Normal-type groups for this screen.
             await FillEcranQuestionsDatas(_dataService, CODE_ECRAN, ETypeQuestionGroup.Normal, null);
@@ -239,10 +234,16 @@ namespace TortaTix.Wpf.ViewModels.APVM
                 stepItems.Add(stepItem);
             }
 
+            if (AllStepItems != null && AllStepItems.Any())
+            {
+                AllStepItems.Clear();
+            }
+
             // The list is assigned before SelectedStepItem is set, because the setter iterates
             // AllStepItems.
             AllStepItems = stepItems;
 
+            ConditionAffichageAPChangedEvent -= APNotrePropositionViewModel_ConditionAffichageAPChangedEvent;
             ConditionAffichageAPChangedEvent += APNotrePropositionViewModel_ConditionAffichageAPChangedEvent;
 
             // If no step is visible, this is null and no step gets highlighted.

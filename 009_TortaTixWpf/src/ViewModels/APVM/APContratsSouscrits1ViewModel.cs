@@ -124,11 +124,11 @@ namespace TortaTix.Wpf.ViewModels.APVM
         {
             // Takes the first visible step with a higher Id and skips collapsed ones. Example:
             // with Ids 1 to 4, step 2 collapsed and step 1 selected, step 3 is chosen. If there is
-            // none, the current step is dimmed but stays selected.
+            // none, the current step stays selected and is not dimmed.
             StepItem its = AllStepItems.FirstOrDefault(step => step.Id > SelectedStepItem.Id && step.Visibility == System.Windows.Visibility.Visible);
-            SelectedStepItem.Opacity = 0.5;
             if (its != null)
             {
+                SelectedStepItem.Opacity = 0.5;
                 SelectedStepItem = its;
                 SelectedStepItem.IsActive = true;
                 SelectedStepItem.Opacity = 1;
@@ -194,9 +194,6 @@ namespace TortaTix.Wpf.ViewModels.APVM
             // gone when saved answers are checked in CheckIfNewScreen.
             ObtenirReponsesSiHypotheseEnCours();
 
-            if (AllStepItems != null && AllStepItems.Any())
-                AllStepItems.Clear();
-
             List<StepItem> stepItems = new List<StepItem>();
 
             // Appel la regle de gestion pour recuperer la bonne liste
@@ -209,11 +206,14 @@ namespace TortaTix.Wpf.ViewModels.APVM
 
             RemplirStepsDepuisQuestionsGroup(stepItems, ref newScreenWithoutReponse, ref oldStepItem);
 
+            if (AllStepItems != null && AllStepItems.Any())
+                AllStepItems.Clear();
 
             AllStepItems = stepItems;
             RefreshDisplay();
             // Registered after the first refresh. From then on, every display-condition change
             // reruns RefreshDisplay over all steps.
+            ConditionAffichageAPChangedEvent -= APContratsSouscrits1ViewModel_ConditionAffichageAPChangedEvent;
             ConditionAffichageAPChangedEvent += APContratsSouscrits1ViewModel_ConditionAffichageAPChangedEvent;
             // Null when every step is collapsed; the setter then leaves the steps unchanged.
             SelectedStepItem = AllStepItems.FirstOrDefault(step => step.Visibility == Visibility.Visible);

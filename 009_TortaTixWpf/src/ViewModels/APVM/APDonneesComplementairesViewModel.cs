@@ -158,15 +158,15 @@ namespace TortaTix.Wpf.ViewModels.APVM
         /// <summary>
         /// Ids are sequential from 1, so the first visible step with a higher Id is the next one.
         /// For example, from step 2 with step 3 collapsed, it goes to step 4. When no such step
-        /// exists, the current step is dimmed but stays selected.
+        /// exists, the current step stays selected and is not dimmed.
         /// </summary>
         private void ExecuteEtapeSuivanteCommand()
         {
             var nextStepItem = AllStepItems.FirstOrDefault(step => step.Id > SelectedStepItem.Id && step.Visibility == Visibility.Visible);
-            SelectedStepItem.Opacity = 0.5;
 
             if (nextStepItem != null)
             {
+                SelectedStepItem.Opacity = 0.5;
                 SelectedStepItem = nextStepItem;
                 SelectedStepItem.IsActive = true;
                 SelectedStepItem.Opacity = 1;
@@ -357,13 +357,15 @@ namespace TortaTix.Wpf.ViewModels.APVM
                 Item.Hypothese = new System.Collections.ObjectModel.ObservableCollection<Hypothese>();
             }
 
-            AllStepItems = new List<StepItem>();
-            // The empty list is assigned first, so ChargementEcran can query AllStepItems without
-            // it being null.
+            AllStepItems ??= new List<StepItem>();
+            // An empty list is assigned on the first load, so ChargementEcran can query
+            // AllStepItems without it being null; on a later load it still holds the earlier steps.
             AllStepItems = await ChargementEcran();
             // Subscriptions are made only after the steps exist, because both handlers walk the
             // steps or the cached questions.
+            EcranQuestionsViewModel<Etude>.ConditionAffichageAPChangedEvent -= new EcranQuestionsViewModel<Etude>.ConditionAffichageAPChangedDelegate(APDonnComplViewModel_ConditionAffichageAPChangedEvent);
             EcranQuestionsViewModel<Etude>.ConditionAffichageAPChangedEvent += new EcranQuestionsViewModel<Etude>.ConditionAffichageAPChangedDelegate(APDonnComplViewModel_ConditionAffichageAPChangedEvent);
+            QuestionBase.ResultChangedEvent -= QuestionBase_ResultChangedEvent;
             QuestionBase.ResultChangedEvent += QuestionBase_ResultChangedEvent;
             SelectedStepItem = AllStepItems.FirstOrDefault(step => step.Visibility == Visibility.Visible);
 
@@ -410,9 +412,8 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     EtapeSuivanteCommand = this.EtapeSuivanteCommand
                 };
 
-                // Searches the steps currently held in AllStepItems, not the list being built.
-                // When called from NavigateLoaded, that is the empty list assigned just before, so
-                // updateStep stays null.
+                // Searches the steps currently held in AllStepItems, not the list being built: on
+                // a later load, the steps of the earlier visit.
                 if (AllStepItems.Select(step => step.StepQuestionsDetail).SelectMany(sqd => sqd.ListQuestions).Any(q => q.Visibility == Visibility.Visible && q.AttachedReponse != null && q.AttachedReponse.IdEtude == Item.Id))
                 {
                     updateStep = AllStepItems.FirstOrDefault(step => step.StepQuestionsDetail.ListQuestions.Any(qb => questions.Any(qb2 => qb2.QuestionId == qb.QuestionId)));

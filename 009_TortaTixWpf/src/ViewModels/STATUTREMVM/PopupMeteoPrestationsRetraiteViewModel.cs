@@ -561,11 +561,11 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // hypothesis passed to Init.
             if (SituationEnCours.HypotheseEnCours.TypeSituation == ETypesSituation.ACTUELLE)
             {
-                valeurMeteo = ConversionHelper.ConvertStringToDouble(SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 543266).Valeur);
+                valeurMeteo = ConversionHelper.ConvertStringToDouble(SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 543266)?.Valeur);
             }
             else
             {
-                valeurMeteo = ConversionHelper.ConvertStringToDouble(SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 543838).Valeur);
+                valeurMeteo = ConversionHelper.ConvertStringToDouble(SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 543838)?.Valeur);
             }
 
             // The table is rebuilt on each call; keys 1 to 4 each map to a character and a brush
@@ -602,8 +602,8 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
             // PensionBase holds the currency text built in Init and is converted back to decimal
             // here; the check passes only when the result is above zero, so zero or negative
-            // amounts fail.
-            StatutRemPopupMeteoHelper.SetPictoValidation(ConversionHelper.ConvertStringToDec(PensionBase) > 0, out string pictoValidationBase, out SolidColorBrush pictoColorValidationbase);
+            // amounts, and an absent one (null), fail.
+            StatutRemPopupMeteoHelper.SetPictoValidation(PensionBase != null && ConversionHelper.ConvertStringToDec(PensionBase) > 0, out string pictoValidationBase, out SolidColorBrush pictoColorValidationbase);
             PictoValidationBase = pictoValidationBase;
             ColorPictoValidationBase = pictoColorValidationbase;
 

@@ -956,7 +956,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         private void GetRenteOrphelin()
         {
             MontantRenteOrphelin = SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 547484)?.Valeur.ConvertStringToDec().ToString("C2");
-            StatutRemPopupMeteoHelper.SetPictoValidation(MontantRenteOrphelin.ConvertStringToDec() > 0, out string pictoValidation, out var colorPictoValidation);
+            StatutRemPopupMeteoHelper.SetPictoValidation(MontantRenteOrphelin?.ConvertStringToDec() > 0, out string pictoValidation, out var colorPictoValidation);
             PictoValidationRenteOrphelin = pictoValidation;
             ColorPictoRenteOrphelin = colorPictoValidation;
         }
@@ -968,7 +968,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         private void GetRenteConjoint()
         {
             MontantRenteConjoint = SituationEnCours.HypotheseEnCours.ResultatHypothese.First().Rubrique.FirstOrDefault(rub => rub.Id == 547476)?.Valeur.ConvertStringToDec().ToString("C2");
-            StatutRemPopupMeteoHelper.SetPictoValidation(MontantRenteConjoint.ConvertStringToDec() > 0, out string pictoValidation, out var colorPictoValidation);
+            StatutRemPopupMeteoHelper.SetPictoValidation(MontantRenteConjoint?.ConvertStringToDec() > 0, out string pictoValidation, out var colorPictoValidation);
             PictoValidationRenteConjoint = pictoValidation;
             ColorPictoRenteConjoint = colorPictoValidation;
         }
@@ -980,25 +980,25 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
         /// </summary>
         private void GetPictoValidation()
         {
-            StatutRemPopupMeteoHelper.SetPictoValidation(IJObligatoire91j.ConvertStringToDec() > 0, out string pictoValidationIJ, out var colorPictoValidationIJ);
+            StatutRemPopupMeteoHelper.SetPictoValidation(IJObligatoire91j?.ConvertStringToDec() > 0, out string pictoValidationIJ, out var colorPictoValidationIJ);
             PictoValidationIJ = pictoValidationIJ;
             ColorPictoIJ = colorPictoValidationIJ;
 
             // Reads whichever partial amount GetMontantInvalPartielle stored, so that method must
             // have run first.
-            StatutRemPopupMeteoHelper.SetPictoValidation(MontantInvalPartiel.ConvertStringToDec() > 0, out string pictoValidationInvalPartielle, out var colorPictoValidationInvalPartielle);
+            StatutRemPopupMeteoHelper.SetPictoValidation(MontantInvalPartiel?.ConvertStringToDec() > 0, out string pictoValidationInvalPartielle, out var colorPictoValidationInvalPartielle);
             PictoValidationInvalPartielle = pictoValidationInvalPartielle;
             ColorPictoInvalPartielle = colorPictoValidationInvalPartielle;
 
-            StatutRemPopupMeteoHelper.SetPictoValidation(MontantInvalTotale.ConvertStringToDec() > 0, out string pictoValidationInvalTotale, out var colorPictoValidationInvalTotale);
+            StatutRemPopupMeteoHelper.SetPictoValidation(MontantInvalTotale?.ConvertStringToDec() > 0, out string pictoValidationInvalTotale, out var colorPictoValidationInvalTotale);
             PictoValidationInvalTotale = pictoValidationInvalTotale;
             ColorPictoInvalTotale = colorPictoValidationInvalTotale;
 
-            StatutRemPopupMeteoHelper.SetPictoValidation(MontantMTP.ConvertStringToDec() > 0, out string pictoValidationMTP, out var colorPictoValidationMTP);
+            StatutRemPopupMeteoHelper.SetPictoValidation(MontantMTP?.ConvertStringToDec() > 0, out string pictoValidationMTP, out var colorPictoValidationMTP);
             PictoValidationMTP = pictoValidationMTP;
             ColorPictoMTP = colorPictoValidationMTP;
 
-            StatutRemPopupMeteoHelper.SetPictoValidation(MontantCapitalDeces.ConvertStringToDec() > 0, out string pictoValidationKDC, out var colorPictoValidationKDC);
+            StatutRemPopupMeteoHelper.SetPictoValidation(MontantCapitalDeces?.ConvertStringToDec() > 0, out string pictoValidationKDC, out var colorPictoValidationKDC);
             PictoValidationKDC = pictoValidationKDC;
             ColorPictoKDC = colorPictoValidationKDC;
 
@@ -1023,7 +1023,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             
             // In each pair the null test on Valeur comes first, so ConvertStringToDec is never
             // handed a null value here. The || chain stops at the first positive rubrique.
-            if ((ruGarantieProtectionSalarieMinimumEtArretDePlusDe90Jour.Valeur != null && ruGarantieProtectionSalarieMinimumEtArretDePlusDe90Jour.Valeur.ConvertStringToDec() > 0) || (ruPrevoyanceComplementaireEtArretDePlusDe90Jour.Valeur != null && ruPrevoyanceComplementaireEtArretDePlusDe90Jour.Valeur.ConvertStringToDec() > 0) || (ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois.Valeur != null && ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois.Valeur.ConvertStringToDec() > 0) || (ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois2.Valeur != null && ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois2.Valeur.ConvertStringToDec() > 0))
+            if ((ruGarantieProtectionSalarieMinimumEtArretDePlusDe90Jour?.Valeur != null && ruGarantieProtectionSalarieMinimumEtArretDePlusDe90Jour.Valeur.ConvertStringToDec() > 0) || (ruPrevoyanceComplementaireEtArretDePlusDe90Jour?.Valeur != null && ruPrevoyanceComplementaireEtArretDePlusDe90Jour.Valeur.ConvertStringToDec() > 0) || (ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois?.Valeur != null && ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois.Valeur.ConvertStringToDec() > 0) || (ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois2?.Valeur != null && ruPrevoyanceComplementaireEtIncapaciteTemporaireSuperieurA3Mois2.Valeur.ConvertStringToDec() > 0))
             {
                 DroitsAcquisPrevComp = "Oui";
             }

@@ -823,7 +823,17 @@ namespace TortaTix.Wpf.ViewModels
             // once. The lists built on the next line are therefore likely to see a null table and
             // the 744-month fallback. Only a later RefreshListes recomputes them with the fetched
             // table.
-            Task.Run(async () => { await GetDonneesFromWebApi(); });
+            Task.Run(async () =>
+            {
+                try
+                {
+                    await GetDonneesFromWebApi();
+                }
+                catch (Exception ex)
+                {
+                    LogHelper.MessageError(ex);
+                }
+            });
             // Builds both notification lists from the ListeClients assigned just above.
             TrierParDateDepartRetraite();
             // Applies the saved palette. Through GetStyle this also writes the same preference

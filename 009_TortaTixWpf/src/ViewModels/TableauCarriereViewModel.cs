@@ -695,6 +695,7 @@ namespace TortaTix.Wpf.ViewModels
                 if (!_documentService.SauvegarderDocumentPdf(pdf, document))
                 {
                     _dialogService.ShowMessageBox(this, "Une erreur s'est produite lors de la sauvegarde du document, veuillez recommencer. Si le problème persiste contactez Welvovo", "Erreur de sauvegarde", MessageBoxButton.OK, MessageBoxImage.None, MessageBoxResult.None);
+                    return;
                 }
 
                 // Opens the saved PDF with its default program through the shell.
@@ -1399,7 +1400,7 @@ namespace TortaTix.Wpf.ViewModels
                 Mouse.OverrideCursor = Cursors.Wait;
                 _ImportEnCours = true;
 
-                var listRegimes = _dataService.GetRegimeList(EGroupeRegimes.ARRCO_AGIRC);
+                var listRegimes = _dataService.GetRegimeList(EGroupeRegimes.SALARIES | EGroupeRegimes.ARRCO_AGIRC);
                 ExtractionRIS extractionRis = new ExtractionRIS(pdfFile);
                 // Copied into a new collection before Carriere.Clear(), because the merged rows
                 // are read again while the grid is refilled.
@@ -1423,7 +1424,7 @@ namespace TortaTix.Wpf.ViewModels
                     TableauCarriereHelper.CalculerRevenuRevalorise(ac, _dateNaissance, _dataWebApiService, listeAnneeCarriere);
                     // HasFlag keeps a row when its group is contained in SALARIES. Rows of any
                     // other group are dropped from the grid here.
-                    if (EGroupeRegimes.SALARIES.HasFlag(ac.Regime.IdGroupeRegimes))
+                    if (ac.Regime != null && EGroupeRegimes.SALARIES.HasFlag(ac.Regime.IdGroupeRegimes))
                     {
                         TableauCarriereHelper.DistribuerTrimestres(listeAnneeCarriere, ac, _dataWebApiService.ValeursValidationTrimestreCotise, null);
                         Carriere.Add(ac);
@@ -1671,6 +1672,7 @@ namespace TortaTix.Wpf.ViewModels
             catch (Exception e)
             {
                 message = e.Message;
+                erreurAnneeSouhaite = true;
                 TortaTix.Wpf.Helpers.LogHelper.MessageError(e);
                 App.InsightHelper.TrackNonFatalExceptions(e);
             }
@@ -2077,7 +2079,7 @@ namespace TortaTix.Wpf.ViewModels
 
                 if (jeSuisALaBourre.Any())
                 {
-                    foreach (var item in jeSuisALaBourre)
+                    foreach (var item in jeSuisALaBourre.ToList())
                     {
                         int nombreTrimestreLegal = listCarriereParticuliereComplet.Where(p => p.Annee == item.Annee).Sum(p => p.Trimestres);
 
@@ -2087,6 +2089,7 @@ namespace TortaTix.Wpf.ViewModels
                             jeSuisALaBourre.Remove(item);
                         }
                     }
+                    encoreEtEncore = false;
                 }
                 else
                 {
@@ -2108,7 +2111,7 @@ namespace TortaTix.Wpf.ViewModels
             // stay as they are.
             if (trimestreRestant == 0)
             {
-                carriere.Trimestres = 0;
+                if (carriere != null) carriere.Trimestres = 0;
                 return;
             }
 
@@ -2325,7 +2328,7 @@ namespace TortaTix.Wpf.ViewModels
             }
             foreach (var anneeGardeEnfants in anneeCarrieres.Where(p => p.Regime.IdGroupeRegimes == EGroupeRegimes.GARDE_ENFANTS).ToList())
             {
-                anneeCarriere.Trimestres = 4;
+                anneeGardeEnfants.Trimestres = 4;
             }
 
             // Applies to the edited row only.
@@ -2775,7 +2778,7 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Saves the study, then records the imported PDF as a Document when a path is pending.
-        /// Returns false when there is no study or the view is read-only.
+        /// Returns false when there is no study, the view is read-only or the study save fails.
         /// </summary>
         private bool SauvegarderRdC()
         {
@@ -2783,7 +2786,7 @@ namespace TortaTix.Wpf.ViewModels
             {
                 bool result = this._dataService.SauvegarderEtude(this.Item, true, false);
 
-                if (!string.IsNullOrEmpty(ImportRISFilePath))
+                if (result && !string.IsNullOrEmpty(ImportRISFilePath))
                 {
                     var document = new Document()
                     {

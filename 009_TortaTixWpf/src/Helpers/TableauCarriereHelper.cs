@@ -896,8 +896,8 @@ namespace TortaTix.Wpf.Helpers
         /// Revalues a line's income. When RetraiteHelper.EstClientLURA accepts the birth year, the
         /// incomes of every same-year line whose IdRegime passes EstRegimeLURA are summed, the
         /// processed line is revalued on that sum, and the result is copied to all those lines.
-        /// Otherwise only the line's own income is revalued. In the first branch every line read
-        /// needs an IdRegime, since Value is taken without a check.
+        /// Otherwise only the line's own income is revalued. A same-year line without an IdRegime
+        /// is not a LURA line.
         /// </summary>
         public static void CalculerRevenuRevalorise(AnneeCarriere anneeCarriere, DateTime? _dateNaissance,
                                                     IDataWebApiService _dataWebApiService, ObservableCollection<AnneeCarriere> anneeCarrieres)
@@ -910,11 +910,11 @@ namespace TortaTix.Wpf.Helpers
             {
                 // Example: same-year LURA lines with incomes of 20,000 and 5,000 give 25,000 to
                 // revalue, and each of them ends with the same RevenuRevalorise.
-                var revenuCumul = anneeCarrieres.Where(p => p.Annee == anneeCarriere.Annee && RetraiteHelper.EstRegimeLURA((int)p.IdRegime.Value)).Sum(p => p.RevenusAnnuel);
+                var revenuCumul = anneeCarrieres.Where(p => p.Annee == anneeCarriere.Annee && p.IdRegime != null && RetraiteHelper.EstRegimeLURA((int)p.IdRegime.Value)).Sum(p => p.RevenusAnnuel);
 
                 RevaloriserRevenu(anneeCarriere, revenuCumul, _dataWebApiService);
 
-                foreach (AnneeCarriere ac in anneeCarrieres.Where(p => p.Annee == anneeCarriere.Annee && RetraiteHelper.EstRegimeLURA((int)p.IdRegime.Value)))
+                foreach (AnneeCarriere ac in anneeCarrieres.Where(p => p.Annee == anneeCarriere.Annee && p.IdRegime != null && RetraiteHelper.EstRegimeLURA((int)p.IdRegime.Value)))
                 {
                     ac.RevenuRevalorise = anneeCarriere.RevenuRevalorise;
                 }

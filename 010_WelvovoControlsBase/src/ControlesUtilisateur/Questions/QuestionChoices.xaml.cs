@@ -97,12 +97,18 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                     // Example: "2" parses and is looked up by IdChoice 2; "Oui" does not parse and
                     // is matched on its text.
                     bool isInt = int.TryParse(e.NewValue.ToString(), out idChoice);
+                    // A Result equal to the current choice's text keeps that choice.
+                    bool keepsSelection = question.SelectedChoice != null && question.SelectedChoice.ChoiceText == e.NewValue.ToString();
 
                     // With no choices, nothing is selected and Result keeps the value it was
                     // given.
                     if (question.Choices.Count > 0)
                     {
-                        if (isInt)
+                        if (keepsSelection)
+                        {
+                            choice = question.SelectedChoice;
+                        }
+                        else if (isInt)
                         {
                             choice = question.Choices.Cast<Choice>().FirstOrDefault(c => c.IdChoice == Convert.ToInt32(idChoice));
                             // The yes/no fallback only applies when no choice has that IdChoice.
@@ -115,8 +121,8 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                         
                         // Set to null when nothing matched, and UpdateResult then leaves Result
                         // unchanged. A non-null choice makes UpdateResult replace Result with the
-                        // choice's text. That re-enters this callback on the text path and finds
-                        // the same choice, so no further change follows.
+                        // choice's text. That re-enters this callback, which keeps the same choice,
+                        // so no further change follows.
                         question.SelectedChoice = choice;
 
                         if (question.SelectedChoice != null)
@@ -124,6 +130,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                             // Buttons that have not loaded yet are skipped here;
                             // RadioButton_Loaded checks them later.
                             CheckButtonIfSelectedChoiceExist(question);
+                        }
+                        else if (question.ToggleButtonChecked != null)
+                        {
+                            question.ToggleButtonChecked.IsChecked = false;
                         }
                     }
                 }

@@ -159,10 +159,16 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 					int idChoice;
 					Choice selectedChoice = null;
 					var isParsed = int.TryParse(e.NewValue.ToString(), out idChoice);
+					// A Result equal to the current choice's text keeps that choice.
+					bool keepsSelection = questionOption.SelectedChoice != null && questionOption.SelectedChoice.ChoiceText == e.NewValue.ToString();
 					// With an empty Choices list nothing changes, not even a previous selection.
 					if (questionOption.Choices != null && questionOption.Choices.Count > 0)
 					{
-						if (isParsed)
+						if (keepsSelection)
+						{
+							selectedChoice = questionOption.SelectedChoice;
+						}
+						else if (isParsed)
 						{
 							selectedChoice = questionOption.Choices
 							.Cast<Choice>()
@@ -182,6 +188,10 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 						if (questionOption.SelectedChoice != null)
 						{
 							CheckButtonIfSelectedChoiceExist(questionOption);
+						}
+						else if (questionOption.ToggleButtonChecked != null)
+						{
+							questionOption.ToggleButtonChecked.IsChecked = false;
 						}
 					}
 				}

@@ -38,7 +38,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
                 // Name and the field untouched.
                 if (persistID != value)
                 {
-                    Name = persistID;
+                    Name = value;
                     persistID = value;
                 }
             }

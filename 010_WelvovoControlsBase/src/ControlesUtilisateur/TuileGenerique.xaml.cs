@@ -2,9 +2,9 @@
  * Holds the bindable values of a value tile: a value text with its label and font size, an icon or
  * an image, a background brush, a border style and a persistence id, all for the XAML to bind to.
  * Every property is a dependency property read and written through GetValue and SetValue, so
- * bindings, styles and XAML can set any of them. None has a change callback, so no code runs when
- * they change. What shows is decided by VisibilityValueDataTxt, with ImageDeTuileVisibility
- * derived as its opposite so the image takes the place of the value text.
+ * bindings, styles and XAML can set any of them. Only VisibilityValueDataTxt has a change callback,
+ * which keeps ImageDeTuileVisibility in step. What shows is decided by VisibilityValueDataTxt, with
+ * ImageDeTuileVisibility derived as its opposite so the image takes the place of the value text.
  */
 namespace Welvovo.Controls.Base.ControlesUtilisateur
 {
@@ -116,12 +116,24 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
             nameof(VisibilityValueDataTxt),
             typeof(Visibility),
             typeof(TuileGenerique),
-            new UIPropertyMetadata(Visibility.Visible));
+            new UIPropertyMetadata(Visibility.Visible, OnVisibilityValueDataTxtChanged));
+
+        private static readonly DependencyPropertyKey ImageDeTuileVisibilityPropertyKey = DependencyProperty.RegisterReadOnly(
+            nameof(ImageDeTuileVisibility),
+            typeof(Visibility),
+            typeof(TuileGenerique),
+            new UIPropertyMetadata(Visibility.Collapsed));
+
+        private static void OnVisibilityValueDataTxtChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
+        {
+            var tuile = (TuileGenerique) d;
+            tuile.SetValue(ImageDeTuileVisibilityPropertyKey, tuile.ImageDeTuileVisibility);
+        }
         
         /// <summary>
-        /// Plain property computed on every read rather than stored, so it cannot be set and always
-        /// mirrors VisibilityValueDataTxt. For example, text Collapsed or Hidden gives Visible
-        /// here, and text Visible gives Collapsed.
+        /// Computed on every read, so it cannot be set and always mirrors VisibilityValueDataTxt; a
+        /// read-only copy is kept in step for bindings whenever VisibilityValueDataTxt changes. For
+        /// example, text Collapsed or Hidden gives Visible here, and text Visible gives Collapsed.
         /// </summary>
         public Visibility ImageDeTuileVisibility
         {

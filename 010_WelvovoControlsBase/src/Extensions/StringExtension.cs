@@ -32,11 +32,10 @@ namespace Welvovo.Controls.Base.Extensions
         {
             string sep = Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator;
             // The provider starts from invariant defaults and only its decimal separator is
-            // changed. It becomes a comma when the current culture uses a period, and otherwise
-            // takes the current culture's own separator.
+            // changed: it takes the current culture's own separator.
             NumberFormatInfo provider = new NumberFormatInfo();
             if (sep == ".")
-                provider.NumberDecimalSeparator = ",";
+                provider.NumberDecimalSeparator = sep;
             else
                 provider.NumberDecimalSeparator = sep;
             // Under a French culture "12,5" gives 12.5, then 12 by half-to-even rounding.

@@ -6,7 +6,8 @@
  * buttons with the matching Tag look selected. A selected mission and a page highlight exclude
  * each other: picking a page resets MissionSelectionnee to Indetermine, and choosing a mission
  * clears the page highlight. The layout folds to the icon column or unfolds to the label column,
- * based on a width read once at construction or on the fold and unfold buttons.
+ * based on the screen width, read at construction and again when it changes, or on the fold and
+ * unfold buttons.
  */
 using Welvovo.Controls.VNext.Helpers;
 using Welvovo.Model.Entity;
@@ -621,29 +622,31 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
             #endregion
 
-            // The width is read once into a readonly field, so every later resize compares against
-            // this same stored value.
             _screenWidth = ScreenSizeHelper.GetWidth();
             HamburgerMenuResize();
-            // Any system parameter change re-runs the resize and overrides a manual fold or
-            // unfold. For example, a menu unfolded by hand on a stored width of 1000 folds again.
+            // A system parameter change re-runs the resize only when the screen width has changed,
+            // so a manual fold or unfold is otherwise kept.
             SystemParameters.StaticPropertyChanged += SystemParameters_StaticPropertyChanged;
             Unloaded += (s, e) => SystemParameters.StaticPropertyChanged -= SystemParameters_StaticPropertyChanged;
             Loaded += (s, e) =>
             {
                 SystemParameters.StaticPropertyChanged -= SystemParameters_StaticPropertyChanged;
                 SystemParameters.StaticPropertyChanged += SystemParameters_StaticPropertyChanged;
+                SystemParameters_StaticPropertyChanged(this, null);
             };
 
         }
 
         /// <summary>
         /// This handler fires for every static SystemParameters property, whichever one changed,
-        /// because PropertyName is not inspected.
+        /// because PropertyName is not inspected; it resizes only when the screen width differs
+        /// from the stored one.
         /// </summary>
         private void SystemParameters_StaticPropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-
+            double width = ScreenSizeHelper.GetWidth();
+            if (width == _screenWidth) return;
+            _screenWidth = width;
             HamburgerMenuResize();
         }
 
@@ -862,7 +865,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
         private void BtnReplier_Click(object sender, RoutedEventArgs e)
         {
-             // A manual fold lasts until Deplier runs or a system parameter change re-applies the
+             // A manual fold lasts until Deplier runs or a change of screen width re-applies the
              // width rule.
              Replier();
         }
@@ -882,8 +885,8 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
 
         /// <summary>
-        /// The field is assigned only in the constructor.
+        /// Assigned in the constructor and again when the screen width changes.
         /// </summary>
-        private readonly double _screenWidth;
+        private double _screenWidth;
     }
 }

@@ -366,7 +366,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         #region BtPreviousIcon
 
         public static readonly DependencyProperty BtPreviousIconProperty = DependencyProperty.Register("BtPreviousIcon", typeof(string), typeof(QuestionsMasterDetails),
-            new UIPropertyMetadata((string)"\uF0D9;"));
+            new UIPropertyMetadata((string)"\uF0D9"));
 
         public const string BtPreviousIconPropertyName = "BtPreviousIcon";
 

@@ -170,7 +170,7 @@ namespace Welvovo.Controls.VNext.DataTemplateSelectors.ControlesUtilisateur.STAT
         /// <summary>
         /// A plain flag with no change callback; nothing in this class reacts when it changes.
         /// </summary>
-        public static readonly DependencyProperty EstMeteoProperty = DependencyProperty.Register ( EstMeteoPropertyName, typeof ( bool ), typeof ( ucCaseBoutonResume ), new UIPropertyMetadata ( null ) );
+        public static readonly DependencyProperty EstMeteoProperty = DependencyProperty.Register ( EstMeteoPropertyName, typeof ( bool ), typeof ( ucCaseBoutonResume ), new UIPropertyMetadata ( false ) );
         
         public bool EstMeteo
         {
@@ -210,7 +210,7 @@ namespace Welvovo.Controls.VNext.DataTemplateSelectors.ControlesUtilisateur.STAT
         /// <summary>
         /// Carries the TypeTableau value intended as the argument for OpenPopupTableauCommand.
         /// </summary>
-        public static readonly DependencyProperty ParametrePopupTableauCommandProperty = DependencyProperty.Register ( ParametrePopupTableauCommandPropertyName, typeof ( TypeTableau ), typeof ( ucCaseBoutonResume ), new UIPropertyMetadata ( null ) );
+        public static readonly DependencyProperty ParametrePopupTableauCommandProperty = DependencyProperty.Register ( ParametrePopupTableauCommandPropertyName, typeof ( TypeTableau ), typeof ( ucCaseBoutonResume ), new UIPropertyMetadata ( default ( TypeTableau ) ) );
         
         public TypeTableau ParametrePopupTableauCommand
         {

@@ -30,7 +30,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 
 		#region EstModifiable
 		public const string EstModifiablePropertyName = "EstModifiable";
-		public static readonly DependencyProperty EstModifiableProperty = DependencyProperty.Register(EstModifiablePropertyName, typeof(bool), typeof(QuestionNumerique), new UIPropertyMetadata(null));
+		public static readonly DependencyProperty EstModifiableProperty = DependencyProperty.Register(EstModifiablePropertyName, typeof(bool), typeof(QuestionNumerique), new UIPropertyMetadata(false));
 		public bool EstModifiable
 		{
 			get { return (bool)GetValue(EstModifiableProperty); }

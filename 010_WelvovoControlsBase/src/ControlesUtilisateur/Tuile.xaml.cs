@@ -1047,7 +1047,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
         /// MonContextMenu.
         /// </summary>
         private MenuItem MenuTaille { get; set; }
-        public static readonly DependencyProperty TypeContentProperty = DependencyProperty.Register("TypeContent", typeof(TuileForBase.ETypeContent), typeof(Tuile), new UIPropertyMetadata(null));
+        public static readonly DependencyProperty TypeContentProperty = DependencyProperty.Register("TypeContent", typeof(TuileForBase.ETypeContent), typeof(Tuile), new UIPropertyMetadata(default(TuileForBase.ETypeContent)));
         public const string TypeContentPropertyName = "TypeContent";
 
         public TuileForBase.ETypeContent TypeContent

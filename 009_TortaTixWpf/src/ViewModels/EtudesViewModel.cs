@@ -357,7 +357,7 @@ namespace TortaTix.Wpf.ViewModels
 
             if (chargement.IsFaulted)
             {
-                LogHelper.MessageError(chargement.Exception);
+                LogHelper.MessageError(chargement.Exception.InnerException);
                 App.InsightHelper.TrackNonFatalExceptions(chargement.Exception);
             }
 

@@ -760,9 +760,8 @@ public class StatutRemCotisationDirViewModel : EcranQuestionsViewModel<EtudeSrem
         // model.
         var model = sender as ModelEcran3CotDir;
 
-        // Runs when the model already holds a changed question or when the notification itself
-        // names QuestionBaseChanged.
-        if (model.QuestionBaseChanged != null || e.PropertyName == nameof(ModelEcran3CotDir.QuestionBaseChanged))
+        // Runs only when the notification names QuestionBaseChanged and a question is set.
+        if (model.QuestionBaseChanged != null && e.PropertyName == nameof(ModelEcran3CotDir.QuestionBaseChanged))
         {
             if (this.QuestionsBySituation.Any())
             {

@@ -55,24 +55,8 @@ namespace TortaTix.Wpf.Helpers
                 // Only the first WMI row is used, and a null value becomes "Inconnu". If the query
                 // throws, the error is logged and any field not yet set stays null, which then
                 // flows into the device context.
-                using (var searcher = new ManagementObjectSearcher("SELECT Manufacturer FROM Win32_ComputerSystem"))
-                using (var results = searcher.Get())
-                {
-                    _manufacturer = results
-                        .OfType<ManagementObject>()
-                        .Select(x => x.GetPropertyValue("Manufacturer"))
-                        .FirstOrDefault()?
-                        .ToString() ?? "Inconnu";
-                }
-                using (var searcher = new ManagementObjectSearcher("SELECT Model FROM Win32_ComputerSystem"))
-                using (var results = searcher.Get())
-                {
-                    _model = results
-                        .OfType<ManagementObject>()
-                        .Select(x => x.GetPropertyValue("Model"))
-                        .FirstOrDefault()?
-                        .ToString() ?? "Inconnu";
-                }
+                _manufacturer = LireProprieteWmi("Manufacturer", "Win32_ComputerSystem") ?? "Inconnu";
+                _model = LireProprieteWmi("Model", "Win32_ComputerSystem") ?? "Inconnu";
             }
             catch (Exception e)
             {
@@ -106,20 +90,29 @@ namespace TortaTix.Wpf.Helpers
             {
                 // Returns the first WMI Caption, falls back to Environment.OSVersion when that is
                 // null, and returns an empty string when the query throws.
-                using (var searcher = new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem"))
-                using (var results = searcher.Get())
-                {
-                    return results
-                        .OfType<ManagementObject>()
-                        .Select(x => x.GetPropertyValue("Caption"))
-                        .FirstOrDefault()?
-                        .ToString() ?? Environment.OSVersion.ToString();
-                }
+                return LireProprieteWmi("Caption", "Win32_OperatingSystem") ?? Environment.OSVersion.ToString();
             }
             catch (Exception e)
             {
                 LogHelper.MessageError(e);
                 return string.Empty;
+            }
+        }
+
+        /// <summary>
+        /// The property of the first row of a WMI class, as text; null when there is no row or the
+        /// value is null. The searcher and its results are disposed.
+        /// </summary>
+        private static string LireProprieteWmi(string propriete, string classeWmi)
+        {
+            using (var searcher = new ManagementObjectSearcher("SELECT " + propriete + " FROM " + classeWmi))
+            using (var results = searcher.Get())
+            {
+                return results
+                    .OfType<ManagementObject>()
+                    .Select(x => x.GetPropertyValue(propriete))
+                    .FirstOrDefault()?
+                    .ToString();
             }
         }
 

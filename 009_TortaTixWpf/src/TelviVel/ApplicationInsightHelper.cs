@@ -64,21 +64,8 @@ namespace TelviVel
             {
                 // Takes the first Win32_ComputerSystem row. If there is no row or the property is
                 // null, the value falls back to "Inconnu".
-                using (var manufacturerSearcher = new ManagementObjectSearcher("SELECT Manufacturer FROM Win32_ComputerSystem"))
-                using (var manufacturerResults = manufacturerSearcher.Get())
-                {
-                    _manufacturer =
-                        Enumerable.FirstOrDefault(from x in manufacturerResults.OfType<ManagementObject>()
-                                                  select x.GetPropertyValue("Manufacturer"))
-                                  ?.ToString() ?? "Inconnu";
-                }
-                using (var modelSearcher = new ManagementObjectSearcher("SELECT Model FROM Win32_ComputerSystem"))
-                using (var modelResults = modelSearcher.Get())
-                {
-                    _model = Enumerable.FirstOrDefault(from x in modelResults.OfType<ManagementObject>()
-                                                       select x.GetPropertyValue("Model"))
-                                       ?.ToString() ?? "Inconnu";
-                }
+                _manufacturer = LireProprieteWmi("Manufacturer", "Win32_ComputerSystem") ?? "Inconnu";
+                _model = LireProprieteWmi("Model", "Win32_ComputerSystem") ?? "Inconnu";
             }
             catch (Exception ex)
             {
@@ -137,13 +124,7 @@ namespace TelviVel
         {
             try
             {
-                using (var captionSearcher = new ManagementObjectSearcher("SELECT Caption FROM Win32_OperatingSystem"))
-                using (var captionResults = captionSearcher.Get())
-                {
-                    return Enumerable.FirstOrDefault(from x in captionResults.OfType<ManagementObject>()
-                                                     select x.GetPropertyValue("Caption"))
-                                     ?.ToString() ?? Environment.OSVersion.ToString();
-                }
+                return LireProprieteWmi("Caption", "Win32_OperatingSystem") ?? Environment.OSVersion.ToString();
             }
             catch (Exception ex)
             {
@@ -151,6 +132,21 @@ namespace TelviVel
                 return string.Empty;
             }
 
+        }
+
+        /// <summary>
+        /// The property of the first row of a WMI class, as text; null when there is no row or the
+        /// value is null. The searcher and its results are disposed.
+        /// </summary>
+        private static string LireProprieteWmi(string propriete, string classeWmi)
+        {
+            using (var searcher = new ManagementObjectSearcher("SELECT " + propriete + " FROM " + classeWmi))
+            using (var results = searcher.Get())
+            {
+                return Enumerable.FirstOrDefault(from x in results.OfType<ManagementObject>()
+                                                 select x.GetPropertyValue(propriete))
+                                 ?.ToString();
+            }
         }
 
         /// <summary>

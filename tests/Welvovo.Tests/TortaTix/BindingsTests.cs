@@ -18,8 +18,8 @@ namespace Welvovo.Tests.TortaTix
     public class BindingsTests
     {
         [Theory]
-        [InlineData("009_TortaTixWpf/src", "TortaTix.Wpf")]
-        [InlineData("009_TortaTixWpf/src/TelviVel", "TelviVel")]
+        [InlineData("src/TortaTix.Wpf", "TortaTix.Wpf")]
+        [InlineData("src/TelviVel", "TelviVel")]
         public void ChaqueBindingDesignUnMembreDuViewModel(string dossier, string programme)
         {
             var racine = AppDomain.CurrentDomain.BaseDirectory;

@@ -5,7 +5,7 @@ Namespace Database
 
     ''' <summary>
     ''' Starts the SQL Server stand-in on new copies of the client and reference databases (the scripts of
-    ''' 004_ZendaTro/sql), writes a Parametres.xml pointing at it from the sample one, and connects ZendaTro
+    ''' src/ZendaTro/sql), writes a Parametres.xml pointing at it from the sample one, and connects ZendaTro
     ''' the way a program does: InitialiseVariablesGlobalesDLL, ConnexionBD, ConnexionBD2, MiseAJourBaseClient, then the adviser.
     ''' </summary>
     Public Class BaseDeDonneesFixture
@@ -20,7 +20,7 @@ Namespace Database
 
         Public Sub New()
             Dossier = ServeurSql.NouveauDossier("zendatro-bd-")
-            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "004_ZendaTro", "sql", "Parametres.xml"), Dossier, Port,
+            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "src", "ZendaTro", "sql", "Parametres.xml"), Dossier, Port,
                 {"BDServeur", "BDServeur2", "BDServeur3"}, {"PathApplicationExe", "PathApplicationData", "PathApplicationMaj", "PathUserData"})
             _serveur = ServeurSql.Demarrer(Port, Dossier)
 
@@ -39,7 +39,7 @@ Namespace Database
         End Sub
     End Class
 
-    ''' <summary>The SQL Server stand-in on new copies of the databases of 004_ZendaTro/sql, for the fixtures.</summary>
+    ''' <summary>The SQL Server stand-in on new copies of the databases of src/ZendaTro/sql, for the fixtures.</summary>
     Friend Module ServeurSql
 
         ''' <summary>The repository folder, found above the test binaries.</summary>
@@ -72,7 +72,7 @@ Namespace Database
         End Sub
 
         Friend Function Demarrer(port As Integer, dossier As String) As Process
-            Dim sql As String = Path.Combine(Racine(), "004_ZendaTro", "sql")
+            Dim sql As String = Path.Combine(Racine(), "src", "ZendaTro", "sql")
             Return Lancer("SqlServer", String.Format("{0} ""{1}"" ""WelvovoClient={2}"" ""Dordabex={3}""",
                 port, Path.Combine(dossier, "donnees"), Path.Combine(sql, "client.sql"), Path.Combine(sql, "reference.sql")))
         End Function

@@ -10,7 +10,7 @@ Namespace DordabexTests
 
     ''' <summary>
     ''' Registers the Office stand-in as installed, starts the SQL Server stand-in on new copies of the client and reference databases (the scripts
-    ''' of 004_ZendaTro/sql), writes Dordabex's shipped Parametres.xml with the test server's port in a new folder, points Dordabex's
+    ''' of src/ZendaTro/sql), writes Dordabex's shipped Parametres.xml with the test server's port in a new folder, points Dordabex's
     ''' PathParametres setting at its folder and runs the README's start from the repository root: Start.Main for tool Dordabex5 and user "conseil".
     ''' </summary>
     Public Class DordabexFixture
@@ -25,7 +25,7 @@ Namespace DordabexTests
             ' The Office install step of the README's start: Word, Excel and PowerPoint registered as installed.
             Microsoft.Office.Interop.Installation.Main()
             Dim dossier As String = ServeurSql.NouveauDossier("dordabex-")
-            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "007_Dordabex", "config", "Parametres.xml"), dossier, Port, {"BDServeur", "BDServeur2"}, {})
+            ServeurSql.EcrireParametres(Path.Combine(ServeurSql.Racine, "src", "Dordabex", "config", "Parametres.xml"), dossier, Port, {"BDServeur", "BDServeur2"}, {})
             _serveur = ServeurSql.Demarrer(Port, dossier)
 
             ' PathParametres is an application setting of Dordabex (read-only for its code): the test

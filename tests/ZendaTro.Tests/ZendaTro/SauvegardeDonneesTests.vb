@@ -34,7 +34,7 @@ Namespace Bibliotheque
         <Fact>
         Public Sub BaseSqlServer_NiSauvegardeNiRestauration()
             Using etat As New EtatPartage()
-                Database.ServeurSql.EcrireParametres(Path.Combine(Database.ServeurSql.Racine(), "004_ZendaTro", "sql", "Parametres.xml"), etat.Dossier, 14330,
+                Database.ServeurSql.EcrireParametres(Path.Combine(Database.ServeurSql.Racine(), "src", "ZendaTro", "sql", "Parametres.xml"), etat.Dossier, 14330,
                     {}, {"PathApplicationExe", "PathApplicationData", "PathApplicationMaj", "PathUserData"})
                 DorvoTor.ObjFichierConfig = New FichierConfigWelvovo(Path.Combine(etat.Dossier, "Parametres.xml"))
                 Dim dossierSauvegarde As String = Path.Combine(etat.Dossier, "sauvegardes")

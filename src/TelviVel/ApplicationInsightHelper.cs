@@ -39,7 +39,7 @@ namespace TelviVel
         private string _application;
         private string _manufacturer;
         private string _model;
-        private string _screenRedordabexn;
+        private string _screenResolution;
 
         #endregion
 
@@ -76,11 +76,11 @@ namespace TelviVel
             {
                 // Built as height, then " x ", then width; for example 1080 and 1920 give "1080 x
                 // 1920".
-                _screenRedordabexn = string.Concat(SystemParameters.PrimaryScreenHeight.ToString(), " x ", SystemParameters.PrimaryScreenWidth.ToString());
+                _screenResolution = string.Concat(SystemParameters.PrimaryScreenHeight.ToString(), " x ", SystemParameters.PrimaryScreenWidth.ToString());
             }
             catch (Exception ex)
             {
-                LoggingManager.LogException(ex, "ApplicationInsightHelper.GatherDetails() / ScreenRedordabexn");
+                LoggingManager.LogException(ex, "ApplicationInsightHelper.GatherDetails() / ScreenResolution");
             }
         }
 
@@ -162,7 +162,7 @@ namespace TelviVel
             _telemetryClient.Context.Device.OemName = _manufacturer;
             _telemetryClient.Context.Device.Model = _model;
             _telemetryClient.Context.Device.OperatingSystem = _osName;
-            _telemetryClient.Context.Device.ScreenResolution = _screenRedordabexn;
+            _telemetryClient.Context.Device.ScreenResolution = _screenResolution;
         }
 
         #endregion

@@ -11,7 +11,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Management; // WMI queries
 using Windows.ApplicationModel; // Please reference the WinRT assembly Windows.Winmd!
-using Windows.Foundation; // Add a reference to Windows.Winmd by using the “Add Reference” option in Dordabexn Explorer.
+using Windows.Foundation; // Add a reference to Windows.Winmd by using the “Add Reference” option in Solution Explorer.
 using Windows.Management.Deployment; // OS Managmenet
 using Windows.System; // For the launcher
 

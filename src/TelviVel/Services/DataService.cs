@@ -120,7 +120,7 @@ namespace TelviVel.Services
 
                 // The explicit int conversion requires every File element to have a numeric id; a
                 // missing or non-numeric id throws out of the method.
-                item.Id = (int)((XElement)xmlItem.Element("id"));
+                item.Id = (int)xmlItem.Element("id");
 
                 if (!string.IsNullOrEmpty((string)xmlItem.Element("titre")))
                     item.Title = (string)xmlItem.Element("titre");
@@ -281,7 +281,7 @@ namespace TelviVel.Services
 
             // Récupération de la balise informatif
             return doc.Root.Elements("Info")
-                .Select(element => element.Value).ToArray().Cast<string>();
+                .Select(element => element.Value).ToArray();
         }
 
         /// <summary>
@@ -807,7 +807,7 @@ namespace TelviVel.Services
                             // UseDefaultWebProxy on the binding, this routes the WCF call through
                             // it, and it also affects every later WebRequest in the process,
                             // including CheckConnection.
-                            WebRequest.DefaultWebProxy = (IWebProxy)Proxy.CreerProxy(false, null);
+                            WebRequest.DefaultWebProxy = Proxy.CreerProxy(false, null);
 
                             // Only the last two characters of the reply are checked. A reply
                             // ending in "OK" counts as success; any other reply sets the result to

@@ -276,10 +276,10 @@ namespace TelviVel.ViewModels
             DataRow[] Rows = null;
             try
             {
-                Service1 monWebService = (Service1)_dataService.GetWebService();
+                Service1 monWebService = _dataService.GetWebService();
                 // Proxy and credentials are applied before the URL is chosen. PreAuthenticate is
                 // turned on only when a proxy login is configured.
-                monWebService.Proxy = (IWebProxy)(Proxy.CreerProxy(false, null));
+                monWebService.Proxy = Proxy.CreerProxy(false, null);
                 if (DorvoTor.myCredentialCache != null)
                     monWebService.Credentials = DorvoTor.myCredentialCache;
                 if (!string.IsNullOrEmpty(DorvoTor.ObjFichierConfig.LoginProxy))

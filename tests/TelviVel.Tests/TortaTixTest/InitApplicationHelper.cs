@@ -21,7 +21,7 @@ namespace TortaTixTest
             // SelectSingleNode returns null when the setting is missing, so reading InnerText then
             // throws.
             DorvoTor.PathParametres = doc.SelectSingleNode("/Dordabex.My.MySettings/setting[@name='PathParametres']").InnerText;
-            var version = (string)doc.SelectSingleNode("/Dordabex.My.MySettings/setting[@name='Version']").InnerText;
+            var version = doc.SelectSingleNode("/Dordabex.My.MySettings/setting[@name='Version']").InnerText;
 
 
 

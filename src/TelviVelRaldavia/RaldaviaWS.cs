@@ -508,8 +508,7 @@ namespace TelviVelRaldavia
         private async Task<string> RefreshTokenAndCallAsync(string url, string requestJson, string requestType)
         {
             await GetToken();
-            string response = await CallAsync(url, requestJson, requestType);
-            return response;
+            return await CallAsync(url, requestJson, requestType);
         }
 
         ///<summary>

@@ -59,7 +59,8 @@ namespace TelviVel.Services
 
         /// <summary>
         /// CRM client used by RecupererInfoCompteClientAsync and MAJInfoInstallClient. It is set
-        /// once in the constructor, and the constructor throws if it cannot be built.
+        /// once in the constructor, and stays null if it cannot be built: BuildRaldaviaWSAsync
+        /// returns null on any failure.
         /// </summary>
         public RaldaviaWS serviceClientsTorverenRaldavia { get; set; }
 
@@ -82,9 +83,9 @@ namespace TelviVel.Services
             }
             catch (Exception ex)
             {
-                // Wait() wraps any factory failure in an AggregateException; its message is
-                // written to the console and the same exception is rethrown, so the service is
-                // never constructed half-initialised.
+                // Wait() wraps any exception that escapes the task in an AggregateException; its
+                // message is written to the console and the same exception is rethrown. The
+                // factory itself catches its failures and returns null.
                 Console.WriteLine(ex.Message);
                 throw;
             }

@@ -26,8 +26,7 @@ namespace TelviVel.ViewModels.Tests
             DataService dataService = new DataService();
 
             DataSet dsClients = null;
-            Client.eChampsRecherche champRechercheAucun = Client.eChampsRecherche.Aucun;
-            dsClients = Client.SelectClient(null, champRechercheAucun, null, null);
+            dsClients = Client.SelectClient(null, Client.eChampsRecherche.Aucun, null, null);
 
             AdminPageViewModel view = new AdminPageViewModel(dataService);
 

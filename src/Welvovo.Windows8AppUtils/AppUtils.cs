@@ -23,7 +23,7 @@ namespace Welvovo.Windows8AppUtils
         /// Built once when the class is first used; if any of these strings failed to parse, the
         /// type initializer would throw and no member of the class could be used.
         /// </summary>
-        private static readonly Uri uri = new System.Uri(@"com.welvovo.calculateurmadelin:");
+        private static readonly Uri uriMadelin = new System.Uri(@"com.welvovo.calculateurmadelin:");
         private static readonly Uri uriPerp = new System.Uri(@"com.welvovo.optimiseurperp:");
         private static readonly Uri uriRachat = new System.Uri(@"com.welvovo.calculateurrachat:");
 
@@ -99,7 +99,7 @@ namespace Welvovo.Windows8AppUtils
         {
             // The protocol string goes to the shell, which opens whatever app is registered for
             // that scheme.
-            System.Diagnostics.Process.Start(uri.ToString());
+            System.Diagnostics.Process.Start(uriMadelin.ToString());
         }
 
         public static void LaunchAppOptimiseurPerp()

@@ -150,20 +150,20 @@ namespace Welvovo.Model.Entity
             // enum members therefore changes the meaning of rows already stored. An int with no
             // matching member is still cast back without error, so a stored 7 becomes (Monnaies)7.
             ValueConverter<Monnaies, int> monnaieConverter = new ValueConverter<Monnaies, int>(
-                femme => (int)femme,
-                homme => (Monnaies)homme);
+                v => (int)v,
+                v => (Monnaies)v);
 
             ValueConverter<ETypeResultat, int> TypeResultatConverter = new ValueConverter<ETypeResultat, int>(
-                femme => (int)femme,
-                homme => (ETypeResultat)homme);
+                v => (int)v,
+                v => (ETypeResultat)v);
 
             ValueConverter<ContratSupp.ETypeContrat, int> TypeContratSuppConverter = new ValueConverter<ContratSupp.ETypeContrat, int>(
-                femme => (int)femme,
-                homme => (ContratSupp.ETypeContrat)homme);
+                v => (int)v,
+                v => (ContratSupp.ETypeContrat)v);
 
             ValueConverter<ContratSupp.ETypeSortie, int> TypeSortieContratSuppConverter = new ValueConverter<ContratSupp.ETypeSortie, int>(
-                femme => (int)femme,
-                homme => (ContratSupp.ETypeSortie)homme);
+                v => (int)v,
+                v => (ContratSupp.ETypeSortie)v);
 
             // This one and the next follow the same cast in both directions as the converters
             // above, only with different lambda parameter names.

@@ -60,7 +60,7 @@ namespace Welvovo.Controls.Main
             ActionVisibilityPropertyName,
             typeof(int),
             typeof(ListViewSynthese),
-            new UIPropertyMetadata((int)0));
+            new UIPropertyMetadata(0));
 
         /// <summary>
         /// The default is an empty string rather than null, so a Title read before any assignment

@@ -336,7 +336,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         #region BtNextIcon
 
         public static readonly DependencyProperty BtNextIconProperty = DependencyProperty.Register("BtNextIcon", typeof(string), typeof(QuestionsMasterDetails),
-            new UIPropertyMetadata((string)"\uF0DA"));
+            new UIPropertyMetadata("\uF0DA"));
 
         public const string BtNextIconPropertyName = "BtNextIcon";
 
@@ -366,7 +366,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         #region BtPreviousIcon
 
         public static readonly DependencyProperty BtPreviousIconProperty = DependencyProperty.Register("BtPreviousIcon", typeof(string), typeof(QuestionsMasterDetails),
-            new UIPropertyMetadata((string)"\uF0D9"));
+            new UIPropertyMetadata("\uF0D9"));
 
         public const string BtPreviousIconPropertyName = "BtPreviousIcon";
 

@@ -21,7 +21,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
         #region Id
         public static readonly DependencyProperty IdProperty = DependencyProperty.Register("Id", typeof(int), typeof(StepItem),
-           new UIPropertyMetadata((int)0));
+           new UIPropertyMetadata(0));
         public const string IdPropertyName = "Id";
 
         public int Id

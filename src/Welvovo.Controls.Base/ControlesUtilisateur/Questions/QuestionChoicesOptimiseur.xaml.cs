@@ -117,8 +117,8 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                 int nindex = (int)e.NewValue >= 0 ? (int)e.NewValue : 0;
                 if (nindex >= questionChoicesSuggestBox.Choices.Count)
                     return;
-                questionChoicesSuggestBox.SelectedItem = questionChoicesSuggestBox.Choices.ElementAt((int)nindex).ChoiceText;
-                questionChoicesSuggestBox.Result = questionChoicesSuggestBox.Choices.ElementAt((int)nindex).IdChoice.ToString();
+                questionChoicesSuggestBox.SelectedItem = questionChoicesSuggestBox.Choices.ElementAt(nindex).ChoiceText;
+                questionChoicesSuggestBox.Result = questionChoicesSuggestBox.Choices.ElementAt(nindex).IdChoice.ToString();
             }
         }
 

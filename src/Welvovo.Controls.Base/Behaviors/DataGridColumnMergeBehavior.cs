@@ -147,32 +147,32 @@ namespace Welvovo.Controls.Base.Behaviors
         {
             // Starts as the single queried cell; only the rows change later, never the column.
             var range = new CoveredCellInfo(columnIndex, columnIndex, rowIndex, rowIndex);
-            object dat1 = null;
-            object data2 = null;
+            object data = null;
+            object annee = null;
             if (column.MappingName != "Trimestres")
             {
-                dat1 = reflector.GetFormattedValue(rowData, column.MappingName);
+                data = reflector.GetFormattedValue(rowData, column.MappingName);
             }
             // For Trimestres, the compared value is the sum of Trimestres over every AnneeCarriere
-            // in ItemsSource that has this row's Annee, and data2 keeps that Annee so rows from
+            // in ItemsSource that has this row's Annee, and annee keeps that Annee so rows from
             // other years never join. ItemsSource must be an ObservableCollection<AnneeCarriere>
             // and Annee must parse as an int. For example, two 2010 rows with 2 quarters each both
             // give 4 and merge.
             if (column.MappingName == "Trimestres")
             {
-                data2 = reflector.GetFormattedValue(rowData, "Annee");
-                dat1 = ((ObservableCollection<AnneeCarriere>)AssociatedObject.ItemsSource).Where(ac => ac.Annee == int.Parse(data2.ToString())).Sum(ac => ac.Trimestres);
+                annee = reflector.GetFormattedValue(rowData, "Annee");
+                data = ((ObservableCollection<AnneeCarriere>)AssociatedObject.ItemsSource).Where(ac => ac.Annee == int.Parse(annee.ToString())).Sum(ac => ac.Trimestres);
             }
             // Null or blank values return null, so empty cells never merge.
-            if (string.IsNullOrWhiteSpace(dat1 != null ? dat1.ToString() : null))
+            if (string.IsNullOrWhiteSpace(data != null ? data.ToString() : null))
             {
                 return null;
             }
 
 
-            var previousRowIndex = GetPreviousRowIndexWithIdenticalData(rowIndex, dat1, column.MappingName,
-                range.Top, data2);
-            var nextRowIndex = GetNextRowIndexWithIdenticalData(rowIndex, dat1, column.MappingName, range.Bottom, data2);
+            var previousRowIndex = GetPreviousRowIndexWithIdenticalData(rowIndex, data, column.MappingName,
+                range.Top, annee);
+            var nextRowIndex = GetNextRowIndexWithIdenticalData(rowIndex, data, column.MappingName, range.Bottom, annee);
 
             // If rows 3 to 5 match and row 4 is queried, the result spans rows 3 to 5 in the one
             // column.
@@ -180,7 +180,7 @@ namespace Welvovo.Controls.Base.Behaviors
         }
 
         private int GetNextRowIndexWithIdenticalData(int rowIndex, object data, string columnMappingName,
-            int currentIndex, object data2)
+            int currentIndex, object annee)
         {
             var nextrowindex = currentIndex;
             // The upper bound counts table summary rows, unbound rows and an add-new row at the
@@ -208,15 +208,15 @@ namespace Welvovo.Controls.Base.Behaviors
                 }
 
                 object compareData = null;
-                object compareData2 = null;
+                object compareAnnee = null;
                 if (columnMappingName != "Trimestres")
                 {
                     compareData = reflector.GetFormattedValue(((RecordEntry)recordEntryAtRowIndex).Data, columnMappingName);
                 }
                 if (columnMappingName == "Trimestres")
                 {
-                    compareData2 = reflector.GetFormattedValue(((RecordEntry)recordEntryAtRowIndex).Data, "Annee");
-                    compareData = ((ObservableCollection<AnneeCarriere>)AssociatedObject.ItemsSource).Where(ac => ac.Annee == int.Parse(compareData2.ToString())).Sum(ac => ac.Trimestres);
+                    compareAnnee = reflector.GetFormattedValue(((RecordEntry)recordEntryAtRowIndex).Data, "Annee");
+                    compareData = ((ObservableCollection<AnneeCarriere>)AssociatedObject.ItemsSource).Where(ac => ac.Annee == int.Parse(compareAnnee.ToString())).Sum(ac => ac.Trimestres);
                 }
                 // Compares formatted values; for Trimestres both sides are boxed int sums.
                 if (compareData == null || !compareData.Equals(data))
@@ -226,7 +226,7 @@ namespace Welvovo.Controls.Base.Behaviors
 
                 // When a year is set, a row from another Annee ends the walk even if its sum
                 // matches; a 2011 row that also totals 4 still stops a 2010 merge.
-                if (data2 != null && !(compareData2?.Equals(data2) == true))
+                if (annee != null && !(compareAnnee?.Equals(annee) == true))
                 {
                     break;
                 }
@@ -239,7 +239,7 @@ namespace Welvovo.Controls.Base.Behaviors
         }
 
         private int GetPreviousRowIndexWithIdenticalData(int rowIndex, object data, string columnMappingName,
-            int currentIndex, object data2)
+            int currentIndex, object annee)
         {
             var previousrowindex = currentIndex;
 
@@ -257,7 +257,7 @@ namespace Welvovo.Controls.Base.Behaviors
                 }
 
                 object compareData = null;
-                object compareData2 = null;
+                object compareAnnee = null;
 
                 if (columnMappingName != "Trimestres")
                 {
@@ -266,8 +266,8 @@ namespace Welvovo.Controls.Base.Behaviors
 
                 if (columnMappingName == "Trimestres")
                 {
-                    compareData2 = reflector.GetFormattedValue(((RecordEntry)recordEntryAtRowIndex).Data, "Annee");
-                    compareData = ((ObservableCollection<AnneeCarriere>)AssociatedObject.ItemsSource).Where(ac => ac.Annee == int.Parse(compareData2.ToString())).Sum(ac => ac.Trimestres);
+                    compareAnnee = reflector.GetFormattedValue(((RecordEntry)recordEntryAtRowIndex).Data, "Annee");
+                    compareData = ((ObservableCollection<AnneeCarriere>)AssociatedObject.ItemsSource).Where(ac => ac.Annee == int.Parse(compareAnnee.ToString())).Sum(ac => ac.Trimestres);
                 }
 
                 if (compareData == null || !compareData.Equals(data))
@@ -275,7 +275,7 @@ namespace Welvovo.Controls.Base.Behaviors
                     break;
                 }
 
-                if (data2 != null && !(compareData2?.Equals(data2) == true))
+                if (annee != null && !(compareAnnee?.Equals(annee) == true))
                 {
                     break;
                 }

@@ -52,14 +52,14 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
 
         private void TestMail()
         {
-            string test = tb.Text.Trim();
+            string texte = tb.Text.Trim();
 
             // Empty or blank text leaves the border unchanged here, whereas the phone check marks
             // blank text red.
-            if (!string.IsNullOrEmpty(test))
+            if (!string.IsNullOrEmpty(texte))
             {
-                int arobase = test.IndexOf("@");
-                int pointRetour = arobase == -1 ? -1 : test.IndexOf(".", arobase);
+                int arobase = texte.IndexOf("@");
+                int pointRetour = arobase == -1 ? -1 : texte.IndexOf(".", arobase);
 
                 if (arobase == -1 || arobase == 0 || pointRetour == -1 || pointRetour == 0 || arobase > pointRetour)
                 {
@@ -74,12 +74,12 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur
 
         private void TestPhone()
         {
-            string test = tb.Text.Trim();
+            string texte = tb.Text.Trim();
             long result;
 
             // The input needs exactly ten characters after trimming, and they must all be
             // digits. So "0612345678" passes, while "06 12 34 56" fails on length.
-            if (test.Length != 10 || !long.TryParse(test, NumberStyles.None, CultureInfo.InvariantCulture, out result))
+            if (texte.Length != 10 || !long.TryParse(texte, NumberStyles.None, CultureInfo.InvariantCulture, out result))
             {
                 tb.BorderBrush = Brushes.Red;
             }

@@ -136,7 +136,7 @@ namespace Welvovo.Model.Entity
                 entity.Property(e => e.Annulation).HasDefaultValueSql("0");
             });
 
-            #region Översista
+            #region Convertisseurs
 
             // Stores a DateTime as a long count of 100-nanosecond ticks. For example, one second
             // after midnight on 1 January of year 1 is stored as 10,000,000.

@@ -1250,15 +1250,15 @@ namespace Welvovo.Shared.Utils.RIS
                 string dateDebut = ligneRdC.Groups[idxType].Value;
                 if (!string.IsNullOrEmpty(dateDebut))
                 {
-                    DateTime dateDebutDevenu = DateTime.MinValue;
+                    DateTime dateDebutRevenu = DateTime.MinValue;
                     if (dateDebut.Trim() == "/")
-                        dateDebutDevenu = ObtenirDate(ligneRdC.Groups[idxType + 2].Value, false);
+                        dateDebutRevenu = ObtenirDate(ligneRdC.Groups[idxType + 2].Value, false);
                     else
-                        dateDebutDevenu = ObtenirDate(ligneRdC.Groups[idxType].Value, false);
+                        dateDebutRevenu = ObtenirDate(ligneRdC.Groups[idxType].Value, false);
 
-                    if (dateDebutDevenu != DateTime.MinValue)
+                    if (dateDebutRevenu != DateTime.MinValue)
                     {
-                        annéeCourante = dateDebutDevenu.Year;
+                        annéeCourante = dateDebutRevenu.Year;
                     }
                 }
 

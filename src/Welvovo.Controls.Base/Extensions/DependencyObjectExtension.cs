@@ -21,9 +21,9 @@ namespace Welvovo.Controls.Base.Extensions
         public static T GetLogicalChildContained<T>(this DependencyObject obj, string name = null) where T : DependencyObject
         {
             if (name != null)
-                return (T)GetLogicalChildContained_(obj, name);
+                return (T)GetLogicalChildByName(obj, name);
             else
-                return (T)GetLogicalChildContained2_(obj);
+                return (T)GetFirstLogicalChild(obj);
         }
 
 
@@ -31,7 +31,7 @@ namespace Welvovo.Controls.Base.Extensions
         /// Only FrameworkElement children carry a Name, so other logical children, such as plain
         /// strings, are skipped.
         /// </summary>
-        private static object GetLogicalChildContained_(DependencyObject obj, string name)
+        private static object GetLogicalChildByName(DependencyObject obj, string name)
         {
             foreach (var child in LogicalTreeHelper.GetChildren(obj))
             {
@@ -47,7 +47,7 @@ namespace Welvovo.Controls.Base.Extensions
             return null;
         }
 
-        private static object GetLogicalChildContained2_(DependencyObject obj)
+        private static object GetFirstLogicalChild(DependencyObject obj)
         {
             foreach (var child in LogicalTreeHelper.GetChildren(obj))
             {

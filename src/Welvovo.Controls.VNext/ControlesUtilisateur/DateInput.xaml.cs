@@ -31,7 +31,7 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         /// Backs VisibilityPlaceHolder and is left at the enum's default, Visibility.Visible, so
         /// the hint shows before anything is typed.
         /// </summary>
-        private Visibility _myProperty;
+        private Visibility _visibilityPlaceHolder;
 
         /// <summary>
         /// Raised by the two visibility setters. The XAML bindings on VisibilityPlaceHolder and
@@ -104,15 +104,15 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
 
         public Visibility VisibilityPlaceHolder
         {
-            get => _myProperty;
+            get => _visibilityPlaceHolder;
             set
             {
-                if (_myProperty == value)
+                if (_visibilityPlaceHolder == value)
                 {
                     return;
                 }
 
-                _myProperty = value;
+                _visibilityPlaceHolder = value;
                 RaisePropertyChanged(VisibilityPlaceHolderPropertyName);
             }
         }

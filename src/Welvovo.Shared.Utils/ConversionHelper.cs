@@ -40,7 +40,7 @@ namespace Welvovo.Shared.Utils
    localCulture.NumberFormat.NumberGroupSeparator = " ";
    if (double.TryParse(value.ToString(), NumberStyles.Any, CultureInfo.CurrentCulture, out var i) || double.TryParse(value.ToString(), NumberStyles.Any, localCulture, out i) 
                                                                                                   || double.TryParse(value.ToString(), NumberStyles.Any, CultureInfo.InvariantCulture, out i))
-    return Convert.ToDouble(i);
+    return i;
    return 0;
   }
 
@@ -51,12 +51,12 @@ namespace Welvovo.Shared.Utils
    // Text beyond decimal range fails all three parses and returns 0.
    if (decimal.TryParse(value.ToString(), NumberStyles.Any, CultureInfo.CurrentCulture, out var i) || decimal.TryParse(value.ToString(), NumberStyles.Any, localCulture, out i)
                                                                                               || decimal.TryParse(value.ToString(), NumberStyles.Any, CultureInfo.InvariantCulture, out i))
-    return Convert.ToDecimal(i);
+    return i;
    return 0;
   }
 
   public static DateTime ConvertStringToDate(this string value)
-  => Convert.ToDateTime(Convert.ToDateTime(value));
+  => Convert.ToDateTime(value);
 
   public static string ConvertDoubleToString(this double? nullableDouble, string format)
   {
@@ -68,7 +68,7 @@ namespace Welvovo.Shared.Utils
   public static double ConvertDoubleNullableToDouble(this double? nullableDouble)
   {
    if (nullableDouble != null)
-    return Convert.ToDouble(Convert.ToDouble(nullableDouble));
+    return Convert.ToDouble(nullableDouble);
    return 0;
   }
  }

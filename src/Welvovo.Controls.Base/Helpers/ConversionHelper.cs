@@ -90,7 +90,7 @@ namespace Welvovo.Controls.Base.Helpers
                 Double.TryParse(value.ToString(), System.Globalization.NumberStyles.Any, CultureInfo.InvariantCulture, out valueDouble)
                 )
             {
-                return Convert.ToDouble(valueDouble);
+                return valueDouble;
             }
             else
             {
@@ -116,7 +116,7 @@ namespace Welvovo.Controls.Base.Helpers
                 decimal.TryParse(value.ToString(), System.Globalization.NumberStyles.Any, CultureInfo.InvariantCulture, out valueDecimal)
                 )
             {
-                return Convert.ToDecimal(valueDecimal);
+                return valueDecimal;
             }
             else
             {
@@ -134,7 +134,7 @@ namespace Welvovo.Controls.Base.Helpers
         {
             // Parses with the current culture only. Text it cannot read throws FormatException
             // instead of falling back like the number parsers, and null gives DateTime.MinValue.
-            return Convert.ToDateTime(Convert.ToDateTime(value));
+            return Convert.ToDateTime(value);
         }
 
 
@@ -151,7 +151,7 @@ namespace Welvovo.Controls.Base.Helpers
         static public double ConvertDoubleNullableToDouble(this double? nullableDouble)
         {
             if (nullableDouble.HasValue)
-                return Convert.ToDouble(Convert.ToDouble(nullableDouble));
+                return Convert.ToDouble(nullableDouble);
             else
                 return 0;
         }

@@ -110,7 +110,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                         }
                         else if (isInt)
                         {
-                            choice = question.Choices.Cast<Choice>().FirstOrDefault(c => c.IdChoice == Convert.ToInt32(idChoice));
+                            choice = question.Choices.Cast<Choice>().FirstOrDefault(c => c.IdChoice == idChoice);
                             // The yes/no fallback only applies when no choice has that IdChoice.
                             choice = CheckIfChoiceIsBoolean(question, choice, idChoice);
                         }

@@ -172,7 +172,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
 						{
 							selectedChoice = questionOption.Choices
 							.Cast<Choice>()
-							.FirstOrDefault(choice => choice.IdChoice == Convert.ToInt32(idChoice));
+							.FirstOrDefault(choice => choice.IdChoice == idChoice);
 
 							selectedChoice = CheckIfChoiceIsBoolean(questionOption, selectedChoice, idChoice);
 

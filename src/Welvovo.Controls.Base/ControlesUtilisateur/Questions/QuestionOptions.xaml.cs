@@ -134,7 +134,7 @@ namespace Welvovo.Controls.Base.ControlesUtilisateur.Questions
                     }
                     else if (isParsing)
                     {
-                        selectedChoice = question.Choices.Cast<Choice>().FirstOrDefault(choice => choice.IdChoice == System.Convert.ToInt32(idChoice));
+                        selectedChoice = question.Choices.Cast<Choice>().FirstOrDefault(choice => choice.IdChoice == idChoice);
                         // Used only when no choice has that id: 0 and 1 are then read as stored
                         // boolean answers.
                         selectedChoice = CheckIfChoiceIsBoolean(question, selectedChoice, idChoice);

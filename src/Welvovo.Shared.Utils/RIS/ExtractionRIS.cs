@@ -342,7 +342,7 @@ namespace Welvovo.Shared.Utils.RIS
                 }
                 else if (!carrière.ContainsKey(tuple))
                 {
-                    // FS-1063 - La régime général est différent pour les trimestres, points Agirc-Arrco, points IRCANTEC
+                    // La régime général est différent pour les trimestres, points Agirc-Arrco, points IRCANTEC
                     // Les régimes supplémentaires RG ne devraient pas être saisis manuellement
                     // Ici, on rejette la ligne de carrière si un autre régime du RG est déjà est prit en compte pour les trimestres
                     if (((anneeDeCarriere.Regime.Acronyme == RegimesDeRetraite.RG.ToString()) ||
@@ -590,7 +590,7 @@ namespace Welvovo.Shared.Utils.RIS
                             t.Key.Item2 == RegimesDeRetraite.SSIART.ToString() ||
                             t.Key.Item2 == RegimesDeRetraite.SA_MSA.ToString()));
                         anneeDeCarriere.Trimestres += tupleRG.Value.Trimestres;
-                        // 2021-04-20 = FS-224 - Ircantec = additionner les points par contre prendre les points Agirc-Arrco du RG puisque risIRC apporte 0 point dans les cas rencontrés
+                        // 2021-04-20 - Ircantec = additionner les points par contre prendre les points Agirc-Arrco du RG puisque risIRC apporte 0 point dans les cas rencontrés
                         anneeDeCarriere.PointsIrcantec += tupleRG.Value.PointsIrcantec;
                         carrière.Remove(tupleRG.Key); // On supprime la ligne de carrière pour le même régime et on la remplace par la ligne de carrière dont les trimestres ont été rajoutés.
                     }
@@ -701,7 +701,7 @@ namespace Welvovo.Shared.Utils.RIS
                         DateDebut = dateDebutRevenu,
                         DateFin = dateFinRevenu,
                         TypeCarriere = ETypeCarriere.RevenusAnnuels,
-                        // 2022-10-12 - Correction FS-781 où les trimestres sont doublés lors de l'import de CARSAT
+                        // 2022-10-12 - Correction où les trimestres sont doublés lors de l'import de CARSAT
                         PossedePotentiellementTrimestresAssimiles =
                         (employeur != null) &&
                          (employeurLower.Contains("chômage") || employeurLower.Contains("chomage") ||
@@ -996,7 +996,7 @@ namespace Welvovo.Shared.Utils.RIS
                 {
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.SSICO.ToString();
                 }
-                else if (employeur.Contains("militaire") || employeur.Contains("service national"))  // FS-888 2021-06-28 - si votre ligne est catégorisé "Service National, Service Militaire actif, Soldat, colonel, général..." en dernière position, il faut que ce soit le cas (SERVICE existant)
+                else if (employeur.Contains("militaire") || employeur.Contains("service national"))  // 2021-06-28 - si votre ligne est catégorisé "Service National, Service Militaire actif, Soldat, colonel, général..." en dernière position, il faut que ce soit le cas (SERVICE existant)
                 {
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.SERVICE.ToString();
                 }
@@ -1009,30 +1009,29 @@ namespace Welvovo.Shared.Utils.RIS
                 {
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.CHOMAGE.ToString();
                 }
-                else if (employeur.Contains("maladie")) // 2023-01-26 - FS-1243 - Prise en compte du nouveau nom de la branche Maladie = "Maladie, maternité (invalidité accident de travail)" au lieu de "Maladie, maternité, accident du travail + invalidité"
+                else if (employeur.Contains("maladie")) // 2023-01-26 - Prise en compte du nouveau nom de la branche Maladie = "Maladie, maternité (invalidité accident de travail)" au lieu de "Maladie, maternité, accident du travail + invalidité"
                 {
                     // Maladie is tested before invalidité, so a label such as "maladie, maternité
                     // (invalidité accident de travail)" becomes MALADIE, not INVALIDITE.
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.MALADIE.ToString();
                 }
-                else if (employeur.Contains("invalidité") || employeur.Contains("accident du travail")) // 2023-01-26 - FS-1243 - Prise en compte du nouveau nom de la branche Invalidité = "Invalidité (rente accident de travail)" au lieu de "Pension d'invalidité et/ou rente accidents du travail"
+                else if (employeur.Contains("invalidité") || employeur.Contains("accident du travail")) // 2023-01-26 - Prise en compte du nouveau nom de la branche Invalidité = "Invalidité (rente accident de travail)" au lieu de "Pension d'invalidité et/ou rente accidents du travail"
                 {
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.INVALIDITE.ToString();
                 }
-                // FS-763 :
                 else if (employeur.Contains("parents au foyer") || employeur.Contains("jeune enfant") || employeur.Contains("allocation parentale") || employeur.Contains("complément familial"))
                 {
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.AVPF.ToString();
                 }
-                else if (employeur.Contains("rachat de\ntrimestres (taux et\ndurée)") || employeur.Contains("trimestres rachat rsi")) // FS-1265 - Spécifique pour les trimestres rachetés lors du passage au RSI
+                else if (employeur.Contains("rachat de\ntrimestres (taux et\ndurée)") || employeur.Contains("trimestres rachat rsi")) // Spécifique pour les trimestres rachetés lors du passage au RSI
                 {
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.RACHAT_TX_DUREE.ToString();
                 }
-                else if (employeur.Contains("trimestres équivalents"))  // FS-1107 - Traitement des périodes équivalent pour relezé de carrière CARSAT
+                else if (employeur.Contains("trimestres équivalents"))  // Traitement des périodes équivalent pour relezé de carrière CARSAT
                 {
                     anneeDeCarriere.Regime.Acronyme = RegimesDeRetraite.AF.ToString();
                 }
-                else if (employeur.Contains("rachat de\ntrimestres (taux)")) // FS-1414 - Fraiter rachat de trimestre de la MSA
+                else if (employeur.Contains("rachat de\ntrimestres (taux)")) // Fraiter rachat de trimestre de la MSA
                 {
                     // The taux-only buy-back wording differs from the taux et durée wording tested
                     // above, so the two never compete.
@@ -1315,7 +1314,7 @@ namespace Welvovo.Shared.Utils.RIS
                 }
 
                 #region Détermination de l'année courante
-                // FS-793 - Pour pallier au problème pour déterminer l'année courante
+                // Pour pallier au problème pour déterminer l'année courante
                 annéeCourante = ObtenirAnneeCourante(annéeCourante, indexFor, lignesRis, dernièreLigneAnnéeEnCours, idxTypeACollecter);
                 #endregion
 
@@ -1751,7 +1750,7 @@ namespace Welvovo.Shared.Utils.RIS
                 string texteDebut = "Détailparannée";
                 if (texte.IndexOf("Détailparannée") < 0)
                 {
-                    fin = "Détail de votre carrière"; // FS-801 - Les premiers RIS ne respectent pas le même format
+                    fin = "Détail de votre carrière"; // Les premiers RIS ne respectent pas le même format
                     texteDebut = "Détail par année";
                 }
 
@@ -1761,7 +1760,7 @@ namespace Welvovo.Shared.Utils.RIS
                 // At the same start position the year-led alternative is tried before the
                 // year-less one, so a line beginning with four digits keeps its year in group 3.
                 sb.Append("|([0-9]{4}) ([^\\t\\r\\n\\.]*) ([\\d| ]+,(?:\\d{1,2})|[\\d| ]+|RC)(?: |)(?:pts|pt)");
-                // FS-801 : Les premiers RIS ne respectent pas l'année en début de ligne
+                // Les premiers RIS ne respectent pas l'année en début de ligne
                 sb.Append("|([^\\t\\r\\n\\.]*) ([\\d| ]+,(?:\\d{1,2})|[\\d| ]+|RC)(?: |)(?:pts|pt)");
 
                 return ExtraireLignes(texte, texteDebut, fin, sb.ToString());
@@ -1813,7 +1812,7 @@ namespace Welvovo.Shared.Utils.RIS
                 sb.Append(@"(Employeur/activité Date début Date fin Détail Régime de base Complémentaire(?:\r\n|\r|\n)|\s{10}(?:\r\n|\r|\n)Revenu\*(?:\r\n|\r|\n)|(?:\r\n|\r|\n)Revenu\*(?:\r\n|\r|\n)|Revenu\*(?:\r\n|\r|\n)|(?:\r\n|\r|\n)\s{10}(?:\r\n|\r|\n)|\s{10}(?:\r\n|\r|\n))");
                 sb.Append(@"|([\w|'|-|\x2D|,|\x2C|.|\x2E|&|\x26|+|°|\x22|!|\x3B|(?:\r\n|\r|\n)| ]{3,})\s*(" + annee + @") (" + annee + @") ([\d| ]+) (FRF|EUR|€|%) (" + regimes + @")([^\t\r\n]*)");
 
-                if (versionRis == VersionRis.ris2022_2023 || versionRis == VersionRis.risSeptembre2023) // RIS 2022/2023 // pattern revenus avec date condensée - FS-1151 - Correction pour le RIS de 2022 (séparation de date pour anciens RIS)
+                if (versionRis == VersionRis.ris2022_2023 || versionRis == VersionRis.risSeptembre2023) // RIS 2022/2023 // pattern revenus avec date condensée - Correction pour le RIS de 2022 (séparation de date pour anciens RIS)
                 {
                     // For the newer layouts the first two alternatives are replaced but keep their
                     // group count (1, then 2–8), so later indexes stay aligned; the employer must
@@ -1896,7 +1895,7 @@ namespace Welvovo.Shared.Utils.RIS
                 sb.Append(@"([\w|'|-|\x2D|,|\x2C|\x2E|\x2A|\x26|(?:\r\n|\r|\n)| ]{3,})(?:\r\n|\r|\n| )([0-9]{2}/[0-9]{2}/[0-9]{4}) ([0-9]{2}/[0-9]{2}/[0-9]{4})(?: ([\d| ]+,(?:\d{2})) (Fr|€)(?:\r\n|\r|\n)|(?:\r\n|\r|\n))(0|(?:\d{1,3})+(?:[ ][\d]{3}){0,1},(?:\d{2}))(?:\r\n|\r|\n)\((0|(?:\d{1,3})+(?:[ ][\d]{3}){0,1},(?:\d{2}))\)(?:\r\n|\r|\n)");
                 // pattern Agirc-Arrco avec pas de valeur en nbr de point agirc tranche B
                 sb.Append(@"|([\w|'|-|\x2D|,|\x2C|\x2E|\x2A|\x26|(?:\r\n|\r|\n)| ]{3,})(?:\r\n|\r|\n| )([0-9]{2}/[0-9]{2}/[0-9]{4}) ([0-9]{2}/[0-9]{2}/[0-9]{4}) ([\d| ]+,(?:\d{2})) (Fr|€) (0|(?:\d{1,3})+(?:[ ][\d]{3}){0,1},(?:\d{2}))(?:\r\n|\r|\n)");
-                // Pattern FS-1237 - Pas de fédération
+                // Pattern - Pas de fédération
                 sb.Append(@"|([0-9]{2}/[0-9]{2}/[0-9]{4}) ([0-9]{2}/[0-9]{2}/[0-9]{4}) ([\d| ]+,(?:\d{2})) (Fr|€) (0|(?:\d{1,3})+(?:[ ][\d]{3}){0,1},(?:\d{2}))(?:\r\n|\r|\n)");
                 // pattern Agirc-Arrco (Compensation, TOTAL) muticomplémentaire = multiplicateur (C)
                 sb.Append(@"|([\w|'|-|\x2D|,|\x2C|\x2E|\x2A|\x26|(?:\r\n|\r|\n)| ]{3,})(?:\r\n|\r|\n| )([0-9]{2}/[0-9]{2}/[0-9]{4}) ([0-9]{2}/[0-9]{2}/[0-9]{4}) (0|(?:\d{1,3})+(?:[ ][\d]{3}){0,1},(?:\d{2}))(?: \(C\)(?:\r\n|\r|\n)|(?:\r\n|\r|\n))");

@@ -2386,7 +2386,7 @@ Public Class LecteurScenario
 
         Try
             Dim monEcran As ucQuestions = CType(Ecran, ucQuestions)
-            Dim rr As Control()
+            Dim casesTrouvees As Control()
 
             ' Any regime name starting with "MSA" is treated as "MSA" for lookup.
             If NomNouveauRegime.StartsWith("MSA") Then
@@ -2410,18 +2410,18 @@ Public Class LecteurScenario
                     'Pas de question carriere future pour alsace/moselle
                     If Not ancienRegimeC.QuestionFuture Is Nothing Then
 
-                        rr = CType(monEcran, Control).Controls.Find("REP_" + ancienRegimeC.QuestionFuture.CodeQuestion, False)
+                        casesTrouvees = CType(monEcran, Control).Controls.Find("REP_" + ancienRegimeC.QuestionFuture.CodeQuestion, False)
 
                         'Red 'coche - 'grise
                         'reponse periode
 
-                        If rr.Length > 0 Then
+                        If casesTrouvees.Length > 0 Then
 
                             If monCalculateur.ReponsesAuxQuestions.ContainsKey(CInt(ancienRegimeC.QuestionFuture.CodeQuestion)) Then
                                 monCalculateur.ReponsesAuxQuestions(CInt(ancienRegimeC.QuestionFuture.CodeQuestion)).Libelle = "Non"
                             End If
 
-                            CType(rr(0), UcCaseACocher).Checked = False
+                            CType(casesTrouvees(0), UcCaseACocher).Checked = False
 
                         End If
 
@@ -2436,16 +2436,16 @@ Public Class LecteurScenario
                 Dim nouveauRegimeC As Regimes = CType(monCalculateur.HtListeRegimes(NomNouveauRegime), Regimes)
 
                 If Not nouveauRegimeC.QuestionFuture Is Nothing Then
-                    rr = CType(monEcran, Control).Controls.Find("REP_" + nouveauRegimeC.QuestionFuture.CodeQuestion, False)
+                    casesTrouvees = CType(monEcran, Control).Controls.Find("REP_" + nouveauRegimeC.QuestionFuture.CodeQuestion, False)
 
                     ' réponse periode 
-                    If rr.Length > 0 Then
+                    If casesTrouvees.Length > 0 Then
 
                         If monCalculateur.ReponsesAuxQuestions.ContainsKey(CInt(nouveauRegimeC.QuestionFuture.CodeQuestion)) Then
                             monCalculateur.ReponsesAuxQuestions(CInt(nouveauRegimeC.QuestionFuture.CodeQuestion)).Libelle = "Oui"
                         End If
 
-                        CType(rr(0), UcCaseACocher).Checked = True
+                        CType(casesTrouvees(0), UcCaseACocher).Checked = True
 
                     End If
                 End If

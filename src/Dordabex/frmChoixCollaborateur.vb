@@ -100,7 +100,7 @@ Public Class frmChoixCollaborateur
     Private Sub ChargeLvUtilisateur()
         Dim mesUsers As ArrayList
         Dim unUser As New Utilisateur
-        Dim unousb As ListViewItem
+        Dim ligneUtilisateur As ListViewItem
 
         lvUtilisateur.Clear()
         lvUtilisateur.Columns.Add("Login", 100, HorizontalAlignment.Left)
@@ -113,17 +113,17 @@ Public Class frmChoixCollaborateur
             If nb > 0 Then
                 For i As Integer = 0 To nb - 1
                     unUser = DirectCast(mesUsers(i), Utilisateur)
-                    unousb = New ListViewItem
+                    ligneUtilisateur = New ListViewItem
                     ' The login must stay in the first column, because the selection handler reads
                     ' it back to look the user up again.
-                    unousb.SubItems(0).Text = unUser.Login.ToString
-                    unousb.SubItems.Add(unUser.Nom.ToString)
-                    unousb.SubItems.Add(unUser.Prenom.ToString)
-                    lvUtilisateur.Items.AddRange(New ListViewItem() {unousb})
+                    ligneUtilisateur.SubItems(0).Text = unUser.Login.ToString
+                    ligneUtilisateur.SubItems.Add(unUser.Nom.ToString)
+                    ligneUtilisateur.SubItems.Add(unUser.Prenom.ToString)
+                    lvUtilisateur.Items.AddRange(New ListViewItem() {ligneUtilisateur})
                     If i Mod 2 = 0 Then
-                        unousb.BackColor = Color.FromArgb(244, 215, 145)
+                        ligneUtilisateur.BackColor = Color.FromArgb(244, 215, 145)
                     Else
-                        unousb.BackColor = Color.FromArgb(232, 182, 23)
+                        ligneUtilisateur.BackColor = Color.FromArgb(232, 182, 23)
                     End If
                 Next
             End If

@@ -39,7 +39,7 @@ Partial Public Class frmPrincipale
 
         Dim clef As String
         Dim sDest As String
-        Dim temp() As String = Nothing
+        Dim partiesTag() As String = Nothing
         Dim nEtude As Integer = 0
         Dim numpave As Integer
         ' Set to True when the target position is greater than the current position, i.e. the
@@ -60,12 +60,12 @@ Partial Public Class frmPrincipale
             ' The Tag is split on "-". Parts after the third are ignored, except the fourth, which
             ' becomes nEtude. A non-numeric third part makes CInt throw, and the click is then
             ' only logged.
-            temp = chainePanelCourant.Split("-")
-            clef = temp(0)
-            sDest = temp(1)
-            numpave = CInt(temp(2))
-            If temp.Length > 3 Then
-                nEtude = temp(3)
+            partiesTag = chainePanelCourant.Split("-")
+            clef = partiesTag(0)
+            sDest = partiesTag(1)
+            numpave = CInt(partiesTag(2))
+            If partiesTag.Length > 3 Then
+                nEtude = partiesTag(3)
             End If
 
             ' In Visual Basic a String compared with Nothing acts as an empty string, so this test

@@ -165,13 +165,13 @@ Partial Public Class ucCalcul
     ''' --------------------------------------------------------------------------------
     Private Function LancerLesCalculsAuditPrevoyance(ByVal numeroEtape As Integer) As Boolean
 
-        Dim tempInt As DateTime
+        Dim endDate As DateTime
         Dim estUnTNS As Boolean
         Dim suffixeSauvegarde As String = String.Empty
         Dim listeQuestions As List(Of Integer) = Nothing
         Try
             Label2.Text = "Démarrage des calculs..."
-            Dim tempint2 As DateTime = DateTime.Now
+            Dim startDate As DateTime = DateTime.Now
 
             ' Phase 2 is marked only by this save suffix. An empty suffix in phase 1 is also what
             ' triggers the reset of the audit questions further down.
@@ -462,9 +462,9 @@ Partial Public Class ucCalcul
             End If
 
 
-            tempInt = DateTime.Now
+            endDate = DateTime.Now
 
-            Label2.Text = "Calculs Terminés en " & tempInt.Subtract(tempint2).TotalSeconds.ToString & " s"
+            Label2.Text = "Calculs Terminés en " & endDate.Subtract(startDate).TotalSeconds.ToString & " s"
             ' DoEvents lets the label repaint before the method returns.
             System.Windows.Forms.Application.DoEvents()
 

@@ -163,14 +163,14 @@ Partial Public Class ucCalcul
 
         ' Only strictly positive values count. An empty list, or one like [0, -500, 0], returns
         ' False.
-        Dim temZero = True
+        Dim aucunPositif = True
         For Each coord As Double In listeDePoints
             If coord > 0 Then
-                temZero = False
+                aucunPositif = False
                 Exit For
             End If
         Next
-        Return (Not temZero)
+        Return (Not aucunPositif)
     End Function
 
     ''' <summary>

@@ -466,15 +466,15 @@ Public Class ucImportExportClient
             End If
 
             'Export
-            Dim temp As String = DateTime.Now.ToString
+            Dim horodatage As String = DateTime.Now.ToString
             ' The current time text is made usable in a file name by turning colons, slashes and
             ' spaces into underscores; its exact form depends on the current culture.
-            temp = temp.Replace(":", "_")
-            temp = temp.Replace("/", "_")
-            temp = temp.Replace(" ", "_")
+            horodatage = horodatage.Replace(":", "_")
+            horodatage = horodatage.Replace("/", "_")
+            horodatage = horodatage.Replace(" ", "_")
             ' The client's name goes into the file name unchanged, so it must not contain
             ' characters that Windows forbids in file names.
-            Dim cheminFichier As String = strRepertoire & Path.DirectorySeparatorChar & "Export_de_" & ClientEnCours.Nom & "_" & temp
+            Dim cheminFichier As String = strRepertoire & Path.DirectorySeparatorChar & "Export_de_" & ClientEnCours.Nom & "_" & horodatage
 
             If rdbExcel.Checked Then
                 cheminFichier = cheminFichier & ".xlsx"

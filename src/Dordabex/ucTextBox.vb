@@ -52,7 +52,7 @@ Public Class ucTextBox
     Public Overrides Property Text() As String
         Get
             Try
-                Return CType(Me.TextBox1.Text, String)
+                Return Me.TextBox1.Text
             Catch ex As Exception
 
                 Return ""

@@ -199,16 +199,16 @@ Public Class ucComboBox
                             Dim condition As Integer = laquestion.ListeConditionsAffichages(unetypereponse.Code)
                             If condition > 0 Then
                                 Dim resultat_calcul As String = String.Empty
-                                Dim resultat_calcul_condition As ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul = 0
+                                Dim resultat_calcul_condition As ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul = ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul.Vide
                                 ' The calculator is reset before each condition so that one
                                 ' answer's result does not carry into the next.
                                 Communs.monCalculateur.preparerCalculateur()
                                 Communs.monCalculateur.ReinitDatatableRubrique()
                                 resultat_calcul_condition = Communs.monCalculateur.CalculRubrique(condition, resultat_calcul, condition)
-                                ' An answer is hidden only when the calculation status is 2 and
-                                ' the result is not "1": status 2 with "0" hides it, status 2 with
+                                ' An answer is hidden only when the calculation status is OK and
+                                ' the result is not "1": status OK with "0" hides it, status OK with
                                 ' "1" shows it, and any other status shows it.
-                                If resultat_calcul_condition = 2 AndAlso resultat_calcul <> "1" Then
+                                If resultat_calcul_condition = ZendaTro.Dordabex.Calculateur.eEtatResultatCalcul.OK AndAlso resultat_calcul <> "1" Then
                                     afficher = False
                                 End If
                             End If

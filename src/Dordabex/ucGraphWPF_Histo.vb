@@ -546,8 +546,7 @@ Public Class ucGraphWPF_Histo
     Public Overridable Function ObtenirCoordonneesHautBarre(indexBarre As Integer) As ControlCoordinates
         Try
 
-            Dim coords As ControlCoordinates = CType(chartCtrl.Diagram, XYDiagram2D).DiagramToPoint(chartCtrl.Diagram.Series(0).Points(indexBarre).Argument.ToString(), chartCtrl.Diagram.Series(0).Points(indexBarre).Value, CType(chartCtrl.Diagram, XYDiagram2D).AxisX, CType(chartCtrl.Diagram, XYDiagram2D).AxisY)
-            Return coords
+            Return CType(chartCtrl.Diagram, XYDiagram2D).DiagramToPoint(chartCtrl.Diagram.Series(0).Points(indexBarre).Argument.ToString(), chartCtrl.Diagram.Series(0).Points(indexBarre).Value, CType(chartCtrl.Diagram, XYDiagram2D).AxisX, CType(chartCtrl.Diagram, XYDiagram2D).AxisY)
         Catch ex As Exception
             LoggingManager.LogException(ex, "ucGraphWPF_Histo.ObtenirCoordonneesHautBarre", LoggingManager.eTypeLogApplication.Standard)
             Return Nothing

@@ -61,13 +61,13 @@ Partial Public Class frmPrincipale
     ' Description   : Chargement en dernière étape de la calculette pour les recherches client inutiles à l'affichage 
     '               : de la fenêtre de choix client sous Officer.
     '---------------------------------------------------------------------------------------
-    Private a As Thread
+    Private _threadChargement As Thread
     Private _tps4Fixe As New ManualResetEvent(False)
 
     Private avecGestionConditionAffEcran As Boolean = False
 
     ''' <summary>
-    ''' Runs on thread a, which Load starts only in the normal path. It times ChargeDonnees and, in
+    ''' Runs on the thread _threadChargement, which Load starts only in the normal path. It times ChargeDonnees and, in
     ''' developer mode, shows a one-off summary of the startup intervals stored in the shared tps
     ''' fields. Any exception is logged and swallowed, so a loading failure never ends the thread
     ''' with an unhandled error.
@@ -135,7 +135,7 @@ Partial Public Class frmPrincipale
             FenetreChargement.Texte = "Finalisation du chargement..."
             ' The thread is only created here; it is started later in the normal path, so in
             ' generator mode this method never loads the calculator data.
-            a = New Thread(AddressOf ChargementLogiciel)
+            _threadChargement = New Thread(AddressOf ChargementLogiciel)
             ' Communs.calculOK permet de controler que quand on quitte une page 
             'on ne doit faire aucun calcul qui peut le reconstituer.
 
@@ -189,9 +189,9 @@ Partial Public Class frmPrincipale
             Try
                 ' Below-normal priority keeps the interface responsive, and a background thread
                 ' does not keep the process alive once the forms close.
-                a.Priority = ThreadPriority.BelowNormal
-                a.IsBackground = True
-                a.Start()
+                _threadChargement.Priority = ThreadPriority.BelowNormal
+                _threadChargement.IsBackground = True
+                _threadChargement.Start()
             Catch ex As Exception
             End Try
 

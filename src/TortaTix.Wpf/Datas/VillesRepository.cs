@@ -21,8 +21,7 @@ namespace TortaTix.Wpf.Datas
         {
             // AsNoTracking keeps the full list out of the context, so loading every city adds
             // nothing to track, and changes to the cities are not saved.
-            var res = Context.Villes.AsNoTracking().ToList();
-            return res;
+            return Context.Villes.AsNoTracking().ToList();
         }
     }
 }

@@ -53,8 +53,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
         {
             // Only past years are used for the answers, but LesAnneesCarrieres below keeps a copy
             // of every year, current and future ones included.
-            var toto = GetReponsesReleveDeCarriere(carriere, client);
-            this.LesReponses = toto;
+            this.LesReponses = GetReponsesReleveDeCarriere(carriere, client);
             this.LesAnneesCarrieres = carriere.ToList();
         }
 
@@ -72,10 +71,9 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             reponsesClient = GetReponsesReleveDeCarriere(carriere, client, reponses.ToList()).Union(reponsesClient, comparer).ToList();
             var toto = this.GetReponsesReleveDeCarriereFutur(hypothese, isCalculDepartAnticipe, carriere, ValeurValidationTrimestreCotiseFutur);
             reponsesClient = toto.Union(reponsesClient, comparer).ToList();
-            var reponse = reponses;
             // The supplied answers are on the right, so they only fill questions that no computed
             // source has answered.
-            this.LesReponses = reponsesClient.Union(reponse, comparer).ToList();
+            this.LesReponses = reponsesClient.Union(reponses, comparer).ToList();
             this.LesAnneesCarrieres = carriere.ToList();
 
             if (hypothese != null)

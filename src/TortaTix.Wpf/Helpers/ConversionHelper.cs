@@ -114,7 +114,7 @@ namespace TortaTix.Wpf.Helpers
         {
             if (nullableDouble != null)
             {
-                return Convert.ToDouble(Convert.ToDouble(nullableDouble));
+                return Convert.ToDouble(nullableDouble);
             }
             else
             {

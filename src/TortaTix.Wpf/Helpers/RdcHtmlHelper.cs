@@ -530,9 +530,8 @@ namespace TortaTix.Wpf.Helpers
                 }
                 string valueStr = string.Empty;
                 valueStr = FormatValueEnFontionDuType(anneeEnCours, e, value, valueStr);
-                // Cast through object so a generic T can be tested; for items that are not
-                // AnneeCarriere the result is null and the next line throws.
-                var anneeCariere = (object)item as AnneeCarriere;
+                // For items that are not AnneeCarriere the result is null and the next line throws.
+                var anneeCariere = item as AnneeCarriere;
                 // Highlights cells of a year flagged Est25MeilleureAnneeLura only for base-regime
                 // years, and only once the year column has been read.
                 if (anneeCariere.Annee == anneeEnCours && anneeCariere.Est25MeilleureAnneeLura && anneeCariere.Regime.IdGroupeRegimes == EGroupeRegimes.Regime_de_Base)

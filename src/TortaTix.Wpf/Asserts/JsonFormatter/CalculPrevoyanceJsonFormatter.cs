@@ -26,7 +26,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             LesReponses = reponsesClient.Union(etude.Reponses, comparer).ToList();
             
             // On rajoute dans les reponses celles de l'hypothèse si elles existent
-            if ((object)hypothese != null && hypothese.Reponses != null && hypothese.Reponses.Any())
+            if (hypothese != null && hypothese.Reponses != null && hypothese.Reponses.Any())
             {
                 var reponseHypothese = GetReponseHypothese(hypothese);
                 // Hypothesis answers come first so they override; ReponseHypothese must derive
@@ -36,9 +36,8 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
 
             // Si enfant est handicapé, on regarde l'état de santé actuel
             var hasEnfantHandicape = LesReponses.FirstOrDefault(r => r.CodeQuestion == 146L);
-            // Cast to object so the null test skips any == overload; value 3 on question 146 adds
-            // 1171 set to 1 unless question 1171 is already answered.
-            if ((object)hasEnfantHandicape != null && hasEnfantHandicape.Valeur == "3")
+            // Value 3 on question 146 adds 1171 set to 1 unless question 1171 is already answered.
+            if (hasEnfantHandicape != null && hasEnfantHandicape.Valeur == "3")
             {
                 LesReponses = LesReponses.Union(new[] { new Reponse(1171, "1") }, comparer).ToList();
             }

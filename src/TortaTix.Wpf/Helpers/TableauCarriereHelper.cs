@@ -601,7 +601,7 @@ namespace TortaTix.Wpf.Helpers
                     // lines; CalculerTrimestres uses the larger, so the group's total income sets
                     // the count. RevenusAnnuel.Value requires the first LURA line to have an
                     // income.
-                    ac.Trimestres = CalculerTrimestres(ac, (double)ac.RevenusAnnuel.Value, ValeursValidationTrimestreCotise, etudeCourante, carriereClassiqueLuraMemeAnnee.Sum(a => a.RevenusAnnuel));
+                    ac.Trimestres = CalculerTrimestres(ac, ac.RevenusAnnuel.Value, ValeursValidationTrimestreCotise, etudeCourante, carriereClassiqueLuraMemeAnnee.Sum(a => a.RevenusAnnuel));
                     nbTrimMaxAnneeLURA = Math.Min(nbTrimMaxAnneeLURA, ac.Trimestres);
                     premierAC = false;
                 }

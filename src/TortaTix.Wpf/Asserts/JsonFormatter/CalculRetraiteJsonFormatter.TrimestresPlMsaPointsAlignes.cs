@@ -228,31 +228,31 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             // Arrco points are split by year: before 1999 here, 1999 to 2011 in the next answer,
             // and 2012 onward in 1240. The double cast converts the sum before string.Empty is
             // appended, which formats it with the current culture.
-            reponses.Add(new Reponse(1723, (double)carriereSauf.Where(ac => ac.Annee < 1999).Sum(ac => ac.PointsArrco) + string.Empty));
-            reponses.Add(new Reponse(732, (double)carriereSauf.Where(ac => ac.Annee > 1998 && ac.Annee < 2012).Sum(ac => ac.PointsArrco) + string.Empty));
+            reponses.Add(new Reponse(1723, carriereSauf.Where(ac => ac.Annee < 1999).Sum(ac => ac.PointsArrco) + string.Empty));
+            reponses.Add(new Reponse(732, carriereSauf.Where(ac => ac.Annee > 1998 && ac.Annee < 2012).Sum(ac => ac.PointsArrco) + string.Empty));
             // Agirc TB and TC points before 2012 go here and in 735; from 2012 on they go to 1241
             // and 1242.
-            reponses.Add(new Reponse(734, (double)carriereSauf.Where(ac => ac.Annee < 2012).Sum(ac => ac.PointsAgircTB) + string.Empty));
-            reponses.Add(new Reponse(735, (double)carriereSauf.Where(ac => ac.Annee < 2012).Sum(ac => ac.PointsAgircTC) + string.Empty));
+            reponses.Add(new Reponse(734, carriereSauf.Where(ac => ac.Annee < 2012).Sum(ac => ac.PointsAgircTB) + string.Empty));
+            reponses.Add(new Reponse(735, carriereSauf.Where(ac => ac.Annee < 2012).Sum(ac => ac.PointsAgircTC) + string.Empty));
             // Because + is left-associative, the Arrco sum for 2012 to 2018 and the AgircArrco sum
             // from 2019 are added numerically before the string is appended; for example 300 and
             // 150 give "450".
-            reponses.Add(new Reponse(1240, (double)carriereSauf.Where(ac => ac.Annee > 2011 && ac.Annee < 2019).Sum(ac => ac.PointsArrco) + carriereSauf.Where(ac => ac.Annee > 2018).Sum(ac => ac.PointsAgircArrco) + string.Empty));
-            reponses.Add(new Reponse(1241, (double)carriereSauf.Where(ac => ac.Annee > 2011).Sum(ac => ac.PointsAgircTB) + string.Empty));
-            reponses.Add(new Reponse(1242, (double)carriereSauf.Where(ac => ac.Annee > 2011).Sum(ac => ac.PointsAgircTC) + string.Empty));
+            reponses.Add(new Reponse(1240, carriereSauf.Where(ac => ac.Annee > 2011 && ac.Annee < 2019).Sum(ac => ac.PointsArrco) + carriereSauf.Where(ac => ac.Annee > 2018).Sum(ac => ac.PointsAgircArrco) + string.Empty));
+            reponses.Add(new Reponse(1241, carriereSauf.Where(ac => ac.Annee > 2011).Sum(ac => ac.PointsAgircTB) + string.Empty));
+            reponses.Add(new Reponse(1242, carriereSauf.Where(ac => ac.Annee > 2011).Sum(ac => ac.PointsAgircTC) + string.Empty));
             // This TC sum uses its own cut-off of 2016, so years 2012 to 2015 are counted both
             // here and in 1242.
-            reponses.Add(new Reponse(1878, (double)carriereSauf.Where(ac => ac.Annee < 2016).Sum(ac => ac.PointsAgircTC) + string.Empty));
+            reponses.Add(new Reponse(1878, carriereSauf.Where(ac => ac.Annee < 2016).Sum(ac => ac.PointsAgircTC) + string.Empty));
             // Ircantec points are summed over all years of the selected rows, with no year split.
-            reponses.Add(new Reponse(1001, (double)carriereSauf.Sum(ac => ac.PointsIrcantec) + string.Empty));
+            reponses.Add(new Reponse(1001, carriereSauf.Sum(ac => ac.PointsIrcantec) + string.Empty));
             // These three answers split the PointsAutres of the rows GetAnneesCarrieres returns
             // for SSIART and id 2 into before 1979, 1979 to 1996 and from 1997, so each year lands
             // in exactly one.
-            reponses.Add(new Reponse(1000, (double)GetAnneesCarrieres(carriere, "SSIART", 2).Where(ac => ac.Annee < 1979).Sum(ac => ac.PointsAutres) + string.Empty));
-            reponses.Add(new Reponse(999, (double)GetAnneesCarrieres(carriere, "SSIART", 2).Where(ac => ac.Annee >= 1979 && ac.Annee <= 1996).Sum(ac => ac.PointsAutres) + string.Empty));
-            reponses.Add(new Reponse(739, (double)GetAnneesCarrieres(carriere, "SSIART", 2).Where(ac => ac.Annee >= 1997).Sum(ac => ac.PointsAutres) + string.Empty));
+            reponses.Add(new Reponse(1000, GetAnneesCarrieres(carriere, "SSIART", 2).Where(ac => ac.Annee < 1979).Sum(ac => ac.PointsAutres) + string.Empty));
+            reponses.Add(new Reponse(999, GetAnneesCarrieres(carriere, "SSIART", 2).Where(ac => ac.Annee >= 1979 && ac.Annee <= 1996).Sum(ac => ac.PointsAutres) + string.Empty));
+            reponses.Add(new Reponse(739, GetAnneesCarrieres(carriere, "SSIART", 2).Where(ac => ac.Annee >= 1997).Sum(ac => ac.PointsAutres) + string.Empty));
             // The SSICO rows, with id 1, give a single total with no year split.
-            reponses.Add(new Reponse(1262, (double)GetAnneesCarrieres(carriere, "SSICO", 1).Sum(ac => ac.PointsAutres) + string.Empty));
+            reponses.Add(new Reponse(1262, GetAnneesCarrieres(carriere, "SSICO", 1).Sum(ac => ac.PointsAutres) + string.Empty));
             return reponses;
         }
         /// <summary>
@@ -267,13 +267,13 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             double pointsAgircTB = 0;
             double pointsAgircTC = 0;
 
-            // A null total becomes 0.0 through the nullable cast and ??; only one answer per
+            // A null total becomes 0.0 through ??; only one answer per
             // scheme is sent, under the ids the per-year path uses for the latest period.
-            dbl = (double?)etudeEnCours.TotalPointsArrco ?? 0.0;
-            pointsAgircTB = (double?)etudeEnCours.TotalPointsAgircTB ?? 0.0;
-            pointsAgircTC = (double?)etudeEnCours.TotalPointsAgircTC ?? 0.0;
-            pointsSSIART = (double?)etudeEnCours.TotalPointsAutres ?? 0.0;
-            pointsSSICO = (double?)etudeEnCours.TotalPointsIrcantec ?? 0.0;
+            dbl = etudeEnCours.TotalPointsArrco ?? 0.0;
+            pointsAgircTB = etudeEnCours.TotalPointsAgircTB ?? 0.0;
+            pointsAgircTC = etudeEnCours.TotalPointsAgircTC ?? 0.0;
+            pointsSSIART = etudeEnCours.TotalPointsAutres ?? 0.0;
+            pointsSSICO = etudeEnCours.TotalPointsIrcantec ?? 0.0;
 
             reponses.Add(new Reponse(1240, dbl + string.Empty));
             reponses.Add(new Reponse(1241, pointsAgircTB + string.Empty));

@@ -54,7 +54,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                             {
                                 var nbTrim = group.Sum(ga => ga.Trimestres);
                                 //Limitation du nombre de trimestres par année aux 4 maxi
-                                nbTrim = Math.Min(nbTrim, 4);
+                                nbTrim = Math.Min(nbTrim, EFConstantes.MAX_TRIMESTRE_PAR_ANNEE);
                                 nbTrimestres = nbTrimestres + nbTrim;
                                 // Skips the single-entry test below, so a multi-entry year is
                                 // never added twice.

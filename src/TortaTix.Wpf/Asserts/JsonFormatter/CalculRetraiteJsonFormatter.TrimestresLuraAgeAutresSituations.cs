@@ -169,8 +169,8 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             // situation-18 quarters in one year make 5, which counts as 4, while a year with 3 in
             // all counts 3.
             carriereGroupee.ForEach(obj => {
-                if (obj.Sum(obj2 => obj2.Trimestres) > 4)
-                    trimestresAcquis += 4;
+                if (obj.Sum(obj2 => obj2.Trimestres) > EFConstantes.MAX_TRIMESTRE_PAR_ANNEE)
+                    trimestresAcquis += EFConstantes.MAX_TRIMESTRE_PAR_ANNEE;
                 else trimestresAcquis += obj.Sum(obj2 => obj2.Trimestres);
             });
 

@@ -38,14 +38,14 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             foreach (IEnumerable<AnneeCarriere> annee in enumerable)
             {
                 var nbreTrimestresLacunaires = 4;
-                var b = false;
+                var bAlignes = false;
                 var bPL = false;
                 foreach (AnneeCarriere ac1 in annee)
                 {
                     // Reset for each entry until one matches, so after the inner loop the value
                     // reflects the whole year. Example: entries of 1 and 2 quarters give 4 - 3 = 1, and
                     // a year totalling 5 quarters gives -1, since the value is not clamped.
-                    if (!b && !bPL)
+                    if (!bAlignes && !bPL)
                         nbreTrimestresLacunaires = 4;
 
                     if (ac1.Regime != null && (regimeFillon.Contains(ac1.Regime.Acronyme) || ac1.Regime.IdGroupeRegimes == EGroupeRegimes.RegimesGeneraux))
@@ -54,10 +54,10 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                         // The flag limits the aligned total to one addition per year even when
                         // several entries match. A second flag does the same for the
                         // liberal-profession total below.
-                        if (!b)
+                        if (!bAlignes)
                         {
                             nbreTrimLacunairesTotauxFillonAlignes += nbreTrimestresLacunaires;
-                            b = true;
+                            bAlignes = true;
                         }
                     }
 

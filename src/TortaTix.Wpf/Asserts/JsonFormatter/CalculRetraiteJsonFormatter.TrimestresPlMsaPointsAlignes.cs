@@ -261,7 +261,7 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
         private List<Reponse> GetReponsesReleveDeCarrierePointsRegimesAlignésSaisisParTotaux(List<AnneeCarriere> carriere, Etude etudeEnCours)
         {
             List<Reponse> reponses = new List<Reponse>();
-            double dbl = 0;
+            double pointsArrco = 0;
             double pointsSSIART = 0;
             double pointsSSICO = 0;
             double pointsAgircTB = 0;
@@ -269,13 +269,13 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
 
             // A null total becomes 0.0 through ??; only one answer per
             // scheme is sent, under the ids the per-year path uses for the latest period.
-            dbl = etudeEnCours.TotalPointsArrco ?? 0.0;
+            pointsArrco = etudeEnCours.TotalPointsArrco ?? 0.0;
             pointsAgircTB = etudeEnCours.TotalPointsAgircTB ?? 0.0;
             pointsAgircTC = etudeEnCours.TotalPointsAgircTC ?? 0.0;
             pointsSSIART = etudeEnCours.TotalPointsAutres ?? 0.0;
             pointsSSICO = etudeEnCours.TotalPointsIrcantec ?? 0.0;
 
-            reponses.Add(new Reponse(1240, dbl + string.Empty));
+            reponses.Add(new Reponse(1240, pointsArrco + string.Empty));
             reponses.Add(new Reponse(1241, pointsAgircTB + string.Empty));
             reponses.Add(new Reponse(1242, pointsAgircTC + string.Empty));
             reponses.Add(new Reponse(1001, pointsSSICO + string.Empty));

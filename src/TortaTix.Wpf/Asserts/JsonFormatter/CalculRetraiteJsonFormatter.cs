@@ -69,8 +69,8 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
             // Career-record answers come first in the Union, so they override the client's own
             // answers on the same question.
             reponsesClient = GetReponsesReleveDeCarriere(carriere, client, reponses.ToList()).Union(reponsesClient, comparer).ToList();
-            var toto = this.GetReponsesReleveDeCarriereFutur(hypothese, isCalculDepartAnticipe, carriere, ValeurValidationTrimestreCotiseFutur);
-            reponsesClient = toto.Union(reponsesClient, comparer).ToList();
+            var reponsesCarriereFutur = this.GetReponsesReleveDeCarriereFutur(hypothese, isCalculDepartAnticipe, carriere, ValeurValidationTrimestreCotiseFutur);
+            reponsesClient = reponsesCarriereFutur.Union(reponsesClient, comparer).ToList();
             // The supplied answers are on the right, so they only fill questions that no computed
             // source has answered.
             this.LesReponses = reponsesClient.Union(reponses, comparer).ToList();

@@ -532,9 +532,9 @@ namespace TortaTix.Wpf.Services.Implementations
                     // hypothesis answers give a list of 8.
                     if (reponses != null && reponses.Any())
                     {
-                        var ret2 = reponses.ToList();
-                        ret2.AddRange(etude.SituationActuelle.HypotheseEnCours.Reponses.ToList());
-                        etude.Reponses = new ObservableCollection<Reponse>(ret2);
+                        var reponsesEtude = reponses.ToList();
+                        reponsesEtude.AddRange(etude.SituationActuelle.HypotheseEnCours.Reponses.ToList());
+                        etude.Reponses = new ObservableCollection<Reponse>(reponsesEtude);
                     }
 
                     // Puts the client back on the study and replaces any cached study with the

@@ -1296,22 +1296,22 @@ namespace TortaTix.Wpf.Services.Implementations
         /// </summary>
         private string CreationPageIntercalaire(Hypothese hypothese, List<Welvovo.Model.DocumentModels.ItemTreeViewGenerationDocument> listeItemsHypothesesSelectionnes)
         {
-            string sb;
-            string itemNull = listeItemsHypothesesSelectionnes.FirstOrDefault(hyp => hyp.Tag == hypothese.Id)?.Header;
+            string pageIntercalaire;
+            string enteteItem = listeItemsHypothesesSelectionnes.FirstOrDefault(hyp => hyp.Tag == hypothese.Id)?.Header;
 
-            if (itemNull != null && listeItemsHypothesesSelectionnes.Count > 1 && !itemNull.Contains("1"))
+            if (enteteItem != null && listeItemsHypothesesSelectionnes.Count > 1 && !enteteItem.Contains("1"))
             {
-                //le premier item du document doit comporter les pages référentes (d'où le !itemNull.Contains("1"))
+                //le premier item du document doit comporter les pages référentes (d'où le !enteteItem.Contains("1"))
                 {
-                    sb = ReplacePageIntercalaireHypothese(hypothese);
+                    pageIntercalaire = ReplacePageIntercalaireHypothese(hypothese);
                 }
             }
             else
             {
-                sb = "<span></span>";
+                pageIntercalaire = "<span></span>";
             }
 
-            return sb;
+            return pageIntercalaire;
         }
 
         /// <summary>

@@ -3,8 +3,9 @@
  * and years up to the retirement date. Each private method reads a list of AnneeCarriere entries,
  * either filters and sums their quarters or counts their distinct years by scheme, and writes the
  * totals as ReponseHypothese items keyed by question code. Two of the methods fill a result list
- * the caller supplies. The others return a new list for the caller to merge. Every career entry
- * must have a non-null Regime, because its Acronyme is read directly without a null check.
+ * the caller supplies. The others return a new list for the caller to merge. Every entry up to
+ * the retirement date must have a non-null Regime, because its Acronyme is read directly without a
+ * null check; only the past career's years may have none.
  */
 using TortaTix.Wpf.Helpers;
 using Welvovo.Model.Entity;

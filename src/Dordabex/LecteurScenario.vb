@@ -341,7 +341,6 @@ Public Class LecteurScenario
                             Catch ex As Exception
                             End Try
 
-                            'BUG 0005785 
                             'MASQUER AIDE
                             Dim partiesResume() As String
                             ' TexteResume holds fields separated by "__"; the first field, read
@@ -396,7 +395,6 @@ Public Class LecteurScenario
                             Catch ex As Exception
                             End Try
 
-                            'BUG 0005785 
                             'MASQUER AIDE
                             Dim partiesResume() As String
                             If Not IsDBNull(objetg.TexteResume) AndAlso Not String.IsNullOrEmpty(objetg.TexteResume) Then
@@ -431,7 +429,6 @@ Public Class LecteurScenario
                                     laDate.LaDate = CDate(reponse)
                                 End If
 
-                                'BUG 0005785 
                                 'MASQUER AIDE
                                 Dim partiesResume() As String
                                 ' Unlike the check-box branches, the help flag here is read from
@@ -483,7 +480,6 @@ Public Class LecteurScenario
                                     lacase.Text = reponse
                                 End If
 
-                                'BUG 0005785 
                                 'MASQUER AIDE
                                 Dim partiesResume() As String
                                 If Not IsDBNull(CType(ObjQ, ObjetGraphique).TexteResume) AndAlso Not String.IsNullOrEmpty(CType(ObjQ, ObjetGraphique).TexteResume) Then
@@ -543,7 +539,6 @@ Public Class LecteurScenario
                             Catch ex As Exception
                             End Try
 
-                            'BUG 0005785 
                             'MASQUER AIDE
                             Dim partiesResume() As String
                             ' As for value fields, the combo's help flag comes from the question's

@@ -40,7 +40,7 @@ namespace TortaTix.Wpf.Helpers
         private string _application;
         private string _manufacturer;
         private string _model;
-        private string _screenRedordabexn;
+        private string _screenResolution;
 
         private void GatherDetails()
         {
@@ -67,7 +67,7 @@ namespace TortaTix.Wpf.Helpers
             {
                 // Height comes first, so a 1920 by 1080 primary screen is reported as "1080 x
                 // 1920". The values are WPF device-independent units.
-                _screenRedordabexn = SystemParameters.PrimaryScreenHeight + " x " + SystemParameters.PrimaryScreenWidth;
+                _screenResolution = SystemParameters.PrimaryScreenHeight + " x " + SystemParameters.PrimaryScreenWidth;
             }
             catch (Exception e)
             {
@@ -132,7 +132,7 @@ namespace TortaTix.Wpf.Helpers
             _telemetryClient.Context.Device.OemName = _manufacturer;
             _telemetryClient.Context.Device.Model = _model;
             _telemetryClient.Context.Device.OperatingSystem = _osName;
-            _telemetryClient.Context.GlobalProperties.Add("ScreenRedordabexn", _screenRedordabexn);
+            _telemetryClient.Context.GlobalProperties.Add("ScreenResolution", _screenResolution);
         }
 
         public ApplicationInsightHelper(string codeClientWelvovo)

@@ -214,7 +214,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 LogHelper.MessageError(ex);
                 App.InsightHelper.TrackNonFatalExceptions(ex);
 
-                // Time-outs, name-redordabexn failures and TLS handshake errors all end here as
+                // Time-outs, name-resolution failures and TLS handshake errors all end here as
                 // false, indistinguishable from a plain non-success status.
                 return false;
             }

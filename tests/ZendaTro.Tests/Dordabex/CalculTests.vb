@@ -5,7 +5,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The generic calculation (J7): ucCalcul computes the tool's rubriques from the study's answers.
+    ''' The generic calculation: ucCalcul computes the tool's rubriques from the study's answers.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class CalculTests

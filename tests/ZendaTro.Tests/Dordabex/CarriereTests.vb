@@ -8,7 +8,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The career statement of the study's career tab filled from a RIS PDF (J6) and the employment-plus-pension table (J16).
+    ''' The career statement of the study's career tab filled from a RIS PDF and the employment-plus-pension table.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class CarriereTests

@@ -5,7 +5,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' Dordabex's start (J1) up to the main window, and mode 4 (J1c): the input table of the generator.
+    ''' Dordabex's start up to the main window, and its mode 4: the window of the generator's input table.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class DemarrageTests

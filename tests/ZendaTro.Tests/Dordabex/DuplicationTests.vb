@@ -5,7 +5,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The study duplication (J11): a new study under the chosen name with a copy of the study's answers.
+    ''' The study duplication: a new study under the chosen name with a copy of the study's answers.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class DuplicationTests

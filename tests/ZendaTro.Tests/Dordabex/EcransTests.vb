@@ -5,8 +5,8 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' A question screen read from the database and its answers saved (J5), the client search (J2), the client
-    ''' sheet (J3) and the study choice (J4), on a client the test creates.
+    ''' A question screen read from the database and its answers saved, the client search, the client
+    ''' sheet and the study choice, on a client the test creates.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class EcransTests

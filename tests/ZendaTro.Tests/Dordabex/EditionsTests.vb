@@ -6,7 +6,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The reports (J9): the results screen that the RES_ menu builds into the report host, whose preview button
+    ''' The reports: the results screen that the RES_ menu builds into the report host, whose preview button
     ''' generates the ticked editions of a computed Dordabex5 study: a Word report and an Excel table.
     ''' </summary>
     <Collection("Dordabex")>
@@ -29,7 +29,7 @@ Namespace DordabexTests
             Assert.Equal(1, Commun.EtudeCourante.Insert())
             Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
             Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
-            ' The study computed (J7) from its answers.
+            ' The study computed from its answers.
             CalculTests.Repondre(101, "40000")
             CalculTests.Repondre(104, "9000")
             CalculTests.Repondre(102, "45")

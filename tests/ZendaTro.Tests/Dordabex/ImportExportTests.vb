@@ -7,7 +7,7 @@ Imports Programme = Dordabex
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The client import/export (J10): a client and its studies exported to XML through the folder dialog,
+    ''' The client import/export: a client and its studies exported to XML through the folder dialog,
     ''' then read back through the file dialog and inserted as a second client, each study with its own answers.
     ''' </summary>
     <Collection("Dordabex")>

@@ -71,7 +71,7 @@ Namespace DordabexTests
             Using f As New Form(), recherche As New Programme.UCRecherche()
                 f.Controls.Add(recherche)
                 f.Show()
-                CType(recherche.Controls.Find("txtNom", True)(0), Object).Text = "Recherche"
+                recherche.Controls.Find("txtNom", True)(0).Text = "Recherche"
                 recherche.charge(Nothing)
                 Dim grille As Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl = CType(recherche.Controls.Find("gridClients", True)(0), Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl)
                 Dim clients As DataTable = CType(grille.DataSource, DataTable)
@@ -93,7 +93,7 @@ Namespace DordabexTests
                 Using f As New Form(), recherche As New Programme.UCRecherche()
                     f.Controls.Add(recherche)
                     f.Show()
-                    CType(recherche.Controls.Find("txtNom", True)(0), Object).Text = "AutreEtude"
+                    recherche.Controls.Find("txtNom", True)(0).Text = "AutreEtude"
                     recherche.charge(Nothing)
                     Application.DoEvents()
                     ' The user double-clicks the other client's study, then answers No when asked to interrupt the

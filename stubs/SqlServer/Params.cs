@@ -86,8 +86,7 @@ namespace SqlServerStandIn
                         var mag = r.Bytes(len - 1);
                         var parts = new int[4];
                         for (int i = 0; i < mag.Length && i < 16; i++) parts[i / 4] |= mag[i] << (8 * (i % 4));
-                        var dec = new decimal(parts[0], parts[1], parts[2], !positive, (byte)scale);
-                        return (double)dec;
+                        return (double)new decimal(parts[0], parts[1], parts[2], !positive, (byte)scale);
                     }
                 case 0x28:
                     len = r.Byte();

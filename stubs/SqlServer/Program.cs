@@ -51,8 +51,7 @@ namespace SqlServerStandIn
             {
                 var client = listener.AcceptTcpClient();
                 client.NoDelay = true;
-                var t = new Thread(() => new Session(client).Run()) { IsBackground = true };
-                t.Start();
+                new Thread(() => new Session(client).Run()) { IsBackground = true }.Start();
             }
         }
     }

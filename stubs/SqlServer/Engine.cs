@@ -49,7 +49,7 @@ namespace SqlServerStandIn
             c.CreateFunction("YEAR", (string s) => ToDate(s)?.Year);
             c.CreateFunction("MONTH", (string s) => ToDate(s)?.Month);
             c.CreateFunction("DAY", (string s) => ToDate(s)?.Day);
-            using (var k = c.CreateCommand()) { k.CommandText = "PRAGMA busy_timeout = 30000"; k.ExecuteNonQuery(); }
+            using (var cmd = c.CreateCommand()) { cmd.CommandText = "PRAGMA busy_timeout = 30000"; cmd.ExecuteNonQuery(); }
             return c;
         }
 
@@ -251,11 +251,11 @@ namespace SqlServerStandIn
         static void Rebuild(SqliteConnection conn, string table, Action<List<string>> change)
         {
             string sql, name;
-            using (var k = conn.CreateCommand())
+            using (var cmd = conn.CreateCommand())
             {
-                k.CommandText = "SELECT sql, name FROM sqlite_master WHERE type='table' AND name=@t COLLATE NOCASE";
-                k.Parameters.AddWithValue("@t", table);
-                using (var r = k.ExecuteReader())
+                cmd.CommandText = "SELECT sql, name FROM sqlite_master WHERE type='table' AND name=@t COLLATE NOCASE";
+                cmd.Parameters.AddWithValue("@t", table);
+                using (var r = cmd.ExecuteReader())
                 {
                     if (!r.Read()) throw new SqliteException("Cannot find the object \"" + table + "\" because it does not exist or you do not have permissions.", 1);
                     sql = r.GetString(0);
@@ -275,29 +275,29 @@ namespace SqlServerStandIn
             change(defs);
             string tmp = name + "__rebuild";
             var cols = new List<string>();
-            using (var k = conn.CreateCommand())
+            using (var cmd = conn.CreateCommand())
             {
-                k.CommandText = "PRAGMA table_info([" + name + "])";
-                using (var r = k.ExecuteReader()) while (r.Read()) cols.Add("[" + r.GetString(1) + "]");
+                cmd.CommandText = "PRAGMA table_info([" + name + "])";
+                using (var r = cmd.ExecuteReader()) while (r.Read()) cols.Add("[" + r.GetString(1) + "]");
             }
-            using (var k = conn.CreateCommand())
+            using (var cmd = conn.CreateCommand())
             {
-                k.CommandText = "PRAGMA legacy_alter_table = ON; SAVEPOINT rebuild;" +
+                cmd.CommandText = "PRAGMA legacy_alter_table = ON; SAVEPOINT rebuild;" +
                     "CREATE TABLE [" + tmp + "] (" + string.Join(", ", defs) + ");";
-                k.ExecuteNonQuery();
+                cmd.ExecuteNonQuery();
                 try
                 {
                     var kept = new List<string>();
-                    k.CommandText = "PRAGMA table_info([" + tmp + "])";
-                    using (var r = k.ExecuteReader()) while (r.Read()) if (cols.Exists(c => string.Equals(c, "[" + r.GetString(1) + "]", StringComparison.OrdinalIgnoreCase))) kept.Add("[" + r.GetString(1) + "]");
+                    cmd.CommandText = "PRAGMA table_info([" + tmp + "])";
+                    using (var r = cmd.ExecuteReader()) while (r.Read()) if (cols.Exists(c => string.Equals(c, "[" + r.GetString(1) + "]", StringComparison.OrdinalIgnoreCase))) kept.Add("[" + r.GetString(1) + "]");
                     string list = string.Join(", ", kept);
-                    k.CommandText = "INSERT INTO [" + tmp + "] (" + list + ") SELECT " + list + " FROM [" + name + "]; DROP TABLE [" + name + "]; ALTER TABLE [" + tmp + "] RENAME TO [" + name + "]; RELEASE rebuild; PRAGMA legacy_alter_table = OFF;";
-                    k.ExecuteNonQuery();
+                    cmd.CommandText = "INSERT INTO [" + tmp + "] (" + list + ") SELECT " + list + " FROM [" + name + "]; DROP TABLE [" + name + "]; ALTER TABLE [" + tmp + "] RENAME TO [" + name + "]; RELEASE rebuild; PRAGMA legacy_alter_table = OFF;";
+                    cmd.ExecuteNonQuery();
                 }
                 catch (Exception)
                 {
-                    k.CommandText = "ROLLBACK TO rebuild; RELEASE rebuild; PRAGMA legacy_alter_table = OFF;";
-                    k.ExecuteNonQuery();
+                    cmd.CommandText = "ROLLBACK TO rebuild; RELEASE rebuild; PRAGMA legacy_alter_table = OFF;";
+                    cmd.ExecuteNonQuery();
                     throw;
                 }
             }

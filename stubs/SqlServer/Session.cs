@@ -358,7 +358,7 @@ namespace SqlServerStandIn
 
         void Exec(string sql)
         {
-            using (var k = _conn.CreateCommand()) { k.CommandText = sql; k.ExecuteNonQuery(); }
+            using (var cmd = _conn.CreateCommand()) { cmd.CommandText = sql; cmd.ExecuteNonQuery(); }
         }
     }
 }

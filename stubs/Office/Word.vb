@@ -121,7 +121,7 @@ Namespace Microsoft.Office.Interop.Word
             Document = doc
         End Sub
 
-        ''' <summary>Replaces [debut, fin) by texte and moves the bookmarks and the selection that follow.</summary>
+        ''' <summary>Replaces [debut, fin) by nouveau and moves the story's bookmarks that follow.</summary>
         Friend Sub Remplacer(debut As Integer, fin As Integer, nouveau As String)
             debut = Math.Max(0, Math.Min(debut, Texte.Length))
             fin = Math.Max(debut, Math.Min(fin, Texte.Length))

@@ -504,8 +504,7 @@ namespace Syncfusion.Windows.Forms.Grid.Grouping
             view.ReadOnly = false;
             foreach (DataGridViewColumn c in view.Columns)
             {
-                var visible = d.VisibleColumns.Names.Contains(c.Name);
-                c.Visible = visible;
+                c.Visible = d.VisibleColumns.Names.Contains(c.Name);
                 c.ReadOnly = !(d.AllowEdit || c is DataGridViewComboBoxColumn);
                 c.SortMode = TableOptions.AllowSortColumns && !(c is DataGridViewComboBoxColumn) ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;
                 var cd = d.Columns.Cast<GridColumnDescriptor>().FirstOrDefault(x => x.Name == c.Name);

@@ -420,7 +420,6 @@ Partial Public Class DorvoTor
         Dim NomExe As String = String.Empty
         Dim UserName As [String] = String.Empty
 
-        '[IS0069] 
         ' - En mode Debug, on autorise les instances multiples
         ' - Sinon, on autorise une seule instance
 

@@ -718,7 +718,7 @@ Public Class Fiche
 		If annulation Then
 			requete &= " WHERE fi_annulation = " & Communs.RenvoiBoolean(annulation)
 		Else
-			requete &= " WHERE (fi_annulation = " & Communs.RenvoiBoolean(False) & " OR fi_annulation " + VariablesConstantesOnyx.ObjGestionBD.REQ_NULL & ")"  '** #3507
+			requete &= " WHERE (fi_annulation = " & Communs.RenvoiBoolean(False) & " OR fi_annulation " + VariablesConstantesOnyx.ObjGestionBD.REQ_NULL & ")"
 		End If
 
 		' Under Option Compare Text a Nothing string compares equal to "", so both Nothing and an
@@ -903,7 +903,7 @@ Public Class Fiche
 					fiche.Planifiable = CType(datasetTMP.Tables(0).Rows(I).Item("fi_planifiable"), Boolean)
 				End If
 
-				fiche.Description = datasetTMP.Tables(0).Rows(I).Item("fi_description").ToString		'#4960
+				fiche.Description = datasetTMP.Tables(0).Rows(I).Item("fi_description").ToString
 
 				' The icon type comes from the link row, not the sheet, so one sheet can show a
 				' different icon on each screen object; a NULL or non-numeric value gives Aucun.

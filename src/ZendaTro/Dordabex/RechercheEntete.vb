@@ -679,7 +679,7 @@ Namespace Dordabex
             If Not String.IsNullOrEmpty(recherchevaltexteexact) Then
                 SelectString &= "and RE_libelle like " & Communs.DoubleLesQuotes(recherchevaltexteexact)
             End If
-            ' Bug #16847 corrected : Remplacement de Messages from www ==> rechercheentete
+            ' The rows are read into a table named rechercheentete.
             Try
                 ' When ExecuteSelect reports success it has filled dtRecherche by reference. On
                 ' failure or exception the caller gets a new DataSet with no tables, never

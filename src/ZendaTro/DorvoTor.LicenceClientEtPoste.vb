@@ -430,7 +430,7 @@ Partial Public Class DorvoTor
                     NomExe = Process.GetCurrentProcess.ProcessName()
                     UserName = Environment.UserName
                     If UBound(Process.GetProcessesByName(NomExe)) > 0 Then
-                        Dim i As System.String = String.Empty
+                        Dim proprietaires As System.String = String.Empty
                         Dim selectQuery As New SelectQuery("Win32_Process")
                         Dim search As New ManagementObjectSearcher(selectQuery)
 
@@ -440,7 +440,7 @@ Partial Public Class DorvoTor
                             If process("Name").ToString().IndexOf(NomExe) > -1 Then
                                 Dim retVal As String() = New String(1) {}
                                 process.InvokeMethod("GetOwner", DirectCast(retVal, Object()))
-                                i = i & retVal(1) & "\\" & retVal(0) & ", "
+                                proprietaires = proprietaires & retVal(1) & "\\" & retVal(0) & ", "
                             End If
                         Next
                     End If

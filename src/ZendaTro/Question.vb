@@ -481,14 +481,14 @@ Public Class Question
         ''famille --------------------------------------------------------------------------
         If mafamille <> Nothing Then
 
-            Dim spamilles As String() = mafamille.Split(New Char() {"|"c})
-            If spamilles.Length > 0 Then
+            Dim familles As String() = mafamille.Split(New Char() {"|"c})
+            If familles.Length > 0 Then
                 Dim conditionFamille As String = String.Empty
-                For i As Integer = 0 To spamilles.Length - 1
+                For i As Integer = 0 To familles.Length - 1
                     'ne pas tenir compte des chaines vides
-                    If spamilles(i) <> Nothing Then
+                    If familles(i) <> Nothing Then
                         If conditionFamille <> String.Empty Then conditionFamille &= " OR "
-                        conditionFamille &= "qu_famille = " & DoubleLesQuotes(spamilles(i))
+                        conditionFamille &= "qu_famille = " & DoubleLesQuotes(familles(i))
                     End If
                 Next
                 If conditionFamille <> String.Empty Then requete &= " AND (" & conditionFamille & ") "

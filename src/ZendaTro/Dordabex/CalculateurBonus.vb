@@ -337,16 +337,16 @@ Public Class CalculateurBonus
             ' A leftover of under 100 on one side is folded into the other. For example, prime
             ' 30000 with dividends 50 becomes prime 30050 with dividends 0. The dividend side is
             ' checked first, and at most one fold happens.
-            Dim valimumNalOldBonusCoutEntr As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_PRIMEVERSEE")
-            Dim valimumNalOldDivCoutEntr As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_DIVIDENDESVERSES")
-            If CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE")) > 0 AndAlso CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE")) < 100 Then
-                valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE") = CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE")) + CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE"))
-                valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE") = 0
+            Dim rubriquePrimeVersee As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_PRIMEVERSEE")
+            Dim rubriqueDividendesVerses As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_DIVIDENDESVERSES")
+            If CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE")) > 0 AndAlso CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE")) < 100 Then
+                rubriquePrimeVersee.resultats("BONUS_OPTIMISE") = CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE")) + CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE"))
+                rubriqueDividendesVerses.resultats("BONUS_OPTIMISE") = 0
                 CalculerBonusCoutEntreprise = cpt
                 Exit Try
-            ElseIf CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE")) > 0 AndAlso CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE")) < 100 Then
-                valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE") = CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE")) + CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE"))
-                valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE") = 0
+            ElseIf CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE")) > 0 AndAlso CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE")) < 100 Then
+                rubriqueDividendesVerses.resultats("BONUS_OPTIMISE") = CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE")) + CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE"))
+                rubriquePrimeVersee.resultats("BONUS_OPTIMISE") = 0
             End If
 
             CalculerBonusCoutEntreprise = cpt
@@ -465,16 +465,16 @@ Public Class CalculateurBonus
 
             ' Folds a leftover of under 100 into the other side, dividends checked first, exactly
             ' as in the company-cost path.
-            Dim valimumNalOldBonusCoutEntr As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_PRIMEVERSEE")
-            Dim valimumNalOldDivCoutEntr As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_DIVIDENDESVERSES")
-            If CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR")) > 0 AndAlso CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR")) < 100 Then
-                valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR") = CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR")) + CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR"))
-                valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR") = 0
+            Dim rubriquePrimeVersee As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_PRIMEVERSEE")
+            Dim rubriqueDividendesVerses As DonneesRubriqueCalcul = renvoiRubrique("OPTIMUM_BONUS_DIVIDENDESVERSES")
+            If CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE_DIR")) > 0 AndAlso CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE_DIR")) < 100 Then
+                rubriquePrimeVersee.resultats("BONUS_OPTIMISE_DIR") = CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE_DIR")) + CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE_DIR"))
+                rubriqueDividendesVerses.resultats("BONUS_OPTIMISE_DIR") = 0
                 CalculerBonusDirigeant = cpt
                 Exit Try
-            ElseIf CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR")) > 0 AndAlso CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR")) < 100 Then
-                valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR") = CDbl(valimumNalOldDivCoutEntr.resultats("BONUS_OPTIMISE_DIR")) + CDbl(valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR"))
-                valimumNalOldBonusCoutEntr.resultats("BONUS_OPTIMISE_DIR") = 0
+            ElseIf CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE_DIR")) > 0 AndAlso CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE_DIR")) < 100 Then
+                rubriqueDividendesVerses.resultats("BONUS_OPTIMISE_DIR") = CDbl(rubriqueDividendesVerses.resultats("BONUS_OPTIMISE_DIR")) + CDbl(rubriquePrimeVersee.resultats("BONUS_OPTIMISE_DIR"))
+                rubriquePrimeVersee.resultats("BONUS_OPTIMISE_DIR") = 0
             End If
 
             CalculerBonusDirigeant = cpt

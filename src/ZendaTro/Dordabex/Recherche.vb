@@ -1004,17 +1004,17 @@ Public Class Recherche
     Public Function ObtenirValeurTableDeMortalité(ByVal AnnéeNaissance As Integer, ByVal Age As Integer) As Double
         Try
             Dim msg As String = String.Empty
-            Dim a
+            Dim valeurTable
             ' Ages above 120 are capped, so age 130 reads the age 120 row.
             If Age > 120 Then
                 Age = 120
             End If
 
             Dim rqt As String = String.Format("SELECT tm_valeur FROM TableMortalite WHERE tm_age={0} AND tm_annee={1}", Age, AnnéeNaissance)
-            a = VariablesConstantesOnyx.ObjGestionBD.ExecuteRequeteScalar(rqt.ToString, msg, 30)
-            If Not a Is Nothing AndAlso Not IsDBNull(a) AndAlso Not String.IsNullOrEmpty(a) Then
+            valeurTable = VariablesConstantesOnyx.ObjGestionBD.ExecuteRequeteScalar(rqt.ToString, msg, 30)
+            If Not valeurTable Is Nothing AndAlso Not IsDBNull(valeurTable) AndAlso Not String.IsNullOrEmpty(valeurTable) Then
                 ' The scalar is converted to Double by the function's return type.
-                Return a
+                Return valeurTable
             Else
                 Return 0
             End If

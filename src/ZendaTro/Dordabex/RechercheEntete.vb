@@ -1195,17 +1195,17 @@ Namespace Dordabex
         ''' takes the same branch.
         ''' </summary>
         Public Shared Sub DecryptReference(ref As String, ByRef newref As String, ByRef operateur As String)
-            Dim draper As String
+            Dim morceau As String
             If ref.StartsWith(">=") OrElse ref.StartsWith("<=") OrElse ref.StartsWith("<>") Then
-                draper = ref.Substring(2)
-                newref = draper
-                draper = ref.Substring(0, 2)
-                operateur = draper
+                morceau = ref.Substring(2)
+                newref = morceau
+                morceau = ref.Substring(0, 2)
+                operateur = morceau
             ElseIf ref.StartsWith(">") OrElse ref.StartsWith("<") OrElse ref.StartsWith("=") Then
-                draper = ref.Substring(1)
-                newref = draper
-                draper = ref.Substring(0, 1)
-                operateur = draper
+                morceau = ref.Substring(1)
+                newref = morceau
+                morceau = ref.Substring(0, 1)
+                operateur = morceau
             Else
                 newref = ref
                 operateur = "="

@@ -2,7 +2,7 @@
 ' New Excel.Application. Workbooks keep cell values; .xlsx files are read and written through
 ' ClosedXML. Charts have no renderer here: Chart.Export writes a blank picture of the chart size.
 ' The interfaces Range, _Application, Workbooks, ChartObject and Sheets come from the project's own
-' declarations (src/ZendaTro/Microsoft/Office/Core/383_...Complement.vb), built in this project.
+' declarations (src/ZendaTro/Microsoft/Office/Core/DeclarationsOffice.vb), built in this project.
 Imports System.IO
 Imports ClosedXML.Excel
 

@@ -37,8 +37,7 @@ Public Class Scenario
     End Property
     Public Property DateCreation As Date
         Get
-            Dim dateC As Date = _dateCreation
-            Return dateC
+            Return _dateCreation
         End Get
         Set(value As Date)
             If value <> New Date Then
@@ -50,8 +49,7 @@ Public Class Scenario
     End Property
     Public Property DateModification As Date
         Get
-            Dim dateM As Date = _dateModification
-            Return dateM
+            Return _dateModification
         End Get
         Set(value As Date)
             If value <> New Date Then

@@ -172,7 +172,7 @@ Public Class TransfertsHTTP
 			Do Until fileLength >= 0 AndAlso destinationStream.Length >= fileLength
 				Dim buffer As Byte() = Nothing
 				Try
-					buffer = reader.ReadBytes(CInt(TransfertsHTTP.CHUNK_SIZE))
+					buffer = reader.ReadBytes(TransfertsHTTP.CHUNK_SIZE)
 				Catch ex As Exception
 					LogException(ex, "BeginDownloadHTTP (reader.ReadBytes) : FileLength = " & fileLength & " destinationStream.Length = " & destinationStream.Length, eTypeLogApplication.Log_Seul)
 				End Try

@@ -325,7 +325,7 @@ Public Class DonneesArborescence
                     ' the code: libelle "Nord", parent 12, code 45 gives "Nord", 996 spaces,
                     ' "12$45". A libelle over 1000 characters makes Space throw, and the outer
                     ' catch ends the fill.
-                    combo.Items.Add(CType(liste(i), DonneesArborescence).libelle & Space(1000 - (CType(liste(i), DonneesArborescence).libelle.Length)) & CType(liste(i), DonneesArborescence).parent & "$" & CType(liste(i), DonneesArborescence).codeArborescence)
+                    combo.Items.Add(CType(liste(i), DonneesArborescence).libelle & Space(NB_ESPACES_COMBOBOX - (CType(liste(i), DonneesArborescence).libelle.Length)) & CType(liste(i), DonneesArborescence).parent & "$" & CType(liste(i), DonneesArborescence).codeArborescence)
                     Try
                         ' The matching node becomes the selection; a non-numeric codearbo fails
                         ' CInt here, the error is logged, and the loop continues without a

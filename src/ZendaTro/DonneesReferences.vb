@@ -587,19 +587,19 @@ Public Class DonneesReferences
         ' Each label is padded with spaces to 1000 characters before the kind's number is
         ' appended. The number therefore sits out of view in the list, but can still be read from
         ' the end of the item text. For example, "Euros" gets 995 spaces followed by "1".
-        combo.Items.Add(entier + Space(1000 - entier.Length) + CInt(eNatureDonnee.Entier).ToString())
+        combo.Items.Add(entier + Space(NB_ESPACES_COMBOBOX - entier.Length) + CInt(eNatureDonnee.Entier).ToString())
         Dim nombre As String = "Nombre à virgule"
         ' The order of the items matters: selectindexnature returns the list index for a kind, and
         ' those indices 0 to 5 follow this sequence.
-        combo.Items.Add(nombre + Space(1000 - nombre.Length) + CInt(eNatureDonnee.float).ToString())
+        combo.Items.Add(nombre + Space(NB_ESPACES_COMBOBOX - nombre.Length) + CInt(eNatureDonnee.float).ToString())
         Dim pourcentage As String = "Pourcentage"
-        combo.Items.Add(pourcentage + Space(1000 - pourcentage.Length) + CInt(eNatureDonnee.Pourcentage).ToString())
+        combo.Items.Add(pourcentage + Space(NB_ESPACES_COMBOBOX - pourcentage.Length) + CInt(eNatureDonnee.Pourcentage).ToString())
         Dim euro As String = "Euros"
-        combo.Items.Add(euro + Space(1000 - euro.Length) + CInt(eNatureDonnee.Euros).ToString())
+        combo.Items.Add(euro + Space(NB_ESPACES_COMBOBOX - euro.Length) + CInt(eNatureDonnee.Euros).ToString())
         Dim finImpossible As String = "Fin Impossible"
-        combo.Items.Add(finImpossible + Space(1000 - finImpossible.Length) + CInt(eNatureDonnee.FinImpossible).ToString())
+        combo.Items.Add(finImpossible + Space(NB_ESPACES_COMBOBOX - finImpossible.Length) + CInt(eNatureDonnee.FinImpossible).ToString())
         Dim texte As String = "Text"
-        combo.Items.Add(texte + Space(1000 - texte.Length) + CInt(eNatureDonnee.Texte).ToString())
+        combo.Items.Add(texte + Space(NB_ESPACES_COMBOBOX - texte.Length) + CInt(eNatureDonnee.Texte).ToString())
     End Sub
     ''' <summary>
     ''' Uses the same six leading items and padding as rempliComboNature, then adds Booleen, Tronc
@@ -608,23 +608,23 @@ Public Class DonneesReferences
     ''' </summary>
     Shared Sub rempliComboNatureRubriques(ByRef combo As System.Windows.Forms.ComboBox)
         Dim entier As String = "Nombre entier"
-        combo.Items.Add(entier + Space(1000 - entier.Length) + CInt(eNatureDonnee.Entier).ToString())
+        combo.Items.Add(entier + Space(NB_ESPACES_COMBOBOX - entier.Length) + CInt(eNatureDonnee.Entier).ToString())
         Dim nombre As String = "Nombre à virgule"
-        combo.Items.Add(nombre + Space(1000 - nombre.Length) + CInt(eNatureDonnee.float).ToString())
+        combo.Items.Add(nombre + Space(NB_ESPACES_COMBOBOX - nombre.Length) + CInt(eNatureDonnee.float).ToString())
         Dim pourcentage As String = "Pourcentage"
-        combo.Items.Add(pourcentage + Space(1000 - pourcentage.Length) + CInt(eNatureDonnee.Pourcentage).ToString())
+        combo.Items.Add(pourcentage + Space(NB_ESPACES_COMBOBOX - pourcentage.Length) + CInt(eNatureDonnee.Pourcentage).ToString())
         Dim euro As String = "Euros"
-        combo.Items.Add(euro + Space(1000 - euro.Length) + CInt(eNatureDonnee.Euros).ToString())
+        combo.Items.Add(euro + Space(NB_ESPACES_COMBOBOX - euro.Length) + CInt(eNatureDonnee.Euros).ToString())
         Dim finImpossible As String = "Fin Impossible"
-        combo.Items.Add(finImpossible + Space(1000 - finImpossible.Length) + CInt(eNatureDonnee.FinImpossible).ToString())
+        combo.Items.Add(finImpossible + Space(NB_ESPACES_COMBOBOX - finImpossible.Length) + CInt(eNatureDonnee.FinImpossible).ToString())
         Dim texte As String = "Text"
-        combo.Items.Add(texte + Space(1000 - texte.Length) + CInt(eNatureDonnee.Texte).ToString())
+        combo.Items.Add(texte + Space(NB_ESPACES_COMBOBOX - texte.Length) + CInt(eNatureDonnee.Texte).ToString())
         Dim booleen As String = "Oui-Non"
-        combo.Items.Add(booleen + Space(1000 - booleen.Length) + CInt(eNatureDonnee.Booleen).ToString())
+        combo.Items.Add(booleen + Space(NB_ESPACES_COMBOBOX - booleen.Length) + CInt(eNatureDonnee.Booleen).ToString())
         Dim tronc As String = "Tronc"
-        combo.Items.Add(tronc + Space(1000 - tronc.Length) + CInt(eNatureDonnee.Tronc).ToString())
+        combo.Items.Add(tronc + Space(NB_ESPACES_COMBOBOX - tronc.Length) + CInt(eNatureDonnee.Tronc).ToString())
         Dim date_ As String = "Date"
-        combo.Items.Add(date_ + Space(1000 - date_.Length) + CInt(eNatureDonnee.Dat).ToString())
+        combo.Items.Add(date_ + Space(NB_ESPACES_COMBOBOX - date_.Length) + CInt(eNatureDonnee.Dat).ToString())
     End Sub
     ''' <summary>
     ''' Converts a kind into its position in the lists filled above. Any kind not handled here, such

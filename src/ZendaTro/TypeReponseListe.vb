@@ -483,7 +483,7 @@ Public Class TypeReponseListe
 			' Each item is the label padded with spaces to 1000 characters, followed by the
 			' code, so "Oui" with code 2 becomes "Oui", 997 spaces, then "2". The code always
 			' starts at character index 1000 and stays out of sight in the box.
-			cb.Items.Add(ds.Tables(0).Rows(i)("rl_libelle").ToString & Space(1000 - ds.Tables(0).Rows(i)("rl_libelle").ToString.Length) & CStr(CInt(ds.Tables(0).Rows(i)("rl_code"))))
+			cb.Items.Add(ds.Tables(0).Rows(i)("rl_libelle").ToString & Space(NB_ESPACES_COMBOBOX - ds.Tables(0).Rows(i)("rl_libelle").ToString.Length) & CStr(CInt(ds.Tables(0).Rows(i)("rl_code"))))
 		Next
 	End Sub
 #End Region

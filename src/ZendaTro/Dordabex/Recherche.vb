@@ -1057,7 +1057,7 @@ Public Class Recherche
             ' A 4-character label such as "Taux" gets 996 spaces, so the code starts at index
             ' 1000. A label longer than 1000 characters gives Space a negative count, which
             ' throws.
-            combo.Items.Add(dtEntete.Rows(i)("RE_libelle").ToString & Space(1000 - dtEntete.Rows(i)("RE_libelle").length) & dtEntete.Rows(i)("RE_code").ToString)
+            combo.Items.Add(dtEntete.Rows(i)("RE_libelle").ToString & Space(NB_ESPACES_COMBOBOX - dtEntete.Rows(i)("RE_libelle").length) & dtEntete.Rows(i)("RE_code").ToString)
         Next
     End Sub
 End Class

@@ -2,7 +2,7 @@
  * Career table of a study (TableauCarriereViewModel and its variants, given as DataContext): the
  * career years shown and edited in grilleCarriere, with the import, year, points, export and clear
  * commands (each career tab adds its own above it, in BilanRetraite). As the career grid control
- * of the first commit (ReleveDeCarriere) does, each edited row and each added row goes to
+ * ReleveDeCarriere (Welvovo.Controls.Main) does, each edited row and each added row goes to
  * ValidateCommand, and a removed row revalidates the table.
  */
 using System;

@@ -1,8 +1,8 @@
 /*
  * "Hypothèse" step of the retirement study (HypothesesViewModel). Each edited future year goes to
  * ValidateCarriereCommand { row, recompute quarters, quarters entered by hand }, then the dates are
- * recalculated by ReCalculTxPleinEtDepartAnticipeCommand, as the career grid of the first commit
- * (ReleveDeCarriere) does with CalculerTxPleinEtDateDepartCommand.
+ * recalculated by ReCalculTxPleinEtDepartAnticipeCommand, as the career grid control
+ * ReleveDeCarriere (Welvovo.Controls.Main) does with CalculerTxPleinEtDateDepartCommand.
  */
 using System;
 using System.Windows.Controls;

@@ -964,7 +964,7 @@ public class AccueilViewModel : NavigationViewModel
 						// The results page reads the current client from NavigationService, so the
 						// client is set before navigating. It is looked up by the study's IdClient
 						// in the cache dictionary.
-						NavigationService.Instance.ClientEnCours = _dataService.ListeClientsWithEtudes[((CollectionsReponsesEtAnneeCarrieres)etudeEnCours).IdClient];
+						NavigationService.Instance.ClientEnCours = _dataService.ListeClientsWithEtudes[etudeEnCours.IdClient];
 						Application.Current.Dispatcher.Invoke(delegate
 						{
 							NavigationService.Instance.Navigate(typeof(ResultatEtude), etudeEnCours, stack: true);
@@ -1804,7 +1804,7 @@ public class AccueilViewModel : NavigationViewModel
 	{
 		foreach (Etude etude in listCinqDernieresEtudes)
 		{
-			Client client = ListeClients.FirstOrDefault((Client c) => c.Id == ((CollectionsReponsesEtAnneeCarrieres)etude).IdClient);
+			Client client = ListeClients.FirstOrDefault((Client c) => c.Id == etude.IdClient);
 			EMission missionId = etude.MissionId;
 			string textLeft = etude.DateModification.ToShortDateString();
 			string textMiddle = string.Empty;

@@ -632,12 +632,10 @@ namespace TortaTix.Wpf.ViewModels
                 //VALIDATION SPECIFIQUE CARRIERE
                 if (CurrentContent is CarriereViewModel)
                 {
-                    // The career step also needs at least one career year. Its Item is cast to
-                    // CollectionsReponsesEtAnneeCarrieres, and a cast failure ends in the catch
-                    // below.
+                    // The career step also needs at least one career year.
                     var viewModel = (CurrentContent as CarriereViewModel);
 
-                    if (!((CollectionsReponsesEtAnneeCarrieres)viewModel.Item).AnneeCarrieres.Any())
+                    if (!viewModel.Item.AnneeCarrieres.Any())
                     {
                         _dialogService.ShowMessageBox(this, "Vous devez renseigner au moins une année de carrière.",
                           "",

@@ -158,14 +158,13 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Order matters here. The rows must be filtered before the totals, the quarters count and
-        /// the career validation read `Carriere`. The cast assumes `Item` is a
-        /// `CollectionsReponsesEtAnneeCarrieres`.
+        /// the career validation read `Carriere`.
         /// </summary>
         public override void NavigateLoaded()
         {
             App.InsightHelper.TrackPageView(new PageViewTelemetry("PointsRegimeMsa"));
             base.NavigateLoaded();
-            FiltrerCarriere(((CollectionsReponsesEtAnneeCarrieres)Item).AnneeCarrieres);
+            FiltrerCarriere(Item.AnneeCarrieres);
             this.GetTotauxPoints((AnneeCarriere)null);
             this.CalculerTotalTrimestres((AnneeCarriere)null);
             this.ValiderCarriere();

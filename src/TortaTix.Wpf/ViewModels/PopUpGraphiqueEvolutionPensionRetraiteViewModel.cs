@@ -216,10 +216,9 @@ namespace TortaTix.Wpf.ViewModels
         }
         public string GetSaveScreenShotPath()
         {
-            // The file name joins the client id, read by casting the study to
-            // CollectionsReponsesEtAnneeCarrieres, with the study id and the current hypothesis
-            // id. Ids 12, 34 and 56 give Temp\CourbePensions.12.34.56.png under App.PathRapports.
-            return Path.Combine(App.PathRapports, $@"Temp\CourbePensions.{((CollectionsReponsesEtAnneeCarrieres)etudeEnCours).IdClient}.{etudeEnCours.Id}.{etudeEnCours.HypotheseEnCours.Id}.png");
+            // The file name joins the client id, the study id and the current hypothesis id.
+            // Ids 12, 34 and 56 give Temp\CourbePensions.12.34.56.png under App.PathRapports.
+            return Path.Combine(App.PathRapports, $@"Temp\CourbePensions.{etudeEnCours.IdClient}.{etudeEnCours.Id}.{etudeEnCours.HypotheseEnCours.Id}.png");
         }
         public PngBitmapEncoder GenererScreenShotGraphique()
         {

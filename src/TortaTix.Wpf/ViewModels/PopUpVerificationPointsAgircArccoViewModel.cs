@@ -674,10 +674,9 @@ namespace TortaTix.Wpf.ViewModels
            ac.Annee >= 2004 && ac.Regime.IdGroupeRegimes== EGroupeRegimes.SSPL).OrderByDescending(ac => ac.Annee).ToList());
             foreach (AnneeCarriere ac in CarriereSelectionnee)
             {
-                // Every year must be a DomainObject, otherwise the cast throws
-                // InvalidCastException. Validation errors left on the year are cleared so the
-                // pop-up starts without error markers.
-                DomainObject DO = (DomainObject)ac;
+                // Validation errors left on the year are cleared so the pop-up starts without
+                // error markers.
+                DomainObject DO = ac;
                 DO.Errors.Clear();
                 DO.HasErrors = false;
             }

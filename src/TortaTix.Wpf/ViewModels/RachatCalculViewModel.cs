@@ -2619,7 +2619,7 @@ namespace TortaTix.Wpf.ViewModels
             }
 
             SetConditionAffichage();
-            ((QuestionGroupAbstract)LesQuestionsGroup.First()).Questions.Cast<QuestionBase>().ForEach(q => GererConditionsAffichage(q));
+            LesQuestionsGroup.First().Questions.Cast<QuestionBase>().ForEach(q => GererConditionsAffichage(q));
 
             IsBusy = false;
 

@@ -205,13 +205,12 @@ namespace TortaTix.Wpf.ViewModels
             }
 
             // Each entry adds a Boolean "Oui" answer with code question 1919 to the current
-            // hypothesis. The study must also be a CollectionsReponsesEtAnneeCarrieres, or the
-            // cast throws InvalidCastException.
+            // hypothesis.
             Item.HypotheseEnCours.Reponses.Add(new ReponseHypothese(
                 new Reponse
                 {
                     CodeQuestion = 1919L,
-                    IdClient = ((CollectionsReponsesEtAnneeCarrieres)Item).IdClient,
+                    IdClient = Item.IdClient,
                     IdEtude = Item.Id,
                     TypeReponse = ETypeReponse.Booleen,
                     Valeur = "Oui"

@@ -493,7 +493,7 @@ namespace TortaTix.Wpf.ViewModels
 			}
 			else if (typeCarriere == ETypeCarriere.HYPOTHESEFUTURE)
 			{
-				return TesterExistanceCarriere(((CollectionsReponsesEtAnneeCarrieres)EtudeCourante.HypotheseEnCours).AnneeCarrieres);
+				return TesterExistanceCarriere(EtudeCourante.HypotheseEnCours.AnneeCarrieres);
 			}
 			return false;
 		}
@@ -774,7 +774,7 @@ namespace TortaTix.Wpf.ViewModels
 				}
 				else if (typeCarriere == ETypeCarriere.HYPOTHESEFUTURE)
 				{
-					RemplirAnneeCarriere(((CollectionsReponsesEtAnneeCarrieres)EtudeCourante.HypotheseEnCours).AnneeCarrieres, dtCurrent, revenu);
+					RemplirAnneeCarriere(EtudeCourante.HypotheseEnCours.AnneeCarrieres, dtCurrent, revenu);
 				}
 				if (TauxDirecteur != 0)
 				{

@@ -779,7 +779,7 @@ namespace TortaTix.Wpf.ViewModels
 
                 if (obj != null)
                 {
-                    var hypothese = (Hypothese)obj;
+                    var hypothese = obj;
 
                     /*Hypothese en cours*/
                     Item.HypotheseEnCours = hypothese;

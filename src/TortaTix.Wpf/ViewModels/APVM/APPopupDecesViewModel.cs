@@ -265,10 +265,9 @@ namespace TortaTix.Wpf.ViewModels.APVM
             // The name pattern is graph.clientId.studyId.hypothesisId.png. For example,
             // GraphMontantBesoinDCAP with client 12, study 34 and hypothesis 5 gives
             // GraphMontantBesoinDCAP.12.34.5.png. The hypothesis id comes from
-            // Item.HypotheseEnCours, not from the hypothesis given to Init, and Item must be a
-            // CollectionsReponsesEtAnneeCarrieres or the cast throws.
+            // Item.HypotheseEnCours, not from the hypothesis given to Init.
             string fileName = string.Format(PathToSave + @"\{0}.{1}.{2}.{3}.png", graphicName,
-                ((CollectionsReponsesEtAnneeCarrieres)Item).IdClient,
+                Item.IdClient,
                 Item.Id,
                 Item.HypotheseEnCours.Id);
             // Rendering and writing the bitmap are left to ScreenshotHelper. The same file name is

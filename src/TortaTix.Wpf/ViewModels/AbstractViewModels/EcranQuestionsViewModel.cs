@@ -40,8 +40,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
 {
     /// <summary>
     /// Base for screen view models whose Item is an Etude. Several members cast Item further to
-    /// CollectionsReponsesEtAnneeCarrieres or EtudeSrem, so the concrete item must support those
-    /// casts on the paths that use them.
+    /// EtudeSrem, so the concrete item must be one on the paths that use them.
     /// </summary>
     public abstract class EcranQuestionsViewModel<T> : NavigationFrameViewModel<T> where T : Etude
     {
@@ -286,17 +285,17 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
         {
             try
             {
-                switch (((Etude) Item).MissionId)
+                switch (Item.MissionId)
                 {
                     case EMission.SR:
                     {
                         // The formatter carries the study answers, career years, current
                         // hypothesis and client. SetRubriques then limits the request to the
                         // screen's condition codes.
-                        var calculRetraiteJsonFormatter = new CalculRetraiteJsonFormatter(((Etude) Item).Reponses,
-                            ((CollectionsReponsesEtAnneeCarrieres) Item).AnneeCarrieres.ToList(),
-                            ((Etude) Item).HypotheseEnCours, _dataService.GetClient(((CollectionsReponsesEtAnneeCarrieres) Item).IdClient),
-                            false, _dataWebApiService.ValeurValidationTrimestreCotiseFutur, (Etude) Item);
+                        var calculRetraiteJsonFormatter = new CalculRetraiteJsonFormatter(Item.Reponses,
+                            Item.AnneeCarrieres.ToList(),
+                            Item.HypotheseEnCours, _dataService.GetClient(Item.IdClient),
+                            false, _dataWebApiService.ValeurValidationTrimestreCotiseFutur, Item);
                         var listWebApiValuesNotNull = _codeRubriquesConditionAffichage.ToList();
                         calculRetraiteJsonFormatter.SetRubriques(listWebApiValuesNotNull);
 
@@ -341,8 +340,8 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                         Mouse.OverrideCursor = Cursors.Wait;
 
                         var calculPrevoyanceJsonFormatter = new CalculPrevoyanceJsonFormatter(
-                            _dataService.GetClient(((CollectionsReponsesEtAnneeCarrieres) Item).IdClient), (Etude) Item,
-                            ((Etude) Item).HypotheseEnCours);
+                            _dataService.GetClient(Item.IdClient), Item,
+                            Item.HypotheseEnCours);
                         var listWebApiValuesNotNullAp = _codeRubriquesConditionAffichage.ToList();
                         calculPrevoyanceJsonFormatter.SetRubriques(listWebApiValuesNotNullAp);
 
@@ -382,10 +381,10 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             {
                 Mouse.OverrideCursor = Cursors.Wait;
 
-                var client = _dataService.GetClient(((CollectionsReponsesEtAnneeCarrieres) Item).IdClient);
+                var client = _dataService.GetClient(Item.IdClient);
 
                 var calculStatutRemJsonFormatter = new CalculStatutRemJsonFormatter(_dataService, client,
-                    (Etude) Item, hypotheseEnCour);
+                    Item, hypotheseEnCour);
                 var listWebApiValuesNotNullAp = _codeRubriquesConditionAffichage.ToList();
                 calculStatutRemJsonFormatter.SetRubriques(listWebApiValuesNotNullAp);
 
@@ -432,7 +431,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             if (rente == null)
                 return;
 
-            switch (Convert.ToInt32(((Etude) Item).HypotheseEnCours.Reponses.FirstOrDefault(r =>
+            switch (Convert.ToInt32(Item.HypotheseEnCours.Reponses.FirstOrDefault(r =>
                                             r.CodeQuestion == 1254)
                                         .Valeur))
             {
@@ -710,7 +709,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             if (TempReponsesAuxQuestions != null)
                 foreach (var reponse in TempReponsesAuxQuestions)
                 {
-                    var tempRep = ((Etude) Item).Reponses.FirstOrDefault(rep => rep.CodeQuestion == reponse.CodeQuestion);
+                    var tempRep = Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == reponse.CodeQuestion);
                     if (tempRep != null) tempRep.Valeur = reponse.Valeur;
                 }
         }
@@ -725,10 +724,10 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             // Used for every mission except STATUTREM_ACCES, so the retirement formatter also
             // serves the other missions here. SetDefaultValues uses the Id of each returned
             // rubrique as a key into eqsAvecCodesValeurParDefaut.
-            var calculRetraiteJsonFormatter = new CalculRetraiteJsonFormatter(((Etude) Item).Reponses,
-                ((CollectionsReponsesEtAnneeCarrieres) Item).AnneeCarrieres.ToList(),
-                ((Etude) Item).HypotheseEnCours, _dataService.GetClient(((CollectionsReponsesEtAnneeCarrieres) Item).IdClient),
-                false, _dataWebApiService.ValeurValidationTrimestreCotiseFutur, (Etude) Item);
+            var calculRetraiteJsonFormatter = new CalculRetraiteJsonFormatter(Item.Reponses,
+                Item.AnneeCarrieres.ToList(),
+                Item.HypotheseEnCours, _dataService.GetClient(Item.IdClient),
+                false, _dataWebApiService.ValeurValidationTrimestreCotiseFutur, Item);
             calculRetraiteJsonFormatter.SetRubriques(codesRubriquesValeurParDefaut);
             var rubriques = await aps.ValidateRubriques(calculRetraiteJsonFormatter);
             return rubriques;
@@ -745,8 +744,8 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             // Same request built with the STATUTREM formatter. The hypothesis comes from the
             // caller and may be null when defaults are refreshed through DefaultValueCommand.
             var calculStatutRemJsonFormatter = new CalculStatutRemJsonFormatter(
-                _dataService, _dataService.GetClient(((CollectionsReponsesEtAnneeCarrieres) Item).IdClient),
-                (Etude) Item, hypotheseEnCours);
+                _dataService, _dataService.GetClient(Item.IdClient),
+                Item, hypotheseEnCours);
 
             calculStatutRemJsonFormatter.SetRubriques(codesRubriquesValeurParDefaut);
             var rubriques = await aps.ValidateRubriquesSREM(calculStatutRemJsonFormatter);
@@ -842,7 +841,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     if (EtudeOrHypothese is Hypothese)
                         reponse.IdHypothese = EtudeOrHypothese.Id;
                     else
-                        reponse.IdEtude = ((Etude) Item).Id;
+                        reponse.IdEtude = Item.Id;
                 }
             }
         }
@@ -882,7 +881,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     var uneReponse = EtudeOrHypothese.GetReponse(question.Code);
 
                     //STATUTREM
-                    if (((Etude) Item).MissionId == EMission.SREM)
+                    if (Item.MissionId == EMission.SREM)
                     {
                         // On StatutREM_RecEnv, an empty or "0" study answer is replaced by the
                         // answer from the current situation's hypothesis. Item must then be an
@@ -897,13 +896,13 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                         }
                     }
 
-                    controlQuestion = ControlQuestionFactory.Create(((Etude) Item).MissionId, _dataService, unEcranQuestion,
+                    controlQuestion = ControlQuestionFactory.Create(Item.MissionId, _dataService, unEcranQuestion,
                         controlQuestion, question, indexVisuQuestion, questionsCount);
 
                     // AttachedReponse always comes from the study's Reponses, even when the bound
                     // answer belongs to a hypothesis. It is null when the study has no answer for
                     // the code.
-                    controlQuestion.AttachedReponse = ((Etude) Item).Reponses.FirstOrDefault(rep =>
+                    controlQuestion.AttachedReponse = Item.Reponses.FirstOrDefault(rep =>
                         rep.CodeQuestion == question.Code);
                     controlQuestion.AttachedEcranQuestion = unEcranQuestion;
                     controlQuestion.ConditionAffichageCommand = ConditionAffichageCommand;
@@ -964,7 +963,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     // On StatutREM_RecEnv, questions 625, 632 and 1995 only display their answer.
                     // The binding is one-way and the answer is not added to the holder, so edits
                     // to these controls are not written back.
-                    if (((Etude) Item).MissionId == EMission.SREM &&
+                    if (Item.MissionId == EMission.SREM &&
                         unEcranQuestion.CodeEcran == "StatutREM_RecEnv" &&
                         (question.Code == 625 || question.Code == 632 || question.Code == 1995))
                     {
@@ -1069,9 +1068,9 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     GetConditionValidationQuestion(LesConditionsDeValidation, question);
                     Reponse uneReponse = null;
 
-                    if (((Etude) Item).Reponses.Any(p => p.CodeQuestion == question.Code && p.TypeReponse == ETypeReponse.Etude))
+                    if (Item.Reponses.Any(p => p.CodeQuestion == question.Code && p.TypeReponse == ETypeReponse.Etude))
                     {
-                        uneReponse = ((Etude) Item).Reponses.FirstOrDefault(p => p.CodeQuestion == question.Code && p.TypeReponse == ETypeReponse.Etude);
+                        uneReponse = Item.Reponses.FirstOrDefault(p => p.CodeQuestion == question.Code && p.TypeReponse == ETypeReponse.Etude);
                     }
                     else if (situationEnCours.HypotheseEnCours.Reponses.Any(p => p.CodeQuestion == question.Code))
                     {
@@ -1080,7 +1079,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                     }
 
 
-                    controlQuestion = ControlQuestionFactory.Create(((Etude) Item).MissionId, _dataService, unEcranQuestion,
+                    controlQuestion = ControlQuestionFactory.Create(Item.MissionId, _dataService, unEcranQuestion,
                         controlQuestion, question, indexVisuQuestion, quesionsCount);
                     // Unlike the retirement builder, the control here also carries its screen code
                     // and answer type, and no AttachedReponse or AttachedEcranQuestion is set.
@@ -1199,7 +1198,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
             if (!eqsAvecCodesValeurParDefaut.Keys.Any())
                 return;
             List<Rubrique> rubriques;
-            if (((Etude) Item).MissionId == EMission.SREM)
+            if (Item.MissionId == EMission.SREM)
             {
                 rubriques =
                     await ObtenirValeurParDefautStatutRem(eqsAvecCodesValeurParDefaut.Keys.ToList(), hypotheseEnCours);
@@ -1282,11 +1281,11 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 //Personalisation des questionText pour les questions sur la rentes
                 if (question.Code == 1258)
                 {
-                    if (((Etude) Item).HypotheseEnCours.Reponses.Any(r => r.CodeQuestion == 1254))
+                    if (Item.HypotheseEnCours.Reponses.Any(r => r.CodeQuestion == 1254))
                     {
                         // A value that is null after ?. makes Convert.ToInt32 return 0, which
                         // reaches the default case and leaves the label unset.
-                        switch (Convert.ToInt32(((Etude) Item).HypotheseEnCours.Reponses.FirstOrDefault(r =>
+                        switch (Convert.ToInt32(Item.HypotheseEnCours.Reponses.FirstOrDefault(r =>
                             r.CodeQuestion == 1254)?.Valeur))
                         {
                             case 1:
@@ -1561,10 +1560,10 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
 
             //enonce des conditions aux questions recues
             var conditionValidations = questionsAvecCV.SelectMany(qb => qb.ConditionValidation).ToList();
-            var calculRetraiteJsonFormatter = new CalculRetraiteJsonFormatter(((Etude) Item).Reponses,
-                ((CollectionsReponsesEtAnneeCarrieres) Item).AnneeCarrieres.ToList(),
-                ((Etude) Item).HypotheseEnCours, _dataService.GetClient(((CollectionsReponsesEtAnneeCarrieres) Item).IdClient),
-                false, _dataWebApiService.ValeurValidationTrimestreCotiseFutur, (Etude) Item);
+            var calculRetraiteJsonFormatter = new CalculRetraiteJsonFormatter(Item.Reponses,
+                Item.AnneeCarrieres.ToList(),
+                Item.HypotheseEnCours, _dataService.GetClient(Item.IdClient),
+                false, _dataWebApiService.ValeurValidationTrimestreCotiseFutur, Item);
             calculRetraiteJsonFormatter.SetRubriques(new List<int>(conditionValidations.Select(code =>
                 (int) code.CodeRubriqueValidation)));
 
@@ -1677,7 +1676,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 case "AP_DEFBESOIN":
                 case "AP_CONTSOUSC":
                 case "AP_DonCompl":
-                    EtudeOrHypothese = (CollectionsReponsesEtAnneeCarrieres) Item;
+                    EtudeOrHypothese = Item;
                     break;
 
                 // Sinon si l'ecran provient d'une hypothese (création d'hypothese)
@@ -1702,7 +1701,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 case "BRCE_PERP":
                 case "BRCE_PERO":
                 case "BRCE_PERCO":
-                    EtudeOrHypothese = ((Etude) Item).HypotheseEnCours;
+                    EtudeOrHypothese = Item.HypotheseEnCours;
                     break;
 
                 // These branches require Item to be an EtudeSrem. Otherwise the as-cast yields

@@ -126,7 +126,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     try
                     {
                         //Registre le dernier écran sauvgarder
-                        ((Etude)Item).DernierEcransSauvegarder = "StatutREM_EntEtFiscalite";
+                        Item.DernierEcransSauvegarder = "StatutREM_EntEtFiscalite";
 
                         // The screen name is set before saving so the saved study carries it.
                         // Sauvegarder's result becomes EstValidee and selects either the success
@@ -189,7 +189,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
 
             // Reads EstSimulationComplete from the parent view model's study, not from this
             // screen's Item. False collapses the question; any other value shows it.
-            if (((Etude)ViewModelLocator.StatutREMVM.Item).EstSimulationComplete == false)
+            if (ViewModelLocator.StatutREMVM.Item.EstSimulationComplete == false)
             {   //cache
                 this.afficherQuestionSimComplete = System.Windows.Visibility.Collapsed;
             }

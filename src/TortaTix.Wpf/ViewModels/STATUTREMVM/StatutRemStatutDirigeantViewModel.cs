@@ -403,7 +403,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                             {
                                 // Only the exact result "Oui" counts as co-management. Any other
                                 // value, including null, sets it to false.
-                                if (((QuestionBase)individuTns).Result == "Oui")
+                                if (individuTns.Result == "Oui")
                                     Item.SituationActuelle.EstCoGerance = true;
                                 else
                                 {
@@ -570,9 +570,9 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // Removes the first hypothesis typed Compare from the study's list, so the in-memory
             // study no longer holds the deleted comparison.
             var hypotheseAsuppr =
-                     ((Etude)(this.Item)).
+                     this.Item.
                      Hypothese.FirstOrDefault(p => p.TypeSituation.GetValueOrDefault() == ResultatStatutRem.ETypesSituation.COMPAREE);
-            ((Etude)(this.Item)).Hypothese.Remove(hypotheseAsuppr);
+            this.Item.Hypothese.Remove(hypotheseAsuppr);
 
             // Because the new compared situation has no legal form, later changes do not call this
             // method again until a comparison is rebuilt.

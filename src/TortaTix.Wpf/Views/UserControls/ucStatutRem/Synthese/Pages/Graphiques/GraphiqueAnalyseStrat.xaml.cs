@@ -84,13 +84,11 @@ namespace TortaTix.Wpf.Views.UserControls.ucStatutRem.Synthese.Pages.Graphiques
             var legende = new Syncfusion.UI.Xaml.Charts.ChartLegend();
             foreach (LegendItem legendItem in graphiqueSynthese.Legendes)
             {
-                // SolidColor is cast directly, so at runtime it must be a SolidColorBrush or the
-                // cast throws.
                 legende.Items.Add(new Syncfusion.UI.Xaml.Charts.LegendItem
                 {
                     Item = legendItem.Description,
                     Series = serie,
-                    Interior = (System.Windows.Media.SolidColorBrush) legendItem.SolidColor,
+                    Interior = legendItem.SolidColor,
                     IconVisibility = Visibility.Visible,
                     IconHeight = 15,
                     IconWidth = 15

@@ -729,8 +729,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 Item.HypotheseEnCours, _dataService.GetClient(Item.IdClient),
                 false, _dataWebApiService.ValeurValidationTrimestreCotiseFutur, Item);
             calculRetraiteJsonFormatter.SetRubriques(codesRubriquesValeurParDefaut);
-            var rubriques = await aps.ValidateRubriques(calculRetraiteJsonFormatter);
-            return rubriques;
+            return await aps.ValidateRubriques(calculRetraiteJsonFormatter);
         }
 
         /// <summary>
@@ -748,8 +747,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels
                 Item, hypotheseEnCours);
 
             calculStatutRemJsonFormatter.SetRubriques(codesRubriquesValeurParDefaut);
-            var rubriques = await aps.ValidateRubriquesSREM(calculStatutRemJsonFormatter);
-            return rubriques;
+            return await aps.ValidateRubriquesSREM(calculStatutRemJsonFormatter);
         }
 
         /// <summary>

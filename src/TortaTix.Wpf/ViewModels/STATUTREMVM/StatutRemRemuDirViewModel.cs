@@ -1713,7 +1713,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             if (Item.SituationComparee.FormeJuridiqueEtRegimeFiscal != null)
             {
                 var idRegimeFiscale = Item.SituationComparee.FormeJuridiqueEtRegimeFiscal.IdDansLaListeRegimeFiscal.ToString();
-                StatutRemHelper.SaveReponseInSituation(QuestionId.RegimeFiscalCompare, idRegimeFiscale.ToString(), Item.SituationComparee);
+                StatutRemHelper.SaveReponseInSituation(QuestionId.RegimeFiscalCompare, idRegimeFiscale, Item.SituationComparee);
                 StatutRemHelper.SaveReponseInSituation(QuestionId.FormeJuridiqueCompare,
                     Item.SituationComparee.FormeJuridiqueEtRegimeFiscal.IdDansLaListeFormeJuridique.ToString(), Item.SituationComparee);
                 QuestionsBySituation[ETypesSituation.COMPAREE].SituationEnCours = Item.SituationComparee;

@@ -537,7 +537,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             if (Item.SituationActuelle.FormeJuridiqueEtRegimeFiscal != null)
             {
                 var idReg = Item.SituationActuelle.FormeJuridiqueEtRegimeFiscal.IdDansLaListeRegimeFiscal.ToString();
-                StatutRemHelper.SaveReponseInSituation(1429, idReg.ToString(), Item.SituationActuelle);
+                StatutRemHelper.SaveReponseInSituation(1429, idReg, Item.SituationActuelle);
                 StatutRemHelper.SaveReponseInSituation(36, Item.SituationActuelle.FormeJuridiqueEtRegimeFiscal.IdDansLaListeFormeJuridique.ToString(), Item.SituationActuelle);
             }
 

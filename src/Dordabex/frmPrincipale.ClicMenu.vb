@@ -322,7 +322,7 @@ accespave:
                             Dim couleur As Color
                             Dim avantageDroits As Boolean = False
 
-                            '#3993 - Sauvegarde dans le SCEN_USER des informations d'état de la fenêtre.
+                            'Sauvegarde dans le SCEN_USER des informations d'état de la fenêtre.
                             Dim ongletProprietes As String() = Split(EcranOnglet.UtilisateurModification, ":::")
 
                             ' Découper l'information récupérée du champ texte SCEN_USER.                
@@ -400,7 +400,7 @@ accespave:
                                 If og.Type = "ReleveCarrieres" AndAlso Not String.IsNullOrEmpty(DirectCast(og, ReleveCarriere).CodeRegime) Then
                                     'Attention : normalement pas de code dans la Fiche ni pour l'Affichage du Relevé de Carrière, on supprime donc tous les enregistrements ayant CodeRegime non vide.
 
-                                    '#3365 ajout du Numéro d'étude sur les relevés de carrière
+                                    'Ajout du Numéro d'étude sur les relevés de carrière
                                     ZendaTro.ReleveCarriere.DeleteReleveCarriere(DirectCast(og, ReleveCarriere).CodeRegime, ClientEnCours.Code,
                                                                                         CInt(0), Nothing, DirectCast(og, ReleveCarriere).NumEtude)
                                 ElseIf og.Type = "CarrierePasseeFuture" Then
@@ -522,7 +522,7 @@ accespave:
                             If DorvoTor.ObjParametresClient.VisibiliteFicheClient AndAlso
                                 DorvoTor.ProfilCourant.Role <> DorvoTor.eRole.Observateur Then
 
-                                '#3216 : pas de droit de réaliser une simulation si le client est archive auquel cas même l'utilisateur n'a pas d'accès en modif ou en suppression des projets.
+                                'Pas de droit de réaliser une simulation si le client est archive auquel cas même l'utilisateur n'a pas d'accès en modif ou en suppression des projets.
 
                                 ' si le client n'est pas pris en charge
                                 If DorvoTor.UtilisateurCourant.EnCharge(ClientEnCours.Code) = DorvoTor.eRole.Inconnu OrElse

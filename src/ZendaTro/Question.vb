@@ -532,7 +532,7 @@ Public Class Question
     ''' <summary>
     ''' Recupere la liste des questions passés en parametre sous Forme de List
     ''' </summary>
-    ''' TFS 37534 : [QUESTIONS LIBRES] Gestion des questions libres dans les modèles
+    ''' [QUESTIONS LIBRES] Gestion des questions libres dans les modèles
     ''' <param name="codeQuestion"></param>
     ''' <returns></returns>
     Public Shared Function ListeQuestion(Optional ByVal codeQuestion As String = Nothing) As List(Of Question)

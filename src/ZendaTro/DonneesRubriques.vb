@@ -986,10 +986,10 @@ Public Class DonneesRubriques
     ''' characters) gets 993 spaces and then 4.
     ''' </summary>
     Public Shared Sub rempliCombotype(ByRef combo As ComboBox)
-        combo.Items.Add("Données" & Space(NB_ESPACES_COMBOBOX - "Données".Length) & 4)
-        combo.Items.Add("Rubrique" & Space(NB_ESPACES_COMBOBOX - "Rubrique".Length) & 2)
-        combo.Items.Add("Question" & Space(NB_ESPACES_COMBOBOX - "Question".Length) & 1)
-        combo.Items.Add("Valeur" & Space(NB_ESPACES_COMBOBOX - "Valeur".Length) & 3)
+        combo.Items.Add("Données" & Space(NB_ESPACES_COMBOBOX - "Données".Length) & CInt(eTypeChoix.Donnee))
+        combo.Items.Add("Rubrique" & Space(NB_ESPACES_COMBOBOX - "Rubrique".Length) & CInt(eTypeChoix.Rubrique))
+        combo.Items.Add("Question" & Space(NB_ESPACES_COMBOBOX - "Question".Length) & CInt(eTypeChoix.Question))
+        combo.Items.Add("Valeur" & Space(NB_ESPACES_COMBOBOX - "Valeur".Length) & CInt(eTypeChoix.Valeur))
     End Sub
 
     ''' <summary>
@@ -1017,11 +1017,11 @@ Public Class DonneesRubriques
     ''' (exposant).
     ''' </summary>
     Public Shared Sub rempliComboOperateur(ByRef combo As ComboBox)
-        combo.Items.Add("+" & Space(NB_ESPACES_COMBOBOX - "+".Length) & 1)
-        combo.Items.Add("-" & Space(NB_ESPACES_COMBOBOX - "-".Length) & 2)
-        combo.Items.Add("x" & Space(NB_ESPACES_COMBOBOX - "x".Length) & 3)
-        combo.Items.Add("/" & Space(NB_ESPACES_COMBOBOX - "/".Length) & 4)
-        combo.Items.Add("E²" & Space(NB_ESPACES_COMBOBOX - "E²".Length) & 17)
+        combo.Items.Add("+" & Space(NB_ESPACES_COMBOBOX - "+".Length) & CInt(eTypeOperateur.plus))
+        combo.Items.Add("-" & Space(NB_ESPACES_COMBOBOX - "-".Length) & CInt(eTypeOperateur.moins))
+        combo.Items.Add("x" & Space(NB_ESPACES_COMBOBOX - "x".Length) & CInt(eTypeOperateur.mult))
+        combo.Items.Add("/" & Space(NB_ESPACES_COMBOBOX - "/".Length) & CInt(eTypeOperateur.div))
+        combo.Items.Add("E²" & Space(NB_ESPACES_COMBOBOX - "E²".Length) & CInt(eTypeOperateur.exposant))
     End Sub
 
     ''' <summary>

@@ -515,7 +515,7 @@ Public Class Profil
                 ' none matches.
                 Dim monProfil As Profil = Nothing
                 For Each p As Profil In listeProfil
-                    If CInt(p.Role) = CInt(DorvoTor.UtilisateurCourant.RoleParDefaut) Then
+                    If p.Role = DorvoTor.UtilisateurCourant.RoleParDefaut Then
                         monProfil = p
                         Exit For
                     End If

@@ -227,12 +227,12 @@ namespace TortaTix.Wpf.ViewModels
             SimpleIoc.Default.Unregister<IDialogService>();
 
             SimpleIoc.Default.Unregister<IListClientsService>();
-            // The factory runs only on the first redordabexn. The ListClientsService it returns,
+            // The factory runs only on the first resolution. The ListClientsService it returns,
             // built together with its new UnitOfWork, is then cached and shared by every consumer
             // of IListClientsService for as long as the container lives.
             SimpleIoc.Default.Register<IListClientsService>(() => new ListClientsService(new UnitOfWork()));
 
-            // Enregistrement des services comme Singleton pour permettre la redordabexn du constructeur automatiquement
+            // Enregistrement des services comme Singleton pour permettre la resolution du constructeur automatiquement
             SimpleIoc.Default.Register<IDataService, DataService>();
             // Passing true makes SimpleIoc construct WebDataService here, inside the locator's
             // constructor, rather than on the first request. The same holds for the next two
@@ -303,7 +303,7 @@ namespace TortaTix.Wpf.ViewModels
             {
                 // A failure inside the build reaches this point wrapped in an AggregateException
                 // by Wait(). It is logged, and throw; then rethrows it with its original stack, so
-                // the redordabexn that triggered the factory fails and no CRM service is handed
+                // the resolution that triggered the factory fails and no CRM service is handed
                 // out.
                 LogHelper.MessageInfo("Exception dans CreerCrmService() ");
                 LogHelper.MessageError(ex);
@@ -312,7 +312,7 @@ namespace TortaTix.Wpf.ViewModels
         }
         /// <summary>
         /// Forces a fresh CRM connection attempt. Dropping the registration also drops the cached
-        /// instance, so the factory registered next runs again on the next redordabexn. Objects that
+        /// instance, so the factory registered next runs again on the next resolution. Objects that
         /// already received the previous ICrmService keep that instance and are not updated.
         /// </summary>
         public static void ReRegisterCrmService()

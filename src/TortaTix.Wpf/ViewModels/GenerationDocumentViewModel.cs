@@ -244,7 +244,7 @@ namespace TortaTix.Wpf.ViewModels
             // The buy-back section is offered when answer 1899 exists, is not "0", and some file
             // in the Rachat folder has the scenario id as the hypothesis part of its name, as in
             // GraphRachatTaux.42.7.3.png for scenario 3.
-            bool test = repCahierProg != null && repCahierProg != "0" && Directory.Exists(pathRachat) && Directory.GetFiles(pathRachat).Any(fi => Path.GetFileName(fi).Split('.').ElementAtOrDefault(3) == itemTree.Tag.ToString());
+            bool isRachatCheckable = repCahierProg != null && repCahierProg != "0" && Directory.Exists(pathRachat) && Directory.GetFiles(pathRachat).Any(fi => Path.GetFileName(fi).Split('.').ElementAtOrDefault(3) == itemTree.Tag.ToString());
 
             if (Directory.Exists(dirInfo.FullName) && File.Exists(pathImg))
             {
@@ -271,7 +271,7 @@ namespace TortaTix.Wpf.ViewModels
                     continue;
                 }
 
-                AddSubItem(itemTree, numHypothese, listItemsUser, CERCheckbable, isRVCCheckable, test, isRetProgCheckable, item);
+                AddSubItem(itemTree, numHypothese, listItemsUser, CERCheckbable, isRVCCheckable, isRachatCheckable, isRetProgCheckable, item);
             }
 
             // A new collection replaces SubItems, so the ordered result reaches bindings as a new

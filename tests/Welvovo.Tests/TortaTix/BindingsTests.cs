@@ -35,9 +35,7 @@ namespace Welvovo.Tests.TortaTix
             using (var mlc = new MetadataLoadContext(new PathAssemblyResolver(fichiers.Values), "mscorlib"))
             {
                 var verif = new Verificateur(mlc, mlc.LoadFromAssemblyPath(fichiers[programme]), fichiers);
-                // another program's folder (its own project file) is left out
                 var docs = Directory.GetFiles(src, "*.xaml", SearchOption.AllDirectories).OrderBy(f => f).Select(f => f.Substring(src.Length + 1))
-                    .Where(f => f.Split('/', '\\').Length == 1 || !Directory.GetFiles(Path.Combine(src, f.Split('/', '\\')[0]), "*.csproj", SearchOption.AllDirectories).Any())
                     .ToDictionary(f => f, f => XDocument.Load(Path.Combine(src, f), LoadOptions.SetLineInfo));
                 // a view with no DataContext of its own takes the one of each place it is used: go round until no new one appears
                 for (int usages = -1; usages != verif.Usages.Sum(u => u.Value.Count);)

@@ -226,8 +226,8 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
                 || ac.IdRegimeRattachementAutreSituation == 2 
                 || ac.IdRegimeRattachementAutreSituation == 1);
             // Arrco points are split by year: before 1999 here, 1999 to 2011 in the next answer,
-            // and 2012 onward in 1240. The double cast converts the sum before string.Empty is
-            // appended, which formats it with the current culture.
+            // and 2012 onward in 1240. Appending string.Empty formats each double sum with the
+            // current culture.
             reponses.Add(new Reponse(1723, carriereSauf.Where(ac => ac.Annee < 1999).Sum(ac => ac.PointsArrco) + string.Empty));
             reponses.Add(new Reponse(732, carriereSauf.Where(ac => ac.Annee > 1998 && ac.Annee < 2012).Sum(ac => ac.PointsArrco) + string.Empty));
             // Agirc TB and TC points before 2012 go here and in 735; from 2012 on they go to 1241

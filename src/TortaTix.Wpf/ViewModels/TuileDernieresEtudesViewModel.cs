@@ -4,8 +4,8 @@
  * one entry per study from its client's Clone(), carrying display text, icon state and the study
  * itself in AttachedItem. A click checks the user's software list, then OpenEtude sets the current
  * mission and picks the current hypothesis. It opens a results page when every hypothesis has
- * results, and the mission's input page otherwise. Setting the display count at the end of Init
- * reruns RefreshFilteredListItems.
+ * results, and the mission's input page otherwise; a SREM study opens StatutRem in both cases.
+ * Setting the display count at the end of Init reruns RefreshFilteredListItems.
  */
 using Welvovo.Controls.Base.Extensions;
 using Welvovo.FontWelvovo;
@@ -134,9 +134,9 @@ namespace TortaTix.Wpf.ViewModels
 					&& selectedEtude.Hypothese.Count > 0)
 				{
 					// When every hypothesis has results, the one with the latest DateDernierCalcul
-					// becomes current and a results page opens. For example, with calculations
-					// dated 3 May and 10 May, the 10 May one is chosen. The return skips the
-					// input-page navigation below.
+					// becomes current and a results page opens (StatutRem for a SREM study). For
+					// example, with calculations dated 3 May and 10 May, the 10 May one is chosen.
+					// The return skips the input-page navigation below.
 					if (selectedEtude.Hypothese.All(hyp => hyp.ResultatHypothese.Any()))
 					{
 						selectedEtude.HypotheseEnCours =
@@ -152,6 +152,11 @@ namespace TortaTix.Wpf.ViewModels
 						else if (selectedEtude.MissionId == EMission.AP)
 						{
 							NavigationService.Instance.Navigate(typeof(APResultatEtude), selectedEtude);
+						}
+						else if (selectedEtude.MissionId == EMission.SREM)
+						{
+							selectedEtude.TableauRapports = DataService.GetTableauRapportByIdEtude(selectedEtude.Id);
+							NavigationService.Instance.Navigate(typeof(StatutRem), new EtudeSrem().ConvertiEtudeEnEtudeSREM(selectedEtude));
 						}
 						return;
 					}

@@ -1447,7 +1447,8 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Set after the first successful calculation. From then on IsValid returns true at once,
-        /// without checking any rule. Nothing in NavigateLoaded resets it.
+        /// without checking any rule, except during a calculation, which still checks them all.
+        /// Nothing in NavigateLoaded resets it.
         /// </summary>
         public bool EstCalculer { get; set; }
 
@@ -1638,8 +1639,8 @@ namespace TortaTix.Wpf.ViewModels
                         ViewModelLocator.MainWindowVM.ResetWindowOpacity();
                     });
 
-                    // EstCalculer makes later IsValid calls pass at once, and the new snapshot
-                    // makes the answers just used count as unchanged.
+                    // EstCalculer makes later IsValid calls outside a calculation pass at once, and
+                    // the new snapshot makes the answers just used count as unchanged.
                     EstCalculer = true;
                     RefreshOldValues();
                 });
@@ -2918,9 +2919,9 @@ namespace TortaTix.Wpf.ViewModels
         /// </summary>
         public async override Task<bool> IsValid()
         {
-            // After a first successful calculation every later call returns true here, before any
-            // rule is checked.
-            if (EstCalculer) { return true; }
+            // After a first successful calculation every later call outside a calculation returns
+            // true here, before any rule is checked; a new calculation still checks every rule.
+            if (EstCalculer && !IsCalculating) { return true; }
 
             List<string> listErrors = new List<string>();
 

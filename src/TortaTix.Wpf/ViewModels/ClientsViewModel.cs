@@ -5,8 +5,8 @@
  * ListeClients. ConstruireList turns any client collection into the letter groups bound to the
  * view. Both search paths and every delete path rebuild those groups from that data. Long
  * operations run on the thread pool, and every change to the bound groups goes through the
- * application dispatcher. Export writes a JSON file of the client plus copies of its documents,
- * zips them next to the chosen file, then deletes the loose files.
+ * application dispatcher. Export writes a JSON file of the client plus copies of its documents
+ * in a temporary folder, zips them next to the chosen file, then deletes the loose files.
  */
 using TortaTix.Wpf.Views.Pages;
 using TortaTix.Wpf.Helpers;
@@ -595,10 +595,14 @@ namespace TortaTix.Wpf.ViewModels
 
         private static void TraiterTransfert(Client newClient, string json, SaveFileDialog sfd, List<string> listeFichiersCrees)
         {
-            // The JSON goes to the exact path chosen in the dialog. Every file written here is
-            // recorded, so the files can be zipped and then removed.
-            File.WriteAllText(sfd.FileName, json);
-            listeFichiersCrees.Add(sfd.FileName);
+            // The JSON takes the file name chosen in the dialog, in a new temporary folder, so
+            // files of the same names in the chosen folder are left untouched. Every file written
+            // here is recorded, so the files can be zipped and then removed.
+            string folderName = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(folderName);
+            string jsonFileName = Path.Combine(folderName, Path.GetFileName(sfd.FileName));
+            File.WriteAllText(jsonFileName, json);
+            listeFichiersCrees.Add(jsonFileName);
 
             // Gestion des documents associés au client
             if (newClient.Document.Any())
@@ -611,7 +615,6 @@ namespace TortaTix.Wpf.ViewModels
                     // a\rapport.pdf and b\rapport.pdf give a single rapport.pdf, and the Contains
                     // check keeps it listed once.
                     string fileName = Path.GetFileName(doc.NomDocument);
-                    string folderName = Path.GetDirectoryName(sfd.FileName);
 
                     if (File.Exists(doc.NomDocument))
                     {
@@ -627,6 +630,7 @@ namespace TortaTix.Wpf.ViewModels
             }
 
             CreerZipFichiers(sfd, listeFichiersCrees);
+            Directory.Delete(folderName);
         }
 
         /// <summary>

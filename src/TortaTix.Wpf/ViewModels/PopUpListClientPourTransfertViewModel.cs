@@ -3,7 +3,8 @@
  * InitPopupClientViewModel loads ListeClients and clears the search text. RechercheClientTxt
  * drives FilteredListeClients, and the transfer command looks the chosen client up again in that
  * list. The command serializes the client to JSON, asks for a file name, writes the JSON and
- * copies the client's documents beside it, zips them and deletes the loose files. Any exception
+ * copies the client's documents in a temporary folder, zips them beside the chosen name and
+ * deletes the loose files, so the chosen folder gets only the zip. Any exception
  * along the way ends in one error message, a log entry and telemetry.
  */
 using System;
@@ -73,7 +74,8 @@ namespace TortaTix.Wpf.ViewModels
                 var json = CreerJson(client);
 
                 // The dialog proposes the client's Nom plus ".json" in the user's documents
-                // folder, and only the name chosen there decides where every output file goes.
+                // folder, and only the name chosen there decides the JSON's name and where the zip
+                // goes.
                 var sfd = OuvrirSaveFileDialog(client);
 
                 List<string> listeFichiersCrees = new List<string>();
@@ -172,15 +174,19 @@ namespace TortaTix.Wpf.ViewModels
         }
 
         /// <summary>
-        /// Writes the JSON at the chosen path, copies each document that still exists on disk into
-        /// the same folder, then zips them. Documents whose path no longer exists are skipped
-        /// silently.
+        /// Writes the JSON under the chosen file name and copies each document that still exists
+        /// on disk, both in a new temporary folder, so files of the same names in the chosen folder
+        /// are left untouched; then zips them into the chosen folder. Documents whose path no
+        /// longer exists are skipped silently.
         /// </summary>
         private static void TraiterTransfert(Client newClient, string json, SaveFileDialog sfd, List<string> listeFichiersCrees)
         {
+            var repertoire = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(repertoire);
 
-            File.WriteAllText(sfd.FileName, json);
-            listeFichiersCrees.Add(sfd.FileName);
+            var fichierJson = Path.Combine(repertoire, Path.GetFileName(sfd.FileName));
+            File.WriteAllText(fichierJson, json);
+            listeFichiersCrees.Add(fichierJson);
 
 
             if (newClient.Document.Any())
@@ -188,13 +194,12 @@ namespace TortaTix.Wpf.ViewModels
                 foreach (var doc in newClient.Document)
                 {
                     var nomFichier = Path.GetFileName(doc.NomDocument);
-                    var repertoire = Path.GetDirectoryName(sfd.FileName);
 
                     if (File.Exists(doc.NomDocument))
                     {
 
                         var newFileName = Path.Combine(repertoire, nomFichier);
-                        // A copy overwrites any file of the same name already in the target
+                        // A copy overwrites any file of the same name already in the temporary
                         // folder.
                         File.Copy(doc.NomDocument, newFileName, true);
                         // If two documents share a file name, the later copy replaces the earlier
@@ -213,6 +218,7 @@ namespace TortaTix.Wpf.ViewModels
             // The list always holds at least the JSON file at this point, so an archive is always
             // produced.
             CreerZipFichiers(sfd, listeFichiersCrees);
+            Directory.Delete(repertoire);
 
 
 

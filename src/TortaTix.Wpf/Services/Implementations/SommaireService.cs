@@ -32,6 +32,8 @@ namespace TortaTix.Wpf.Services.Implementations
 			// Every fragment goes into this one builder and is concatenated once, by ToString at
 			// the end.
 			var sb = new StringBuilder();
+			// Numbers the entries 1, 2, 3... in the order they are appended.
+			var compteur = 1;
 
 			// The table heading sits before and outside every som2 group.
 			sb.Append("<div class=\"playfair maj som1 mauto\" > Sommaire</div>");
@@ -43,8 +45,8 @@ namespace TortaTix.Wpf.Services.Implementations
 			// Every entry shares one shape: a som3 div holding a number span with the snumber
 			// class and then a span with the title. These two introduction entries appear in every
 			// report whatever the flags.
-			sb.Append("<div class=\"source200 som3\" ><span class=\"source500 snumber\">{compteur++}</span><span>Introduction de l'étude</span></div>");
-			sb.Append("<div class=\"source200 som3\" ><span class=\"source500 snumber\">{compteur++}</span><span>Synthèse de l'étude</span></div>");
+			sb.Append($"<div class=\"source200 som3\" ><span class=\"source500 snumber\">{compteur++}</span><span>Introduction de l'étude</span></div>");
+			sb.Append($"<div class=\"source200 som3\" ><span class=\"source500 snumber\">{compteur++}</span><span>Synthèse de l'étude</span></div>");
 		  sb.Append("</div>");
 			// An empty div placed between the introduction group and whichever blocks the flags
 			// select.
@@ -59,15 +61,15 @@ namespace TortaTix.Wpf.Services.Implementations
 				// two branches that list both missions.
 				sb.Append("<div class=\"som2 mauto\">");
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Mission 1 - Analyse et optimisation <br>de la situation actuelle</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
 				// Only this branch lists the remuneration optimisation strategy; the other
 				// first-mission lists put the impacts entry in this second place.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Stratégie d’optimisation de rémunération</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Stratégie d’optimisation de rémunération</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
 				// Here the first mission ends with the benefits summary, while the benefits
 				// comparison is listed under the second mission.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Résumé de vos prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Résumé de vos prestations sociales</span></div>");
 				sb.Append("</div>");
 
 				//génération MISSION 2
@@ -75,9 +77,9 @@ namespace TortaTix.Wpf.Services.Implementations
 				// Three entries: status choice, disposable income, and the benefits comparison by
 				// remuneration strategy.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Mission 2 - Comparaison du statut <br>actuel avec 1 ou 2 autre(s) statut(s)</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
 				sb.Append("</div>");
 				
 				//génération DETAILS
@@ -89,14 +91,14 @@ namespace TortaTix.Wpf.Services.Implementations
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Détails des calculs intermédiaires</div>");
 				// The income-tax entry, with sRemSimComplet on both its spans, is listed only in
 				// the three branches where EstSimulationComplete is true.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber sRemSimComplet\">{compteur++}</span><span class=\"sRemSimComplet\">Calcul de l’impôt sur le revenu du dirigeant</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber sRemSimComplet\">{compteur++}</span><span class=\"sRemSimComplet\">Calcul de l’impôt sur le revenu du dirigeant</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
 				// Company cost closes the details list in every branch.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
 				sb.Append("</div>");
 			}
 			else if (etudeSrem.EstSimulationComplete == true && etudeSrem.EstAvecComparaison == false)
@@ -107,25 +109,25 @@ namespace TortaTix.Wpf.Services.Implementations
 				// entries and no second mission, yet the details list still carries both
 				// compared-status entries, 2 + 5 + 7 = 14 numbered entries in all.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Analyse et optimisation <br>de la situation actuelle</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
 				// This list ends with the benefits comparison and has no benefits summary entry.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
 				sb.Append("</div>");
 
 				//DETAILS
 				sb.Append("<div class=\"som2 mauto\">");
 				// Same seven details entries, in the same order, as the first branch.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Détails des calculs intermédiaires</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber sRemSimComplet\">{compteur++}</span><span class=\"sRemSimComplet\">Calcul de l’impôt sur le revenu du dirigeant</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber sRemSimComplet\">{compteur++}</span><span class=\"sRemSimComplet\">Calcul de l’impôt sur le revenu du dirigeant</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
 				sb.Append("</div>");
 
 			}
@@ -137,24 +139,24 @@ namespace TortaTix.Wpf.Services.Implementations
 				// neither true nor false: a single unprefixed comparison block that opens with the
 				// impacts entry, then six details entries, 2 + 4 + 6 = 12 in all.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Comparaison du statut <br>actuel avec 1 ou 2 autre(s) statut(s)</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
 				sb.Append("</div>");
 
 				////génération DETAILS
 				sb.Append("<div class=\"som2 mauto\">");
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Détails des calculs intermédiaires</div>");
 				// Still listed here because EstSimulationComplete is true.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber sRemSimComplet\">{compteur++}</span><span class=\"sRemSimComplet\">Calcul de l’impôt sur le revenu du dirigeant</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber sRemSimComplet\">{compteur++}</span><span class=\"sRemSimComplet\">Calcul de l’impôt sur le revenu du dirigeant</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
 				// No optimised-situation contributions entry in this branch or the last one, the
 				// two branches that list no analysis block.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
 				sb.Append("</div>");
 			}
 			else if (etudeSrem.EstSimulationComplete == false && etudeSrem.EstAvecComparaison == true)
@@ -165,21 +167,21 @@ namespace TortaTix.Wpf.Services.Implementations
 				// first branch, except that the first mission carries the impacts entry and the
 				// details list has no income-tax entry, so 2 + 5 + 3 + 6 = 16 numbered entries.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Mission 1 - Analyse et optimisation <br>de la situation actuelle</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
 				// The benefits summary ends the first mission, as in the first branch, with the
 				// comparison kept under the second mission.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Résumé de vos prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Résumé de vos prestations sociales</span></div>");
 				sb.Append("</div>");
 
 				//génération MISSION 2
 				sb.Append("<div class=\"som2 mauto\">");
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Mission 2 - Comparaison du statut <br>actuel avec 1 ou 2 autre(s) statut(s)</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
 				sb.Append("</div>");
 
 				//génération DETAILS
@@ -187,12 +189,12 @@ namespace TortaTix.Wpf.Services.Implementations
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Détails des calculs intermédiaires</div>");
 				// When EstSimulationComplete is false the details start at the dividend check; the
 				// income-tax entry is never listed in these branches.
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
 				sb.Append("</div>");
 			}
 			else if (etudeSrem.EstSimulationComplete == false && etudeSrem.EstAvecComparaison == false)
@@ -202,12 +204,12 @@ namespace TortaTix.Wpf.Services.Implementations
 				// Both flags false: a single unprefixed block of six entries, the only list that
 				// holds both the benefits summary and the benefits comparison.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Analyse et optimisation <br>de la situation actuelle</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Résumé de vos prestations sociales</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Méthode de raisonnement</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Analyse de votre stratégie</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Évolution du revenu disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Résumé de vos prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
 				sb.Append("</div>");
 
 				//DETAILS
@@ -215,10 +217,10 @@ namespace TortaTix.Wpf.Services.Implementations
 				// Only four details entries, 2 + 6 + 4 = 12 in all; this is the only branch
 				// without either compared-status entry.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Détails des calculs intermédiaires</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation optimisée</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
 				sb.Append("</div>");
 			}
 			else if (etudeSrem.EstSimulationComplete == false)
@@ -229,20 +231,20 @@ namespace TortaTix.Wpf.Services.Implementations
 				// neither true nor false: the same comparison block as the third branch, followed
 				// by five details entries, 2 + 4 + 5 = 11, the shortest table any branch produces.
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Comparaison du statut <br>actuel avec 1 ou 2 autre(s) statut(s)</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Impacts d'un changement de statut et/ou d'une stratégie de rémunération sur les prestations sociales</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Choix de statut : Salarié ou TNS ?</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul des revenus disponible</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Comparaison des prestations sociales selon les stratégies de rémunération</span></div>");
 				sb.Append("</div>");
 
 				//génération DETAILS
 				sb.Append("<div class=\"som2 mauto\">");
 				sb.Append("<div class=\"got300 titre-som-2 maj b20\">Détails des calculs intermédiaires</div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
-				sb.Append("<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Contrôle de l’intégration des dividendes dans l’assiette sociale</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut actuel - Situation actuelle</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 1</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Cotisations sociales obligatoires / Statut comparé 2</span></div>");
+				sb.Append($"<div class=\"source200 som3\"><span class=\"source500 snumber\">{compteur++}</span><span>Calcul du coût entreprise</span></div>");
 				sb.Append("</div>");
 			}
 

@@ -1126,7 +1126,7 @@ namespace TortaTix.Wpf.Services.Implementations
                     var stopwatch = Stopwatch.StartNew();
 
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.AuditPrevoyanceCalcul, messageForClient))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.AuditPrevoyanceCalcul, messageForClient, cancellationToken))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)
@@ -1188,7 +1188,7 @@ namespace TortaTix.Wpf.Services.Implementations
                     var stopwatch = Stopwatch.StartNew();
 
                     //Réponse de l'API
-                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalcul, messageForClient))
+                    using (HttpResponseMessage response = await client.PostAsync(Settings.Default.StatutRemCalcul, messageForClient, cancellationToken))
                     {
                         //Si tout s'est passé correctement
                         if (response.IsSuccessStatusCode)

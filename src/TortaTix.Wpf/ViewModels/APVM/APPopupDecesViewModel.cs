@@ -336,7 +336,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     MontantContratSouscrits = ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 592)?.Valeur ?? "0"),
                     MontantRegimeObligatoire = ConversionHelper.ConvertStringToDouble(selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(rub => rub.Id == 279011)?.Valeur ?? "0"),
                     MontantBesoinAGarantir = ConversionHelper.ConvertStringToDouble(selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(rub => rub.Id == 279010)?.Valeur ?? "0"),
-                    MontantProposition = ConversionHelper.ConvertStringToDouble(selectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1383)?.Valeur ?? "0"),
+                    MontantProposition = ConversionHelper.ConvertStringToDouble(selectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1381)?.Valeur ?? "0"),
                     MontantCouvertureIdeale = ConversionHelper.ConvertStringToDouble(selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.FirstOrDefault(rub => rub.Id == 278999)?.Valeur ?? "0")
                 });
             }

@@ -1032,7 +1032,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
 
         /// <summary>
         /// Builds the spouse-annuity column for the saved image. Existing contracts come from
-        /// answer 592 or 524. The proposal comes from the hypothesis's answer 1383 for non-salaried
+        /// answer 592 or 524. The proposal comes from the hypothesis's answer 1381 for non-salaried
         /// clients and 1357 for salaried ones. GetGraphRenteConjoint builds
         /// the same rows for the screen, so the two must change together.
         /// </summary>
@@ -1047,7 +1047,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
                     MontantContratSouscrits = Helpers.ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 592)?.Valeur ?? "0"),
                     MontantRegimeObligatoire = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 279011)?.Valeur ?? "0"),
                     MontantBesoinAGarantir = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 279010)?.Valeur ?? "0"),
-                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1383)?.Valeur ?? "0"),
+                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1381)?.Valeur ?? "0"),
                     MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 278999)?.Valeur ?? "0"),
                 });
             }
@@ -1595,7 +1595,7 @@ namespace TortaTix.Wpf.ViewModels.AbstractViewModels.APVM
                     MontantContratSouscrits = Helpers.ConversionHelper.ConvertStringToDouble(Item.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 592)?.Valeur ?? "0"),
                     MontantRegimeObligatoire = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 279011)?.Valeur ?? "0"),
                     MontantBesoinAGarantir = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 279010)?.Valeur ?? "0"),
-                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1383)?.Valeur ?? "0"),
+                    MontantProposition = Helpers.ConversionHelper.ConvertStringToDouble(SelectedHypothese.Reponses.FirstOrDefault(rep => rep.CodeQuestion == 1381)?.Valeur ?? "0"),
                     MontantCouvertureIdeale = Helpers.ConversionHelper.ConvertStringToDouble(ResultatHypothese.Rubrique.FirstOrDefault(rub => rub.Id == 278999)?.Valeur ?? "0"),
                 });
             }

@@ -897,7 +897,7 @@ namespace TortaTix.Wpf.ViewModels
 
                 #region suppression des liens logiciels
 
-                var logiciels = _dataService.GetLogociels();
+                var logiciels = _dataService.GetLogociels().Where(obj => obj.IdUtilisateur == userDBAsupprimer.Id);
                 foreach (var logiciel in logiciels)
                 {
                     _dataService.SupprimerLogiciel(logiciel);

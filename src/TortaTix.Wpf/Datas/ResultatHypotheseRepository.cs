@@ -37,11 +37,12 @@ namespace TortaTix.Wpf.Datas
 
         public List<ResultatHypothese> GetResultatsHypotheses(Etude etude, Hypothese hypothese = null)
         {
-            // Without a hypothesis, every result in the table is returned with the same related
-            // data.
+            // Without a hypothesis, every result of the study's hypotheses is returned with the
+            // same related data.
             if (hypothese == null)
             {
                 return Context.ResultatHypothese
+                   .Where(rh => rh.IdHypotheseNavigation.IdEtude == etude.Id)
                    .Include(obj => obj.IdHypotheseNavigation)
                    .Include(obj => obj.IdUtilisateurModificationNavigation)
                    .Include(obj => obj.Rubrique)

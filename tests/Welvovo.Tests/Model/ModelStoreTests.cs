@@ -128,6 +128,44 @@ namespace Welvovo.Tests.Model
             }
         }
 
+        // Deleting a study's results (ResultatHypotheseRepository.SupprimerResultatsHypothese, as a unit of work
+        // joins it): the results of another study's hypothesis stay.
+        [Fact]
+        public void DeletingStudyResultsKeepsOtherStudysResults()
+        {
+            string dbPath = Path.Combine(Path.GetTempPath(), "welvovo-" + Guid.NewGuid().ToString("N") + ".sqlite");
+            try
+            {
+                var etudes = new List<Etude>();
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                {
+                    db.Database.EnsureCreated();
+                    var client = new Client { Nom = "Martin", DateDeNaissance = new DateTime(1965, 3, 14) };
+                    foreach (var libelle in new[] { "Retraite 2030", "Retraite 2032" })
+                    {
+                        var etude = new Etude { Libelle = libelle, IdClientNavigation = client };
+                        var hypothese = new Hypothese { IdClientNavigation = client, IdEtudeNavigation = etude };
+                        db.ResultatHypothese.Add(new ResultatHypothese { IdHypotheseNavigation = hypothese, DateDepartRetraite = new DateTime(2030, 4, 1) });
+                        etudes.Add(etude);
+                    }
+                    db.SaveChanges();
+                }
+
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                {
+                    Assert.Single(new ResultatHypotheseRepository(db).GetResultatsHypotheses(etudes[0]));
+                    new ResultatHypotheseRepository(db).SupprimerResultatsHypothese(etudes[0]);
+                }
+
+                using (var db = new BaseWelvovoContext(dbPath, ""))
+                    Assert.Equal(etudes[1].Id, db.ResultatHypothese.Include(r => r.IdHypotheseNavigation).Single().IdHypotheseNavigation.IdEtude);
+            }
+            finally
+            {
+                File.Delete(dbPath);
+            }
+        }
+
         // The hypothesis part of DataService.SauvegarderEtude on a unit of work's context: the hypothesis saved alone,
         // then each of its answers linked to it and saved through the answer repository.
         static void SauvegarderHypothese(string dbPath, Hypothese hypothese)

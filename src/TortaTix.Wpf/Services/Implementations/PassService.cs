@@ -44,9 +44,11 @@ namespace TortaTix.Wpf.Services.Implementations
 
 		public Pass GetPass(int annee)
 		{
+			// Before the constructor's load has ended, the list is read once here, off the caller's
+			// thread, and waited for.
 			if (LesPASS == null)
 			{
-				GetListPass();
+				LesPASS = System.Threading.Tasks.Task.Run(() => WebDataService.GetListePASSAsync()).GetAwaiter().GetResult();
 			}
 
 			// First throws when no entry has that year.

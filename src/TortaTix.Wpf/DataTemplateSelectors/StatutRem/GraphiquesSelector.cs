@@ -19,12 +19,13 @@ namespace TortaTix.Wpf.DataTemplateSelectors.StatutRem
 
         public override DataTemplate SelectTemplate(object item, DependencyObject container)
         {
-            // A new empty DataTemplate is the fallback. A null item, or a chart outside the five
-            // listed below, renders as nothing instead of returning null.
+            // A new empty DataTemplate is the fallback: a chart outside the five listed below
+            // renders as nothing instead of returning null. A null item (no chart) takes
+            // TemplateAucunGraphique.
             var template = new DataTemplate();
 
             if (item is null)
-                return template;
+                return TemplateAucunGraphique;
 
             // The cast throws InvalidCastException if the item is not a GraphiqueSynthese.
             var graphiqueEnCours = ((GraphiqueSynthese)item).GraphiqueEnCours;

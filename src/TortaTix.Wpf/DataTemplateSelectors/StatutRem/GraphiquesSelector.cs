@@ -19,10 +19,9 @@ namespace TortaTix.Wpf.DataTemplateSelectors.StatutRem
 
         public override DataTemplate SelectTemplate(object item, DependencyObject container)
         {
-            // A new empty DataTemplate is the fallback: a chart outside the five listed below
-            // renders as nothing instead of returning null. A null item (no chart) takes
-            // TemplateAucunGraphique.
-            var template = new DataTemplate();
+            // The strategic-analysis charts, every chart outside the five listed below, take
+            // TemplateGraphAnalyseStrat. A null item (no chart) takes TemplateAucunGraphique.
+            var template = TemplateGraphAnalyseStrat;
 
             if (item is null)
                 return TemplateAucunGraphique;

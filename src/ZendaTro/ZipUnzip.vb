@@ -114,14 +114,11 @@ Public Class ZipUnzip
 			'Gestion du mot de passe
 			If (Not String.IsNullOrEmpty(mdp)) Then inputStream.Password = mdp
 
-			' Répertoire de base dans lequel doit rester le contenu extrait lorsqu'une destination est fournie
-			Dim repertoireBase As String = Nothing
+			' Répertoire de base dans lequel doit rester le contenu extrait : la destination, ou le répertoire courant sans destination
 			' The base is normalized to a full path with a trailing separator, so the prefix test
 			' below cannot accept a sibling such as "C:\Out2" for the base "C:\Out".
-			If Not String.IsNullOrEmpty(destination) Then
-				repertoireBase = Path.GetFullPath(destination)
-				If Not repertoireBase.EndsWith(Path.DirectorySeparatorChar) Then repertoireBase += Path.DirectorySeparatorChar
-			End If
+			Dim repertoireBase As String = Path.GetFullPath(If(String.IsNullOrEmpty(destination), ".", destination))
+			If Not repertoireBase.EndsWith(Path.DirectorySeparatorChar) Then repertoireBase += Path.DirectorySeparatorChar
 
 			' loop through files
 			Dim entry = inputStream.GetNextEntry()
@@ -134,23 +131,21 @@ Public Class ZipUnzip
 				Dim nomFichier As String = Path.GetFileName(entry.Name)
 
 				' Without a destination, the entry's own folder is used relative to the current
-				' directory. With "C:\Out", the entry "docs/a.txt" resolves to
-				' "C:\Out\docs\a.txt".
+				' directory, and an entry at the archive's root goes into the current directory. With
+				' "C:\Out", the entry "docs/a.txt" resolves to "C:\Out\docs\a.txt".
 				If String.IsNullOrEmpty(StrPathTempo) Then
-					StrPathTempo = folder
+					StrPathTempo = Path.Combine(".", folder)
 				Else
 					If Not StrPathTempo.EndsWith(Path.DirectorySeparatorChar) Then StrPathTempo += Path.DirectorySeparatorChar
 					StrPathTempo += folder
 				End If
 				If Not StrPathTempo.EndsWith(Path.DirectorySeparatorChar) Then StrPathTempo += Path.DirectorySeparatorChar
-				' The check runs only when a destination is given. GetFullPath resolves ".."
-				' segments, so "..\x.txt" under "C:\Out" becomes "C:\x.txt", fails the
-				' case-insensitive prefix test, and throws; the Catch then returns False.
-				If repertoireBase IsNot Nothing Then
-					Dim cheminComplet As String = Path.GetFullPath(StrPathTempo & nomFichier)
-					If Not cheminComplet.StartsWith(repertoireBase, StringComparison.OrdinalIgnoreCase) Then
-						Throw New IOException("Entrée hors du répertoire de destination : " & entry.Name)
-					End If
+				' GetFullPath resolves ".." segments, so "..\x.txt" under "C:\Out" becomes
+				' "C:\x.txt", fails the case-insensitive prefix test, and throws; the Catch then
+				' returns False.
+				Dim cheminComplet As String = Path.GetFullPath(StrPathTempo & nomFichier)
+				If Not cheminComplet.StartsWith(repertoireBase, StringComparison.OrdinalIgnoreCase) Then
+					Throw New IOException("Entrée hors du répertoire de destination : " & entry.Name)
 				End If
 				' CreateDirectory creates every missing level of the path in one call.
 				If Not Directory.Exists(StrPathTempo) Then

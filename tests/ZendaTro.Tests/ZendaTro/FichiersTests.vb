@@ -24,6 +24,22 @@ Namespace Bibliotheque
         End Sub
 
         <Fact>
+        Public Sub ZipUnzip_SansDestinationExtraitDansLeRepertoireCourant()
+            Using etat As New EtatPartage()
+                Dim source As String = Path.Combine(etat.Dossier, "releve.txt")
+                File.WriteAllText(source, "Trimestres 2019 : 4")
+                Dim archive As String = Path.Combine(etat.Dossier, "releve.zip")
+                Assert.True(ZipUnzip.ZipFile(source, archive, mdp:="Pa55!", garderLeCheminDestinationDansZip:=False))
+                Dim sortie As String = Directory.CreateDirectory(Path.Combine(etat.Dossier, "sortie")).FullName
+                Environment.CurrentDirectory = sortie
+
+                Assert.True(ZipUnzip.UnzipFile(archive, "", "Pa55!"))
+
+                Assert.Equal(File.ReadAllText(source), File.ReadAllText(Path.Combine(sortie, "releve.txt")))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ZipUnzip_MauvaisMotDePasseRefuse()
             Using etat As New EtatPartage()
                 Dim source As String = Path.Combine(etat.Dossier, "releve.txt")

@@ -1649,7 +1649,7 @@ Public Class Utilisateur
 
         Catch ex As Exception
 
-            LoggingManager.LogException(ex, ("Utilisateur.Insert : " & lSql), LoggingManager.eTypeLogApplication.Log_Seul)
+            LoggingManager.LogException(ex, ("Utilisateur.Insert"), LoggingManager.eTypeLogApplication.Log_Seul)
 
             iReturnValue = -1
 
@@ -1761,7 +1761,7 @@ Public Class Utilisateur
 
         Catch ex As Exception
 
-            LoggingManager.LogException(ex, ("Utilisateur.Update : " & lSql), LoggingManager.eTypeLogApplication.Log_Seul)
+            LoggingManager.LogException(ex, ("Utilisateur.Update"), LoggingManager.eTypeLogApplication.Log_Seul)
 
             iReturnValue = -1
         End Try

@@ -50,8 +50,8 @@ namespace Welvovo.Model.STATUTREM
                 // A null value is ignored and the previous choice is kept.
                 if (value != null)
                 {
-                    NotifyPropertyChanged(nameof(FormeJuridiqueChoisie));
                     formeJuridiqueChoisie = value; 
+                    NotifyPropertyChanged(nameof(FormeJuridiqueChoisie));
                 }
             }
         }

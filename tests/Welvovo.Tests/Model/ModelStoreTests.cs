@@ -166,6 +166,18 @@ namespace Welvovo.Tests.Model
             }
         }
 
+        // Director's status (SREM): a view bound to the chosen legal form reads the new one when told of the change.
+        [Fact]
+        public void SituationNotifiesTheLegalFormOnceSet()
+        {
+            var situation = new Welvovo.Model.STATUTREM.Situation();
+            var sarl = new FormeJuridique { Acronyme = "SARL" };
+            FormeJuridique lue = null;
+            situation.PropertyChanged += (s, e) => lue = situation.FormeJuridiqueChoisie;
+            situation.FormeJuridiqueChoisie = sarl;
+            Assert.Same(sarl, lue);
+        }
+
         // The hypothesis part of DataService.SauvegarderEtude on a unit of work's context: the hypothesis saved alone,
         // then each of its answers linked to it and saved through the answer repository.
         static void SauvegarderHypothese(string dbPath, Hypothese hypothese)

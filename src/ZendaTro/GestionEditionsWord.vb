@@ -1630,9 +1630,9 @@ FinTest:
 									result = CDbl(result).ToString("### ### ##0.00") & " %"
 								End If
 							Case DonneesReferences.eNatureDonnee.Entier
-								result = CInt(result).ToString("### ### ###.##")
+								result = CInt(result).ToString("### ### ##0.##")
 							Case DonneesReferences.eNatureDonnee.Euros
-								result = CDbl(result).ToString("### ### ###.##")
+								result = CDbl(result).ToString("### ### ##0.##")
 							Case DonneesReferences.eNatureDonnee.Booleen
 								If CBool(result) Then
 									result = "Oui"

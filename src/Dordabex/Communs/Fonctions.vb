@@ -275,7 +275,7 @@ Module Fonctions
                                         ValeurATransmettre = ValeurATransmettre & " " & "%"
                                     End If
                                 Case ZendaTro.DonneesReferences.eNatureDonnee.ENTIER
-                                    ValeurATransmettre = CInt(ValeurATransmettre).ToString("### ### ###.####")
+                                    ValeurATransmettre = CInt(ValeurATransmettre).ToString("### ### ##0.####")
                                 Case ZendaTro.DonneesReferences.eNatureDonnee.[float]
                                     If nombreDecimales.HasValue Then
                                         ValeurATransmettre = CDbl(ValeurATransmettre).ToString("F" & nombreDecimales.Value)
@@ -283,7 +283,7 @@ Module Fonctions
                                         ValeurATransmettre = CDbl(ValeurATransmettre).ToString("### ### ##0.####")
                                     End If
 
-                                    ValeurATransmettre = CDbl(ValeurATransmettre).ToString("### ### ###.####")
+                                    ValeurATransmettre = CDbl(ValeurATransmettre).ToString("### ### ##0.####")
                                 Case ZendaTro.DonneesReferences.eNatureDonnee.BOOLEEN
                                     ' CBool accepts "True" or numeric text, and any non-zero
                                     ' number reads as "Oui".

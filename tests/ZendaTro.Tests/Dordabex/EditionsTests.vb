@@ -98,6 +98,32 @@ Namespace DordabexTests
             End Try
         End Sub
 
+        ''' <summary>
+        ''' A report field naming a global datum: an integer zero prints "0" and a number below one keeps its leading zero,
+        ''' in the Dordabex reports (Fonctions) as in the Word reports (GestionEditionsWord).
+        ''' </summary>
+        <Fact>
+        Public Sub RenvoiValeur_EcritLeZeroDUneDonneeGlobale()
+            Dim donnee As ZendaTro.DonneesReferences = Commun.monCalculateur.renvoiDonnee("GEN_PLAFOND")
+            Dim nature As ZendaTro.DonneesReferences.eNatureDonnee = donnee.nature
+            Dim valeur As Double = donnee.valeurNumerique
+            Dim renvoiValeur As Reflection.MethodInfo = GetType(Programme.Start).Assembly.GetType("Dordabex.Communs.Fonctions").GetMethod("RenvoiValeur")
+            Try
+                donnee.nature = ZendaTro.DonneesReferences.eNatureDonnee.Entier
+                donnee.valeurNumerique = 0
+                Assert.Equal("0", CStr(renvoiValeur.Invoke(Nothing, {"GEN_PLAFOND", True, Nothing})).Trim())
+                Assert.Equal("0", ZendaTro.GestionEditionsWord.RenvoiValeur("GEN_PLAFOND", Commun.monCalculateur, "Etude").Trim())
+                donnee.nature = ZendaTro.DonneesReferences.eNatureDonnee.Euros
+                Assert.Equal("0", ZendaTro.GestionEditionsWord.RenvoiValeur("GEN_PLAFOND", Commun.monCalculateur, "Etude").Trim())
+                donnee.nature = ZendaTro.DonneesReferences.eNatureDonnee.float
+                donnee.valeurNumerique = 0.5
+                Assert.Equal("0,5", CStr(renvoiValeur.Invoke(Nothing, {"GEN_PLAFOND", True, Nothing})).Trim())
+            Finally
+                donnee.nature = nature
+                donnee.valeurNumerique = valeur
+            End Try
+        End Sub
+
     End Class
 
 End Namespace

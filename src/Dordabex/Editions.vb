@@ -1986,7 +1986,7 @@ Public Class Editions
                 ' CalculateurUtilise
                 ' => CalculateurUtilise mal renseigné pour les  appels sur une nouvelle Fiche
                 ' remarque: la fonction InsererRubriquesRapport utilise monCalculateur en dur
-                sRTF.Replace(strsignet.Substring(1, strsignet.Length - 2), val)
+                sRTF = sRTF.Replace(strsignet, val)
 
                 ' Skipping by 2 moves past the text segment between two tokens.
                 i = i + 2

@@ -124,6 +124,18 @@ Namespace DordabexTests
             End Try
         End Sub
 
+        ''' <summary>
+        ''' The $...$ tokens of a fiche's text are replaced by the answer or the datum they name.
+        ''' </summary>
+        <Fact>
+        Public Sub InsereQuestionDonneesRubrique_RemplaceLesJetons()
+            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
+            CalculTests.Repondre(101, "40000")
+            Dim texte As String = "Revenu : $Q101$, plafond : $GEN_PLAFOND$."
+            Programme.Editions.InsereQuestionDonneesRubrique(texte, Commun.monCalculateur, "Etude")
+            Assert.Equal("Revenu : 40000, plafond : 46368.", texte)
+        End Sub
+
     End Class
 
 End Namespace

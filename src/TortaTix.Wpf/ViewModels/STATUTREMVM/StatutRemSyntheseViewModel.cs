@@ -713,7 +713,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
             // Enum.GetValues returns one entry per name, so two names sharing a value would appear
             // twice; the Any check below keeps a single page per value. The synthesis builds the
             // strategic-analysis charts, up to CAPITAL_DECES: the other charts have no title or data here.
-            foreach (var graphique in ((GRAPHIQUES_SYNTHESE[])Enum.GetValues(typeof(GRAPHIQUES_SYNTHESE))).Where(graphique => graphique <= GRAPHIQUES_SYNTHESE.CAPITAL_DECES))
+            foreach (var graphique in ((GRAPHIQUES_SYNTHESE[])Enum.GetValues(typeof(GRAPHIQUES_SYNTHESE))).Where(valeur => valeur <= GRAPHIQUES_SYNTHESE.CAPITAL_DECES))
             {
                 // On teste si la page est déjà existante (le graphique existe déjà)
                 if (!Pages.Any(p =>

@@ -4,9 +4,9 @@
  * has IListClientsService load clients through a UnitOfWork and hands them to SetDatas. SetDatas
  * first purges stale hypothesis career years from the database, then trims and prepares each
  * client's career years and rebuilds the cache. The save methods stamp the modifying user and UTC
- * time, persist the client and replace its cache entry. SupprimerClient deletes addresses,
- * relations and the client inside a transaction, then drops the entry; timings and errors go to
- * Application Insights and the log.
+ * time, persist the client and replace its cache entry. SupprimerClient deletes studies,
+ * addresses, relations and the client inside one transaction, then drops the entry; timings and
+ * errors go to Application Insights and the log.
  */
 using GalaSoft.MvvmLight.Ioc;
 using System;
@@ -407,10 +407,20 @@ namespace TortaTix.Wpf.Services.Implementations
 
                 using (UnitOfWork unitOfWork = new UnitOfWork())
                 {
+                    // The transaction is opened before the studies are removed; the study,
+                    // address, relation and client deletions below all run through this context,
+                    // so a failure rolls them back together.
+                    transaction = unitOfWork.Client.basewelvovoContext.Database.BeginTransaction();
+
                     if (client.Etude != null && client.Etude.Any())
                     {
                         //Supprimer les études->hypthèses->années carrières
-                        SupprimerEtudes(client.Etude.ToList());
+                        List<Etude> etudes = client.Etude.ToList();
+                        for (int i = 0; i < etudes.Count; i++)
+                        {
+                            SendMessageEvent?.Invoke("Suppression de l'étude " + (i + 1).ToString() + "/" + etudes.Count.ToString());
+                            FaireSuppressionEtude(etudes[i], unitOfWork);
+                        }
                         client.Etude.Clear();
                         client.Reponse.Clear();
                         client.AnneeCarriere.Clear();
@@ -420,10 +430,6 @@ namespace TortaTix.Wpf.Services.Implementations
 
                     //Envoyer un message
                     SendMessageEvent?.Invoke("Suppression du client : " + client.Nom + " " + client.Prenom);
-
-                    // The transaction is opened after the studies are removed; the address,
-                    // relation and client deletions below all run through this context.
-                    transaction = unitOfWork.Client.basewelvovoContext.Database.BeginTransaction();
 
 
                     //Supprimer les adresses du client:

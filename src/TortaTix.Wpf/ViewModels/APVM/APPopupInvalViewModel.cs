@@ -161,7 +161,7 @@ namespace TortaTix.Wpf.ViewModels.APVM
 
             // Rows are built only when the study has answers and the hypothesis's first result has
             // rubrics. Otherwise DataInval keeps whatever it held before.
-            if (Item.Reponses.Any() && selectedHypothese.ResultatHypothese.FirstOrDefault().Rubrique.Any())
+            if (Item.Reponses.Any() && selectedHypothese.ResultatHypothese.FirstOrDefault()?.Rubrique.Any() == true)
             {
                 // A missing answer to question 145 gives null, which is not "1", so the first
                 // branch runs. Only the exact value "1" selects the second branch. Both branches

@@ -1,7 +1,7 @@
 /*
  * Opens one of three optimisation tools from a modal dialog. Each load command runs the same
- * sequence. It reads the OS name and tries the installed store app when the name contains "10" or
- * "8". Otherwise it falls back to a configured link, showing a warning first when the version is
+ * sequence. It reads the OS name and tries the installed store app when the name contains "10",
+ * "11" or "8". Otherwise it falls back to a configured link, showing a warning first when the version is
  * not recognised. Link launches are timed and sent as telemetry, and any exception is logged and
  * reported instead of reaching the UI. The close command hands dismissal to the shared modal view
  * model.

@@ -2,8 +2,9 @@
  * Drives a role-review screen: the constructor wires three commands to private flags and loads the
  * current user once from the data service, and Init reloads the profile list and returns
  * everything to read-only. Modifier sets the flags that enable saving and cancelling, and that
- * disables Modifier itself. Appliquer confirms, saves the selected profile, syncs the user's own
- * profile when the roles match, then sends a messenger token chosen by the user's admin right.
+ * disables Modifier itself. Appliquer confirms, saves the selected profile and, once it is saved,
+ * syncs the user's own profile when the roles match, then sends a messenger token chosen by the
+ * user's admin right.
  * Annuler confirms, then always calls Init.
  */
 using TelviVel.Model;
@@ -150,11 +151,12 @@ namespace TelviVel.ViewModels
         {
             if (System.Windows.MessageBox.Show("Voulez-vous vraiment enregistrer les modifications ?", "Espace Welvovo", System.Windows.MessageBoxButton.YesNo, System.Windows.MessageBoxImage.Question) == System.Windows.MessageBoxResult.Yes)
             {
-                // A failed save only shows an error; the profile sync and navigation below still
-                // run.
+                // A failed save shows an error and stops there: the unsaved profile is not given
+                // to the user and the screen stays in edit mode.
                 if (!EnregistrerProfil())
                 {
                     System.Windows.MessageBox.Show("Erreur lors de l'enregistrement des modifications !", "Espace Welvovo", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error);
+                    return;
                 }
                 // When the edited profile has the user's own role, it replaces the user's profile,
                 // so the admin check uses the new rights. For example, an observer user whose

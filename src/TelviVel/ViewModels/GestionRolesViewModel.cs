@@ -5,7 +5,7 @@
  * disables Modifier itself. Appliquer confirms, saves the selected profile and, once it is saved,
  * syncs the user's own profile when the roles match, then sends a messenger token chosen by the
  * user's admin right.
- * Annuler confirms, then always calls Init.
+ * Annuler confirms, then calls Init only when the user answers Yes.
  */
 using TelviVel.Model;
 using TelviVel.Services;
@@ -136,10 +136,9 @@ namespace TelviVel.ViewModels
             if (System.Windows.MessageBox.Show("Voulez-vous vraiment annuler vos modification ?", "Espace Welvovo", System.Windows.MessageBoxButton.YesNo, System.Windows.MessageBoxImage.Question) == System.Windows.MessageBoxResult.Yes)
             {
                 aProfilSelected = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.eRole.Observateur);
+                // Only a Yes leaves edit mode and reloads the list; No keeps the edits.
+                Init();
             }
-            // This runs on either answer, so choosing No still leaves edit mode and reloads the
-            // list.
-            Init();
         }
 
         private bool canAppliquer()

@@ -13,6 +13,7 @@ using GalaSoft.MvvmLight.CommandWpf;
 using GalaSoft.MvvmLight.Messaging;
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using ZendaTro;
 using System.Drawing;
 using System.IO;
@@ -671,8 +672,14 @@ namespace TelviVel.ViewModels
                 // choosing C:\Photos\logo.png stores PathUserData + "Images\logo.png".
                 string destinationFile = DorvoTor.PathUserData + @"Images\" + Path.GetFileName(dialog.FileName);
 
-                // If a file with that name is already there, it is not overwritten, and the
-                // setting then points to the existing file.
+                // A different file with that name already there is not overwritten, as other
+                // settings may point to it: the chosen file is copied under a numbered name, so
+                // logo.png becomes logo_2.png, then logo_3.png. A file with the same content is
+                // used as it is, and the setting then points to it.
+                for (int numero = 2; File.Exists(destinationFile) && !File.ReadAllBytes(destinationFile).SequenceEqual(File.ReadAllBytes(dialog.FileName)); numero++)
+                {
+                    destinationFile = DorvoTor.PathUserData + @"Images\" + Path.GetFileNameWithoutExtension(dialog.FileName) + "_" + numero + Path.GetExtension(dialog.FileName);
+                }
                 if (!File.Exists(destinationFile))
                 {
                     File.Copy(dialog.FileName, destinationFile);

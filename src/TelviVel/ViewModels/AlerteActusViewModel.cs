@@ -517,13 +517,14 @@ namespace TelviVel.ViewModels
         private void SelectActusByDate()
         {
             // Does nothing when both ends fall on the same day. Otherwise it starts again from
-            // saveActusList and keeps items whose parsed Date lies in the inclusive range.
+            // saveActusList and keeps items whose parsed Date lies in the inclusive range; an
+            // item without a date is left out.
             // Example: a start on day 3 and an end on day 5 keep the items dated 3, 4 and 5.
             if (dateDebut.Date != dateFin.Date)
             {
                 theActusList = new ObservableCollection<Actus>(saveActusList);
                 theActusList = new System.Collections.ObjectModel.ObservableCollection<Actus>
-                            (theActusList.Where(obj => DateTime.Parse(obj.Date).Date >= DateDebut.Date && DateTime.Parse(obj.Date).Date <= DateFin.Date));
+                            (theActusList.Where(obj => !string.IsNullOrEmpty(obj.Date) && DateTime.Parse(obj.Date).Date >= DateDebut.Date && DateTime.Parse(obj.Date).Date <= DateFin.Date));
             }
         }
 

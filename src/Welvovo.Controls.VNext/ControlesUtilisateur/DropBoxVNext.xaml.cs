@@ -382,8 +382,9 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
         /// <summary>
         /// Static handler in which d is the control whose SelectedItem changed. A string item is
         /// shown as itself, so selecting "Paris" sets DisplayItem to "Paris". Any other item shows
-        /// the ToString of the property named by DisplayMemberPath, which must exist on the item
-        /// and be non-null. A null new value leaves DisplayItem at its previous text rather than
+        /// its own ToString while DisplayMemberPath is empty, as the list does, and otherwise the
+        /// ToString of the property named by DisplayMemberPath, which must exist on the item and
+        /// be non-null. A null new value leaves DisplayItem at its previous text rather than
         /// clearing it.
         /// </summary>
         private static void CallBackSelectedItem(DependencyObject d, DependencyPropertyChangedEventArgs e)
@@ -392,6 +393,8 @@ namespace Welvovo.Controls.VNext.ControlesUtilisateur
             {
                 if (e.NewValue is string dataString)
                     d.SetValue(DisplayItemProperty, dataString);
+                else if (string.IsNullOrEmpty((string)d.GetValue(DisplayMemberPathProperty)))
+                    d.SetValue(DisplayItemProperty, e.NewValue.ToString());
                 else
                     d.SetValue(DisplayItemProperty,
                                 e.NewValue.GetType().GetProperty(d.GetValue(DisplayMemberPathProperty).ToString()).GetValue(e.NewValue).ToString());

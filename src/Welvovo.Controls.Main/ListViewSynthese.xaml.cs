@@ -44,12 +44,12 @@ namespace Welvovo.Controls.Main
         public const string MoreCommandPropertyName = "MoreCommand";
 
         /// <summary>
-        /// Typed as System.Drawing.Brush, not the WPF brush type, so SetValue accepts only that
-        /// type or null. Empty metadata makes the default null.
+        /// Typed as the WPF brush type, so a brush from markup or a binding can be set as the text
+        /// foreground. Empty metadata makes the default null.
         /// </summary>
         public static readonly DependencyProperty TbTxLiquidationForegroundProperty = DependencyProperty.Register(
             "TbTxLiquidationForeground",
-            typeof(System.Drawing.Brush),
+            typeof(System.Windows.Media.Brush),
             typeof(ListViewSynthese),
             new PropertyMetadata());
 
@@ -179,14 +179,14 @@ namespace Welvovo.Controls.Main
         }
 
         /// <summary>
-        /// The cast succeeds because registration constrains stored values to System.Drawing.Brush
+        /// The cast succeeds because registration constrains stored values to System.Windows.Media.Brush
         /// or null.
         /// </summary>
-        public System.Drawing.Brush TbTxLiquidationForeground
+        public System.Windows.Media.Brush TbTxLiquidationForeground
         {
             get
             {
-                return (System.Drawing.Brush)this.GetValue(TbTxLiquidationForegroundProperty);
+                return (System.Windows.Media.Brush)this.GetValue(TbTxLiquidationForegroundProperty);
             }
 
             set

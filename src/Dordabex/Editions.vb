@@ -2514,11 +2514,12 @@ Public Class Editions
             Dim iposAlign As Integer
 
             ' The first div's "align=center" becomes "align=left" when it appears before that
-            ' tag's closing bracket.
+            ' tag's closing bracket; HTML without a div, or whose first div has no such
+            ' attribute, is left as it is.
             idebutBalise = moncontenu.IndexOf("<div")
-            ifinBalise = moncontenu.IndexOf(">", idebutBalise)
-            iposAlign = moncontenu.IndexOf("align=center", idebutBalise)
-            If iposAlign < ifinBalise Then
+            ifinBalise = moncontenu.IndexOf(">", idebutBalise + 1)
+            iposAlign = moncontenu.IndexOf("align=center", idebutBalise + 1)
+            If idebutBalise >= 0 AndAlso iposAlign >= 0 AndAlso iposAlign < ifinBalise Then
                 moncontenu = moncontenu.Remove(iposAlign, 12)
                 moncontenu = moncontenu.Insert(iposAlign, "align=left")
             End If

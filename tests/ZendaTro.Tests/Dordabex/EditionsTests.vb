@@ -125,6 +125,17 @@ Namespace DordabexTests
         End Sub
 
         ''' <summary>
+        ''' A table fiche's HTML with no div, or with a div not centred, is rendered as it is; a centred div is aligned left.
+        ''' </summary>
+        <Fact>
+        Public Sub GenereTableau_RendLeTableauSansDivCentree()
+            Dim rendu As Func(Of String, String) = Function(html) Programme.Editions.GenereTableau(New ZendaTro.Fiche With {.Code = "TAB_HTML", .Type = ZendaTro.Fiche.eTypeFiche.TableauDordabex, .contenuHTML = html}, Programme.Editions.EModeSortiteFichier.StringHTML)
+            Assert.Equal("<table><tr><td> </td></tr></table>", rendu("<table><tr><td> </td></tr></table>"))
+            Assert.Equal("<div><table><tr><td> </td></tr></table></div>", rendu("<div><table><tr><td> </td></tr></table></div>"))
+            Assert.Equal("<div align=left><table></table></div>", rendu("<div align=center><table></table></div>"))
+        End Sub
+
+        ''' <summary>
         ''' The $...$ tokens of a fiche's text are replaced by the answer or the datum they name.
         ''' </summary>
         <Fact>

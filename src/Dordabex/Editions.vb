@@ -1270,11 +1270,9 @@ Public Class Editions
         ' The wait cursor is reset only on the successful RTF path.
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-        ' An empty Contenu sends generation through the template file. That call's result is not
-        ' passed on; this branch returns True.
+        ' An empty Contenu sends generation through the template file, whose result is returned.
         If String.IsNullOrEmpty(_laFiche.Contenu) Then ' Ancienne façon de gérer les ficches en ".doc" (maintenant on travaille en RTF)
-            GenerationEditionFusionneeDocWord(avecCaisses)
-            Return True
+            Return GenerationEditionFusionneeDocWord(avecCaisses)
         Else ' on travaille maintenant avec le contenu de la fiche (RTF)
             Try
                 ' création d'un objet GestionEditionsWord pour la création du document final

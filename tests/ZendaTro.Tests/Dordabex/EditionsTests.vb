@@ -136,6 +136,26 @@ Namespace DordabexTests
         End Sub
 
         ''' <summary>
+        ''' An intermediate edition of a fiche without RTF content whose template is missing fails, and no report row is
+        ''' recorded for it.
+        ''' </summary>
+        <Fact>
+        Public Sub EditionIntermediaire_SansModeleEchoueSansLigneDeRapport()
+            CarriereTests.NouveauClientEtEtude("Intermediaire")
+            ZendaTro.DorvoTor.ProfilCourant = ZendaTro.Profil.renvoiProfil(ZendaTro.DorvoTor.UtilisateurCourant.RoleParDefaut)
+            Commun.FenetrePrincipale = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Programme.frmPrincipale)), Programme.frmPrincipale)
+            Using rapports As New Programme.ucRapports(), info As New Label(), barre As New ProgressBar()
+                GetType(Programme.frmPrincipale).GetProperty("UcRapports1", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Commun.FenetrePrincipale, rapports)
+                Dim fiche As New ZendaTro.Fiche With {.Code = "INT5", .Type = ZendaTro.Fiche.eTypeFiche.EditionsFusionnees, .CodeScenario = "RES5", .FichierWord = "Absent_Dordabex5.docx"}
+                Dim edition As New Programme.Editions(ZendaTro.DorvoTor.PathRepertoireTemp, "INT5_Intermediaire.docx", info, barre, fiche, Programme.ucRapports.eTypeRapports.intermediaire, , , , Programme.Editions.ETypeRapport.EditionIntermediaire)
+                Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
+                    Assert.False(edition.LanceEdition())
+                End Using
+                Assert.False(edition.ExisteDeja())
+            End Using
+        End Sub
+
+        ''' <summary>
         ''' The $...$ tokens of a fiche's text are replaced by the answer or the datum they name.
         ''' </summary>
         <Fact>

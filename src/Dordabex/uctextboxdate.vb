@@ -110,7 +110,9 @@ Public Class ucTextBoxDate
             End If
 
             ' Answers are recorded before the validation condition is computed, which is why the
-            ' failure branch below writes anciennevaleur back through sauverReponse.
+            ' answer stored so far is kept first and the failure branch below writes anciennevaleur
+            ' back through sauverReponse.
+            anciennevaleur = If(Communs.monCalculateur.ReponsesAuxQuestions.ContainsKey(CType(saquestion.CodeQuestion, Integer)), Communs.monCalculateur.ReponsesAuxQuestions(CType(saquestion.CodeQuestion, Integer)).Libelle, Nothing)
             Communs.Lecteur.EnregistrerReponses(Communs.EcranEnCours, Communs.ecranModifie, Communs.FenetrePrincipale.UcQuestions1.Controls.IndexOf(Me), Nothing, Nothing, False, False)
             If Not sonobjet.conditionValidation Is Nothing Then
                 ' AndAlso skips calculer when the age check already failed, but the condition's

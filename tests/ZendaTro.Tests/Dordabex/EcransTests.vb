@@ -136,6 +136,37 @@ Namespace DordabexTests
             Assert.Superset(New HashSet(Of String)({"101:41000", "104:9000"}), reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))).ToHashSet())
         End Sub
 
+        ''' <summary>
+        ''' A mandatory date emptied by the user fails the screen's check: its answer goes back to the date it held.
+        ''' </summary>
+        <Fact>
+        Public Sub ControleValidation_UneDateObligatoireVideeReprendSaReponse()
+            CarriereTests.NouveauClientEtEtude("DateVidee")
+            Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
+            Commun.EtudeSelectionneeParente = 0
+            CalculTests.Repondre(1243, "01/07/2045")
+            Using f As New Form(), ecran As New Programme.ucQuestions()
+                f.Controls.Add(ecran)
+                f.Show()
+                FenetreNue(ecran)
+                Commun.Lecteur.LireScenario("ECR5", ecran)
+                Commun.EcranEnCours = "ECR5"
+                Dim dateTauxPlein As Programme.ucTextBoxDate = CType(ecran.Controls.Find("REP_1243", False)(0), Programme.ucTextBoxDate)
+                Assert.Equal(New Date(2045, 7, 1), dateTauxPlein.LaDate)
+                Dim obligatoire As Boolean = dateTauxPlein.saquestion.ReponseObligatoire
+                Try
+                    dateTauxPlein.saquestion.ReponseObligatoire = True
+                    dateTauxPlein.Controls.Find("txtdate", True)(0).Text = ""
+                    Using fermeture As Timer = DordabexFixture.RepondreAuxDialogues()
+                        Assert.False(dateTauxPlein.controleValidation())
+                    End Using
+                Finally
+                    dateTauxPlein.saquestion.ReponseObligatoire = obligatoire
+                End Try
+            End Using
+            Assert.Equal("01/07/2045", Commun.monCalculateur.ReponsesAuxQuestions(1243).Libelle)
+        End Sub
+
         <Fact>
         Public Sub FicheClient_CreeLeClientPuisLeMetAJour()
             Commun.ClientEnCours = Nothing

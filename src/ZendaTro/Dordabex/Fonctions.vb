@@ -141,9 +141,9 @@ Public Module FonctionsRetraite
                         If regimesFuturs Is Nothing Then regimesFuturs = New List(Of Regimes)
                         regimesFuturs.Add(regime)
                         ' For the RG, ORGANIC, AVA and SA_MSA codes the LURA regime is appended
-                        ' right after the matching one, once per match, so with RG and AVA both
-                        ' answered "Oui" the list is RG, LURA, AVA, LURA.
-                        If regime.Code = "RG" OrElse regime.Code = "ORGANIC" OrElse regime.Code = "AVA" OrElse regime.Code = "SA_MSA" Then
+                        ' right after the first matching one only, so with RG and AVA both
+                        ' answered "Oui" the list is RG, LURA, AVA.
+                        If (regime.Code = "RG" OrElse regime.Code = "ORGANIC" OrElse regime.Code = "AVA" OrElse regime.Code = "SA_MSA") AndAlso Not regimesFuturs.Contains(CType(calculateurCourant.HtListeRegimes.Item("LURA"), Regimes)) Then
                             regimesFuturs.Add(CType(calculateurCourant.HtListeRegimes.Item("LURA"), Regimes))
                         End If
                     End If
@@ -214,8 +214,7 @@ Public Module FonctionsRetraite
     Public Sub AjouterEntierAnneeFuture(calculateur As Calculateur, nbAnnees As Integer, anneeNPlus As Integer?)
         ' Each future regime that has a future-year data item gets nbAnnees added to its
         ' valeurNumerique; with anneeNPlus the new total is also stored under the key "N" plus
-        ' that value (anneeNPlus 3 gives "N3"), overwriting an existing entry; a regime listed
-        ' twice, such as LURA, is increased once per listing.
+        ' that value (anneeNPlus 3 gives "N3"), overwriting an existing entry.
         Dim regimesFuturs As List(Of Regimes) = ObtenirRegimesFuturs(calculateur)
         If regimesFuturs IsNot Nothing Then
             For Each reg As Regimes In regimesFuturs

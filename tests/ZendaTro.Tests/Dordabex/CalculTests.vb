@@ -54,6 +54,23 @@ Namespace DordabexTests
             End Using
         End Sub
 
+        ''' <summary>
+        ''' A client answered as future in two of the schemes that settle under LURA has LURA once among his future schemes,
+        ''' so its quarters to acquire and its future year grow once.
+        ''' </summary>
+        <Fact>
+        Public Sub ObtenirRegimesFuturs_NeCompteLeLURAQuUneFois()
+            Dim calculateur As New ZendaTro.Dordabex.CalculateurGenerique(False)
+            Dim futur As Func(Of String, String, ZendaTro.Regimes) = Function(code, question) New ZendaTro.Regimes(code, MaQuestionFuture:=New ZendaTro.Question() With {.CodeQuestion = question})
+            calculateur.ArrayListeRegimes = New ArrayList From {futur("RG", "201"), futur("AVA", "202")}
+            calculateur.HtListeRegimes = New Hashtable From {{"LURA", New ZendaTro.Regimes("LURA")}}
+            calculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse) From {
+                {201, New ZendaTro.Reponse("201", "0", -2, "Oui", "", Now)},
+                {202, New ZendaTro.Reponse("202", "0", -2, "Oui", "", Now)}}
+
+            Assert.Equal({"RG", "LURA", "AVA"}, ZendaTro.Dordabex.FonctionsRetraite.ObtenirRegimesFuturs(calculateur).Select(Function(r) r.Code).ToArray())
+        End Sub
+
     End Class
 
 End Namespace

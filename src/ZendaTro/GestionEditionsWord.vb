@@ -1549,11 +1549,11 @@ FinTest:
 									Case DonneesReferences.eNatureDonnee.Entier
 										If result.Split(","c).Length > 1 Then
 											Try
-												' Rounds half up on the first decimal: "12,7" gives
-												' 13 and "12,3" gives 12. If the parse fails, the
-												' raw text is kept.
+												' Rounds half away from zero on the first decimal:
+												' "12,7" gives 13, "12,3" gives 12 and "-12,7" gives
+												' -13. If the parse fails, the raw text is kept.
 												If CInt(result.Split(","c)(1).Substring(0, 1)) >= 5 Then
-													result = (CInt(result.Split(","c)(0)) + 1).ToString("### ### ##0.##")
+													result = (CInt(result.Split(","c)(0)) + If(result.StartsWith("-"), -1, 1)).ToString("### ### ##0.##")
 												Else
 													result = CInt(result.Split(","c)(0)).ToString("### ### ##0.##")
 												End If

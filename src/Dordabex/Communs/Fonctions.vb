@@ -167,13 +167,14 @@ Module Fonctions
                                     ValeurATransmettre = ValeurATransmettre & " " & "%"
                                 End If
                             Case ZendaTro.DonneesReferences.eNatureDonnee.ENTIER
-                                ' Rounds on the first decimal digit: "12,7" gives 13 and "12,4"
-                                ' gives 12. A parse error leaves the raw text in place.
+                                ' Rounds on the first decimal digit, away from zero: "12,7" gives
+                                ' 13, "12,4" gives 12 and "-12,7" gives -13. A parse error leaves
+                                ' the raw text in place.
                                 If ValeurATransmettre.Contains(",") Then
                                     Try
                                         Dim prefixe As Integer = CInt(ValeurATransmettre.Split(New Char() {","c})(1).Substring(0, 1))
                                         If prefixe >= 5 Then
-                                            ValeurATransmettre = (CInt(ValeurATransmettre.Split(New Char() {","c})(0)) + 1).ToString("### ### ##0.####")
+                                            ValeurATransmettre = (CInt(ValeurATransmettre.Split(New Char() {","c})(0)) + If(ValeurATransmettre.StartsWith("-"), -1, 1)).ToString("### ### ##0.####")
                                         Else
                                             ValeurATransmettre = CInt(ValeurATransmettre.Split(New Char() {","c})(0)).ToString("### ### ##0.####")
                                         End If

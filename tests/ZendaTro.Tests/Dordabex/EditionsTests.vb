@@ -156,6 +156,32 @@ Namespace DordabexTests
         End Sub
 
         ''' <summary>
+        ''' A report field naming an integer rubrique rounds a negative result away from zero, as a positive one,
+        ''' in the Dordabex reports (Fonctions) as in the Word reports (GestionEditionsWord).
+        ''' </summary>
+        <Fact>
+        Public Sub RenvoiValeur_ArronditLEntierNegatifLoinDeZero()
+            Commun.EtudeSelectionnee = Commun.monLogiciel.First(Function(o) o.Type = "Simulation").Code
+            Dim rubrique As ZendaTro.DonneesRubriqueCalcul = Commun.monCalculateur.renvoiRubrique(1002)
+            Dim nature As ZendaTro.DonneesReferences.eNatureDonnee = rubrique.typeresultat
+            Dim resultat As String = rubrique.resultat
+            Dim renvoiValeur As Reflection.MethodInfo = GetType(Programme.Start).Assembly.GetType("Dordabex.Communs.Fonctions").GetMethod("RenvoiValeur")
+            Try
+                rubrique.typeresultat = ZendaTro.DonneesReferences.eNatureDonnee.Entier
+                rubrique.resultat = "-12,7"
+                ' The format's spaces stand between the sign and the digits ("-  13"): the value is read without them.
+                Assert.Equal("-13", CStr(renvoiValeur.Invoke(Nothing, {"GEN_DEPASSE_PLAFOND", True, Nothing})).Replace(" ", ""))
+                Assert.Equal("-13", ZendaTro.GestionEditionsWord.RenvoiValeur("GEN_DEPASSE_PLAFOND", Commun.monCalculateur, "Etude").Replace(" ", ""))
+                rubrique.resultat = "12,7"
+                Assert.Equal("13", CStr(renvoiValeur.Invoke(Nothing, {"GEN_DEPASSE_PLAFOND", True, Nothing})).Trim())
+                Assert.Equal("13", ZendaTro.GestionEditionsWord.RenvoiValeur("GEN_DEPASSE_PLAFOND", Commun.monCalculateur, "Etude").Trim())
+            Finally
+                rubrique.typeresultat = nature
+                rubrique.resultat = resultat
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' The $...$ tokens of a fiche's text are replaced by the answer or the datum they name.
         ''' </summary>
         <Fact>

@@ -1423,9 +1423,10 @@ Partial Public Class GestionEditionsWord
 			'On regarde si c'est une réponse
 			Dim laReponse As Reponse
 			Dim laQuestion As Question
-			' "Q12" and "$Q12" both look up question 12. Any other code is passed as a string. A
-			' non-numeric rest after Q throws, and the method returns "".
-			If valeur.StartsWith("Q") Then
+			' "Q12" and "$Q12" both look up question 12. Any other code, such as a name beginning
+			' with Q, is passed as a string. A non-numeric rest after $Q throws, and the method
+			' returns "".
+			If valeur.StartsWith("Q") AndAlso IsNumeric(valeur.Substring(1)) Then
 				valeur = valeur.Substring(1)
 				laReponse = monCalculateurUtilise.RenvoiReponse(CInt(valeur))
 				laQuestion = monCalculateurUtilise.renvoiQuestion(CInt(valeur))

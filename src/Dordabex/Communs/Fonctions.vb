@@ -33,9 +33,9 @@ Module Fonctions
             Dim Reponse As ZendaTro.Reponse
             Dim Question As ZendaTro.Question
 
-            ' "Q12" and "$Q12" both look up question 12 by number; any other text is used as the
-            ' lookup key as it stands.
-            If valeur.StartsWith("Q") Then
+            ' "Q12" and "$Q12" both look up question 12 by number; any other text, such as a
+            ' field name beginning with Q, is used as the lookup key as it stands.
+            If valeur.StartsWith("Q") AndAlso IsNumeric(valeur.Substring(1)) Then
                 valeur = valeur.Substring(1)
                 Reponse = monCalculateur.RenvoiReponse(CInt(valeur))
                 Question = monCalculateur.renvoiQuestion(CInt(valeur))

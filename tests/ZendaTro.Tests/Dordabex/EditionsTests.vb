@@ -182,6 +182,29 @@ Namespace DordabexTests
         End Sub
 
         ''' <summary>
+        ''' A report field naming a datum whose name begins with Q gets the datum's value, in the Dordabex reports (Fonctions)
+        ''' as in the Word reports (GestionEditionsWord); "Q101" still names question 101.
+        ''' </summary>
+        <Fact>
+        Public Sub RenvoiValeur_LitUneDonneeDontLeNomCommenceParQ()
+            Dim index As Dictionary(Of String, Integer) = CType(GetType(ZendaTro.Dordabex.Calculateur).GetField("IndexDonneesCodeTorveren", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Commun.monCalculateur), Dictionary(Of String, Integer))
+            Dim renvoiValeur As Reflection.MethodInfo = GetType(Programme.Start).Assembly.GetType("Dordabex.Communs.Fonctions").GetMethod("RenvoiValeur")
+            Commun.monCalculateur.ReponsesAuxQuestions = New Dictionary(Of Integer, ZendaTro.Reponse)
+            CalculTests.Repondre(101, "40000")
+            ' The ceiling (donnee 1) as a tool would name it, QUOTITE_PLAFOND.
+            index.Add("QUOTITE_PLAFOND", index("GEN_PLAFOND"))
+            Try
+                Assert.NotNull(renvoiValeur.Invoke(Nothing, {"GEN_PLAFOND", True, Nothing}))
+                Assert.Equal(renvoiValeur.Invoke(Nothing, {"GEN_PLAFOND", True, Nothing}), renvoiValeur.Invoke(Nothing, {"QUOTITE_PLAFOND", True, Nothing}))
+                Assert.NotEqual("", ZendaTro.GestionEditionsWord.RenvoiValeur("GEN_PLAFOND", Commun.monCalculateur, "Etude"))
+                Assert.Equal(ZendaTro.GestionEditionsWord.RenvoiValeur("GEN_PLAFOND", Commun.monCalculateur, "Etude"), ZendaTro.GestionEditionsWord.RenvoiValeur("QUOTITE_PLAFOND", Commun.monCalculateur, "Etude"))
+                Assert.Contains("40 000", ZendaTro.GestionEditionsWord.RenvoiValeur("Q101", Commun.monCalculateur, "Etude"))
+            Finally
+                index.Remove("QUOTITE_PLAFOND")
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' The $...$ tokens of a fiche's text are replaced by the answer or the datum they name.
         ''' </summary>
         <Fact>

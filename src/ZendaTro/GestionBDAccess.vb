@@ -290,8 +290,9 @@ Public Class GestionBDAccess
 
 
     ''' <summary>
-    ''' Returns an OleDbDataReader on success but the Integer -1 on failure, so callers must check
-    ''' the type of the result.
+    ''' Returns a reader over the rows, which are read in full before the lock is released so that
+    ''' another query cannot reuse the shared command while they are read, but the Integer -1 on
+    ''' failure, so callers must check the type of the result.
     ''' </summary>
     Public Overrides Function ExecuteReader(ByVal reqSQL As String, Optional ByRef messageErreur As String = "", Optional timeOutRequete As Integer = 30) As Object
         ObjMutex.WaitOne()
@@ -300,7 +301,11 @@ Public Class GestionBDAccess
             _AccessCommand.Transaction = _objetTransaction
             _AccessCommand.CommandTimeout = timeOutRequete
 
-            Return _AccessCommand.ExecuteReader
+            Using lecteur As OleDbDataReader = _AccessCommand.ExecuteReader
+                Dim table As New DataTable
+                table.Load(lecteur)
+                Return table.CreateDataReader()
+            End Using
 
         Catch ex As Exception
             messageErreur = ex.Message & vbCr & "GestionBDAccess.ExecuteReader -> " & reqSQL

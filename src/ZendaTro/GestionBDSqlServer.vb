@@ -236,8 +236,9 @@ Public Class GestionBDSqlServer
     End Function
 
     ''' <summary>
-    ''' Returns an open SqlDataReader on the shared command, or -1 after an exception. Callers must
-    ''' test the type of the result before reading from it.
+    ''' Returns a reader over the rows, which are read in full before the lock is released so that
+    ''' another query cannot reuse the shared command while they are read, or -1 after an
+    ''' exception. Callers must test the type of the result before reading from it.
     ''' </summary>
     Public Overrides Function ExecuteReader(ByVal reqSQL As String, Optional ByRef messageErreur As String = "", Optional timeOutRequete As Integer = 30) As Object
         ObjMutex.WaitOne()
@@ -247,7 +248,11 @@ Public Class GestionBDSqlServer
             _SQLCommand.CommandText = reqSQL
             _SQLCommand.Transaction = _objetTransaction
             _SQLCommand.CommandTimeout = timeOutRequete
-            Return _SQLCommand.ExecuteReader()
+            Using lecteur As SqlDataReader = _SQLCommand.ExecuteReader()
+                Dim table As New DataTable
+                table.Load(lecteur)
+                Return table.CreateDataReader()
+            End Using
         Catch ex As Exception
             messageErreur = ex.Message & vbCr & "GestionBDSqlServer.ExecuteReader -> " & reqSQL
             Welvovo.Core.LoggingManager.LogException(ex, "GestionBDSqlServer.ExecuteReader -> " & reqSQL, Welvovo.Core.LoggingManager.eTypeLogApplication.Log_Seul)

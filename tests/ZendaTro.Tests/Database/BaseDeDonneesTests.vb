@@ -133,6 +133,20 @@ Namespace Database
             Assert.Equal(2.5, CDbl(calculateur.renvoiRubrique("GEN_TAUX").resultat))
         End Sub
 
+        ''' <summary>
+        ''' The rows of a reader stay readable when another thread runs a query on the connection before they are read.
+        ''' </summary>
+        <Fact>
+        Public Sub ExecuteReader_ResteLisibleQuandUnAutreThreadInterroge()
+            Dim lecteur As Object = DorvoTor.ObjGestionBDClient.ExecuteReader("SELECT ut_nom FROM Utilisateurs WHERE ut_login = 'conseil'")
+            Dim profils As Object = Threading.Tasks.Task.Run(Function() DorvoTor.ObjGestionBDClient.ExecuteRequeteScalar("SELECT COUNT(*) FROM Profils")).Result
+            Assert.Equal(3, CInt(profils))
+            Using donnees As IDataReader = CType(lecteur, IDataReader)
+                Assert.True(donnees.Read())
+                Assert.Equal("Martin", donnees.GetString(0))
+            End Using
+        End Sub
+
         <Fact>
         Public Sub RequeteEnErreur_RenvoieMoinsUnEtLeMessage()
             Dim message As String = ""

@@ -1401,10 +1401,13 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                                     questionBaseSc1Q632.EstModifiable = false;
                                 }
                             }
-                            // The parts display is always refreshed for the compared side, even
-                            // when the shares answer changed on the current side.
-                            StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase, Item.SituationComparee);
-                            StatutRemHelper.StyleControleAffichagePart(LesQuestions, Item.SituationComparee);
+                            // The parts display is refreshed for the compared side, when the study
+                            // has one, even when the shares answer changed on the current side.
+                            if (QsSituationActuelle != null)
+                            {
+                                StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase, Item.SituationComparee);
+                                StatutRemHelper.StyleControleAffichagePart(LesQuestions, Item.SituationComparee);
+                            }
                             break;
                         case QuestionId.FormeJuridiqueCompareRIS:
                             StatutRemHelper.AffichagePart(QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase, Item.SituationComparee);
@@ -1418,7 +1421,7 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                     // Once the current side has a form and fiscal regime entry, the six structural
                     // questions listed trigger a recalculation of display conditions for both
                     // hypotheses. LesQuestions is set to each set just before the call for that
-                    // set's hypothesis, and it ends on the compared set.
+                    // set's hypothesis, and it ends on the compared set when the study has one.
                     if ((Item.SituationActuelle.FormeJuridiqueEtRegimeFiscal != null))
                     {
                         if (model.QuestionBaseChanged.QuestionId == QuestionId.FormeJuridiqueCompare
@@ -1430,8 +1433,11 @@ namespace TortaTix.Wpf.ViewModels.STATUTREMVM
                         {
                             this.LesQuestions = QuestionsBySituation[ETypesSituation.ACTUELLE].AllQuestionsBase;
                             await CalculerConditionsAffichageStatutRem(Item.SituationActuelle.HypotheseEnCours);
-                            this.LesQuestions = QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase;
-                            await CalculerConditionsAffichageStatutRem(Item.SituationComparee.HypotheseEnCours);
+                            if (QsSituationActuelle != null)
+                            {
+                                this.LesQuestions = QuestionsBySituation[ETypesSituation.COMPAREE].AllQuestionsBase;
+                                await CalculerConditionsAffichageStatutRem(Item.SituationComparee.HypotheseEnCours);
+                            }
                         }
                     }
                     // The Suivant command is asked to requery, so bound buttons refresh their

@@ -1776,7 +1776,7 @@ namespace TortaTix.Wpf.ViewModels
                 {
                     // Takes the smaller of the year's missing quarters and the remaining count.
                     // For example, 3 missing and 2 remaining gives 2.
-                    var trimestres = 4 - premiereAnneeCarriere.Trimestres < nbreTrimestres_temp ? 4 - premiereAnneeCarriere.Trimestres : (int)nbreTrimestres_temp;
+                    var trimestres = 4 - nbreTrimestresInFirstAcAnnee < nbreTrimestres_temp ? 4 - nbreTrimestresInFirstAcAnnee : (int)nbreTrimestres_temp;
 
                     // Every added studies or apprenticeship entry gets
                     // IdRegimeRattachementAutreSituation 18 and the regime passed in.

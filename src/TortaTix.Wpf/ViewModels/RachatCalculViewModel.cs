@@ -1811,9 +1811,10 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Builds a candidate list from two helpers: years reported as missing, and years with gaps
-        /// among entries that are not from a buy-back regime. Candidates are taken in year order,
-        /// and each gets an added entry of up to 4 minus its quarters, until the requested count is
-        /// spent. The added entries are attached to the regime chosen by answer 1883.
+        /// among entries that are not from a buy-back regime. Candidates other than SSICO or SSIART
+        /// entries are taken in year order, and each gets an added entry of up to 4 minus its
+        /// quarters, until the requested count is spent. The added entries are attached to the
+        /// regime chosen by answer 1883.
         /// </summary>
         private void IntegrationTrimestresRachetesFillonDansAC(double nbreTrimestres_temp, Regime regime_Competent_Du_Rachat, ref Etude item_rachat)
         {
@@ -1827,7 +1828,7 @@ namespace TortaTix.Wpf.ViewModels
                 .Where(ac => ac.Regime.Acronyme != "RACHAT_TX" && ac.Regime.Acronyme != "RACHAT_TX_DUREE" && ac.Regime.Acronyme != "RACHAT_MADELIN").ToList())
                 .ForEach(ac => acACompleterFillon.Add(ac));
 
-            foreach (var ac in acACompleterFillon.Where(ac => ac.Regime.Acronyme != "SSICO" || ac.Regime.Acronyme != "SSIART").OrderBy(ac => ac.Annee))
+            foreach (var ac in acACompleterFillon.Where(ac => ac.Regime.Acronyme != "SSICO" && ac.Regime.Acronyme != "SSIART").OrderBy(ac => ac.Annee))
             {
                 // Example: with 5 remaining, a candidate holding 1 quarter gets 3, leaving 2. The
                 // next candidate, holding 0, gets 2, leaving −2, and later candidates add nothing.

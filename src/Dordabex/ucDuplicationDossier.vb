@@ -121,7 +121,7 @@ Public Class ucDuplicationDossier
             ' same regimes.
             Dim dtCarrierePeriodesAImporter As New DataSet
             For Each unRegime As Regimes In listeRegimes
-                Dim dataSet As DataSet = CarrieresPeriodes.SelectCarrieresPeriodes(ClientEnCours.Code, unRegime, -1, numeroEtudeAImporter, Nothing, -1)
+                Dim dataSet As DataSet = CarrieresPeriodes.SelectCarrieresPeriodes(ClientEnCours.Code, unRegime, -1, -1, Nothing, numeroEtudeAImporter)
                 If dtCarrierePeriodesAImporter IsNot Nothing Then
                     If dtCarrierePeriodesAImporter.Tables.Count = 0 Then
                         dtCarrierePeriodesAImporter.Tables.Add(dataSet.Tables(0).Clone)

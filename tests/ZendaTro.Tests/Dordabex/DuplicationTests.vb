@@ -5,7 +5,7 @@ Imports Commun = Dordabex.Communs.Communs
 Namespace DordabexTests
 
     ''' <summary>
-    ''' The study duplication: a new study under the chosen name with a copy of the study's answers.
+    ''' The study duplication: a new study under the chosen name with a copy of the study's answers and career periods.
     ''' </summary>
     <Collection("Dordabex")>
     Public Class DuplicationTests
@@ -26,6 +26,9 @@ Namespace DordabexTests
             Dim etude As New ZendaTro.Etude(client.Code, 0, Now, "", DordabexFixture.Login, "", False, True, 0, 0, "", Nothing, ZendaTro.Etude.eTypeEtude.DORDABEX, "Etude d'origine")
             Assert.Equal(1, etude.Insert())
             Assert.True(New ZendaTro.Reponse("101", client.Code, etude.Numero, "32000", "", Now, DordabexFixture.Login).Insert() >= 0)
+            Dim periode As New ZendaTro.CarrieresPeriodes(client.Code, ZendaTro.Regimes.ObtenirRegime("RG"), New Date(2010, 1, 1), New Date(2015, 12, 31))
+            periode.NumEtude = etude.Numero
+            Assert.True(periode.InsertCarrieresPeriodes() >= 0)
 
             Using f As New Programme.frmDuplicationDossier()
                 Dim uc As Programme.ucDuplicationDossier = f.Controls.OfType(Of Programme.ucDuplicationDossier)().Single()
@@ -47,6 +50,9 @@ Namespace DordabexTests
             Assert.NotEqual(etude.Numero, copie.Numero)
             Dim reponses As DataSet = ZendaTro.Reponse.SelectReponse(Nothing, client.Code, copie.Numero, Nothing, Nothing, False, Nothing, False, False)
             Assert.Equal({"101:32000"}, reponses.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("rp_codeQuestion")) & ":" & CStr(r("rp_reponse"))).ToArray())
+            Dim periodes As New DataSet
+            Assert.True(ZendaTro.DorvoTor.ObjGestionBDClient.ExecuteSelect("SELECT cp_Regime, cp_DateDebut FROM CarrieresPeriodes WHERE cp_ClientID = '" & client.Code & "' AND cp_numEtude = " & copie.Numero, periodes, "P"))
+            Assert.Equal({"RG:2010"}, periodes.Tables(0).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("cp_Regime")) & ":" & CDate(r("cp_DateDebut")).Year).ToArray())
         End Sub
 
     End Class

@@ -461,21 +461,7 @@ namespace TortaTix.Wpf.Services.Implementations
                 using (var unitOfWork = new UnitOfWork())
                 {
                     transaction = unitOfWork.Etude.basewelvovoContext.Database.BeginTransaction();
-                    // Counts from 1 for the progress message; the second of three studies reports
-                    // "2/3".
-                    int i = 1;
-                    // ToList loops over a copy, so changes made to etudes during the loop do not
-                    // change which studies are visited.
-                    foreach (Etude etude in etudes.ToList())
-                    {
-                        // A progress message is sent only when a handler is attached.
-                        if (SendMessageEvent != null)
-                        {
-                            SendMessageEvent("Suppression de l'étude " + i.ToString() + "/" + etudes.Count.ToString());
-                        }
-                        FaireSuppressionEtude(etude, unitOfWork);
-                        i++;
-                    }
+                    SupprimerEtudes(etudes, unitOfWork);
                     // A single commit after all the deletions, so the studies are deleted
                     // together; when an exception occurs, the catch rolls back instead.
                     transaction?.Commit();
@@ -490,6 +476,28 @@ namespace TortaTix.Wpf.Services.Implementations
                 transaction?.Rollback();
                 LogHelper.MessageError(ex);
                 App.InsightHelper.TrackNonFatalExceptions(ex);
+            }
+        }
+
+        /// <summary>
+        /// Deletes the studies through the caller's unit of work, inside the caller's transaction.
+        /// </summary>
+        private void SupprimerEtudes(List<Etude> etudes, UnitOfWork unitOfWork)
+        {
+            // Counts from 1 for the progress message; the second of three studies reports
+            // "2/3".
+            int i = 1;
+            // ToList loops over a copy, so changes made to etudes during the loop do not
+            // change which studies are visited.
+            foreach (Etude etude in etudes.ToList())
+            {
+                // A progress message is sent only when a handler is attached.
+                if (SendMessageEvent != null)
+                {
+                    SendMessageEvent("Suppression de l'étude " + i.ToString() + "/" + etudes.Count.ToString());
+                }
+                FaireSuppressionEtude(etude, unitOfWork);
+                i++;
             }
         }
 

@@ -415,12 +415,7 @@ namespace TortaTix.Wpf.Services.Implementations
                     if (client.Etude != null && client.Etude.Any())
                     {
                         //Supprimer les études->hypthèses->années carrières
-                        List<Etude> etudes = client.Etude.ToList();
-                        for (int i = 0; i < etudes.Count; i++)
-                        {
-                            SendMessageEvent?.Invoke("Suppression de l'étude " + (i + 1).ToString() + "/" + etudes.Count.ToString());
-                            FaireSuppressionEtude(etudes[i], unitOfWork);
-                        }
+                        SupprimerEtudes(client.Etude.ToList(), unitOfWork);
                         client.Etude.Clear();
                         client.Reponse.Clear();
                         client.AnneeCarriere.Clear();

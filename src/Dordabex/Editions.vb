@@ -2546,8 +2546,9 @@ Public Class Editions
                             'création du tableau si inexistant
                             listefiche = Fiche.ListeFiche(texteMonLien, , Nothing)
                             ' The first fiche found for the link target is used; its file is
-                            ' generated once and the cell becomes a link to temp<code>.html.
-                            If listefiche IsNot Nothing Then
+                            ' generated once and the cell becomes a link to temp<code>.html. With no fiche
+                            ' found, the cell keeps its value without a link.
+                            If listefiche IsNot Nothing AndAlso listefiche.Count > 0 Then
                                 monUcTableau = CType(listefiche(0), Fiche)
                                 If Not ListeTableauxCrees.Contains(texteMonLien) Then
                                     'création du fichier HTML du tableau avec lien

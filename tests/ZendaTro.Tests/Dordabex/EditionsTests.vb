@@ -136,6 +136,15 @@ Namespace DordabexTests
         End Sub
 
         ''' <summary>
+        ''' A table cell linking to a table that no fiche holds keeps its value, without a link, and the table is rendered.
+        ''' </summary>
+        <Fact>
+        Public Sub GenereTableau_GardeSansLienLaValeurDUnLienVersUnTableauAbsent()
+            Dim rendu As Func(Of String, String) = Function(cellule) Programme.Editions.GenereTableau(New ZendaTro.Fiche With {.Code = "TAB_LIEN", .Type = ZendaTro.Fiche.eTypeFiche.TableauDordabex, .contenuHTML = "<table><tr><td>" & cellule & "</td></tr></table>"}, Programme.Editions.EModeSortiteFichier.StringHTML)
+            Assert.Equal(rendu("GEN_PLAFOND"), rendu("GEN_PLAFOND£TAB_ABSENT"))
+        End Sub
+
+        ''' <summary>
         ''' An intermediate edition of a fiche without RTF content whose template is missing fails, and no report row is
         ''' recorded for it.
         ''' </summary>

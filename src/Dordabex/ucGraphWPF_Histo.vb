@@ -496,14 +496,13 @@ Public Class ucGraphWPF_Histo
 
         ' Ajouter le texte au label de la barre
         Try
-            ' Replaces every point label with the amount scaled back to euros, always followed by
-            ' €, whatever the coefficient. Example: 2.5 at coefficient 1000 shows as 2,500 €, with
-            ' the current culture's group separator.
+            ' Replaces every point label with the amount given for that point, before scaling and
+            ' the 0.01 floor, always followed by €, whatever the coefficient. Example: 2500 shows
+            ' as 2 500 €, with the current culture's group separator; 0 shows as 0 €, -300 as -300 €.
             If e.Series IsNot Nothing AndAlso e.Series.Points IsNot Nothing AndAlso e.Series.Points.Count > 0 Then
                 Dim separateur As String = "€"
-                e.Series.Points.IndexOf(e.SeriesPoint)
-                Dim v As Double = e.SeriesPoint.Value * CoefficientEchelle
-                e.LabelText = String.Format("{0} {1}", v.ToString("#,#"), separateur)
+                Dim v As Double = MontantDuPoint(e.Series, e.SeriesPoint)
+                e.LabelText = String.Format("{0} {1}", v.ToString("#,0"), separateur)
             End If
         Catch ex As Exception
             LoggingManager.LogException(ex, "ucGraphWPF_Histo.OnCustomDrawSeriesPoint()", LoggingManager.eTypeLogApplication.Standard)
@@ -513,16 +512,25 @@ Public Class ucGraphWPF_Histo
 
     ''' <summary>
     ''' {S} passes through String.Format as literal text, so the chart later replaces it with the
-    ''' series name. Example: 2.5 at coefficient 1000 gives the pattern "{S} : 2.50 k€", using the
+    ''' series name. Example: 2500 at coefficient 1000 gives the pattern "{S} : 2.50 k€", using the
     ''' culture's number format.
     ''' </summary>
     Protected Overridable Sub ChartToolTipController_ToolTipOpening(sender As Object, e As ChartToolTipEventArgs)
-        Dim v As Double = e.SeriesPoint.Value * CoefficientEchelle
+        Dim v As Double = MontantDuPoint(e.Series, e.SeriesPoint)
         Dim ut As String = "€"
-        Dim fmt As String = "#,#"
-        If CoefficientEchelle = 1000 Then ut = "k€" : v = e.SeriesPoint.Value : fmt = "n2"
+        Dim fmt As String = "#,0"
+        If CoefficientEchelle = 1000 Then ut = "k€" : v = v / CoefficientEchelle : fmt = "n2"
         e.Pattern = String.Format("{0} : {1} {2}", "{S}", v.ToString(fmt), ut)
     End Sub
+
+    ''' <summary>
+    ''' Amount given for this point, before the scaling and the 0.01 floor of DessinerGraphique:
+    ''' series k is filled from the (k + 1)th list of points.
+    ''' </summary>
+    Private Function MontantDuPoint(serie As Series, point As SeriesPoint) As Double
+        Dim listes As List(Of Double)() = {_listeDePoints, _listeDePoints2, _listeDePoints3, _listeDePoints4}
+        Return listes(chartCtrl.Diagram.Series.IndexOf(serie))(serie.Points.IndexOf(point))
+    End Function
 
     ''' <summary>
     ''' Maps the top of bar indexBarre in the first series to pixel coordinates in the chart control

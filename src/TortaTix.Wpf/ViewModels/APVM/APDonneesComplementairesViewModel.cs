@@ -473,9 +473,9 @@ namespace TortaTix.Wpf.ViewModels.APVM
             {
                 if (_dataService.ListeClientsWithEtudes[Item.IdClient].Etude.Any(et => et.MissionId == EMission.AP))
                 {
-                    // The studies are sorted newest first, so LastOrDefault takes the matching
-                    // study with the oldest DateModification.
-                    Etude etudePrecedente = _dataService.ListeClientsWithEtudes[Item.IdClient].Etude.OrderByDescending(et => et.DateModification).LastOrDefault(et => et.MissionId == EMission.AP);
+                    // The studies are sorted newest first, so FirstOrDefault takes the matching
+                    // study with the latest DateModification, other than this study once it is saved.
+                    Etude etudePrecedente = _dataService.ListeClientsWithEtudes[Item.IdClient].Etude.OrderByDescending(et => et.DateModification).FirstOrDefault(et => et.MissionId == EMission.AP && et.Id != Item.Id);
                     if (etudePrecedente != null)
                     {
                         // Answer Ids are set to 0 so the copied answers count as unsaved. As a

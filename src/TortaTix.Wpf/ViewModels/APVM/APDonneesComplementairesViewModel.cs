@@ -478,11 +478,11 @@ namespace TortaTix.Wpf.ViewModels.APVM
                     Etude etudePrecedente = _dataService.ListeClientsWithEtudes[Item.IdClient].Etude.OrderByDescending(et => et.DateModification).FirstOrDefault(et => et.MissionId == EMission.AP && et.Id != Item.Id);
                     if (etudePrecedente != null)
                     {
-                        // Answer Ids are set to 0 so the copied answers count as unsaved. As a
-                        // result, NouvelEcranSansReponse does not treat a pre-filled screen as one
-                        // with existing answers.
-                        etudePrecedente.Reponses.ToList().ForEach(rep => rep.Id = 0);
-                        Item.Reponses = etudePrecedente.Reponses;
+                        // The study gets copies, which the save stores under it; the earlier
+                        // study keeps its own answers. Clone leaves each copy's Id at 0 so the
+                        // copied answers count as unsaved. As a result, NouvelEcranSansReponse
+                        // does not treat a pre-filled screen as one with existing answers.
+                        Item.Reponses = new System.Collections.ObjectModel.ObservableCollection<Reponse>(etudePrecedente.Reponses.Select(rep => rep.Clone()));
                     }
                 }
             }

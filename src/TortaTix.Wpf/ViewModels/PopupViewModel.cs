@@ -204,28 +204,9 @@ namespace TortaTix.Wpf.ViewModels
                         Type type = TypeHelper.GetTypeEtude(letude.MissionId);
                         if (type == typeof(StatutRem))
                         {
-                            // Only the listed members are assigned to the EtudeSrem;
-                            // HypotheseEnCours and AnneeCarrieres, which may have been set
-                            // earlier, are not among them.
-                            EtudeSrem cast = new EtudeSrem
-                            {
-                                AttachedItem = letude.AttachedItem,
-                                BigTitre = letude.BigTitre,
-                                DateModification = letude.DateModification,
-                                Document = letude.Document,
-                                Hypothese = letude.Hypothese,
-                                Id = letude.Id,
-                                IdClient = letude.IdClient,
-                                IdClientNavigation = letude.IdClientNavigation,
-                                IdUtilisateur = letude.IdUtilisateur,
-                                IdUtilisateurNavigation = letude.IdUtilisateurNavigation,
-                                IdUtilisateurModification = letude.IdUtilisateurModification,
-                                IdUtilisateurModificationNavigation = letude.IdUtilisateurModificationNavigation,
-                                Libelle = letude.Libelle,
-                                Mission = letude.Mission,
-                                MissionId = letude.MissionId,
-                                Reponses = letude.Reponses
-                            };
+                            // Built as the other study openers build it, so each hypothesis is
+                            // placed in the situation of its type, where the page reads it.
+                            EtudeSrem cast = new EtudeSrem().ConvertiEtudeEnEtudeSREM(letude);
                             // Runs on the copy before Navigate, so whatever it sets on the copy is
                             // in place when the page receives it.
                             ViewModelLocator.PopUpChoixEtudeVM.GetReponsesDerniereEtude(cast);

@@ -433,6 +433,9 @@ using TortaTix.Wpf.Properties;
                     foreach(string file in sfd.FileNames) {
                         fileNames.Add(file);
                     }
+                    // The dialog's order is not the user's: the addresses file, named like its
+                    // template "... adresses clients", is read second, after the clients file.
+                    fileNames = fileNames.OrderBy(f => Path.GetFileName(f).ToLower().Contains("adresse")).ToList();
 
                     using (StreamReader streamReaderClient = new StreamReader(fileNames[0]))
                     using (StreamReader streamReaderAdress = new StreamReader(fileNames[1]))

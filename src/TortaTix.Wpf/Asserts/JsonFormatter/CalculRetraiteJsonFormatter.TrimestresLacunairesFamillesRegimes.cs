@@ -81,15 +81,15 @@ namespace TortaTix.Wpf.Asserts.JsonFormatter
         {
             if(ac.Regime != null)
             {
-                // Any acronym beginning with MSA matches, as do the listed attachment ids, but the
-                // ids are checked only when Regime is set.
+                // Any acronym beginning with MSA matches, as do the listed attachment ids, which are
+                // also checked when Regime is not set.
                 if (ac.Regime.Acronyme.StartsWith("MSA") || ac.IdRegimeRattachementAutreSituation == 28L || ac.IdRegimeRattachementAutreSituation == 29L || ac.IdRegimeRattachementAutreSituation == 30L || ac.IdRegimeRattachementAutreSituation == 31L || ac.IdRegimeRattachementAutreSituation == 32L || ac.IdRegimeRattachementAutreSituation == 33L || ac.IdRegimeRattachementAutreSituation == 36L)
                     return true;
                 else
                     return false;
             }
             else
-                return false;
+                return ac.IdRegimeRattachementAutreSituation == 28L || ac.IdRegimeRattachementAutreSituation == 29L || ac.IdRegimeRattachementAutreSituation == 30L || ac.IdRegimeRattachementAutreSituation == 31L || ac.IdRegimeRattachementAutreSituation == 32L || ac.IdRegimeRattachementAutreSituation == 33L || ac.IdRegimeRattachementAutreSituation == 36L;
         }
 
         internal static bool EstRegimeLiberal(AnneeCarriere ac)

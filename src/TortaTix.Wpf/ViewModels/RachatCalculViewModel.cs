@@ -1018,8 +1018,9 @@ namespace TortaTix.Wpf.ViewModels
         }
 
         /// <summary>
-        /// After a run this is the apprenticeship, Madelin and Fillon totals added together. It is
-        /// also deducted from taxable income when the tax after buy-back is computed.
+        /// After a run this is the apprenticeship, studies, Madelin, Fillon and Fillon PL totals
+        /// added together. It is also deducted from taxable income when the tax after buy-back is
+        /// computed.
         /// </summary>
         public const string CoutRachatTotalPropertyName = "CoutRachatTotal";
         private double _coutRachatTotal;
@@ -1596,9 +1597,9 @@ namespace TortaTix.Wpf.ViewModels
                         // Answer 768 must exist in the copy. Its value becomes the income base of
                         // the tax figures.
                         RevenuAnnuelActuel = (long)ConversionHelper.ConvertStringToDouble(etudeRachat.Reponses.FirstOrDefault(r => r.CodeQuestion == 768).Valeur);
-                        // Adds the apprenticeship, Madelin and Fillon totals, for example 4 000 +
-                        // 6 000 + 2 000 = 12 000.
-                        CoutRachatTotal = BRCE_Cout_Rachat_Trim_Apprenti_Total + BRCE_Cout_Rachat_Trim_Madelin_RSI_Total + BRCE_Cout_Rachat_Trim_Fillon_Total;
+                        // Adds the apprenticeship, studies, Madelin, Fillon and Fillon PL totals, for
+                        // example 4 000 + 0 + 6 000 + 2 000 + 0 = 12 000.
+                        CoutRachatTotal = BRCE_Cout_Rachat_Trim_Apprenti_Total + BRCE_Cout_Rachat_Trim_Etude_Supp_Total + BRCE_Cout_Rachat_Trim_Madelin_RSI_Total + BRCE_Cout_Rachat_Trim_Fillon_Total + BRCE_Cout_Rachat_Trim_Fillon_PL_Total;
                         MontantRetraiteAvecRachat = (double)result.FirstOrDefault().MontantPension.Value;
 
                         // The "before" rate comes from the first stored result of Item's

@@ -952,7 +952,7 @@ namespace TortaTix.Wpf.ViewModels
 
         /// <summary>
         /// Total of the requested quarters. Before a run it is summed from the question results; on
-        /// reload it is summed from stored counts and does not include Fillon PL.
+        /// reload it is summed from stored counts.
         /// </summary>
         public const string NbreTotalTrimestresRachetesPropertyName = "NbreTotalTrimestresRachetes";
         private double _nbreTotalTrimestresRachetes;
@@ -2785,9 +2785,9 @@ namespace TortaTix.Wpf.ViewModels
             }
 
             // Same payback formula as after a run. Here, though, the panels follow the pension
-            // comparison instead of the period, and the total leaves out Fillon PL.
+            // comparison instead of the period.
             AmortissementRachat = MontantRetraiteAvecRachat - MontantRetraiteSansRachat <= 0 ? 0 : (int)Math.Round((CoutRachatTotal - EconomieImpot) / (MontantRetraiteAvecRachat - MontantRetraiteSansRachat));
-            NbreTotalTrimestresRachetes = NbreTrimApprentissage + NbreTrimEtude + NbreTrimFillon + NbreTrimMadelin;
+            NbreTotalTrimestresRachetes = NbreTrimApprentissage + NbreTrimEtude + NbreTrimFillon + NbreTrimMadelin + NbreTrimFillonPL;
             VisibilityIncidenceRetraite = MontantRetraiteSansRachat < MontantRetraiteAvecRachat;
             VisibilityAucuneIncidenceRetraite = !VisibilityIncidenceRetraite;
 
